@@ -1,0 +1,401 @@
+Partial Public Module Changement_1_11
+
+#Region "Chantier 656 - Consultation SpOpPt"
+
+    Private Sub ChangementStoredProc_1_11_23()
+
+        Dim r As mEvroren.Routine
+
+#Region "SP_V_FicheClientDetail"
+        r = New mEvroren.Routine
+        r.ChangeTab = False
+        r.RoutineType = e_RoutineType.StoredProc
+        r.RoutineVariables = "(pWhere TEXT,pOrder TEXT,pChamps TEXT,pGroup TEXT)"
+        r.RoutineDefinition = "BEGIN
+ DECLARE pRequete TEXT;
+ DECLARE pChampsDefault TEXT;
+ 
+ SET pChampsDefault =""`FC`.`PKFicheClient`                                                                    AS `FC_PKFicheClient`,	   
+       `FC`.`FKLangue`                                                                                         AS `FC_FKLangue`,
+       `FC`.`FKCabinet`                                                                                        AS `FC_FKCabinet`,
+       `FC`.`FKSucc`                                                                                           AS `FC_FKSucc`,
+       `FC`.`FKModule`                                                                                         AS `FC_FKModule`,
+       `FC`.`FKEmploye`                                                                                        AS `FC_FKEmploye`,
+       `FC`.`FKClient`                                                                                         AS `FC_FKClient`,
+       `FC`.`FKAssure`                                                                                         AS `FC_FKASsure`,
+       `FC`.`Reference`                                                                                        AS `FC_Reference`,
+       `FC`.`Solicitation`                                                                                     AS `FC_Solicitation`,
+       `FC`.`LienNoClient`                                                                                     AS `FC_LienNoClient`,
+       `FC`.`Interet`                                                                                          AS `FC_Interet`,
+       `FC`.`HonProf`                                                                                          AS `FC_HonProf`,
+       `FC`.`TPA`                                                                                              AS `FC_TPA`,
+       `FC`.`FKEmployerOuvertPar`                                                                              AS `FC_FKEmployerOuvertPar`,
+	   CONCAT(`S`.`Code`,LPAD(FC.PKFicheClient,5,'0')) 							AS CLI_CodeBancaireSuc,
+	   LPAD(FC.PKFicheClient,5,'0') 																AS CLI_CodeBancaire,
+       IF(`FC`.`FKEmployerOuvertPar` < 0,CONCAT(`Owner`.`Prenom`, ' ', `Owner`.`Nom`, '(VELVOVOLite)'),CONCAT(`Owner`.`Prenom`, ' ', `Owner`.`Nom`)) AS `Owner_Name`,
+       (SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescFR` AS `DescFR`
+        FROM   `EvrorenPublic`.`CodeNonCSIO`
+        WHERE  ( ( `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YN' )
+                 AND ( `EvrorenPublic`.`CodeNonCSIO`.`Code` = `FC`.`Interet` ) ))                               AS `Interet_DescFR`,
+       (SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescEN` AS `DescEN`
+        FROM   `EvrorenPublic`.`CodeNonCSIO`
+        WHERE  ( ( `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YN' )
+                 AND ( `EvrorenPublic`.`CodeNonCSIO`.`Code` = `FC`.`Interet` ) ))                               AS `Interet_DescEN`,
+       (SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescFR` AS `DescFR`
+        FROM   `EvrorenPublic`.`CodeNonCSIO`
+        WHERE  ( ( `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YN' )
+                 AND ( `EvrorenPublic`.`CodeNonCSIO`.`Code` = `FC`.`HonProf` ) ))                               AS `HonProf_DescFR`,
+       (SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescEN` AS `DescEN`
+        FROM   `EvrorenPublic`.`CodeNonCSIO`
+        WHERE  ( ( `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YN' )
+                 AND ( `EvrorenPublic`.`CodeNonCSIO`.`Code` = `FC`.`HonProf` ) ))                               AS `HonProf_DescEN`,
+       (SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescFR` AS `DescFR`
+        FROM   `EvrorenPublic`.`CodeNonCSIO`
+        WHERE  ( ( `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YN' )
+                 AND ( `EvrorenPublic`.`CodeNonCSIO`.`Code` = `FC`.`TPA` ) ))                                   AS `TPA_DescFR`,
+       (SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescEN` AS `DescEN`
+        FROM   `EvrorenPublic`.`CodeNonCSIO`
+        WHERE  ( ( `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YN' )
+                 AND ( `EvrorenPublic`.`CodeNonCSIO`.`Code` = `FC`.`TPA` ) ))                                   AS `TPA_DescEN`,
+       `C`.`PKClient`                                                                                          AS `Cli_PKClient`,
+       `C`.`FKFicheClient`                                                                                     AS `Cli_FKFicheClient`,
+       `C`.`FKRelIndividu`                                                                                     AS `Cli_FKRelIndividu`,
+       `C`.`TypeClient`                                                                                        AS `Cli_TypeClient`,
+       `C`.`CodeSalut`                                                                                         AS `Cli_CodeSalut`,
+       `C`.`CodeStatut`                                                                                        AS `Cli_CodeStatut`,
+       `C`.`Nom`                                                                                               AS `Cli_Nom`,
+       `C`.`Prenom`                                                                                            AS `Cli_Prenom`,
+       CAST(CONCAT(`C`.`Prenom`, ' ', `C`.`Nom`) AS CHAR)                                                      AS `Cli_NomComplet`,
+       `C`.`TelCell`                                                                                           AS `Cli_TelCell`,
+       `C`.`TelTrav`                                                                                           AS `Cli_TelTrav`,
+       `C`.`Telephone`                                                                                         AS `Cli_Telephone`,
+       `C`.`Sexe`                                                                                              AS `Cli_Sexe`,
+       `C`.`PermisConduire`                                                                                    AS `Cli_PermisConduire`,
+       `C`.`DateNaissance`                                                                                     AS `Cli_DateNaissance`,
+       CONCAT(DATE_FORMAT(C.DateNaissance,'%d'),' ',`MoisTexte`(C.DateNaissance,0),' ',DATE_FORMAT(C.DateNaissance, '%Y')) AS `Cli_DateNaissanceF`,
+       CONCAT(`MoisTexte`(C.DateNaissance,1),' ',DATE_FORMAT(C.DateNaissance,'%d'),', ',DATE_FORMAT(C.DateNaissance, '%Y')) AS `Cli_DateNaissanceA`,
+       LOWER(CONCAT(DATE_FORMAT(C.DateNaissance,'%d'),' ',`MoisTexte`(C.DateNaissance,0),' ',DATE_FORMAT(C.DateNaissance, '%Y'))) AS `Cli_DateNaissanceMinF`,
+       LOWER(CONCAT(`MoisTexte`(C.DateNaissance,1),' ',DATE_FORMAT(C.DateNaissance,'%d'),', ',DATE_FORMAT(C.DateNaissance, '%Y'))) AS `Cli_DateNaissanceMinA`,
+       `getage`(`C`.`DateNaissance`)                                                                           AS `Cli_Age`,
+       `datedlk`(`C`.`DateNaissance`, 0)                                                                       AS `Cli_DateNaissanceFR`,
+       `datedlk`(`C`.`DateNaissance`, 1)                                                                       AS `Cli_DateNaissanceEN`,
+       LOWER(`datedlk`(`C`.`DateNaissance`, 0))                                                                AS `Cli_DateNaissanceMinFR`,
+       LOWER(`datedlk`(`C`.`DateNaissance`, 1))                                                                AS `Cli_DateNaissanceMinEN`,
+       `C`.`Occupation`                                                                                        AS `Cli_Occupation`,
+       `C`.`Employeur`                                                                                         AS `Cli_Employeur`,
+       `C`.`Adresse`                                                                                           AS `Cli_Adresse`,
+       TRIM(CONCAT(TRIM(`C`.`Rue` ),' ',TRIM(`C`.`App`)))                                              
+       AS `Cli_Rue`,
+       `C`.`App`                                                                                               AS `Cli_App`,
+       `C`.`Rue`                                                                                               AS `Cli_RueSansApp`,
+       `C`.`Ville`                                                                                             AS `Cli_Ville`,
+       `C`.`CodePostal`                                                                                        AS `Cli_CodePostal`,
+       `C`.`Province`                                                                                          AS `Cli_Province`,
+       `C`.`Pays`                                                                                              AS `Cli_Pays`,
+       TRIM(CONCAT(TRIM(IFNULL(`C`.`Ville`,'')),' ',TRIM(IFNULL(`C`.`Province`,''))))                          AS `Cli_VilleProv`,
+       `C`.`Courriel`                                                                                          AS `Cli_Courriel`,
+       GetEmailsFormated(`C`.`Courriel`)                                                                       AS `Cli_Courriel_Fusion`,
+       `C`.`Antecedents`                                                                                       AS `Cli_Antecedents`,
+       `C`.`NomSalut`                                                                                          AS `Cli_NomSalut`,
+       (SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescFR` AS `DescFR`
+        FROM   `EvrorenPublic`.`CodeNonCSIO`
+        WHERE  ( ( `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YNNA' )
+                 AND ( `EvrorenPublic`.`CodeNonCSIO`.`Code` = `C`.`Antecedents` ) ))                            AS `Antecedents_DescFR`,
+       (SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescEN` AS `DescEN`
+        FROM   `EvrorenPublic`.`CodeNonCSIO`
+        WHERE  ( ( `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YNNA' )
+                 AND ( `EvrorenPublic`.`CodeNonCSIO`.`Code` = `C`.`Antecedents` ) ))                            AS `Antecedents_DescEN`,
+       `C`.`AntecedentsNote`                                                                                   AS `Cli_AntecedentsNote`,
+       `C`.`Contrat`                                                                                           AS `Cli_Contrat`,
+       (SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescFR` AS `DescFR`
+        FROM   `EvrorenPublic`.`CodeNonCSIO`
+        WHERE  ( ( `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YNNA' )
+                 AND ( `EvrorenPublic`.`CodeNonCSIO`.`Code` = `C`.`Contrat` ) ))                                AS `Contrat_DescFR`,
+       (SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescEN` AS `DescEN`
+        FROM   `EvrorenPublic`.`CodeNonCSIO`
+        WHERE  ( ( `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YNNA' )
+                 AND ( `EvrorenPublic`.`CodeNonCSIO`.`Code` = `C`.`Contrat` ) ))                                AS `Contrat_DescEN`,
+       `C`.`ContratNote`                                                                                       AS `Cli_ContratNote`,
+       `C`.`Annule`                                                                                            AS `Cli_Annule`,
+       (SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescFR` AS `DescFR`
+        FROM   `EvrorenPublic`.`CodeNonCSIO`
+        WHERE  ( ( `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YNNA' )
+                 AND ( `EvrorenPublic`.`CodeNonCSIO`.`Code` = `C`.`Annule` ) ))                                 AS `Annule_DescFR`,
+       (SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescEN` AS `DescEN`
+        FROM   `EvrorenPublic`.`CodeNonCSIO`
+        WHERE  ( ( `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YNNA' )
+                 AND ( `EvrorenPublic`.`CodeNonCSIO`.`Code` = `C`.`Annule` ) ))                                 AS `Annule_DescEN`,
+       `C`.`AnnuleNote`                                                                                        AS `Cli_AnnuleNote`,
+       `C`.`Consentement`                                                                                      AS `Cli_Consentement`,
+       (SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescFR` AS `DescFR`
+        FROM   `EvrorenPublic`.`CodeNonCSIO`
+        WHERE  ( ( `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YNNA' )
+                 AND ( `EvrorenPublic`.`CodeNonCSIO`.`Code` = `C`.`Consentement` ) ))                           AS `Consentement_DescFR`,
+       (SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescEN` AS `DescEN`
+        FROM   `EvrorenPublic`.`CodeNonCSIO`
+        WHERE  ( ( `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YNNA' )
+                 AND ( `EvrorenPublic`.`CodeNonCSIO`.`Code` = `C`.`Consentement` ) ))                           AS `Consentement_DescEN`,
+       `C`.`ConsentementNote`                                                                                  AS `Cli_ConsentementNote`,
+       `C`.`AttDe`                                                                                             AS `Cli_AttDe`,
+       `C`.`ProprioActio`                                                                                      AS `Cli_ProActio`,
+       `C`.`Remarque`                                                                                          AS `Cli_Remarque`,
+       `A`.`PKClient`                                                                                          AS `ASS_PKClient`,
+       `A`.`FKFicheClient`                                                                                     AS `ASS_FKFicheClient`,
+       `A`.`FKRelIndividu`                                                                                     AS `ASS_FKRelIndividu`,
+       `A`.`CodeSalut`                                                                                         AS `ASS_CodeSalut`,
+       `A`.`CodeStatut`                                                                                        AS `ASS_CodeStatut`,
+       `A`.`Nom`                                                                                               AS `ASS_Nom`,       
+       `A`.`Prenom`                                                                                            AS `ASS_Prenom`,
+       `A`.`TelCell`                                                                                           AS `ASS_TelCell`,
+       `A`.`TelTrav`                                                                                           AS `ASS_TelTrav`,
+       `A`.`Telephone`                                                                                         AS `ASS_Telephone`,
+       `A`.`Sexe`                                                                                              AS `ASS_Sexe`,
+       `A`.`PermisConduire`                                                                                    AS `ASS_PermisConduire`,
+       `A`.`DateNaissance`                                                                                     AS `ASS_DateNaissance`,
+       `A`.`Occupation`                                                                                        AS `ASS_Occupation`,
+       `A`.`Employeur`                                                                                         AS `ASS_Employeur`,
+       `A`.`Adresse`                                                                                           AS `ASS_Adresse`,
+       `A`.`Rue`                                                                                               AS `ASS_Rue`,
+       `A`.`App`                                                                                               AS `ASS_App`,
+       `A`.`Ville`                                                                                             AS `ASS_Ville`,
+       `A`.`CodePostal`                                                                                        AS `ASS_CodePostal`,
+       `A`.`Province`                                                                                          AS `ASS_Province`,
+       `A`.`Pays`                                                                                              AS `ASS_Pays`,
+       `A`.`Courriel`                                                                                          AS `ASS_Courriel`,
+       GetEmailsFormated(`A`.`Courriel`)                                                                       AS `ASS_Courriel_Fusion`,
+       `A`.`Antecedents`                                                                                       AS `ASS_Antecedents`,
+       `A`.`AntecedentsNote`                                                                                   AS `ASS_AntecedentsNote`,
+       `A`.`Contrat`                                                                                           AS `ASS_Contrat`,
+       `A`.`ContratNote`                                                                                       AS `ASS_ContratNote`,
+       `A`.`Annule`                                                                                            AS `ASS_Annule`,
+       `A`.`AnnuleNote`                                                                                        AS `ASS_AnnuleNote`,
+       `A`.`Consentement`                                                                                      AS `ASS_Consentement`,
+       `A`.`ConsentementNote`                                                                                  AS `ASS_ConsentementNote`,
+       `A`.`AttDe`                                                                                             AS `ASS_AttDe`,
+       CAST(CONCAT(`A`.`Prenom`, ' ', `A`.`Nom`) AS CHAR)                                                      AS `ASS_NomComplet`,
+       IF(FC.FKClient <> FC.FKAssure,CAST(CONCAT(`A`.`Prenom`, ' ', `A`.`Nom`) AS CHAR),'')                    AS `ASS_NomCompletSiDiff`,
+       `E`.`PKEmployer`                                                                                        AS `E_PKEmployer`,
+       `E`.`Prenom`                                                                                            AS `E_Prenom`,
+       `E`.`Nom`                                                                                               AS `E_Nom`,
+       CAST(CONCAT(`E`.`Prenom`, ' ', `E`.`Nom`) AS CHAR)                                                      AS `E_NomComplet`,
+       `E`.`Image`                                                                                             AS `E_Image`,
+       `E`.`Langue`                                                                                            AS `E_Langue`,
+       `E`.`FKCabinet`                                                                                         AS `E_FKCabinet`,
+       `E`.`CurrentlyLoggedIn`                                                                                 AS `E_CurrentlyLoggedIn`,
+       `E`.`Email`                                                                                             AS `E_Email`,
+       `E`.`EmailFusion`                                                                                       AS `E_Email_Fusion`,
+       `M`.`PkModule`                                                                                          AS `M_PkModule`,
+       `M`.`FkCabinet`                                                                                         AS `M_FkCabinet`,
+       `M`.`FkSuccursale`                                                                                      AS `M_FkSuccursale`,
+       `M`.`CodeModule`                                                                                        AS `M_CodeModule`,
+       `M`.`ModuleStart`                                                                                       AS `M_ModuleStart`,
+       `M`.`ModuleEnd`                                                                                         AS `M_ModuleEnd`,
+       `M`.`CustomOrder`                                                                                       AS `M_CustomOrder`,
+       `S`.`ID`                                                                                                AS `Suc_ID`,
+       `S`.`NomCourtFR`                                                                                        AS `Suc_NomCourtFR`,
+       `S`.`FKCabinet`                                                                                         AS `Suc_FKCabinet`,
+       `S`.`NomCourtEN`                                                                                        AS `Suc_NomCourtEN`,
+       `S`.`NomLongFR`                                                                                         AS `Suc_NomLongFR`,
+       `S`.`NomLongEN`                                                                                         AS `Suc_NomLongEN`,
+       IF(TRIM(CONCAT(IFNULL(S.Rue,''),' ',IFNULL(S.APP,''))) = '',S.Adresse1,TRIM(CONCAT(IFNULL(S.Rue,''),' ',IFNULL(S.APP,''))))  AS `Suc_Adresse1`,  
+       IF(TRIM(CONCAT(IFNULL(S.Ville,''),' ',IFNULL(S.Province,''),' ',IFNULL(S.CodePostal,''))) = '',S.Adresse2,TRIM(CONCAT(IFNULL(S.Ville,''),' ',IFNULL(S.Province,''),' ',IFNULL(S.CodePostal,''))))  AS `Suc_Adresse2`,  
+       `S`.`MsgEnTeteFR`                                                                                       AS `Suc_MsgEnTeteFR`,
+       `S`.`MsgEnTeteEN`                                                                                       AS `Suc_MsgEnTeteEN`,
+       `S`.`TelBurreau`                                                                                        AS `Suc_TelBurreau`,
+       `S`.`TelFax`                                                                                            AS `Suc_TelFax`,
+       `S`.`TelSansFrais`                                                                                      AS `Suc_TelSansFrais`,
+       `S`.`Courriel`                                                                                          AS `Suc_Courriel`,
+       `S`.`Website`                                                                                           AS `Suc_Website`,
+       `S`.`Code`                                                                                              AS `Suc_Code`,
+       `S`.`CodeGL`                                                                                            AS `Suc_CodeGL`,
+       `S`.`Proprietaire`                                                                                      AS `Suc_Proprietaire`,
+       `Cab`.`ID`                                                                                              AS `Cab_ID`,
+       `Cab`.`NomCourtFR`                                                                                      AS `Cab_NomCourtFR`,
+       `Cab`.`NomCourtEN`                                                                                      AS `Cab_NomCourtEN`,
+       `Cab`.`NomLongFR`                                                                                       AS `Cab_NomLongFR`,
+       `Cab`.`NomLongEN`                                                                                       AS `Cab_NomLongEN`,
+       `Cab`.`Adresse1`                                                                                        AS `Cab_Adresse1`,
+       `Cab`.`Adresse2`                                                                                        AS `Cab_Adresse2`,
+       `Cab`.`MsgEnTeteFR`                                                                                     AS `Cab_MsgEnTeteFR`,
+       `Cab`.`MsgEnTeteEN`                                                                                     AS `Cab_MsgEnTeteEN`,
+       `Cab`.`TelBurreau`                                                                                      AS `Cab_TelBurreau`,
+       `Cab`.`TelFax`                                                                                          AS `Cab_TelFax`,
+       `Cab`.`TelSansFrais`                                                                                    AS `Cab_TelSansFrais`,
+       `Cab`.`Courriel`                                                                                        AS `Cab_Courriel`,
+       `Cab`.`Website`                                                                                         AS `Cab_ColumnDisplayNameWebsite`,
+       `P_Cli`.`PKProfession`                                                                                  AS `P_Cli_PKProfession`,
+       `P_Cli`.`DescFR`                                                                                        AS `P_Cli_DescFR`,
+       `P_Cli`.`DescEN`                                                                                        AS `P_Cli_DescEN`,
+       `Sa_Cli`.`DescFR`                                                                                       AS `Sa_Cli_DescFR`,
+       `Sa_Cli`.`DescEN`                                                                                       AS `Sa_Cli_DescEN`,
+       `St_Cli`.`DescFR`                                                                                       AS `St_Cli_DescFR`,
+       `St_Cli`.`DescEN`                                                                                       AS `St_Cli_DescEN`,
+       `Cat`.`PKCategorie`                                                                                     AS `Cat_PKCategorie`,
+       `Cat`.`FKCabinet`                                                                                       AS `Cat_FKCabinet`,
+       `Cat`.`Code`                                                                                            AS `Cat_Code`,
+       `Cat`.`DescFR`                                                                                          AS `Cat_DescFR`,
+       `Cat`.`DescEN`                                                                                          AS `Cat_DescEN`,
+       `Cat`.`System`                                                                                          AS `Cat_System`,
+       `Cat`.`CustomOrder`                                                                                     AS `Cat_CustomOrder`,
+       `Cat`.`BackgroundColor`                                                                                 AS `Cat_BackgroundColor`,
+       `Cat`.`Active`                                                                                          AS `Cat_Active`,
+       `Cat`.`Avertissement`                                                                                   AS `Cat_Avertissement`,
+       `Profil`.`PKProfil`                                                                                     AS `Profil_PKProfil`,
+       `Profil`.`FKCabinet`                                                                                    AS `Profil_FKCabinet`,
+       `Profil`.`Code`                                                                                         AS `Profil_Code`,
+       `Profil`.`DescFR`                                                                                       AS `Profil_DescFR`,
+       `Profil`.`DescEN`                                                                                       AS `Profil_DescEN`,
+       `Profil`.`System`                                                                                       AS `Profil_System`,
+       `Profil`.`CustomOrder`                                                                                  AS `Profil_CustomOrder`,
+       `Profil`.`BackgroundColor`                                                                              AS `Profil_BackgroundColor`,
+       `Profil`.`Active`                                                                                       AS `Profil_Active`,
+       `Langue`.`Code`                                                                                         AS `Langue_Code`,
+       IFNULL(Sol.DescFR,FC.Solicitation)                                                                      AS Sol_DescFR,
+       IFNULL(Sol.DescEN,FC.Solicitation)                                                                      AS Sol_DescEN,
+       (SELECT COUNT(0) AS `COUNT(*)`
+        FROM   `FilesSansPapier` `FSP`
+        WHERE  ( ( `FSP`.`FKCabinet` = `FC`.`FKCabinet` )
+                 AND ( `FSP`.`FKSuccursale` = `FC`.`FKSucc` )
+                 AND ( `FSP`.`FKFicheClient` = `FC`.`PKFicheClient` )
+                 AND ( `FSP`.`Assigned` = 'FKFicheClient' ) ))                                                 AS `NbImages`,
+       IF(( (SELECT COUNT(0) AS `COUNT(*)`
+             FROM   `FilesSansPapier` `FSP`
+             WHERE  ( ( `FSP`.`FKCabinet` = `FC`.`FKCabinet` )
+                      AND ( `FSP`.`FKSuccursale` = `FC`.`FKSucc` )
+                      AND ( `FSP`.`FKFicheClient` = `FC`.`PKFicheClient` )
+                      AND ( `FSP`.`Assigned` = 'FKFicheClient' ) )) > 0 ), '255,255,255,0', '255,255,255,255') AS `ImageBackColor`,
+       (SELECT GROUP_CONCAT(CONCAT(`Rel`.`Prenom`, ' ', `Rel`.`Nom`) SEPARATOR ', ') AS `Cli_Conjoint`
+        FROM   `Clients` `Rel`
+        WHERE  ( ( `Rel`.`FKFicheClient` = `FC_PKFicheClient` )
+                 AND ( `Rel`.`FKRelIndividu` = 3 ) )
+        GROUP  BY `Rel`.`FKRelIndividu`)                                                                       AS `Cli_Conjoint`"";
+        
+        SET pRequete = ""FROM   `FicheClient` `FC`
+                        LEFT JOIN `Clients` `C`
+                          ON `FC`.`FKClient` = `C`.`PKClient`
+						LEFT JOIN `Clients` `A`
+						  ON `FC`.`FKAssure` = `A`.`PKClient`
+						LEFT JOIN `Employers` `E`
+						  ON `E`.`PKEmployer` = `FC`.`FKEmploye`
+						LEFT JOIN `Modules` `M`
+						  ON `M`.`PkModule` = `FC`.`FKModule`
+						LEFT JOIN `Succursales` `S`
+						  ON `S`.`ID` = `FC`.`FKSucc`
+						LEFT JOIN `Cabinets` `Cab`
+						  ON `Cab`.`ID` = `FC`.`FKCabinet`
+						LEFT JOIN `LstProffession` `P_Cli`
+						  ON `P_Cli`.`PKProfession` = `C`.`Occupation`
+						LEFT JOIN `LstSalutation` `Sa_Cli`
+						  ON `Sa_Cli`.`Code` = `C`.`CodeSalut`
+						LEFT JOIN `LstStatut` `St_Cli`
+						  ON `St_Cli`.`Code` = `C`.`CodeStatut`
+						LEFT JOIN `Langues` `Langue`
+						  ON `FC`.`FKLangue` = `Langue`.`PKLangue`
+						LEFT JOIN `Employers` `Owner`
+						  ON `Owner`.`PKEmployer` = ABS(`FC`.`FKEmployerOuvertPar`)
+						LEFT JOIN `Categories` `Cat`
+						  ON `Cat`.`PKCategorie` = `FC`.`FKCategorie`
+						LEFT JOIN `Profils` `Profil`
+						  ON `Profil`.`PKProfil` = `FC`.`FKProfil`
+						LEFT JOIN `Solicitation` Sol
+						  ON Sol.PKSolicitation = FC.`Solicitation`"";
+                   
+IF TRIM(pChamps) = """" THEN SET @pRequete = CONCAT(""Select "",pChampsDefault,"" "",pRequete,"" "",pWhere,"" "",pGroup,"" "",pOrder);
+        ELSE SET @pRequete = CONCAT(""Select "",pChamps,"" "",pRequete,"" "",pWhere,"" "",pGroup,"" "",pOrder);
+        END IF;
+          
+  PREPARE stmt FROM @pRequete;
+  EXECUTE stmt;
+END"
+
+        AddToDictio("SP_V_FicheClientDetail", r)
+#End Region
+
+#Region "SP_V_InfoClientFC"
+        r = New mEvroren.Routine
+        r.ChangeTab = False
+        r.RoutineType = e_RoutineType.StoredProc
+        r.RoutineVariables = "(pWhere TEXT)"
+        r.RoutineDefinition = "BEGIN
+DECLARE pRequete TEXT;
+DECLARE pChampsDefault TEXT;
+DECLARE pOrderBy TEXT;
+SET pChampsDefault = ""ST.`DescFR` AS St_Cli_DescFR,
+						ST.`DescEN` AS St_Cli_DescEN, 
+						C.FKRelIndividu AS Individu, 
+						SL.`DescFR` AS Sa_Cli_DescFR, 
+						SL.`DescEN` AS Sa_Cli_DescEN, 
+						C.`ProprioActio` AS Cli_ProActio, 
+						C.`AttDe` AS Cli_AttDe, 
+						EM.`eMail` AS Cli_Courriel, 
+						C.`PKClient` AS FC_FKClient, 
+						C.`CodePostal` AS Cli_CodePostal, 
+						C.`Ville` AS Cli_Ville,
+						C.`Province` AS Cli_Province,
+						C.`Rue` AS Cli_RueSansApp,
+						C.`App` AS Cli_App,
+               	    IFNULL(IF(C.TypeClient = 'Personnel',CCL.DescFR, CCL.DescCommFR),'') AS `CCL_DescFR`,
+               	    IFNULL(IF(C.TypeClient = 'Personnel',CCL.DescEN, CCL.DescCommEN),'') AS `CCL_DescEN`,
+						IF(TRIM(REPLACE(IFNULL(C.AttDe,''),'-','')) = '' AND TRIM(REPLACE(IFNULL(C.`ProprioActio`,''),'-','')) = '', '255,96,96,96','0') AS ForeColor,
+						IF(TRIM(IFNULL(C.`ProprioActio`,'')) = '',IF(TRIM(REPLACE(IFNULL(C.`AttDe`,''),'-','')) = '',CONCAT('(',TRIM(CONCAT(TRIM(IFNULL(`C`.`Prenom`,'')), ' ', TRIM(IFNULL(`C`.`Nom`,'')))),')'),C.AttDe),TRIM(IFNULL(C.`ProprioActio`,''))) AS Display,
+							   (SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescFR` AS `DescFR`
+								FROM   `EvrorenPublic`.`CodeNonCSIO`
+								WHERE  `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YNNA'
+										 AND  `EvrorenPublic`.`CodeNonCSIO`.`Code` = `C`.`Antecedents`)                            AS `Antecedents_DescFR`,
+							   (SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescEN` AS `DescEN`
+								FROM   `EvrorenPublic`.`CodeNonCSIO`
+								WHERE  `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YNNA'
+										 AND `EvrorenPublic`.`CodeNonCSIO`.`Code` = `C`.`Antecedents`)                            AS `Antecedents_DescEN`,
+						(SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescFR` AS `DescFR`
+								FROM   `EvrorenPublic`.`CodeNonCSIO`
+								WHERE  `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YNNA'
+										 AND `EvrorenPublic`.`CodeNonCSIO`.`Code` = `C`.`Consentement`) AS `Consentement_DescFR`,
+						(SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescEN` AS `DescEN`
+								FROM   `EvrorenPublic`.`CodeNonCSIO`
+								WHERE   `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YNNA'
+										 AND `EvrorenPublic`.`CodeNonCSIO`.`Code` = `C`.`Consentement`) AS `Consentement_DescEN`,
+							   (SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescFR` AS `DescFR`
+								FROM   `EvrorenPublic`.`CodeNonCSIO`
+								WHERE  `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YNNA'
+										 AND  `EvrorenPublic`.`CodeNonCSIO`.`Code` = `C`.`Contrat`) AS `Contrat_DescFR`,
+							   (SELECT `EvrorenPublic`.`CodeNonCSIO`.`DescEN` AS `DescEN`
+								FROM   `EvrorenPublic`.`CodeNonCSIO`
+								WHERE  `EvrorenPublic`.`CodeNonCSIO`.`Groupe` = 'YNNA'
+										 AND `EvrorenPublic`.`CodeNonCSIO`.`Code` = `C`.`Contrat`) AS `Contrat_DescEN`,
+						`C`.`Occupation` AS `Cli_Occupation`,
+						`C`.`DateNaissance` AS `Cli_DateNaissance`,
+						`datedlk`(`C`.`DateNaissance`, 0) AS `Cli_DateNaissanceFR`,
+						`datedlk`(`C`.`DateNaissance`, 1) AS `Cli_DateNaissanceEN`,
+						getage(`C`.`DateNaissance`) AS `Cli_Age`,
+						`C`.`TelCell` AS `Cli_TelCell`,
+						`C`.`TelTrav` AS `Cli_TelTrav`,
+						`C`.`Telephone` AS `Cli_Telephone`,
+						`C`.`NomSalut` AS `Cli_NomSalut`,
+						CONCAT(`C`.`Prenom`, ' ', `C`.`Nom`) AS `Cli_NomComplet`,
+						`C`.`Remarque` AS `Cli_Remarque`"";
+
+SET pRequete = ""FROM Clients AS C
+				LEFT JOIN LstSalutation AS SL
+				  ON SL.`Code` = C.`CodeSalut`
+				LEFT JOIN LstStatut AS ST
+				  ON ST.`Code` = C.`CodeStatut`
+				LEFT JOIN ClientCommunicationList AS CCL
+				  ON CCL.PKClientCommunicationList = C.FKClientCommunicationList
+				LEFT JOIN eMail AS EM
+				  ON EM.`PKeMail` = C.`Courriel`"";
+
+SET pOrderBy = ""ORDER BY C.`FKRelIndividu`, CONCAT(`C`.`Prenom`, ' ', `C`.`Nom`)"";
+
+SET @pRequete = CONCAT(""SELECT "",pChampsDefault,"" "",pRequete,"" "",pWhere,"" "",pOrderBy);
+PREPARE stmt FROM @pRequete;
+EXECUTE stmt;
+END"
+
+        AddToDictio("SP_V_InfoClientFC", r)
+#End Region
+
+    End Sub
+
+#End Region
+
+End Module

@@ -1,0 +1,15 @@
+Imports System.Data.SqlClient
+Partial Module Changement_1_17
+    ''' <summary>
+    ''' Runs both change sets for step 1.17.40, always in this order.
+    ''' </summary>
+    Private Sub Changement_1_17_40()
+
+		'Ajout de code
+		ChangementDavid_1_17_40()
+
+		'Ajout de code
+		ChangementMaxime_1_17_40()
+
+	End Sub
+End Module

@@ -1,0 +1,10 @@
+Partial Class MonthCalendar
+    Private Sub InitializeComponent()
+        Me.SuspendLayout()
+        '
+        'MonthCalendar
+        '
+        Me.ResumeLayout(False)
+
+    End Sub
+End Class

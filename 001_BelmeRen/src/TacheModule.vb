@@ -1,0 +1,89 @@
+Public Module TacheModule
+
+    ''' <summary>
+    ''' Returns the ids of who handles the tasks: with 0 the policy's FKEmployer, with 1 the
+    ''' comma-separated FKListResponsable of the policy's module. Any other value gives an empty
+    ''' list.
+    ''' </summary>
+    Public Function GetAQuis(ByRef ResponsableTache As Integer, ByRef PoliceInfo As DataRow) As List(Of String)
+        Dim result As New List(Of String)
+        Dim swap As String
+
+        Select Case ResponsableTache
+            Case 0
+                ' Producteur
+                result.Add(PoliceInfo("FKEmployer").ToString)
+            Case 1
+                ' Autre...
+                swap = G_DBConnection.GetDataScalar("SELECT FKListResponsable FROM Modules WHERE PkModule = " & PoliceInfo("FKModule").ToString).ToString
+                ' Split keeps empty entries, so an empty column gives a list with one empty
+                ' string, and "5,,7" gives "5", "" and "7".
+                result = New List(Of String)(swap.Split(","c))
+        End Select
+
+        Return result
+    End Function
+
+    ''' <summary>
+    ''' Same rule, but ResponsableTache comes from the client's branch and the producer comes
+    ''' from the policy whose PoliceNum equals FkPolice. When no row is found, the result is an
+    ''' empty list.
+    ''' </summary>
+    Public Function GetAQuis(ByRef FKFicheClient As Integer, ByRef FkPolice As Integer) As List(Of String)
+        Dim swap As DataTable
+        Dim SwapList As String
+        Dim Result As New List(Of String)
+
+        swap = G_DBConnection.GetDataTable(String.Format("SELECT S.ResponsableTache,M.FKListResponsable,FC.FKEmploye AS FKProdFC,P.FKEmployer AS FKProdPol " & _
+                                                    "FROM FicheClient AS FC " & _
+                                                    "LEFT JOIN Succursales AS S ON FC.FkSucc=S.ID " & _
+                                                    "LEFT JOIN Modules AS M ON FC.FKModule=M.PKModule " & _
+                                                    "LEFT JOIN Polices AS P ON FC.PKFicheClient=P.FKFicheClient " & _
+                                                    "WHERE FC.PKFicheClient= {0} AND P.PoliceNum={1};", FKFicheClient, FkPolice), False)
+        If swap.Rows.Count > 0 Then
+            ' ResponsableTache must not be null; a client with no matching branch gives DBNull
+            ' here, and CInt throws on it.
+            Select Case CInt(swap.Rows(0)("ResponsableTache"))
+                Case 0
+                    ' Producteur
+                    Result.Add(swap.Rows(0)("FKProdPol").ToString)
+                Case 1
+                    ' AutreModule
+                    SwapList = swap.Rows(0)("FKListResponsable").ToString
+                    Result = New List(Of String)(SwapList.Split(","c))
+            End Select
+        End If
+
+        Return Result
+    End Function
+
+    ''' <summary>
+    ''' Client-only variant: with 0 it returns the client's own producer (FKEmploye) rather than
+    ''' a policy's.
+    ''' </summary>
+    Public Function GetAQuis(ByRef FKFicheClient As Integer) As List(Of String)
+        Dim swap As DataTable
+        Dim SwapList As String
+        Dim Result As New List(Of String)
+
+        swap = G_DBConnection.GetDataTable(String.Format("SELECT S.ResponsableTache,M.FKListResponsable,FC.FKEmploye AS FKProdFC " & _
+                                                    "FROM FicheClient AS FC " & _
+                                                    "LEFT JOIN Succursales AS S ON FC.FkSucc=S.ID " & _
+                                                    "LEFT JOIN Modules AS M ON FC.FKModule=M.PKModule " & _
+                                                    "WHERE FC.PKFicheClient= {0} ;", FKFicheClient), False)
+        If swap.Rows.Count > 0 Then
+            Select Case CInt(swap.Rows(0)("ResponsableTache"))
+                Case 0
+                    ' Producteur
+                    Result.Add(swap.Rows(0)("FKProdFC").ToString)
+                Case 1
+                    ' AutreModule
+                    SwapList = swap.Rows(0)("FKListResponsable").ToString
+                    Result = New List(Of String)(SwapList.Split(","c))
+            End Select
+        End If
+
+        Return Result
+    End Function
+
+End Module

@@ -1,0 +1,5 @@
+Imports System.Data.SqlServerCe
+
+Public Class cLogsEventTemporel
+
+End Class

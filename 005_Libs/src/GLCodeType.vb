@@ -1,0 +1,13 @@
+Imports BelmeRen
+Imports BelmeRen.mDeltek
+
+Public Class GLCodeType
+
+    ''' <summary>
+    ''' Returns every row of GLCodeType, unfiltered.
+    ''' </summary>
+    Public Shared Function GetAllType(ByVal connexion As cConnectDatabase) As BelmeRen.cDeltekDataTable
+        Return connexion.GetDataTable("SELECT * FROM GLCodeType", False)
+    End Function
+
+End Class

@@ -1,0 +1,65 @@
+Public Class GLDetailsTaxe
+
+    ''' <summary>
+    ''' Builds the sales tax summary as one UNION query: account rows, then a bold total for each
+    ''' tax, then the balance of code 9. There is no ORDER BY, so the row order is whatever the
+    ''' server returns.
+    ''' </summary>
+    Public Function Generate(ByVal configuration As GLConfiguration, ByRef connexion As cConnectDatabaseForComptabilite) As BelmeRen.cDeltekDataTable
+
+        ' NeeToBeBold is 1 only on total and balance rows. Codes 56 and 62 sum their Source side
+        ' and codes 57 and 63 their Destination side. Each total is destination minus source over
+        ' its pair. IFNULL acts on each row, not on the sum, so a code with no operation in the
+        ' period still yields one row, with a NULL name and a NULL amount.
+        Dim query As String = "SELECT GLCode.Name AS Compte, SUM(IFNULL(Source.Amount, 0)), 0 AS NeeToBeBold" &
+            "	FROM   GLCode " &
+            "	  LEFT JOIN GLOperation Source ON GLCode.FKCode = Source.FKCodeSource" &
+            "	WHERE  GLCode.PKGLCode = 56 AND (Source.DatePeriode >= '2013-10-01' AND Source.DatePeriode < '2013-10-31')" &
+            "	UNION" &
+            "	SELECT GLCode.Name AS Compte, SUM(IFNULL(Destination.Amount, 0)), 0 AS NeeToBeBold" &
+            "	FROM   GLCode " &
+            "	  LEFT JOIN GLOperation Destination ON GLCode.FKCode = Destination.FKCodeDestination" &
+            "	WHERE  GLCode.PKGLCode = 57 AND (Destination.DatePeriode >= '2013-10-01' AND Destination.DatePeriode < '2013-10-31')" &
+            "	UNION" &
+            "	SELECT 'Total TPS' AS Compte, SUM(IFNULL(Destination.Amount, 0)) - SUM(IFNULL(Source.Amount, 0)) AS 'Total', 1 AS NeeToBeBold" &
+            "	FROM   GLCode" &
+            "	       LEFT JOIN GLOperation Source" &
+            "	         ON GLCode.FKCode = Source.FKCodeSource" &
+            "	       LEFT JOIN GLOperation Destination" &
+            "	         ON GLCode.FKCode = Destination.FKCodeDestination" &
+            "	WHERE  GLCode.PKGLCode IN (56, 57) AND ((Source.DatePeriode >= '2013-10-01' AND Source.DatePeriode < '2013-10-31') OR (" &
+            "	       Destination.DatePeriode >= '2013-10-01' AND Destination.DatePeriode < '2013-10-31'))" &
+            "	UNION" &
+            "	SELECT GLCode.Name AS Compte, SUM(IFNULL(Source.Amount, 0)), 0 AS NeeToBeBold" &
+            "	FROM   GLCode " &
+            "	  LEFT JOIN GLOperation Source ON GLCode.FKCode = Source.FKCodeSource" &
+            "	WHERE  GLCode.PKGLCode = 62 AND (Source.DatePeriode >= '2013-10-01' AND Source.DatePeriode < '2013-10-31')" &
+            "	UNION" &
+            "	SELECT GLCode.Name AS Compte, SUM(IFNULL(Destination.Amount, 0)), 0 AS NeeToBeBold" &
+            "	FROM   GLCode " &
+            "	  LEFT JOIN GLOperation Destination ON GLCode.FKCode = Destination.FKCodeDestination" &
+            "	WHERE  GLCode.PKGLCode = 63 AND (Destination.DatePeriode >= '2013-10-01' AND Destination.DatePeriode < '2013-10-31')" &
+            "	UNION" &
+            "	SELECT 'Total TVQ' AS Compte, SUM(IFNULL(Destination.Amount, 0)) - SUM(IFNULL(Source.Amount, 0)) AS 'Total', 1 AS NeeToBeBold" &
+            "	FROM   GLCode" &
+            "	       LEFT JOIN GLOperation Source" &
+            "	         ON GLCode.FKCode = Source.FKCodeSource" &
+            "	       LEFT JOIN GLOperation Destination" &
+            "	         ON GLCode.FKCode = Destination.FKCodeDestination" &
+            "	WHERE  GLCode.PKGLCode IN (62, 63) AND ((Source.DatePeriode >= '2013-10-01' AND Source.DatePeriode < '2013-10-31') OR (" &
+            "	       Destination.DatePeriode >= '2013-10-01' AND Destination.DatePeriode < '2013-10-31'))" &
+            "	UNION" &
+            "	SELECT Name AS Compte, SUM(IFNULL(Destination.Amount, 0)) - SUM(IFNULL(Source.Amount, 0)) AS 'Total', 1 AS NeeToBeBold" &
+            "	FROM   GLCode" &
+            "	       LEFT JOIN GLOperation Source" &
+            "	         ON GLCode.FKCode = Source.FKCodeSource" &
+            "	       LEFT JOIN GLOperation Destination" &
+            "	         ON GLCode.FKCode = Destination.FKCodeDestination" &
+            "	WHERE  GLCode.PKGLCode = 9 AND ((Source.DatePeriode >= '2013-10-01' AND Source.DatePeriode < '2013-10-31') OR (" &
+            "	       Destination.DatePeriode >= '2013-10-01' AND Destination.DatePeriode < '2013-10-31'))"
+
+        Return connexion.GetDataTable(query, False)
+
+    End Function
+
+End Class

@@ -1,0 +1,18 @@
+Imports BelmeRen
+
+Public Class GLFournisseur
+    Inherits GLFournisseurClient
+    Public Shared ReadOnly EntityType As EntityType = Libs.EntityType.Fournisseur
+
+    ''' <summary>
+    ''' Suppliers and clients share one table, and this flag is what separates them. It is saved as
+    ''' IsClient = 0.
+    ''' </summary>
+    Public Sub New()
+        _isClient = False
+    End Sub
+
+    Public Overloads Shared Function GetFournisseursList(ByVal succursaleID As Integer, ByRef connexion As cConnectDatabase) As cEvrorenDataTable
+        Return connexion.GetDataTable("SELECT * FROM GLFournisseurClient WHERE IsClient = 0", False)
+    End Function
+End Class

@@ -1,0 +1,63 @@
+Option Strict On
+Option Explicit On
+
+Imports System.Diagnostics
+Imports System.Drawing.Printing
+Imports BelmeRen
+
+Public Module PrintFiles
+
+  ''' <summary>
+  ''' Returns the printer used, or Nothing on cancel or when no printer is installed. An empty
+  ''' PrinterName is chosen below: the user picks only when several printers exist.
+  ''' </summary>
+  Public Function Print(ByVal FilePath As String, ByRef user As BelmeRen.cEmployee, Optional PrinterName As String = "") As String
+
+    If PrinterName.Trim.Length = 0 Then
+      Dim lstPrinter As New List(Of String)()
+      If PrinterSettings.InstalledPrinters.Count > 1 Then
+        For i = 0 To PrinterSettings.InstalledPrinters.Count - 1
+          lstPrinter.Add(PrinterSettings.InstalledPrinters(i))
+        Next
+        Dim frmPop As New frmPopup("Veuilliez choisir l'imprimante", user, True)
+        frmPop.Text = "Imprimantes"
+        frmPop.cbChoice.DataSource = lstPrinter
+        frmPop.ShowDialog()
+        If frmPop.DialogResult = DialogResult.OK Then
+          PrinterName = frmPop.cbChoice.SelectedValue.ToString()
+        Else
+          MsgBox("Annulation de l'imprimerie")
+          Return Nothing
+        End If
+      ElseIf PrinterSettings.InstalledPrinters.Count = 1 Then
+        Dim settings As New PrinterSettings()
+        ' A new PrinterSettings holds the default printer, here the only one.
+        PrinterName = settings.PrinterName
+      Else
+        MsgBox("Il n'y a pas d'imprimante installé dans l'ordinateur")
+        Return Nothing
+      End If
+    End If
+
+
+    Dim psi As New Process()
+    ' Quotes keep a printer name with spaces as a single argument to the PrintTo verb.
+    psi.StartInfo.Arguments = "" & Chr(34) + "" & PrinterName & Chr(34) + ""
+    psi.StartInfo.Verb = "PrintTo"
+    psi.StartInfo.FileName = FilePath
+
+    psi.Start()
+    psi.WaitForExit(10000)
+    Try
+      ' Errors are ignored here; the process may already have exited.
+      psi.CloseMainWindow()
+    Catch iex As InvalidOperationException
+      'ignorer le processus est endémarrer
+    Catch ex As Exception
+    Finally
+      psi.Close()
+    End Try
+    Return PrinterName
+  End Function
+
+End Module
