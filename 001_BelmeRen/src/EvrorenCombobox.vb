@@ -94,7 +94,7 @@ Public Class EvrorenCombobox
                     Me.ForeColor = Color.FromArgb(CInt(TextArray(0)), CInt(TextArray(1)), CInt(TextArray(2)), CInt(TextArray(3)))
                 End If
                 If TextArray.Length > 4 Then
-                    Me.Font = New Font(Me.Font.Name, Me.Font.Size, CInt(TextArray(4)))
+                    Me.Font = New Font(Me.Font.Name, Me.Font.Size, CType(CInt(TextArray(4)), FontStyle))
                 End If
             End If
         End Set

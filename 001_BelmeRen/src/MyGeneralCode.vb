@@ -45,6 +45,12 @@ End Class
 
 Public Class cEvrorenDataTable
     Inherits DataTable
+
+    Default Public ReadOnly Property Item(ByVal Index As Integer) As DataRow
+        Get
+            Return Rows(Index)
+        End Get
+    End Property
     ''' <summary>
     ''' Duplique la ligne spécifiée par l'index
     ''' </summary>

@@ -61,6 +61,13 @@ Partial Public Class cEmployee
         Return MyValuetoReturn
     End Function
 
+    Private Function PreferenceObject(Of T)(ByVal ColumnName As String, ByVal DefaultVal As T) As T
+        If m_Preference Is Nothing Then LoadPreference()
+        Dim MyValuetoReturn As T = DefaultVal
+        If m_Preference.Table.Columns.Contains(ColumnName) AndAlso Not m_Preference.Item(ColumnName).ToString.IsNullOrEmpty Then MyValuetoReturn = CType([Enum].ToObject(GetType(T), CInt(m_Preference(ColumnName))), T)
+        Return MyValuetoReturn
+    End Function
+
     Private Function PreferenceDate(ByVal ColumnName As String) As EvrorenDateFormat
         Return PreferenceObject(ColumnName, EvrorenDateFormat.JJ_MMM_AAAA)
     End Function
@@ -441,7 +448,7 @@ WHERE FKEmploye = {2};"
         Dim strDefaultPrinter As String = String.Empty
         Dim strPrinter As String = String.Empty
         Dim printerSettings = New Printing.PrinterSettings
-        For Each strPrinter In Printing.PrinterSettings.InstalledPrinters
+        For Each strPrinter In Drawing.Printing.PrinterSettings.InstalledPrinters
             printerSettings.PrinterName = strPrinter
             If printerSettings.IsDefaultPrinter Then
                 strDefaultPrinter = strPrinter
@@ -479,17 +486,17 @@ WHERE FKEmploye = {2};"
             Dim printFound As String = String.Empty
             Dim shortPrinterMatch As String = String.Empty
             Dim j As Integer
-            For j = 0 To Printing.PrinterSettings.InstalledPrinters.Count - 1
-                If Printing.PrinterSettings.InstalledPrinters(j) = savedPrinter Then
+            For j = 0 To Drawing.Printing.PrinterSettings.InstalledPrinters.Count - 1
+                If Drawing.Printing.PrinterSettings.InstalledPrinters(j) = savedPrinter Then
                     found = True
-                    printFound = Printing.PrinterSettings.InstalledPrinters(j)
+                    printFound = Drawing.Printing.PrinterSettings.InstalledPrinters(j)
                 ElseIf Len(savedPrinter) > 0 AndAlso
-                    Left(Printing.PrinterSettings.InstalledPrinters(j), Len(savedPrinter)) = savedPrinter Then
+                    Left(Drawing.Printing.PrinterSettings.InstalledPrinters(j), Len(savedPrinter)) = savedPrinter Then
                     found = True
-                    shortPrinterMatch = Printing.PrinterSettings.InstalledPrinters(j)
-                ElseIf Printing.PrinterSettings.InstalledPrinters(j).Contains(savedPrinter) Then
+                    shortPrinterMatch = Drawing.Printing.PrinterSettings.InstalledPrinters(j)
+                ElseIf Drawing.Printing.PrinterSettings.InstalledPrinters(j).Contains(savedPrinter) Then
                     found = True
-                    printMatch = Printing.PrinterSettings.InstalledPrinters(j)
+                    printMatch = Drawing.Printing.PrinterSettings.InstalledPrinters(j)
                 End If
             Next
 

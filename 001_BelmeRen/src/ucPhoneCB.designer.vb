@@ -23,10 +23,10 @@ Partial Class ucPhoneCB
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.tlPhone = New System.Windows.Forms.TableLayoutPanel()
-        Me.btEdit = New BelmeRen.Windows.EvrorenButton()
-        Me.btClick2CallTel = New BelmeRen.Windows.EvrorenButton()
-        Me.btSMSTel = New BelmeRen.Windows.EvrorenButton()
-        Me.txtPhoneNumber = New BelmeRen.Windows.EvrorenTextbox()
+        Me.btEdit = New BelmeRen.EvrorenButton()
+        Me.btClick2CallTel = New BelmeRen.EvrorenButton()
+        Me.btSMSTel = New BelmeRen.EvrorenButton()
+        Me.txtPhoneNumber = New BelmeRen.EvrorenTextbox()
         Me.tlPhone.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -127,9 +127,9 @@ Partial Class ucPhoneCB
     End Sub
 
     Friend WithEvents tlPhone As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents btSMSTel As BelmeRen.Windows.EvrorenButton
-    Friend WithEvents btClick2CallTel As BelmeRen.Windows.EvrorenButton
-    Friend WithEvents btEdit As BelmeRen.Windows.EvrorenButton
-    Friend WithEvents txtPhoneNumber As BelmeRen.Windows.EvrorenTextbox
+    Friend WithEvents btSMSTel As BelmeRen.EvrorenButton
+    Friend WithEvents btClick2CallTel As BelmeRen.EvrorenButton
+    Friend WithEvents btEdit As BelmeRen.EvrorenButton
+    Friend WithEvents txtPhoneNumber As BelmeRen.EvrorenTextbox
 
 End Class
