@@ -47,8 +47,6 @@ Public Module mEvroren
     Public g_CodeAgence As String = "A"
     Public g_CodeDirect As String = "D"
     Public g_DistantConnectionString As String = ""
-    Public g_LocalConnectionString As String = ""
-    Public g_LocalDBFilePathname As String = ""
     Public g_TablesCache As New Dictionary(Of String, cEvrorenDataTable)
     Public g_FileLifeInMonth As Integer = 96
     Public g_UploadChunk As Integer = 1048576
@@ -56,6 +54,9 @@ Public Module mEvroren
     Public g_FolderIntermediaireTemp As String = FolderOf(Path.GetTempPath(), "Evroren")
     Public g_FolderIntermediaireLocalApp As String = FolderOf(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Evroren")
     Public g_FolderIntermediaireUser As String = FolderOf(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "Evroren")
+    ''' <summary>The local cache (a SQL Server Compact file) in the local application folder.</summary>
+    Public g_LocalDBFilePathname As String = g_FolderIntermediaireLocalApp & "Evroren.sdf"
+    Public g_LocalConnectionString As String = "Data Source=" & g_LocalDBFilePathname & ";"
     Public g_DisplayColors As New Colors
     Public g_RapportAlternateCOlor As Color = Color.AliceBlue
     Public g_DateDisplayFrormat As EvrorenDateFormat = EvrorenDateFormat.JJ_MMM_AAAA
@@ -243,11 +244,11 @@ Public Module mEvroren
     End Sub
 
     Public Function GetPreferedVille() As String
-        Return Convert.ToString(G_DBConnection.GetDataScalar("SELECT Ville FROM Succursales ORDER BY PKSuccursale LIMIT 1"))
+        Return Convert.ToString(G_DBConnection.GetDataScalar("SELECT Ville FROM Succursales ORDER BY ID LIMIT 1"))
     End Function
 
     Public Function GetPreferedProvince() As String
-        Return Convert.ToString(G_DBConnection.GetDataScalar("SELECT Province FROM Succursales ORDER BY PKSuccursale LIMIT 1"))
+        Return Convert.ToString(G_DBConnection.GetDataScalar("SELECT Province FROM Succursales ORDER BY ID LIMIT 1"))
     End Function
 
     ''' <summary>Each policy of the client takes the due date of its first open task.</summary>
