@@ -27,3 +27,24 @@ Public Module TestDb
         Return New cConnectDatabase(Host, User, Password, Name, False, 3308)
     End Function
 End Module
+
+''' <summary>
+''' A database at version 1.09, loaded from the schema file that ships with 001_BelmeRen.
+''' </summary>
+Public Module SchemaDb
+    Public ReadOnly SchemaFile As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "001_BelmeRen", "src", "Schema_1_09.sql"))
+
+    Public Function Create(ByVal Name As String) As cConnectDatabase
+        TestDb.Create(Name)
+        Dim Loader As New ProcessStartInfo("mysql", "-h127.0.0.1 -P3308 -u" & TestDb.User & " -p" & TestDb.Password & " " & Name) With {
+            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardError = True}
+        Using p = Process.Start(Loader)
+            p.StandardInput.Write(File.ReadAllText(SchemaFile))
+            p.StandardInput.Close()
+            Dim Errors = p.StandardError.ReadToEnd()
+            p.WaitForExit()
+            If p.ExitCode <> 0 Then Throw New InvalidOperationException(Errors)
+        End Using
+        Return TestDb.Connect(Name)
+    End Function
+End Module
