@@ -23,7 +23,8 @@ Partial Public Class EvrorenForm
     Public m_lstDetagridDeLaForm As New List(Of EvrorenDataGridView)
     Public m_lstDropDownDate As New List(Of ucDropDownCalandar)
 
-    Public m_cypherKey As String = "CIPHER_KEY_PLACEHOLDER"
+    Public Const CypherKey As String = "CIPHER_KEY_PLACEHOLDER"
+    Public m_cypherKey As String = CypherKey
     Public m_keyextra As KeyCipher
     Private m_ResiserMe As Resizer
 
@@ -1295,6 +1296,10 @@ fin:
 
         End If
         Return m_cypherKey.Replace("e", m_keyextra.ToString)
+    End Function
+    ''' <summary>La même règle, le KeyCipher choisi par l'ID donné (ChangementIni de 002).</summary>
+    Public Shared Function getCipheringKey(ByVal ID As Integer) As String
+        Return CypherKey.Replace("e", CType(ID Mod 5, KeyCipher).ToString)
     End Function
 
     Private Sub ToolStripStatusLabel1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tssLog.Click

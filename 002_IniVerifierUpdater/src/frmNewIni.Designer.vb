@@ -22,18 +22,18 @@ Partial Class frmNewIni
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.lblBDName = New BelmeRen.DeltekLabel()
-        Me.cbName = New BelmeRen.DeltekCombobox()
-        Me.btCancel = New BelmeRen.DeltekButton()
-        Me.btAddNew = New BelmeRen.DeltekButton()
-        Me.btSave = New BelmeRen.DeltekButton()
-        Me.lblPwd = New BelmeRen.DeltekLabel()
-        Me.txtPwd = New BelmeRen.DeltekTextbox()
-        Me.lblUser = New BelmeRen.DeltekLabel()
-        Me.lblIP = New BelmeRen.DeltekLabel()
-        Me.txtUser = New BelmeRen.DeltekTextbox()
-        Me.txtIP = New BelmeRen.DeltekTextbox()
-        Me.txtBDName = New BelmeRen.DeltekTextbox()
+        Me.lblBDName = New BelmeRen.EvrorenLabel()
+        Me.cbName = New BelmeRen.EvrorenCombobox()
+        Me.btCancel = New BelmeRen.EvrorenButton()
+        Me.btAddNew = New BelmeRen.EvrorenButton()
+        Me.btSave = New BelmeRen.EvrorenButton()
+        Me.lblPwd = New BelmeRen.EvrorenLabel()
+        Me.txtPwd = New BelmeRen.EvrorenTextbox()
+        Me.lblUser = New BelmeRen.EvrorenLabel()
+        Me.lblIP = New BelmeRen.EvrorenLabel()
+        Me.txtUser = New BelmeRen.EvrorenTextbox()
+        Me.txtIP = New BelmeRen.EvrorenTextbox()
+        Me.txtBDName = New BelmeRen.EvrorenTextbox()
         Me.SuspendLayout()
         '
         'lblBDName
@@ -264,16 +264,16 @@ Partial Class frmNewIni
 
     End Sub
 
-    Friend WithEvents txtIP As BelmeRen.DeltekTextbox
-    Friend WithEvents txtUser As BelmeRen.DeltekTextbox
-    Friend WithEvents lblIP As BelmeRen.DeltekLabel
-    Friend WithEvents lblUser As BelmeRen.DeltekLabel
-    Friend WithEvents lblPwd As BelmeRen.DeltekLabel
-    Friend WithEvents txtPwd As BelmeRen.DeltekTextbox
-    Friend WithEvents btSave As BelmeRen.DeltekButton
-    Friend WithEvents btAddNew As BelmeRen.DeltekButton
-    Friend WithEvents btCancel As BelmeRen.DeltekButton
-    Friend WithEvents cbName As BelmeRen.DeltekCombobox
-    Friend WithEvents lblBDName As BelmeRen.DeltekLabel
-    Friend WithEvents txtBDName As BelmeRen.DeltekTextbox
+    Friend WithEvents txtIP As BelmeRen.EvrorenTextbox
+    Friend WithEvents txtUser As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblIP As BelmeRen.EvrorenLabel
+    Friend WithEvents lblUser As BelmeRen.EvrorenLabel
+    Friend WithEvents lblPwd As BelmeRen.EvrorenLabel
+    Friend WithEvents txtPwd As BelmeRen.EvrorenTextbox
+    Friend WithEvents btSave As BelmeRen.EvrorenButton
+    Friend WithEvents btAddNew As BelmeRen.EvrorenButton
+    Friend WithEvents btCancel As BelmeRen.EvrorenButton
+    Friend WithEvents cbName As BelmeRen.EvrorenCombobox
+    Friend WithEvents lblBDName As BelmeRen.EvrorenLabel
+    Friend WithEvents txtBDName As BelmeRen.EvrorenTextbox
 End Class

@@ -1,4 +1,5 @@
 Imports BelmeRen
+Imports BelmeRen.EvrorenForm
 
 Public Class frmNewIni
     Private CreatingNew As Boolean = False
@@ -11,17 +12,17 @@ Public Class frmNewIni
                                               g_Settings("CurrentDBName"),
                                               False, 3308)
         G_DBConnection = mycon
-        If G_DBConnection.TableExist("ChangementIni", "'DeltekPublic'") = False Then
-            G_DBConnection.CreateTableWhitSql("DeltekPublic.ChangementIni", "CREATE TABLE DeltekPublic.`ChangementIni` (
+        If G_DBConnection.TableExist("ChangementIni", "'EvrorenPublic'") = False Then
+            G_DBConnection.CreateTableWhitSql("EvrorenPublic.ChangementIni", "CREATE TABLE EvrorenPublic.`ChangementIni` (
   `PKChangementIni` int(11) NOT NULL AUTO_INCREMENT,
   `BDName` varchar(50) CHARACTER SET utf8 COLLATE utf8_unicode_ci DEFAULT NULL,
   `BDUser` varbinary(128) DEFAULT NULL,
   `BDPwd` varbinary(128) DEFAULT NULL,
   `BDIP` varchar(45) CHARACTER SET utf8 COLLATE utf8_unicode_ci DEFAULT NULL,
   PRIMARY KEY (`PKChangementIni`)
-) ENGINE=InnoDB DEFAULT CHARSET=utf8", CStr(0), "'DeltekPublic'")
+) ENGINE=InnoDB DEFAULT CHARSET=utf8", CStr(0), "'EvrorenPublic'")
         End If
-        Dim sql = "SELECT PKChangementIni, BDName FROM DeltekPublic.ChangementIni"
+        Dim sql = "SELECT PKChangementIni, BDName FROM EvrorenPublic.ChangementIni"
         cbName.DisplayMember = "BDName"
         cbName.ValueMember = "PKChangementIni"
         ' DisplayMember and ValueMember must be set before DataSource, because binding raises
@@ -38,9 +39,9 @@ Public Class frmNewIni
             Dim sql As String = String.Format("SELECT CONVERT(AES_DECRYPT(`BDUser`,SHA2('{0}',512)) USING utf8) AS BDUser,
 CONVERT(AES_DECRYPT(`BDPwd`,SHA2('{0}',512)) USING utf8) AS BDPwd,
 BDIP
-FROM DeltekPublic.ChangementIni
+FROM EvrorenPublic.ChangementIni
 WHERE PKChangementIni = {1}", getCipheringKey(CInt(cbName.SelectedValue)), cbName.SelectedValue)
-            Dim myData As cDeltekDataTable = G_DBConnection.GetDataTable(sql, False)
+            Dim myData As cEvrorenDataTable = G_DBConnection.GetDataTable(sql, False)
 
             ' When no row comes back, the fields keep what they showed before.
             If myData.Rows.Count > 0 Then
@@ -75,8 +76,8 @@ WHERE PKChangementIni = {1}", getCipheringKey(CInt(cbName.SelectedValue)), cbNam
             insertValues.Add("BDName", txtBDName.Text)
             ' Only the name is inserted first because the cipher key is derived from the new row's
             ' ID, so the ID must exist before user and password can be encrypted.
-            myID = G_DBConnection.Insert("DeltekPublic.ChangementIni", insertValues)
-            Dim cbData As cDeltekDataTable = cbName.DataSource
+            myID = G_DBConnection.Insert("EvrorenPublic.ChangementIni", insertValues)
+            Dim cbData As cEvrorenDataTable = cbName.DataSource
             Dim myRow As DataRow = cbData.NewRow
             myRow.Item("PKChangementIni") = myID
             myRow.Item("BDName") = txtBDName.Text
@@ -110,7 +111,7 @@ WHERE PKChangementIni = {1}", getCipheringKey(CInt(cbName.SelectedValue)), cbNam
         Else
             updateList.Add("BDPwd = NULL")
         End If
-        Dim sql As String = "UPDATE DeltekPublic.ChangementIni SET {0} WHERE PKChangementIni = {1}"
+        Dim sql As String = "UPDATE EvrorenPublic.ChangementIni SET {0} WHERE PKChangementIni = {1}"
         G_DBConnection.ExecuteNonQueryDistant(String.Format(sql, Join(updateList.ToArray, ","), myID))
         ' Leaving creation mode reloads the saved row.
         If CreatingNew = True Then
