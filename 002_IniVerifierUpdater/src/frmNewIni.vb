@@ -1,5 +1,4 @@
 Imports BelmeRen
-Imports BelmeRen.EvrorenForm
 
 Public Class frmNewIni
     Private CreatingNew As Boolean = False

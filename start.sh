@@ -1,0 +1,25 @@
+#!/usr/bin/env bash
+# Starts one program under Mono and Xvfb on this machine's MariaDB (bash .ci/db-start first):
+#   bash start.sh 002            IniVerifierUpdater
+# It builds the program, makes its database from the 1.09 schema when missing, and writes the
+# settings file (XDG_CONFIG_HOME=$PWD/.run) pointing at it.
+set -eu
+cd "$(dirname "$0")"
+part=$1; shift
+db=evroren_run
+export XDG_CONFIG_HOME=$PWD/.run MONO_IOMAP=all
+my() { mysql -h127.0.0.1 -P3308 -uevroren -pevroren "$@"; }
+prepare_db() {
+  if ! my -e "USE $db" 2>/dev/null; then
+    my -e "CREATE DATABASE $db"
+    my $db < 001_BelmeRen/src/Schema_1_09.sql
+  fi
+  mkdir -p .run/Evroren
+  printf 'CurrentIP=127.0.0.1;port=3308\nCurrentDBName=%s\nCurrentDBUserName=evroren\nCurrentDBUserPass=evroren\n' $db > .run/Evroren/Settings.ini
+}
+case $part in
+  002) dotnet build 002_IniVerifierUpdater/src/IniVerifierUpdater.vbproj -v q -nologo >/dev/null
+       prepare_db
+       exec xvfb-run -a mono 002_IniVerifierUpdater/src/bin/Debug/net48/IniVerifierUpdater.exe "$@" ;;
+  *) echo "unknown part $part" >&2; exit 2 ;;
+esac
