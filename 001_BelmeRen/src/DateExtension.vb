@@ -52,6 +52,12 @@ Public Module DictionaryExtension
         Dictio(Key) = Value
     End Sub
 
+    ''' <summary>Adds the pair only when the key is absent; an existing value stays.</summary>
+    <Extension()>
+    Public Sub AddIfNotExist(Of TKey, TValue)(ByVal Dictio As Dictionary(Of TKey, TValue), ByVal Key As TKey, ByVal Value As TValue)
+        If Not Dictio.ContainsKey(Key) Then Dictio.Add(Key, Value)
+    End Sub
+
     ''' <summary>key=value pairs on one line, for the error log.</summary>
     <Extension()>
     Public Function ToStringFlatDicti(Of TKey, TValue)(ByVal Dictio As Dictionary(Of TKey, TValue)) As String

@@ -6,4 +6,5 @@ Public Enum EvrorenDateFormat
     JJ_mm_AAAA = 1     '28/04/2007
     mm_JJ_AAAA = 2     '04/28/2007
     AAAA_mm_JJ = 3    '2007-04-28
+    dmy = 1
 End Enum

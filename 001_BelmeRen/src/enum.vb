@@ -12,6 +12,8 @@ End Enum
 Public Enum e_Langue
    Français
    English
+   FR = 0
+   Francais = 0
 End Enum
 ''' <summary>
 ''' Enumeration contenant les assureurs existants de la DB
@@ -111,6 +113,8 @@ Public Enum e_Mode
     AnnulVie = 43
     AvenantVie = 44
     FinancementParModule = 45
+    Radio = 46
+    OUVERTUREUNILOCK = 47
 End Enum
 
 #End Region
@@ -232,6 +236,11 @@ End Enum
 Public Enum e_ControlStatus
    Normal = 0
    ValidatedNotOK = 1
+   none = 0
+   Unknown = 2
+   Edit = 3
+   OK = 4
+   Read = 5
 End Enum
 
 Public Enum e_Duplicata
@@ -325,6 +334,9 @@ End Enum
 Public Enum e_PolicePlusDunAn
    Tous = 0
    PremiereSeulement = 1
+   OuiPareil = 0
+   DateFin = 0
+   NouvelPolDateLaMemePLusUnAn = 0
 End Enum
 
 Public Enum e_PositionBouttonNoteAttention
@@ -403,6 +415,7 @@ End Enum
 Public Enum e_TypeCommission
    Fixe = 1
    Pourcent = 2
+   POURCENTAGE_CONVENTIONNEL = 2
 End Enum
 
 ''' <summary>
@@ -425,6 +438,8 @@ Public Enum e_TypeFace
    [Auto] = 1
    Habi = 2
    Comm = 3
+   Propritetaire = 1
+   Hab = 2
 End Enum
 
 Public Enum e_TypeModel
@@ -477,6 +492,9 @@ Public Enum e_acompte
    AcomptZero = 0
    OperZero = 1
    AcompteNOperZero = 2
+   transaction = 3
+   MultipleAcompte = 4
+   soldeAcompte = 5
 End Enum
 
 Public Enum e_chart

@@ -163,7 +163,7 @@ Public Class Brovada
     Private Sub InsertPushToDatabase(ByRef connexion As cConnectDatabase)
         Dim p As DataRowView
         Dim result = 0
-        Dim dt As cDeltekDataTable = connexion.GetDataTable("Select * From  `FileToUpload` where Status = 'ToBeUploaded'", False)
+        Dim dt As cEvrorenDataTable = connexion.GetDataTable("Select * From  `FileToUpload` where Status = 'ToBeUploaded'", False)
         dt.DefaultView.RowFilter = "Status = 'ToBeUploaded'"
         Dim totalFile As Integer = dt.DefaultView.Count
         While dt.DefaultView.Count > 0

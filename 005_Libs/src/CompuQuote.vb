@@ -118,8 +118,8 @@ Public Class CompuQuote
             ' Quotes are doubled in the SQL.
             Dim codeAgentBPI As String = d.Get_5BPI.COCD.Value.Trim
             ' The client and policy rows must exist, because Rows(0) is read without a check.
-            Dim ficheClientTable As cDeltekDataTable = mDeltek.G_DBConnection.GetDataTableWithCommands("SELECT * FROM FicheClient WHERE PKFicheClient=" & ficheClient & ";", "PKFicheClient", "")
-            Dim polTable As cDeltekDataTable = mDeltek.G_DBConnection.GetDataTableWithCommands("SELECT * FROM Polices WHERE FKFicheClient=" & ficheClient & " AND PoliceNum=" & noPolice & ";", "PKPolice", "")
+            Dim ficheClientTable As cEvrorenDataTable = mDeltek.G_DBConnection.GetDataTableWithCommands("SELECT * FROM FicheClient WHERE PKFicheClient=" & ficheClient & ";", "PKFicheClient", "")
+            Dim polTable As cEvrorenDataTable = mDeltek.G_DBConnection.GetDataTableWithCommands("SELECT * FROM Polices WHERE FKFicheClient=" & ficheClient & " AND PoliceNum=" & noPolice & ";", "PKPolice", "")
 
             'initialiser la configuration download
             Dim dt As DataTable = mDeltek.G_DBConnection.GetDataTable("SELECT CieDetails.*, Cies.*, DownloadConfig.* FROM (Cies INNER JOIN CieDetails ON Cies.PKCie = CieDetails.FKCie) INNER JOIN DownloadConfig ON (DownloadConfig.FKCieDetail = CieDetails.PKCieDetail) WHERE (Cies.Code ='" & codeAgentBPI.Replace("'", "''") & "') AND Active<>0;", False)

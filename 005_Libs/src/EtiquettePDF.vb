@@ -100,7 +100,7 @@ Public Module EtiquettePDF
 
     Private Sub RowPrint(ByVal rowDetail As DataRow, ByVal rowModel As DataRow, ByRef tf As XTextFormatter, ByRef gfx As XGraphics, ByVal topPos As Decimal, ByVal leftPos As Decimal)
         Dim font As XFont
-        Dim fStyle As XFontStyle
+        Dim fStyle As XFontStyleEx
         Dim brush As XBrush
         Dim rect As XRect
         Dim fSize As Decimal = rowModel("FontSize")
@@ -121,16 +121,16 @@ Public Module EtiquettePDF
 
         fStyle = 0
         If CInt(rowModel("FontBold")) <> 0 Then
-            fStyle = XFontStyle.Bold Or fStyle
+            fStyle = XFontStyleEx.Bold Or fStyle
         End If
         If CInt(rowModel("FontUnderline")) <> 0 Then
-            fStyle = XFontStyle.Underline Or fStyle
+            fStyle = XFontStyleEx.Underline Or fStyle
         End If
         If CInt(rowModel("FontStrikeout")) <> 0 Then
-            fStyle = XFontStyle.Strikeout Or fStyle
+            fStyle = XFontStyleEx.Strikeout Or fStyle
         End If
         If CInt(rowModel("FontItalic")) <> 0 Then
-            fStyle = XFontStyle.Italic Or fStyle
+            fStyle = XFontStyleEx.Italic Or fStyle
         End If
 
         font = New XFont(fName, fSize, fStyle)

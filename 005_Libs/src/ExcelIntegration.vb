@@ -21,7 +21,7 @@ Partial Public Class ExcelIntegration
     ''' Shared across all calls. GetListOfColumn replaces it each time, and Export reads it right
     ''' after that call.
     ''' </summary>
-    Private Shared Property m_ListOfModelRow As cDeltekDataTable
+    Private Shared Property m_ListOfModelRow As cEvrorenDataTable
 
 
 #Region "Export"
@@ -153,7 +153,7 @@ Partial Public Class ExcelIntegration
 
         ' Finds the FR and EN labels for the stored value by matching ValidationColumnData. Single
         ' quotes in the stored value are doubled to fit the quoted literal.
-        Dim rows As cDeltekDataTable = connexion.GetDataTable(
+        Dim rows As cEvrorenDataTable = connexion.GetDataTable(
                                                     String.Format(
                                                             "SELECT {0}, {1} FROM {2} WHERE {3} = '{4}'",
                                                             modelRow("ValidationColumnFR").ToString(),
@@ -187,6 +187,29 @@ Partial Public Class ExcelIntegration
             command.AddToExecutionPlan($"UPDATE [{item.ExcelSheet}${item.ExcelColumnAsString & item.ExcelRow}:{item.ExcelColumnAsString & item.ExcelRow}] SET [F1] = '{escapedValue}';")
         End If
     End Sub
+
+    ''' <summary>
+    ''' One table per TableName of the model rows, named after it, holding that table's rows for
+    ''' the client file: FicheClient by its key, Polices for the policy noPolice, the others by
+    ''' FKFicheClient.
+    ''' </summary>
+    Private Shared Function GetDataSetOfDataToPushFromModelRow(
+                                                connexion As cConnectDatabase,
+                                                listOfModelRow As cEvrorenDataTable,
+                                                noPolice As Integer,
+                                                ficheClient As Integer
+                                                ) As DataSet
+        Dim dataToPush As New DataSet
+        For Each tableName As String In listOfModelRow.Rows.Cast(Of DataRow).Select(Function(r) r("TableName").ToString).Distinct
+            Dim sql As String = "SELECT * FROM `" & tableName & "` WHERE " & If(tableName = "FicheClient", "PKFicheClient = @fiche", "FKFicheClient = @fiche") & If(tableName = "Polices", " AND PoliceNum = @police", "")
+            Using adapter As New MySql.Data.MySqlClient.MySqlDataAdapter(sql, connexion.GetCOnnString)
+                adapter.SelectCommand.Parameters.AddWithValue("@fiche", ficheClient)
+                adapter.SelectCommand.Parameters.AddWithValue("@police", noPolice)
+                adapter.Fill(dataToPush, tableName)
+            End Using
+        Next
+        Return dataToPush
+    End Function
 
     ''' <summary>
     ''' Renvoie dans une variable (m_ListOfModelRow) les informations
@@ -587,7 +610,7 @@ Partial Public Class ExcelIntegration
         If Not modelColumnTypeRow("ValidationTable").ToString.IsNullOrEmpty Then
             ' Works the other way from the export lookup: the cell must hold a label found in the
             ' current language's column. Only existence is checked; Value keeps the label.
-            Dim rows As cDeltekDataTable = connexion.GetDataTable(String.Format("SELECT {0} FROM {1} WHERE {2} = '{3}'", modelColumnTypeRow("ValidationColumnData").ToString, modelColumnTypeRow("ValidationTable").ToString, modelColumnTypeRow("ValidationColumn" & codeLangue.ToString).ToString(), If(excelModelColumn.Value, String.Empty).Replace("'", "''")), False)
+            Dim rows As cEvrorenDataTable = connexion.GetDataTable(String.Format("SELECT {0} FROM {1} WHERE {2} = '{3}'", modelColumnTypeRow("ValidationColumnData").ToString, modelColumnTypeRow("ValidationTable").ToString, modelColumnTypeRow("ValidationColumn" & codeLangue.ToString).ToString(), If(excelModelColumn.Value, String.Empty).Replace("'", "''")), False)
             If rows.Rows.Count = 0 Then
                 Throw New ValidationDataException("Impossible de trouver la valeur dans la base de données", excelModelColumn.ExcelSheet, excelModelColumn.ExcelRow, excelModelColumn.ExcelColumn)
             End If

@@ -5,4 +5,5 @@ Public Enum FinancementDetailsStatus
 	NotProcess = 1
 	Process
 	InError
+	Loaded = NotProcess
 End Enum

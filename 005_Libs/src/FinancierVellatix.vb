@@ -203,7 +203,7 @@ Public Class VellatixUserNamePassword
     End Property
 
     Public Sub New(userID As Integer, connexion As cConnectDatabase)
-        Dim dt As cDeltekDataTable = mDeltek.G_DBConnection.GetDataTable("SELECT VellatixUserName, VellatixPassword FROM Employers WHERE PKEmployer = " & userID.ToString, False)
+        Dim dt As cEvrorenDataTable = mDeltek.G_DBConnection.GetDataTable("SELECT VellatixUserName, VellatixPassword FROM Employers WHERE PKEmployer = " & userID.ToString, False)
         ' If no employee row matches, UserName and the password stay Nothing.
         If dt.Rows.Count > 0 Then
             UserName = dt.Rows(0)("VellatixUserName").ToString

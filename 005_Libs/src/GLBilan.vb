@@ -13,7 +13,7 @@ Public Class GLBilan
 	''' <param name="connexion">Connexion à laBD</param>
 	''' <returns>Retourne un DataTable</returns>
 	Public Shared Function Generate(startDate As Date, endDate As Date, userID As Integer, succursaleID As Integer,
-									ByRef connexion As cConnectDatabase) As cDeltekDataTable
+									ByRef connexion As cConnectDatabase) As cEvrorenDataTable
 
 		' Later steps reach each table by index, so the order of the queries below fixes the
 		' indexes 0 to 5.
@@ -313,7 +313,7 @@ Public Class GLBilan
 		Dim table As DataTable
 		' The tables go in dataset order, which is assets, liabilities, share capital, earnings,
 		' owners' equity, then liabilities plus equity.
-		Dim item As New cDeltekDataTable
+		Dim item As New cEvrorenDataTable
 
 		For Each table In ds.Tables
 			item.Add(table)

@@ -1,4 +1,4 @@
-Imports BelmeRen.mDeltek
+Imports BelmeRen.mEvroren
 Imports System.Text
 
 ''' <summary>

@@ -1,12 +1,12 @@
 Imports BelmeRen
-Imports BelmeRen.mDeltek
+Imports BelmeRen.mEvroren
 
 Public Class GLCodeType
 
     ''' <summary>
     ''' Returns every row of GLCodeType, unfiltered.
     ''' </summary>
-    Public Shared Function GetAllType(ByVal connexion As cConnectDatabase) As BelmeRen.cDeltekDataTable
+    Public Shared Function GetAllType(ByVal connexion As cConnectDatabase) As BelmeRen.cEvrorenDataTable
         Return connexion.GetDataTable("SELECT * FROM GLCodeType", False)
     End Function
 

@@ -1,5 +1,5 @@
 Imports BelmeRen
-Imports BelmeRen.mDeltek
+Imports BelmeRen.mEvroren
 
 ''' <summary>
 ''' Payroll and sales-tax settings for one GLGestion. Most members hold GL account keys and the
@@ -423,8 +423,8 @@ Public Class GLConfiguration
         FKGLGestion = dataRow("FKGLGestion")
         ComptePayeMontantBrut = dataRow("ComptePayeClientRegulier")
         If dataRow.Table.Columns.Contains("ComptePayeCommission") Then
-            ' DeltekCInt is given 0 as its fallback for this column.
-            ComptePayeCommission = (mDeltek.DeltekCInt(dataRow("ComptePayeCommission"), 0))
+            ' EvrorenCInt is given 0 as its fallback for this column.
+            ComptePayeCommission = (mDeltek.EvrorenCInt(dataRow("ComptePayeCommission"), 0))
         End If
 
         AEEmployeurCode = dataRow("ComptePayeAEEmployeur")

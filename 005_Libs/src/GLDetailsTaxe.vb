@@ -5,7 +5,7 @@ Public Class GLDetailsTaxe
     ''' tax, then the balance of code 9. There is no ORDER BY, so the row order is whatever the
     ''' server returns.
     ''' </summary>
-    Public Function Generate(ByVal configuration As GLConfiguration, ByRef connexion As cConnectDatabaseForComptabilite) As BelmeRen.cDeltekDataTable
+    Public Function Generate(ByVal configuration As GLConfiguration, ByRef connexion As cConnectDatabaseForComptabilite) As BelmeRen.cEvrorenDataTable
 
         ' NeeToBeBold is 1 only on total and balance rows. Codes 56 and 62 sum their Source side
         ' and codes 57 and 63 their Destination side. Each total is destination minus source over

@@ -8,10 +8,10 @@ Public Class GLJournalDesAchats
     ''' falls in the period by its latest DatePeriode, counting from fromDate up to but not
     ''' including toDate. Its lines are filtered by DateEffective with both bounds included.
     ''' </summary>
-    Public Shared Function Generate(ByVal fromDate As Date, ByVal toDate As Date, ByVal GLID As Integer, ByRef connexion As cConnectDatabaseForComptabilite) As BelmeRen.cDeltekDataTable
+    Public Shared Function Generate(ByVal fromDate As Date, ByVal toDate As Date, ByVal GLID As Integer, ByRef connexion As cConnectDatabaseForComptabilite) As BelmeRen.cEvrorenDataTable
 
         ' Recupere la liste des trasactions (à exclure) qui sont liée à des factures de la maison
-        Dim table As New BelmeRen.cDeltekDataTable()
+        Dim table As New BelmeRen.cEvrorenDataTable()
 
         table.Columns.Add("Date", GetType(Date))
         table.Columns.Add("Operation", GetType(String))

@@ -395,7 +395,7 @@ Public Class GLOperation
     Public Shared Function GetIDsFromTransactionID(ByVal transactionID As Integer, ByVal connexion As cConnectDatabaseForComptabilite) As List(Of Integer)
 
         ' Returns an empty list when the transaction has no entries.
-        Dim dt As cDeltekDataTable = connexion.GetDataTable("SELECT PKGLOperation FROM GLOperation WHERE FKGLTransaction = " & transactionID.ToString, False)
+        Dim dt As cEvrorenDataTable = connexion.GetDataTable("SELECT PKGLOperation FROM GLOperation WHERE FKGLTransaction = " & transactionID.ToString, False)
         Dim returnList As New List(Of Integer)
         For Each row As DataRow In dt.Rows
 
@@ -413,7 +413,7 @@ Public Class GLOperation
     ''' column.
     ''' </summary>
     Public Shared Function Load(ByVal id As Integer, connexion As cConnectDatabaseForComptabilite) As GLOperation
-        Dim dt As cDeltekDataTable = connexion.GetDataTable("SELECT * FROM GLOperation WHERE PKGLOperation = " & id, False)
+        Dim dt As cEvrorenDataTable = connexion.GetDataTable("SELECT * FROM GLOperation WHERE PKGLOperation = " & id, False)
         If (dt.Rows.Count > 0) Then
 
             Return New GLOperation(Integer.Parse(dt.Rows(0)("FKGLTransaction").ToString), Integer.Parse(dt.Rows(0)("FKEmployerFait").ToString)) With {

@@ -85,7 +85,7 @@ Public Class GLTransactionDepot
     ''' column leaves the property as Nothing.
     ''' </summary>
     Public Shared Function Load(id As Integer, connexion As cConnectDatabaseForComptabilite) As GLTransactionDepot
-        Dim dt As cDeltekDataTable = connexion.GetDataTable("SELECT * FROM GLTransactionDepot WHERE PKGLTransactionDepot = " & id.ToString, False)
+        Dim dt As cEvrorenDataTable = connexion.GetDataTable("SELECT * FROM GLTransactionDepot WHERE PKGLTransactionDepot = " & id.ToString, False)
         If (dt.Rows.Count > 0) Then
             Dim newOpe As New GLTransactionDepot
             newOpe.PKGLTransactionDepot = Integer.Parse(dt.Rows(0)(_PrimaryKey).ToString)

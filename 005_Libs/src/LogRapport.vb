@@ -9,8 +9,8 @@ Public Class LogRapport
   ''' Expects XML written with its schema, as UpdateTables stores it, so columns come back with
   ''' their types.
   ''' </summary>
-  Public Shared Function XmlByteToDataTable(XmlByte() As Byte) As cDeltekDataTable
-    Dim Datatable As New cDeltekDataTable
+  Public Shared Function XmlByteToDataTable(XmlByte() As Byte) As cEvrorenDataTable
+    Dim Datatable As New cEvrorenDataTable
     Dim stream = New MemoryStream(XmlByte)
     stream.Seek(0, SeekOrigin.Begin)
     Datatable.ReadXml(stream)
@@ -36,7 +36,7 @@ Public Class LogRapport
   ''' Only non-null tables with rows are stored, each with its schema under a fixed name, and a
   ''' missing table leaves its column untouched. The caller's TableName is overwritten.
   ''' </summary>
-  Public Shared Sub UpdateTables(FKAskedRapportLog As Integer, TableBody As cDeltekDataTable, TableTotal As cDeltekDataTable, TableResume As cDeltekDataTable, Connexion As cConnectDatabase)
+  Public Shared Sub UpdateTables(FKAskedRapportLog As Integer, TableBody As cEvrorenDataTable, TableTotal As cEvrorenDataTable, TableResume As cEvrorenDataTable, Connexion As cConnectDatabase)
     Dim LogRapportQueries = New Dictionary(Of String, String)
 
     If TableBody IsNot Nothing AndAlso TableBody.Rows.Count > 0 Then

@@ -13,11 +13,11 @@ Public Module Pause
     Dim StartTime As Double
     Dim FinishTime As Double
 
-    StartTime = Timer
+    StartTime = DateAndTime.Timer
 
     FinishTime = StartTime + Sec
 
-    Do While Timer < FinishTime
+    Do While DateAndTime.Timer < FinishTime
       System.Windows.Forms.Application.DoEvents()
       Thread.Sleep(250)
     Loop

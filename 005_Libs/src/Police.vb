@@ -1,5 +1,5 @@
 Imports BelmeRen
-Imports BelmeRen.mDeltek
+Imports BelmeRen.mEvroren
 
 Public Class Police
     ''' <summary>
@@ -59,7 +59,7 @@ Public Class Police
         If Decimal.Parse(OperationRow("MontantBrut").ToString()) <> 0 Then
             ' Tax rate as a percentage of the taxable part. The negative signs cancel. Example:
             ' tax -45, brut -1000, non-taxable -500 gives -45 / -500 * 100 = 9.
-            TauxTaxe = mDeltek.DeltekCDec((Decimal.Parse(OperationRow("MontantTaxe").ToString()) / (Decimal.Parse(OperationRow("MontantBrut").ToString()) - Decimal.Parse(OperationRow("NonTaxable").ToString()))) * 100.0)
+            TauxTaxe = mDeltek.EvrorenCDec((Decimal.Parse(OperationRow("MontantTaxe").ToString()) / (Decimal.Parse(OperationRow("MontantBrut").ToString()) - Decimal.Parse(OperationRow("NonTaxable").ToString()))) * 100.0)
         End If
 
         ' The cancellation row is inserted after the totals were read, so its own amounts are not
@@ -74,7 +74,7 @@ Public Class Police
             GroupIds.Add("-1")
         End If
 
-        Dim OperFD As Decimal = mDeltek.DeltekCDec(OperationRow("FDMontant").ToString())
+        Dim OperFD As Decimal = mDeltek.EvrorenCDec(OperationRow("FDMontant").ToString())
 
         Dim PolUpdate As New Dictionary(Of String, String)
         Dim rowPol As DataRow
@@ -91,7 +91,7 @@ Public Class Police
         ' Only agency-mode policies have premium, non-taxable and tax reversed into their
         ' balances. In every other mode those stay as they are, and only fees and frais divers
         ' move. The Diff values stay at zero and also feed the invoice.
-        If mDeltek.DeltekCInt(currentPolice("FKMode").ToString(), 0) = g_PKAgence Then
+        If mDeltek.EvrorenCInt(currentPolice("FKMode").ToString(), 0) = g_PKAgence Then
 
             PolUpdate.Add("SoldeNonTax", DoubleAddition(rowPol("SoldeNonTax").ToString(), OperationRow("NonTaxable").ToString()).ToString())
             DiffNoTax = Decimal.Parse(OperationRow("NonTaxable").ToString())
@@ -121,7 +121,7 @@ Public Class Police
         ' NonTaxable is not added on its own, because the tax-rate formula above treats it as part
         ' of MontantBrut. Example: Solde 1200, DiffBrut -1000, DiffTaxe -90, OperFD -25, TotalHon
         ' -50 gives 35.
-        NewValue = mDeltek.DeltekCDec(Decimal.Parse(rowPol("Solde").ToString()) + DiffBrut + DiffTaxe + OperFD + TotalHon)
+        NewValue = mDeltek.EvrorenCDec(Decimal.Parse(rowPol("Solde").ToString()) + DiffBrut + DiffTaxe + OperFD + TotalHon)
         PolUpdate.Add("Solde", NewValue.ToString())
 
         PolUpdate.Add("SoldeHon", (Decimal.Parse(rowPol("SoldeHon").ToString()) + TotalHon).ToString())
@@ -141,7 +141,7 @@ Public Class Police
         ' An invoice is issued for agency policies or when there is a fee or frais divers amount.
         ' Otherwise numeroFacture stays empty, and that empty value is written to
         ' Operation.NoFacture and Frais.FKFacture.
-        If (mDeltek.DeltekCInt(currentPolice("FKMode").ToString(), 0) = g_PKAgence) Or (TotalHon <> 0) Or (OperFD <> 0) Then
+        If (mDeltek.EvrorenCInt(currentPolice("FKMode").ToString(), 0) = g_PKAgence) Or (TotalHon <> 0) Or (OperFD <> 0) Then
             Dim Hack As String = String.Empty
             numeroFacture = Facture.SaveFacture(currentFicheClient, user, police, "No", DiffBrut + DiffTaxe + OperFD + TotalHon, DiffBrut, DiffNoTax, DiffTaxe, TotalHon, LstTypeFrais2, Hack, TauxTaxe, OperFD, noFacture)
         End If
@@ -419,7 +419,7 @@ Public Class Police
 
         sql = String.Format(sql, operationID, ficheClient, police)
 
-        Return mDeltek.DeltekCInt(mDeltek.G_DBConnection.GetDataScalar(sql, 0), 0) > 0
+        Return mDeltek.EvrorenCInt(mDeltek.G_DBConnection.GetDataScalar(sql, 0), 0) > 0
     End Function
 
     ''' <summary>
@@ -451,7 +451,7 @@ Public Class Police
 
         sql = String.Format(sql, FKFicheClient.ToString(), FKPolice.ToString())
 
-        Dim DataTable As cDeltekDataTable = G_DBConnection.GetDataTable(sql, False)
+        Dim DataTable As cEvrorenDataTable = G_DBConnection.GetDataTable(sql, False)
 
         Dim DateOp As Date = G_DBConnection.GetCurrentDateTime()
 
@@ -528,11 +528,11 @@ Public Class Police
     ''' operation's id.
     ''' </summary>
     Public Shared Function ApplyFinancementOperation(ByRef user As cEmployee, ByVal policeNum As Integer, ByVal fkFicheClient As Integer, ByVal pKFinancementTransfertDetails As Integer) As Integer?
-        Using financementTransactionDetailsTable As cDeltekDataTable = mDeltek.G_DBConnection.GetDataTable("SELECT * FROM FinancementTransfertDetails " & _
+        Using financementTransactionDetailsTable As cEvrorenDataTable = mDeltek.G_DBConnection.GetDataTable("SELECT * FROM FinancementTransfertDetails " & _
                                                                                                             "JOIN FinancementTransfert ON FinancementTransfertDetails.FKFinancementTransfert = FinancementTransfert.PKFinancementTransfert " & _
                                                                                                             "JOIN Financiers ON FinancementTransfert.FKFinancier = Financiers.PKFinancier " & _
                                                                                                             "WHERE PKFinancementTransfertDetails = " & pKFinancementTransfertDetails.ToString(), False)
-            Using policeDataTable As cDeltekDataTable = mDeltek.G_DBConnection.GetDataTable("SELECT * FROM Polices JOIN LstMode ON Polices.FKMode = LstMode.PKMode WHERE PoliceNum = " & policeNum.ToString() & " AND FKFicheClient = " & fkFicheClient.ToString(), False)
+            Using policeDataTable As cEvrorenDataTable = mDeltek.G_DBConnection.GetDataTable("SELECT * FROM Polices JOIN LstMode ON Polices.FKMode = LstMode.PKMode WHERE PoliceNum = " & policeNum.ToString() & " AND FKFicheClient = " & fkFicheClient.ToString(), False)
                 If policeDataTable.Rows.Count > 0 Then
                     If financementTransactionDetailsTable.Rows.Count > 0 Then
                         Dim financementTransactionDetailsRow As DataRow = financementTransactionDetailsTable.Rows(0)
@@ -587,7 +587,7 @@ Public Class Police
     ''' missing.
     ''' </summary>
     Private Shared Sub SoldeAjustement(ByVal policeNum As Integer, fkFicheClient As Integer, montant As Decimal, nonTaxable As Decimal, montantTaxe As Decimal, honoraire As Decimal, fraisDivers As Decimal)
-        Using pliceSolde As cDeltekDataTable = mDeltek.G_DBConnection.GetDataTable("SELECT Solde, SoldeTax, SoldeHon, SoldePrime, SoldeNonTax, SoldeFraisDivers FROM Polices WHERE PoliceNum = " & policeNum.ToString() & " AND FKFicheClient = " & fkFicheClient.ToString(), False)
+        Using pliceSolde As cEvrorenDataTable = mDeltek.G_DBConnection.GetDataTable("SELECT Solde, SoldeTax, SoldeHon, SoldePrime, SoldeNonTax, SoldeFraisDivers FROM Polices WHERE PoliceNum = " & policeNum.ToString() & " AND FKFicheClient = " & fkFicheClient.ToString(), False)
             If pliceSolde.Rows.Count > 0 Then
                 Dim currentRow As DataRow = pliceSolde.Rows(0)
                 Dim dictioSolde As New Dictionary(Of String, String)
@@ -616,7 +616,7 @@ Public Class Police
     ''' nothing, when the operations span several clients, several groups, or several policies with
     ''' Groupe "0".
     ''' </summary>
-    Public Shared Function DistributeAccompt(ByRef m_user As cEmployee, ByRef OperTable As cDeltekDataTable) As Boolean
+    Public Shared Function DistributeAccompt(ByRef m_user As cEmployee, ByRef OperTable As cEvrorenDataTable) As Boolean
 
         'Validation 
         'On valide si on n'est pas en train de acompter 2 ou 3 police et/ou client different.
@@ -673,7 +673,7 @@ Public Class Police
             'Rowacompte
             Dim compteurAcomp As Integer = 0
 
-            Dim TableOper As cDeltekDataTable = G_DBConnection.GetDataTable(String.Format(SqlStrC, clientLimit), False)
+            Dim TableOper As cEvrorenDataTable = G_DBConnection.GetDataTable(String.Format(SqlStrC, clientLimit), False)
             NbRowOper = TableOper.Rows.Count()
             Dim NBRowAcomp As Integer = OperTable.Rows.Count()
 
@@ -726,7 +726,7 @@ Public Class Police
             "FROM Operation {0} GROUP BY NumOperation HAVING maxCodeSousCode < 238) AS OO ON OO.NumOperation = O.NumOperation {0};"
         Dim rowOper As DataRow
 
-        Dim TableOper As cDeltekDataTable = G_DBConnection.GetDataTable(String.Format(SqlStrC, clientLimit), False)
+        Dim TableOper As cEvrorenDataTable = G_DBConnection.GetDataTable(String.Format(SqlStrC, clientLimit), False)
 
         'Column d'acompte 
         Dim SoldePrime As Decimal
@@ -744,12 +744,12 @@ Public Class Police
         rowPol = G_DBConnection.GetDataTable("SELECT SUM(MontantBrut) AS `SoldePrime`,SUM(NonTaxable) AS `SoldeNonTax`,SUM(MontantTaxe) AS `SoldeTax`,SUM(Hon1Montant) AS `SoldeHon1`,SUM(Hon2Montant) AS `SoldeHon2`," & _
                                        "SUM(FDMontant) AS `SoldeFraisDivers` FROM Operation WHERE `Code` <> 'ACP' AND FkPolice = " & FKPolice & " AND FKClient = " & FKFicheClient, False).Rows(0)
 
-        SoldePrime = DeltekCDec(rowPol("SoldePrime"))
-        SoldeTaxe = DeltekCDec(rowPol("SoldeTax"))
-        SoldeNonTax = DeltekCDec(rowPol("SoldeNonTax"))
-        SoldeHon1 = DeltekCDec(rowPol("SoldeHon1"))
-        SoldeHon2 = DeltekCDec(rowPol("SoldeHon2"))
-        SoldeFD = DeltekCDec(rowPol("SoldeFraisDivers"))
+        SoldePrime = EvrorenCDec(rowPol("SoldePrime"))
+        SoldeTaxe = EvrorenCDec(rowPol("SoldeTax"))
+        SoldeNonTax = EvrorenCDec(rowPol("SoldeNonTax"))
+        SoldeHon1 = EvrorenCDec(rowPol("SoldeHon1"))
+        SoldeHon2 = EvrorenCDec(rowPol("SoldeHon2"))
+        SoldeFD = EvrorenCDec(rowPol("SoldeFraisDivers"))
 
         ' Rates and identifiers for the new operations come from the policy's last operation;
         ' Rows(0) throws when the policy has none.
@@ -775,7 +775,7 @@ Public Class Police
         Dim NeedToBeSolde As Decimal
 
         'Montant de l'acompte 
-        Dim montantTotalACP As Decimal = DeltekCDec(rowAcompte("MontantBrut")) * -1
+        Dim montantTotalACP As Decimal = EvrorenCDec(rowAcompte("MontantBrut")) * -1
 
         'Liste des differente position
         Dim distributionFD As Decimal = 0
@@ -837,7 +837,7 @@ Public Class Police
         'Faire un Add dans operation :
         '    1) Prime
         '    2) GenererLes frais
-        generateOperNFrais(user, rowAcompte, RowOper, rowAcompte("NumOperation"), rowAcompte("DateEff"), rowAcompte("Reference").ToString(), DeltekCDec(rowAcompte("MontantBrut")), -amountNeedToPay, -distributionTaxe, -distributionNonTax, -distributionHon, -distributionHon1, -distributionHon2, -distributionFD)
+        generateOperNFrais(user, rowAcompte, RowOper, rowAcompte("NumOperation"), rowAcompte("DateEff"), rowAcompte("Reference").ToString(), EvrorenCDec(rowAcompte("MontantBrut")), -amountNeedToPay, -distributionTaxe, -distributionNonTax, -distributionHon, -distributionHon1, -distributionHon2, -distributionFD)
 
         'Solde a Ajouter
         SoldeANouvPol = distributionHon + distributionFD + amountNeedToPay + distributionTaxe
@@ -866,9 +866,9 @@ Public Class Police
         Dim SoldeANouvPol As Decimal
 
         'Montant de l'acompte 
-        Dim montantTotalACP As Decimal = DeltekCDec(rowAcompte("MontantBrut")) * -1
+        Dim montantTotalACP As Decimal = EvrorenCDec(rowAcompte("MontantBrut")) * -1
         ' Total owed on the operation. Example: 1000 + 90 + 50 + 10 = 1150.
-        Dim montantTotalTaxable As Decimal = DeltekCDec(rowOper("MontantBrut")) + DeltekCDec(rowOper("MontantTaxe")) + DeltekCDec(rowOper("Honoraire")) + DeltekCDec(rowOper("FDMontant"))
+        Dim montantTotalTaxable As Decimal = EvrorenCDec(rowOper("MontantBrut")) + EvrorenCDec(rowOper("MontantTaxe")) + EvrorenCDec(rowOper("Honoraire")) + EvrorenCDec(rowOper("FDMontant"))
 
         'Liste des differente position
         Dim distributionHon As Decimal = 0
@@ -889,13 +889,13 @@ Public Class Police
         Dim neededHon As Decimal
         Dim neededPrime2 As Decimal
 
-        neededHon = DeltekCDec(rowOper("Honoraire"))
-        neededHon1 = DeltekCDec(rowOper("Hon1Montant"))
-        neededHon2 = DeltekCDec(rowOper("Hon2Montant"))
-        NeededFD = DeltekCDec(rowOper("FDMontant"))
-        neededPrime = DeltekCDec(rowOper("NonTaxable"))
-        neededTaxe = DeltekCDec(rowOper("MontantTaxe"))
-        neededPrime2 = DeltekCDec(rowOper("MontantBrut"))
+        neededHon = EvrorenCDec(rowOper("Honoraire"))
+        neededHon1 = EvrorenCDec(rowOper("Hon1Montant"))
+        neededHon2 = EvrorenCDec(rowOper("Hon2Montant"))
+        NeededFD = EvrorenCDec(rowOper("FDMontant"))
+        neededPrime = EvrorenCDec(rowOper("NonTaxable"))
+        neededTaxe = EvrorenCDec(rowOper("MontantTaxe"))
+        neededPrime2 = EvrorenCDec(rowOper("MontantBrut"))
 
         ' Honoraire
         If neededHon > 0 Then
@@ -944,7 +944,7 @@ Public Class Police
             amountPayed = distributionPrime - neededPrime2
         End If
 
-        generateOperNFrais(m_user, rowAcompte, rowOper, rowAcompte("NumOperation"), rowAcompte("DateEff"), rowAcompte("Reference").ToString(), DeltekCDec(rowAcompte("MontantBrut")), -amountNeedToPay, -distributionTaxe, -distributionNonTax, -distributionHon, -distributionHon1, -distributionHon2, -distributionFD)
+        generateOperNFrais(m_user, rowAcompte, rowOper, rowAcompte("NumOperation"), rowAcompte("DateEff"), rowAcompte("Reference").ToString(), EvrorenCDec(rowAcompte("MontantBrut")), -amountNeedToPay, -distributionTaxe, -distributionNonTax, -distributionHon, -distributionHon1, -distributionHon2, -distributionFD)
         '    2) Done (in genererOpernFrais  )
 
         SoldeANouvPol = distributionHon + distributionFD + amountNeedToPay + distributionTaxe
@@ -967,16 +967,16 @@ Public Class Police
         ' deposit row becomes -50.
         If solde > 0 Then
             answer = e_acompte.transaction
-            rowOper("MontantBrut") = DeltekCDec(rowOper("MontantBrut")) - amountNeedToPay
-            rowOper("NonTaxable") = DeltekCDec(rowOper("NonTaxable")) - distributionNonTax
-            rowOper("MontantTaxe") = DeltekCDec(rowOper("MontantTaxe")) - distributionTaxe
-            rowOper("Honoraire") = DeltekCDec(rowOper("Honoraire")) - distributionHon
-            rowOper("Hon1Montant") = DeltekCDec(rowOper("Hon1Montant")) - distributionHon1
-            rowOper("Hon2Montant") = DeltekCDec(rowOper("Hon2Montant")) - distributionHon2
-            rowOper("FDMontant") = DeltekCDec(rowOper("FDMontant")) - distributionFD
+            rowOper("MontantBrut") = EvrorenCDec(rowOper("MontantBrut")) - amountNeedToPay
+            rowOper("NonTaxable") = EvrorenCDec(rowOper("NonTaxable")) - distributionNonTax
+            rowOper("MontantTaxe") = EvrorenCDec(rowOper("MontantTaxe")) - distributionTaxe
+            rowOper("Honoraire") = EvrorenCDec(rowOper("Honoraire")) - distributionHon
+            rowOper("Hon1Montant") = EvrorenCDec(rowOper("Hon1Montant")) - distributionHon1
+            rowOper("Hon2Montant") = EvrorenCDec(rowOper("Hon2Montant")) - distributionHon2
+            rowOper("FDMontant") = EvrorenCDec(rowOper("FDMontant")) - distributionFD
         ElseIf solde < 0 Then
             answer = e_acompte.MultipleAcompte
-            rowAcompte("MontantBrut") = DeltekCDec(amountPayed * -1)
+            rowAcompte("MontantBrut") = EvrorenCDec(amountPayed * -1)
         ElseIf solde = 0 Then
             answer = e_acompte.soldeAcompte
         End If
@@ -1017,15 +1017,15 @@ Public Class Police
 
         Dim rowPol As DataRow = G_DBConnection.GetDataTable("SELECT Solde, SoldeHon, SoldeHon1, SoldeHon2, SoldeFraisDivers, SoldeNonTax, SoldeTax, SoldePrime FROM Polices WHERE FKFicheClient = " & FKFicheClient.ToString() & " AND PoliceNum = " & PoliceNum, False).Rows(0)
 
-        PolUpdate.Add("Solde", (DeltekCDec(rowPol("Solde")) - DeltekCDec(DistributeSolde)).ToString())
-        PolUpdate.Add("SoldeHon", (DeltekCDec(rowPol("SoldeHon")) - DeltekCDec(DistributeHon)).ToString())
-        PolUpdate.Add("SoldeHon1", (DeltekCDec(rowPol("SoldeHon1")) - DeltekCDec(DistributeHon1)).ToString())
-        PolUpdate.Add("SoldeHon2", (DeltekCDec(rowPol("SoldeHon2")) - DeltekCDec(DistributeHon2)).ToString())
-        PolUpdate.Add("SoldeFraisDivers", (DeltekCDec(rowPol("SoldeFraisDivers")) - DeltekCDec(DistributeFD)).ToString())
-        PolUpdate.Add("SoldeNonTax", (DeltekCDec(rowPol("SoldeNonTax")) - DeltekCDec(DistributeNonTax)).ToString())
-        PolUpdate.Add("SoldeTax", (DeltekCDec(rowPol("SoldeTax")) - DeltekCDec(DistributeTax)).ToString())
+        PolUpdate.Add("Solde", (EvrorenCDec(rowPol("Solde")) - EvrorenCDec(DistributeSolde)).ToString())
+        PolUpdate.Add("SoldeHon", (EvrorenCDec(rowPol("SoldeHon")) - EvrorenCDec(DistributeHon)).ToString())
+        PolUpdate.Add("SoldeHon1", (EvrorenCDec(rowPol("SoldeHon1")) - EvrorenCDec(DistributeHon1)).ToString())
+        PolUpdate.Add("SoldeHon2", (EvrorenCDec(rowPol("SoldeHon2")) - EvrorenCDec(DistributeHon2)).ToString())
+        PolUpdate.Add("SoldeFraisDivers", (EvrorenCDec(rowPol("SoldeFraisDivers")) - EvrorenCDec(DistributeFD)).ToString())
+        PolUpdate.Add("SoldeNonTax", (EvrorenCDec(rowPol("SoldeNonTax")) - EvrorenCDec(DistributeNonTax)).ToString())
+        PolUpdate.Add("SoldeTax", (EvrorenCDec(rowPol("SoldeTax")) - EvrorenCDec(DistributeTax)).ToString())
 
-        PolUpdate.Add("SoldePrime", (DeltekCDec(rowPol("SoldePrime")) - DeltekCDec(DistributePrime)).ToString())
+        PolUpdate.Add("SoldePrime", (EvrorenCDec(rowPol("SoldePrime")) - EvrorenCDec(DistributePrime)).ToString())
 
 
         G_DBConnection.Update("Polices", PolUpdate, "FKFicheClient = " & FKFicheClient.ToString() & " AND PoliceNum = " & PoliceNum, False)
@@ -1090,9 +1090,9 @@ Public Class Police
 
         ' Commission follows the negative premium. Example: -1000 at 12% gives -120, and a 40%
         ' producer share of that gives -48.
-        Dim Comm As Decimal = Math.Round(Prime * DeltekCDec(rowOper("TauxComiComp")) / 100, 2)
-        Dim CommProd As Decimal = Math.Round(Comm * DeltekCDec(rowOper("TauxComiProd")) / 100, 2)
-        Dim CommUser As Decimal = Math.Round(Comm * DeltekCDec(rowOper("TauxComiUser")) / 100, 2)
+        Dim Comm As Decimal = Math.Round(Prime * EvrorenCDec(rowOper("TauxComiComp")) / 100, 2)
+        Dim CommProd As Decimal = Math.Round(Comm * EvrorenCDec(rowOper("TauxComiProd")) / 100, 2)
+        Dim CommUser As Decimal = Math.Round(Comm * EvrorenCDec(rowOper("TauxComiUser")) / 100, 2)
 
 
         Dim dictio As New Dictionary(Of String, String)
@@ -1158,7 +1158,7 @@ Public Class Police
             dictioAcomp.Add("FKCodeSousCode", "238")
             dictioAcomp.Add("Code", "ACP")
             dictioAcomp.Add("SousCode", "Tr")
-            dictioAcomp.Add("MontantBrut", (DeltekCDec(rowAcompte("MontantBrut")) * -1).ToString())
+            dictioAcomp.Add("MontantBrut", (EvrorenCDec(rowAcompte("MontantBrut")) * -1).ToString())
             G_DBConnection.Insert("Operation", dictioAcomp)
         End If
         '    - Faire une addoperation
@@ -1169,14 +1169,14 @@ Public Class Police
         dictioFacture.Add("SousCode", "Acp")
 
         '        - Update les montant dans la facture. 
-        dictioFacture.Add("Honoraire", DeltekCDec(rowAcompte("MontantBrut")).ToString())
-        dictioFacture.Add("Hon1Montant", DeltekCDec(rowAcompte("MontantBrut")).ToString())
+        dictioFacture.Add("Honoraire", EvrorenCDec(rowAcompte("MontantBrut")).ToString())
+        dictioFacture.Add("Hon1Montant", EvrorenCDec(rowAcompte("MontantBrut")).ToString())
 
         dictioFacture.Add("TauxTaxe", G_DBConnection.GetDataScalar(String.Format("SELECT TaxeTaux FROM Polices WHERE FKFicheClient = {0} AND PoliceNum = {1}", rowAcompte("FKClient"), rowAcompte("FkPolice"))).ToString())
 
         G_DBConnection.Insert("Operation", dictioFacture)
 
-        montantBrut = DeltekCDec(rowAcompte("MontantBrut"))
+        montantBrut = EvrorenCDec(rowAcompte("MontantBrut"))
 
         '        - update la policy qu'on fait. 
 
@@ -1242,7 +1242,7 @@ Public Class Police
     ''' </summary>
     Public Shared Sub SaveFraisAcompte(ByVal FD As Decimal, FKFicheClient As Integer, FKPolice As Integer, PKOper As Integer, FKSucc As Integer)
 
-        Dim tableFrais As cDeltekDataTable = G_DBConnection.GetDataTable("SELECT SUM(Montant) AS Montant, SUM(Taxe) AS Taxe, FKTypeFrais FROM Frais AS F WHERE F.`FKFicheClient` = " & FKFicheClient & " AND F.`FKPolice` = " & FKPolice & " GROUP BY FKTypeFrais HAVING Montant > 0 OR Taxe > 0;", False)
+        Dim tableFrais As cEvrorenDataTable = G_DBConnection.GetDataTable("SELECT SUM(Montant) AS Montant, SUM(Taxe) AS Taxe, FKTypeFrais FROM Frais AS F WHERE F.`FKFicheClient` = " & FKFicheClient & " AND F.`FKPolice` = " & FKPolice & " GROUP BY FKTypeFrais HAVING Montant > 0 OR Taxe > 0;", False)
         Dim dateEffFrais As String = CDate(G_DBConnection.GetDataScalar("SELECT DateEff FROM Operation WHERE PkOperation = " & PKOper.ToString())).ToMysqlDateTimeString()
 
         For Each rowFrais As DataRow In tableFrais.Rows
@@ -1255,10 +1255,10 @@ Public Class Police
 
             ' FD is negative, so the comparison uses its absolute value. montant is always
             ' negative, which moves FD toward zero.
-            If DeltekCDec(rowFrais("Montant")) > Math.Abs(FD) Then
+            If EvrorenCDec(rowFrais("Montant")) > Math.Abs(FD) Then
                 montant = FD
             Else
-                montant = DeltekCDec(rowFrais("Montant")) * -1
+                montant = EvrorenCDec(rowFrais("Montant")) * -1
             End If
 
             FD -= montant
@@ -1317,7 +1317,7 @@ Public Class Police
         dictioOper.Add("FKModule", ficheClientDataRow("FKModule").ToString())
 
         dictioOper.Add("TypePol", "")
-        Select Case DeltekCInt(policeDataRow("FKMode").ToString(), 0)
+        Select Case EvrorenCInt(policeDataRow("FKMode").ToString(), 0)
             Case g_PKAgence
                 dictioOper("TypePol") = g_CodeAgence
             Case g_PKDirect
@@ -1359,7 +1359,7 @@ Public Class Police
         dictioOper.Add("RaisonDesc", raisonDescription)
 
         'Honoraires payes par la compagnie : operation separee
-        If dataTable.Table.Columns.Contains("HonoraireByCie") AndAlso DeltekCDec(dataTable("HonoraireByCie")) <> 0 Then
+        If dataTable.Table.Columns.Contains("HonoraireByCie") AndAlso EvrorenCDec(dataTable("HonoraireByCie")) <> 0 Then
             dictioHonCie = New Dictionary(Of String, String)(dictioOper)
             dictioHonCie.Add("Honoraire", dataTable("HonoraireByCie").ToString())
             dictioHonCie.Add("Hon1Montant", dataTable("Hon1ByCie").ToString())
@@ -1416,7 +1416,7 @@ Public Class Police
             G_DBConnection.Insert("Operation", dictioHonCie)
         End If
 
-        cFunctions.InsertOperFactureMontantParJour(fromDate, toDate, CDate(dictioOper("DatePeriode")), DeltekCDec(dictioOper("MontantComiComp")), DeltekCDec(dictioOper("Honoraire")), DeltekCDec(dictioOper("FDMontant")), pkOperation, DeltekCInt(dictioOper("FKClient"), 0), DeltekCInt(dictioOper("FkPolice"), 0), DeltekCInt(dictioOper("PkProducteur"), 0))
+        cFunctions.InsertOperFactureMontantParJour(fromDate, toDate, CDate(dictioOper("DatePeriode")), EvrorenCDec(dictioOper("MontantComiComp")), EvrorenCDec(dictioOper("Honoraire")), EvrorenCDec(dictioOper("FDMontant")), pkOperation, EvrorenCInt(dictioOper("FKClient"), 0), EvrorenCInt(dictioOper("FkPolice"), 0), EvrorenCInt(dictioOper("PkProducteur"), 0))
 
         Return pkOperation
     End Function
@@ -1447,7 +1447,7 @@ Public Class Police
 
         If Not RowAcompte Is Nothing Then
             Dim acompteUpdate = "UPDATE Polices SET SoldeAcompte = SoldeAcompte - {0} WHERE FKFicheClient = {1} AND PoliceNum = {2};"
-            Dim acompte = DeltekCDec(RowAcompte("MontantBrut"))
+            Dim acompte = EvrorenCDec(RowAcompte("MontantBrut"))
             Dim fkFicheClientAcompte As Integer = RowAcompte("FKClient")
             Dim fkPoliceAcompte As Integer = RowAcompte("FkPolice")
             G_DBConnection.ExecuteNonQueryDistant(String.Format(acompteUpdate, acompte, fkFicheClientAcompte, fkPoliceAcompte))
@@ -1467,10 +1467,10 @@ Public Class Police
 
         Dim result As Boolean = False
 
-        Dim tableCodeOper As cDeltekDataTable = G_DBConnection.GetDataTable("SELECT FKSuccursale,FKCabinet,FKClient,FKClasse,FKGenre,FKCie,FkPolice,FKFinancier,NumOperation,Periode,FKModule,TypePol,NoIARD,PkProducteur,FKCodeSousCode,`Code`,SousCode,DateOp,DateEff,DatePeriode, NoFacture,PKUser,TauxTaxe, FKPromoteurPolice1, FKPromoteurPolice2 FROM Operation WHERE NumOperation = " & NumOperation & " GROUP BY FKClient, FKPolice;", False)
+        Dim tableCodeOper As cEvrorenDataTable = G_DBConnection.GetDataTable("SELECT FKSuccursale,FKCabinet,FKClient,FKClasse,FKGenre,FKCie,FkPolice,FKFinancier,NumOperation,Periode,FKModule,TypePol,NoIARD,PkProducteur,FKCodeSousCode,`Code`,SousCode,DateOp,DateEff,DatePeriode, NoFacture,PKUser,TauxTaxe, FKPromoteurPolice1, FKPromoteurPolice2 FROM Operation WHERE NumOperation = " & NumOperation & " GROUP BY FKClient, FKPolice;", False)
 
         Dim RowCodeOper As DataRow
-        Dim tabelPreoper As cDeltekDataTable
+        Dim tabelPreoper As cEvrorenDataTable
         Dim RowPreFacture As DataRow
         For Each RowCodeOper In tableCodeOper.Rows
 
@@ -1557,12 +1557,12 @@ Public Class Police
         dictioOper.Add("Code", "PRE")
         dictioOper.Add("SousCode", "Tr")
         ' The PRE amounts are negated so they cancel; NonTaxable is not copied.
-        dictioOper.Add("MontantBrut", (DeltekCDec(row.Item("MontantBrut")) * -1).ToString())
-        dictioOper.Add("MontantTaxe", (DeltekCDec(row.Item("MontantTaxe")) * -1).ToString())
-        dictioOper.Add("Honoraire", (DeltekCDec(row.Item("Honoraire")) * -1).ToString())
-        dictioOper.Add("Hon1Montant", (DeltekCDec(row.Item("Hon1Montant")) * -1).ToString())
-        dictioOper.Add("Hon2Montant", (DeltekCDec(row.Item("Hon2Montant")) * -1).ToString())
-        dictioOper.Add("FDMontant", (DeltekCDec(row.Item("FDMontant")) * -1).ToString())
+        dictioOper.Add("MontantBrut", (EvrorenCDec(row.Item("MontantBrut")) * -1).ToString())
+        dictioOper.Add("MontantTaxe", (EvrorenCDec(row.Item("MontantTaxe")) * -1).ToString())
+        dictioOper.Add("Honoraire", (EvrorenCDec(row.Item("Honoraire")) * -1).ToString())
+        dictioOper.Add("Hon1Montant", (EvrorenCDec(row.Item("Hon1Montant")) * -1).ToString())
+        dictioOper.Add("Hon2Montant", (EvrorenCDec(row.Item("Hon2Montant")) * -1).ToString())
+        dictioOper.Add("FDMontant", (EvrorenCDec(row.Item("FDMontant")) * -1).ToString())
         dictioOper.Add("PKUser", user.ID.ToString())
         dictioOper.Add("PkProducteur", row("PkProducteur").ToString())
         dictioOper.Add("HonPayedByCie", row("HonPayedByCie"))
@@ -1575,7 +1575,7 @@ Public Class Police
 
         Dim preOper As Integer = G_DBConnection.Insert("Operation", dictioOper)
 
-        If DeltekCDec(dictioOper.Item("FDMontant")) <> 0 Then
+        If EvrorenCDec(dictioOper.Item("FDMontant")) <> 0 Then
             CopyFrais(CInt(row.Item("PkOperation")), preOper, -1, DateEffet:=CDate(RowOper("DateEff")).ToMysqlDateTimeString(), NoFacture:=RowOper("NoFacture").ToString())
         End If
 
@@ -1611,12 +1611,12 @@ Public Class Police
         Dim dictioOper As New Dictionary(Of String, Object)
 
 
-        dictioOper.Add("MontantBrut", DeltekCDec(row("MontantBrut")).ToString())
-        dictioOper.Add("MontantTaxe", DeltekCDec(row("MontantTaxe")).ToString())
-        dictioOper.Add("Honoraire", DeltekCDec(row("Honoraire")).ToString())
-        dictioOper.Add("Hon1Montant", DeltekCDec(row("Hon1Montant")).ToString())
-        dictioOper.Add("Hon2Montant", DeltekCDec(row("Hon2Montant")).ToString())
-        dictioOper.Add("FDMontant", DeltekCDec(row("FDMontant")).ToString())
+        dictioOper.Add("MontantBrut", EvrorenCDec(row("MontantBrut")).ToString())
+        dictioOper.Add("MontantTaxe", EvrorenCDec(row("MontantTaxe")).ToString())
+        dictioOper.Add("Honoraire", EvrorenCDec(row("Honoraire")).ToString())
+        dictioOper.Add("Hon1Montant", EvrorenCDec(row("Hon1Montant")).ToString())
+        dictioOper.Add("Hon2Montant", EvrorenCDec(row("Hon2Montant")).ToString())
+        dictioOper.Add("FDMontant", EvrorenCDec(row("FDMontant")).ToString())
         dictioOper.Add("PKUser", user.ID.ToString())
 
         'Creation premiere Operation 
@@ -1667,18 +1667,18 @@ Public Class Police
             'Rapport de OperFactureMontantParJour avec la derniere operation
             Dim SqlStrO = "SELECT * FROM OperFactureMontantParJour WHERE FKOperation = " & FKPKOperation
 
-            Dim tableFC As cDeltekDataTable = G_DBConnection.GetDataTable(SqlStrO, False)
+            Dim tableFC As cEvrorenDataTable = G_DBConnection.GetDataTable(SqlStrO, False)
 
             If tableFC.Rows.Count > 0 Then
 
-                cFunctions.InsertOperFactureMontantParJour(RowOper("DateEff"), tableFC(0)("DateEcheance"), RowOper("DatePeriode"), 0, DeltekCDec(row("Honoraire")), DeltekCDec(row("FDMontant")), lastPreOper, DeltekCInt(RowOper("FKClient"), 0), DeltekCInt(RowOper("FkPolice"), 0), DeltekCInt(RowOper("PkProducteur"), 0))
+                cFunctions.InsertOperFactureMontantParJour(RowOper("DateEff"), tableFC(0)("DateEcheance"), RowOper("DatePeriode"), 0, EvrorenCDec(row("Honoraire")), EvrorenCDec(row("FDMontant")), lastPreOper, EvrorenCInt(RowOper("FKClient"), 0), EvrorenCInt(RowOper("FkPolice"), 0), EvrorenCInt(RowOper("PkProducteur"), 0))
 
             Else ' En theorie il va rentrer ici probablement jamais
 
                 Dim EffPol As Date = G_DBConnection.GetDataScalar("SELECT DateEff FROM Operation WHERE PkOperation = " & FKPKOperation)
                 ' Without a daily record, the period end is one year after the last operation's
                 ' DateEff.
-                cFunctions.InsertOperFactureMontantParJour(RowOper("DateEff"), EffPol.AddYears(1), RowOper("DatePeriode"), 0, DeltekCDec(row("Honoraire")), DeltekCDec(row("FDMontant")), lastPreOper, DeltekCInt(RowOper("FKClient"), 0), DeltekCInt(RowOper("FkPolice"), 0), DeltekCInt(RowOper("PkProducteur"), 0))
+                cFunctions.InsertOperFactureMontantParJour(RowOper("DateEff"), EffPol.AddYears(1), RowOper("DatePeriode"), 0, EvrorenCDec(row("Honoraire")), EvrorenCDec(row("FDMontant")), lastPreOper, EvrorenCInt(RowOper("FKClient"), 0), EvrorenCInt(RowOper("FkPolice"), 0), EvrorenCInt(RowOper("PkProducteur"), 0))
 
             End If
 
@@ -1708,13 +1708,13 @@ Public Class Police
             dico("Montant") = row("MontantBrut").ToString()
             dico("TaxeMontan") = row("MontantTaxe").ToString()
             dico("Taxable") = row("MontantBrut").ToString()
-            dico("Total") = (DeltekCDec(row("MontantBrut")) + DeltekCDec(row("MontantTaxe"))).ToString()
+            dico("Total") = (EvrorenCDec(row("MontantBrut")) + EvrorenCDec(row("MontantTaxe"))).ToString()
             dico("Honoraire") = row("Honoraire").ToString()
             dico("Hon1Montant") = row("Hon1Montant").ToString()
             dico("Hon2Montant") = row("Hon2Montant").ToString()
             dico("HonTotal") = row("Honoraire").ToString()
             dico("FDMontant") = row("FDMontant").ToString()
-            dico("Total") = (DeltekCDec(row("MontantBrut")) + DeltekCDec(row("MontantTaxe")) + DeltekCDec(row("Honoraire")) + DeltekCDec(row("FDMontant"))).ToString()
+            dico("Total") = (EvrorenCDec(row("MontantBrut")) + EvrorenCDec(row("MontantTaxe")) + EvrorenCDec(row("Honoraire")) + EvrorenCDec(row("FDMontant"))).ToString()
 
             G_DBConnection.Update("Factures", dico, "PKFacture = " & FKPKFacture.ToString(), False)
 
@@ -1723,7 +1723,7 @@ Public Class Police
         Else
 
             ' Rows(0) throws when no invoice matches.
-            Dim tableinfoFacture As cDeltekDataTable = G_DBConnection.GetDataTable("SELECT * FROM Factures WHERE NoFacture = '" & EchapperSql(rowOper("NoFacture").ToString()) & "' AND FKFicheClient = " & row("FKClient").ToString() & " AND PKPolice = " & row("FkPolice").ToString(), False)
+            Dim tableinfoFacture As cEvrorenDataTable = G_DBConnection.GetDataTable("SELECT * FROM Factures WHERE NoFacture = '" & EchapperSql(rowOper("NoFacture").ToString()) & "' AND FKFicheClient = " & row("FKClient").ToString() & " AND PKPolice = " & row("FkPolice").ToString(), False)
 
             For Each col As DataColumn In tableinfoFacture.Columns
 
@@ -1737,12 +1737,12 @@ Public Class Police
             dico("Montant") = row("MontantBrut").ToString()
             dico("TaxeMontan") = row("MontantTaxe").ToString()
             dico("Taxable") = row("MontantBrut").ToString()
-            dico("Total") = (DeltekCDec(row("MontantBrut")) + DeltekCDec(row("MontantTaxe"))).ToString()
+            dico("Total") = (EvrorenCDec(row("MontantBrut")) + EvrorenCDec(row("MontantTaxe"))).ToString()
             dico("Honoraire") = row("Honoraire").ToString()
             dico("Hon1Montant") = row("Hon1Montant").ToString()
             dico("Hon2Montant") = row("Hon2Montant").ToString()
             dico("HonTotal") = row("Honoraire").ToString()
-            dico("Total") = (DeltekCDec(row("MontantBrut")) + DeltekCDec(row("MontantTaxe")) + DeltekCDec(row("Honoraire")) + DeltekCDec(row("FDMontant"))).ToString()
+            dico("Total") = (EvrorenCDec(row("MontantBrut")) + EvrorenCDec(row("MontantTaxe")) + EvrorenCDec(row("Honoraire")) + EvrorenCDec(row("FDMontant"))).ToString()
             dico("FDMontant") = row("FDMontant").ToString()
             dico("FDMontantTaxe") = "0.00"
 
@@ -1762,11 +1762,11 @@ Public Class Police
 
         Dim TableFactures As DataTable = G_DBConnection.GetDataTable("SELECT * from Polices WHERE FKFicheClient=" & rowOper.Item("FKClient").ToString() & " AND PoliceNum=" & rowOper.Item("FkPolice").ToString() & ";", False)
 
-        Dim TableSuccursale As cDeltekDataTable
+        Dim TableSuccursale As cEvrorenDataTable
         ' Used only to get an empty row shaped like Factures; the row is never added to the table.
         Dim NewFacturesRow As DataRow = G_DBConnection.GetDataTableWithCommands("SELECT * FROM Factures WHERE PKFacture=-1;", "FKFacture", "").NewRow
 
-        Dim TablePKFacture As cDeltekDataTable
+        Dim TablePKFacture As cEvrorenDataTable
         Dim PKFacture As Long
 
         NewFacturesRow("FKCabinet") = TableFactures.Rows(0)("FKCabinet")
@@ -1846,7 +1846,7 @@ Public Class Police
 
         TableSuccursale.Dispose()
 
-        Dim FCTable As cDeltekDataTable
+        Dim FCTable As cEvrorenDataTable
 
         ' Table Clause 
 
@@ -1945,10 +1945,10 @@ Public Class Police
 
         Dim montantBrut, montantTaxe, honoraire, fraisDivers As Decimal
 
-        montantBrut = mDeltek.DeltekCDec(row("MontantBrut"))
-        montantTaxe = mDeltek.DeltekCDec(row("MontantTaxe"))
-        honoraire = mDeltek.DeltekCDec(IIf(row("HonPayedByCie"), 0, row("Honoraire")))
-        fraisDivers = mDeltek.DeltekCDec(row("FDMontant"))
+        montantBrut = mDeltek.EvrorenCDec(row("MontantBrut"))
+        montantTaxe = mDeltek.EvrorenCDec(row("MontantTaxe"))
+        honoraire = mDeltek.EvrorenCDec(IIf(row("HonPayedByCie"), 0, row("Honoraire")))
+        fraisDivers = mDeltek.EvrorenCDec(row("FDMontant"))
 
         Dim FKClient As Integer = rowOper("FKClient")
         Dim FkPolice As Integer = rowOper("FkPolice")

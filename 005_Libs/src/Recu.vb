@@ -14,7 +14,7 @@ Public Class Recu
   Public Overloads Shared Function GenerateRecu(NumOperation As Integer, User As cEmployee, NoCheque As String, Montant As Decimal, Folder As String, File As String, extention As String, Optional CleanFolder As Boolean = False) As String
 
 
-    Dim dt As cDeltekDataTable = mDeltek.G_DBConnection.GetDataTable("SELECT O.FKCLient AS FKFicheClient, O.FKSuccursale, O.NumOperation, FC.FKClient, O.FKCodeSousCode, O.DateEff FROM Operation AS O JOIN FicheClient AS FC ON FC.PKFicheClient = O.FKClient WHERE O.PKOperation = " & NumOperation, False)
+    Dim dt As cEvrorenDataTable = mDeltek.G_DBConnection.GetDataTable("SELECT O.FKCLient AS FKFicheClient, O.FKSuccursale, O.NumOperation, FC.FKClient, O.FKCodeSousCode, O.DateEff FROM Operation AS O JOIN FicheClient AS FC ON FC.PKFicheClient = O.FKClient WHERE O.PKOperation = " & NumOperation, False)
 
     Dim RecuQueries = New Dictionary(Of String, String)
 
@@ -54,7 +54,7 @@ Public Class Recu
     ' With no row for PKRecu, nothing is written and "NotFound" is returned.
     If dt.Rows.Count > 0 Then
 
-      Dim dtDisplay = mDeltek.G_DBConnection.GetDataTable("SELECT ChampName, Display_FR, Display_EN FROM DeltekPublic.ColumnDisplayName WHERE TableName = 'Fusion-Recu'", False)
+      Dim dtDisplay = mDeltek.G_DBConnection.GetDataTable("SELECT ChampName, Display_FR, Display_EN FROM EvrorenPublic.ColumnDisplayName WHERE TableName = 'Fusion-Recu'", False)
 
 
       Dim dr = dt.Rows(0)

@@ -6,7 +6,7 @@ Public Module Renversement
     Private worked As Boolean = False
     Private CanBeSaved As Boolean = True
     Private FicheClientToUnlock As New List(Of Integer)
-    Private m_data As cDeltekDataTable
+    Private m_data As cEvrorenDataTable
     Private m_PKFicheClient As Integer = 0
     Private m_inConflictWith As String
     Private m_user As cEmployee
@@ -20,7 +20,7 @@ Public Module Renversement
     Public Function bp(ByRef user As cEmployee, NumOperation As Integer, raisonOperation As String) As Boolean
         worked = False
         m_user = user
-        m_data = BelmeRen.mDeltek.G_DBConnection.GetDataTable("SELECT * FROM Operation WHERE `NumOperation` = " & NumOperation & " AND `Renverse` <> 1 ORDER BY DateEff;")
+        m_data = BelmeRen.mEvroren.G_DBConnection.GetDataTable("SELECT * FROM Operation WHERE `NumOperation` = " & NumOperation & " AND `Renverse` <> 1 ORDER BY DateEff;")
         m_RaisonOperation = raisonOperation
         If CanWeReverse() Then
             Save()
@@ -47,7 +47,7 @@ Public Module Renversement
                 IsVersement = True
             End If
         End If
-        m_data = BelmeRen.mDeltek.G_DBConnection.GetDataTable(queryGetOperation)
+        m_data = BelmeRen.mEvroren.G_DBConnection.GetDataTable(queryGetOperation)
         m_RaisonOperation = raisonOperation
         If CanWeReverse() Then
             Save()
@@ -152,7 +152,7 @@ Public Module Renversement
                     IsLast = False
                 End If
 
-                PoliceRow = CType(mDeltek.G_DBConnection.GetDataTable("Select * From Polices Where PoliceNum = " & OperationRow("FKPolice") & " And FKFicheClient = " & OperationRow("FKClient")), cDeltekDataTable).Rows(0)
+                PoliceRow = CType(mDeltek.G_DBConnection.GetDataTable("Select * From Polices Where PoliceNum = " & OperationRow("FKPolice") & " And FKFicheClient = " & OperationRow("FKClient")), cEvrorenDataTable).Rows(0)
                 Dim CommentaireBase As String = ""
                 Codes.Add(OperationRow("Code").ToString())
                 ' A T operation keeps its transfer as E or M, swapping the two. Any other code is
@@ -203,10 +203,10 @@ Public Module Renversement
 
                 Hon1 = CDec(OperationRow("Hon1Montant") * Signe)
                 Hon2 = CDec(OperationRow("Hon2Montant") * Signe)
-                MontantBrut = mDeltek.DeltekCDec(OperationRow("MontantBrut")) * Signe
-                MontantTax = mDeltek.DeltekCDec(OperationRow("MontantTaxe")) * Signe
-                NonTaxable = mDeltek.DeltekCDec(OperationRow("NonTaxable")) * Signe
-                FraisDivers = mDeltek.DeltekCDec(OperationRow("FDMontant")) * Signe
+                MontantBrut = mDeltek.EvrorenCDec(OperationRow("MontantBrut")) * Signe
+                MontantTax = mDeltek.EvrorenCDec(OperationRow("MontantTaxe")) * Signe
+                NonTaxable = mDeltek.EvrorenCDec(OperationRow("NonTaxable")) * Signe
+                FraisDivers = mDeltek.EvrorenCDec(OperationRow("FDMontant")) * Signe
 
                 SoldeTotal = MontantBrut + MontantTax
 
@@ -369,13 +369,13 @@ WHERE NumOperation = {1}
         Dim MyNewData As Integer
         Dim DateOp As Date
         Dim DateFactMin As Date
-        Dim DfactOperConc As cDeltekDataTable
+        Dim DfactOperConc As cEvrorenDataTable
         Dim NewValues As Dictionary(Of String, String)
         Dim pk As Object
 
         ColVal = New Dictionary(Of String, Object)
         ' DateOp comes from the database clock, not the workstation.
-        DateOp = mDeltek.DeltekCDate(mDeltek.G_DBConnection.GetDataScalar("Select Now()"))
+        DateOp = mDeltek.EvrorenCDate(mDeltek.G_DBConnection.GetDataScalar("Select Now()"))
         ColVal.Add("FKCabinet", OldRowOperation("FKCabinet"))
         ColVal.Add("FKSuccursale", OldRowOperation("FKSuccursale"))
         ColVal.Add("FKClient", OldRowOperation("FKClient"))
@@ -401,7 +401,7 @@ WHERE NumOperation = {1}
         End If
         ColVal.Add("HonPayedByCie", PaidByCies)
         ColVal.Add("FDMontant", FraisDivers) 'Fait avec le signe dans la requete précedente
-        ColVal.Add("FDMontantTaxe", mDeltek.DeltekCDec(OldRowOperation("FDMontantTaxe")) * Signe)
+        ColVal.Add("FDMontantTaxe", mDeltek.EvrorenCDec(OldRowOperation("FDMontantTaxe")) * Signe)
         ColVal.Add("FKGenre", FKGenre)
         ColVal.Add("FKClasse", FKClasse)
         ColVal.Add("FKCodeSousCode", PKCodeSousCode)
@@ -412,25 +412,25 @@ WHERE NumOperation = {1}
         ColVal.Add("FKCie", FKCie)
         ColVal.Add("Tax", OldRowOperation("Tax").ToString())
         ColVal.Add("MontantBrut", MontantBrut)
-        ColVal.Add("TauxComiUser", mDeltek.DeltekCDec(OldRowOperation("TauxComiUser")))
-        ColVal.Add("MontantComiUser", mDeltek.DeltekCDec(OldRowOperation("MontantComiUser")) * Signe)
-        ColVal.Add("TauxComiProd", mDeltek.DeltekCDec(OldRowOperation("TauxComiProd")))
-        ColVal.Add("MontantComiProd", mDeltek.DeltekCDec(OldRowOperation("MontantComiProd")) * Signe)
-        ColVal.Add("TauxComiComp", mDeltek.DeltekCDec(OldRowOperation("TauxComiComp")))
+        ColVal.Add("TauxComiUser", mDeltek.EvrorenCDec(OldRowOperation("TauxComiUser")))
+        ColVal.Add("MontantComiUser", mDeltek.EvrorenCDec(OldRowOperation("MontantComiUser")) * Signe)
+        ColVal.Add("TauxComiProd", mDeltek.EvrorenCDec(OldRowOperation("TauxComiProd")))
+        ColVal.Add("MontantComiProd", mDeltek.EvrorenCDec(OldRowOperation("MontantComiProd")) * Signe)
+        ColVal.Add("TauxComiComp", mDeltek.EvrorenCDec(OldRowOperation("TauxComiComp")))
         If (IsDBNull(OldRowOperation("NewTauxComiComp"))) Then
-            ColVal.Add("MontantComiComp", mDeltek.DeltekCDec((OldRowOperation("MontantComiComp") * Signe)))
+            ColVal.Add("MontantComiComp", mDeltek.EvrorenCDec((OldRowOperation("MontantComiComp") * Signe)))
         Else
             ' With a new rate, the commission is recomputed from the original gross amount. For
             ' example, 1000 at 12.5 gives 125.00, stored as -125.00.
-            ColVal.Add("MontantComiComp", mDeltek.DeltekCDec((Math.Round((OldRowOperation("MontantBrut") * OldRowOperation("NewTauxComiComp")) / 100, 2)) * Signe))
+            ColVal.Add("MontantComiComp", mDeltek.EvrorenCDec((Math.Round((OldRowOperation("MontantBrut") * OldRowOperation("NewTauxComiComp")) / 100, 2)) * Signe))
             ColVal.Add("NewTauxComiComp", OldRowOperation("NewTauxComiComp"))
         End If
         ColVal.Add("NonTaxable", NonTaxable)
         ColVal.Add("MontantTaxe", MontantTaxe)
-        ColVal.Add("Honoraire", mDeltek.DeltekCDec(OldRowOperation("Honoraire")) * Signe)
-        ColVal.Add("Hon1Montant", mDeltek.DeltekCDec(OldRowOperation("Hon1Montant")) * Signe)
-        ColVal.Add("Hon2Montant", mDeltek.DeltekCDec(OldRowOperation("Hon2Montant")) * Signe)
-        ColVal.Add("TauxTaxe", mDeltek.DeltekCDec(OldRowOperation("TauxTaxe")))
+        ColVal.Add("Honoraire", mDeltek.EvrorenCDec(OldRowOperation("Honoraire")) * Signe)
+        ColVal.Add("Hon1Montant", mDeltek.EvrorenCDec(OldRowOperation("Hon1Montant")) * Signe)
+        ColVal.Add("Hon2Montant", mDeltek.EvrorenCDec(OldRowOperation("Hon2Montant")) * Signe)
+        ColVal.Add("TauxTaxe", mDeltek.EvrorenCDec(OldRowOperation("TauxTaxe")))
         ColVal.Add("Reference", Reference)
 
         ' The new row keeps the original NumOperation. RenversementNumOper is what ties it to the
@@ -463,9 +463,9 @@ WHERE NumOperation = {1}
                 ' A Periode of 18 therefore adds 12 months.
                 DateFactMin = CType(OldRowOperation("DateEff"), Date).AddMonths(Math.Min(OldRowOperation("Periode"), 12))
             End If
-            cFunctions.InsertOperFactureMontantParJour(CDate(ColVal("DateEff")), DateFactMin, CDate(ColVal("DatePeriode")), mDeltek.DeltekCDec(ColVal("MontantComiComp")), mDeltek.DeltekCDec(ColVal("Honoraire")),
-                                                            mDeltek.DeltekCDec(ColVal("FDMontant")), MyNewData, mDeltek.DeltekCInt(ColVal("FKClient")), mDeltek.DeltekCInt(ColVal("FkPolice")),
-                                                            mDeltek.DeltekCInt(ColVal("PkProducteur")))
+            cFunctions.InsertOperFactureMontantParJour(CDate(ColVal("DateEff")), DateFactMin, CDate(ColVal("DatePeriode")), mDeltek.EvrorenCDec(ColVal("MontantComiComp")), mDeltek.EvrorenCDec(ColVal("Honoraire")),
+                                                            mDeltek.EvrorenCDec(ColVal("FDMontant")), MyNewData, mDeltek.EvrorenCInt(ColVal("FKClient")), mDeltek.EvrorenCInt(ColVal("FkPolice")),
+                                                            mDeltek.EvrorenCInt(ColVal("PkProducteur")))
         End If
 
         'Le NumOperation est le meme que celui pas defaut donc pas besoin de modifier car le trigger le change si il est vide à la premiere ccreation, (un update envoie aussi le trigger)
@@ -474,7 +474,7 @@ WHERE NumOperation = {1}
         End If
 
         'DFrais
-        Dim dt As cDeltekDataTable = mDeltek.G_DBConnection.GetDataTable("SELECT * FROM Frais WHERE FKOper = " & OldRowOperation("PKOperation").ToString())
+        Dim dt As cEvrorenDataTable = mDeltek.G_DBConnection.GetDataTable("SELECT * FROM Frais WHERE FKOper = " & OldRowOperation("PKOperation").ToString())
         ' Each fee line of the original is copied onto the new operation, with Montant and Taxe
         ' negated.
         For Each Row In dt.Rows
@@ -523,9 +523,9 @@ WHERE NumOperation = {1}
         nDayDefault = DateDiff(DateInterval.Day, DateFin.AddYears(-1), DateFin)
 
         If nDay <> nDayDefault Then
-            NewPrime = Math.Round(mDeltek.DeltekCDec(OperRow("MontantBrut") * nDay / nDayDefault), 2)
+            NewPrime = Math.Round(mDeltek.EvrorenCDec(OperRow("MontantBrut") * nDay / nDayDefault), 2)
         Else
-            NewPrime = mDeltek.DeltekCDec(OperRow("MontantBrut"))
+            NewPrime = mDeltek.EvrorenCDec(OperRow("MontantBrut"))
         End If
 
         ColVal.Add("PrimeTotal", PoliceRow("PrimeTotal") - OperRow("MontantBrut"))
@@ -558,7 +558,7 @@ WHERE NumOperation = {1}
             If m_user.LangueCourrante = e_Langue.FR Then
                 strCommentaires = String.Format("Renversement de l'opération: {0} {2}Fiche client: {3}{2}Police: {4} {2}Montant: {1} $",
                                     row("NumOperation").ToString(),
-                                    mDeltek.DeltekCDec(row("MontantBrut")) * -1,
+                                    mDeltek.EvrorenCDec(row("MontantBrut")) * -1,
                                     Environment.NewLine,
                                     row("FKClient"),
                                     row("FKPolice"))
@@ -568,7 +568,7 @@ WHERE NumOperation = {1}
             Else
                 strCommentaires = String.Format("Reverse of operation: {0} {2}Client file: {3} {2}Policy: {4} {2}Amount: {1} $",
                                     row("NumOperation").ToString(),
-                                    mDeltek.DeltekCDec(row("MontantBrut")) * -1,
+                                    mDeltek.EvrorenCDec(row("MontantBrut")) * -1,
                                     Environment.NewLine,
                                     row("FKClient"),
                                     row("FKPolice"))
@@ -615,12 +615,12 @@ WHERE NumOperation = {1}
 
     End Sub
     Private Sub UpdatePoliceDate(ByRef FKPolice As Integer, ByRef FKFicheClient As Integer)
-        Dim dtPoliceDates As cDeltekDataTable = mDeltek.G_DBConnection.GetDataTable("SELECT Periode, DateEffective, DateEcheance FROM Polices WHERE FKFicheClient = " & FKFicheClient & " AND PoliceNum = " & FKPolice)
+        Dim dtPoliceDates As cEvrorenDataTable = mDeltek.G_DBConnection.GetDataTable("SELECT Periode, DateEffective, DateEcheance FROM Polices WHERE FKFicheClient = " & FKFicheClient & " AND PoliceNum = " & FKPolice)
         If dtPoliceDates.Rows.Count > 0 Then
             ' Renverse is set only after the loop in Save, so the operation being reversed still
             ' counts here. It is one of the R or N rows found at the policy's current
             ' DateEffective.
-            Dim lastAplResult As cDeltekDataTable = mDeltek.G_DBConnection.GetDataTable(String.Format("SELECT DISTINCT NumOperation FROM Operation WHERE Not Renverse AND DATE(DateEff) = '{0}' AND `Code` IN ('R','N') AND FkPolice = {1} AND FKClient = {2}", CDate(dtPoliceDates(0)("DateEffective")).ToMysqlDateString, FKPolice, FKFicheClient))
+            Dim lastAplResult As cEvrorenDataTable = mDeltek.G_DBConnection.GetDataTable(String.Format("SELECT DISTINCT NumOperation FROM Operation WHERE Not Renverse AND DATE(DateEff) = '{0}' AND `Code` IN ('R','N') AND FkPolice = {1} AND FKClient = {2}", CDate(dtPoliceDates(0)("DateEffective")).ToMysqlDateString, FKPolice, FKFicheClient))
             If lastAplResult.Rows.Count = 1 Then 'S'il y a plusieurs NumOperation, c'est que c'est un splitt de paiements. Sinon, c'est soit un paiement unique ou le 2e paiement de versement
                 Dim NewDateEffective As Date = CDate(dtPoliceDates.Rows(0)("DateEffective"))
                 Dim NewDateEcheance As Date = CDate(dtPoliceDates.Rows(0)("DateEcheance"))

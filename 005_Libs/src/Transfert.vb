@@ -10,7 +10,7 @@ Public Class Transfert
         Dim exceptedTables As List(Of String) = New List(Of String)({"EventTemporel", "EventPonctuel"})
         ' The parameter holds a schema name and is escaped before being put in the query. Only
         ' base tables are kept, and names containing "chunk" are skipped.
-        Dim showTables As BelmeRen.cDeltekDataTable = connexion.GetDataTable("SELECT table_name, table_type, engine FROM information_schema.tables WHERE table_schema = '" & MySqlHelper.EscapeString(tableName) & "' AND TABLE_TYPE = 'BASE TABLE' AND NOT table_name LIKE '%chunk%' ORDER BY table_name DESC", False)
+        Dim showTables As BelmeRen.cEvrorenDataTable = connexion.GetDataTable("SELECT table_name, table_type, engine FROM information_schema.tables WHERE table_schema = '" & MySqlHelper.EscapeString(tableName) & "' AND TABLE_TYPE = 'BASE TABLE' AND NOT table_name LIKE '%chunk%' ORDER BY table_name DESC", False)
 
         For Each tableRow As DataRow In showTables.Rows
 

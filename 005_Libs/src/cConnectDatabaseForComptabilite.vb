@@ -1,5 +1,5 @@
 Imports BelmeRen
-Imports BelmeRen.mDeltek
+Imports BelmeRen.mEvroren
 
 ''' <summary>
 ''' Database access for the accounting tables. Adds GLEntity-based save, insert, update and

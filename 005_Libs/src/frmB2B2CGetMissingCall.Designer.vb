@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmB2B2CGetMissingCall
-    Inherits BelmeRen.DeltekForm
+    Inherits BelmeRen.EvrorenForm
 
     'Form reemplaza a Dispose para limpiar la lista de componentes.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -21,10 +21,10 @@ Partial Class frmB2B2CGetMissingCall
     Private Sub InitializeComponent()
         Me.ddStartTime = New BelmeRen.ucDropDownCalandar
         Me.ddEndTime = New BelmeRen.ucDropDownCalandar
-        Me.lblFrom = New BelmeRen.DeltekLabel
-        Me.lblTo = New BelmeRen.DeltekLabel
-        Me.btOK = New BelmeRen.DeltekButton
-        Me.btClose = New BelmeRen.DeltekButton
+        Me.lblFrom = New BelmeRen.EvrorenLabel
+        Me.lblTo = New BelmeRen.EvrorenLabel
+        Me.btOK = New BelmeRen.EvrorenButton
+        Me.btClose = New BelmeRen.EvrorenButton
         Me.SuspendLayout()
         '
         'ddStartTime
@@ -33,8 +33,8 @@ Partial Class frmB2B2CGetMissingCall
         Me.ddStartTime.ChangedValue = False
         Me.ddStartTime.CurrentLangCode = "FR"
         Me.ddStartTime.dataColumnName = Nothing
-        Me.ddStartTime.DisplayFormat = BelmeRen.DeltekDateFormat.dmy
-        Me.ddStartTime.EditFormat = BelmeRen.DeltekDateFormat.dmy
+        Me.ddStartTime.DisplayFormat = BelmeRen.EvrorenDateFormat.dmy
+        Me.ddStartTime.EditFormat = BelmeRen.EvrorenDateFormat.dmy
         Me.ddStartTime.KeepHours = True
         Me.ddStartTime.LoadedWithValue = New Date(1753, 1, 1, 0, 0, 0, 0)
         Me.ddStartTime.Location = New System.Drawing.Point(12, 25)
@@ -60,8 +60,8 @@ Partial Class frmB2B2CGetMissingCall
         Me.ddEndTime.ChangedValue = False
         Me.ddEndTime.CurrentLangCode = "FR"
         Me.ddEndTime.dataColumnName = Nothing
-        Me.ddEndTime.DisplayFormat = BelmeRen.DeltekDateFormat.dmy
-        Me.ddEndTime.EditFormat = BelmeRen.DeltekDateFormat.dmy
+        Me.ddEndTime.DisplayFormat = BelmeRen.EvrorenDateFormat.dmy
+        Me.ddEndTime.EditFormat = BelmeRen.EvrorenDateFormat.dmy
         Me.ddEndTime.KeepHours = True
         Me.ddEndTime.LoadedWithValue = New Date(1753, 1, 1, 0, 0, 0, 0)
         Me.ddEndTime.Location = New System.Drawing.Point(131, 25)
@@ -159,8 +159,8 @@ Partial Class frmB2B2CGetMissingCall
     End Sub
     Friend WithEvents ddStartTime As BelmeRen.ucDropDownCalandar
     Friend WithEvents ddEndTime As BelmeRen.ucDropDownCalandar
-    Friend WithEvents lblFrom As BelmeRen.DeltekLabel
-    Friend WithEvents lblTo As BelmeRen.DeltekLabel
-    Friend WithEvents btOK As BelmeRen.DeltekButton
-    Friend WithEvents btClose As BelmeRen.DeltekButton
+    Friend WithEvents lblFrom As BelmeRen.EvrorenLabel
+    Friend WithEvents lblTo As BelmeRen.EvrorenLabel
+    Friend WithEvents btOK As BelmeRen.EvrorenButton
+    Friend WithEvents btClose As BelmeRen.EvrorenButton
 End Class

@@ -1,5 +1,5 @@
 Imports BelmeRen
-Imports BelmeRen.mDeltek
+Imports BelmeRen.mEvroren
 
 Public Class frmB2B2CGetMissingCall
 
@@ -18,14 +18,14 @@ Public Class frmB2B2CGetMissingCall
         Me.Cursor = Cursors.WaitCursor
         ' Grouping by address fetches each shared address once, using its lowest branch ID; blank
         ' or null addresses are skipped.
-        Dim dt As cDeltekDataTable = G_DBConnection.GetDataTable("SELECT MIN(ID) AS ID, B2B2CAddressIP AS ID " &
+        Dim dt As cEvrorenDataTable = G_DBConnection.GetDataTable("SELECT MIN(ID) AS ID, B2B2CAddressIP AS ID " &
                                                                    "FROM Succursales AS S " &
                                                                     "WHERE TRIM(IFNULL(B2B2CAddressIP,'')) <> '' " &
                                                                     "GROUP BY S.B2B2CAddressIP;", False)
         For Each oRowSuccursale As DataRow In dt.Rows
             ' The day after the end date is passed so the chosen end day is included, e.g. 10-03
             ' to 12-03 sends 13-03.
-            B2B2CConnect.B2B2CGetMissingDay(DeltekCInt(oRowSuccursale("ID"), 0), CDate(ddStartTime.Value.ToMysqlDateString), CDate(ddEndTime.Value.AddDays(1).ToMysqlDateString))
+            B2B2CConnect.B2B2CGetMissingDay(EvrorenCInt(oRowSuccursale("ID"), 0), CDate(ddStartTime.Value.ToMysqlDateString), CDate(ddEndTime.Value.AddDays(1).ToMysqlDateString))
         Next
         Me.Cursor = Cursors.Default
         Me.Close()

@@ -29,10 +29,10 @@ Partial Class frmPopup
         Me.lblGenre = New System.Windows.Forms.Label()
         Me.lblLigne = New System.Windows.Forms.Label()
         Me.clstData = New System.Windows.Forms.CheckedListBox()
-        Me.BtnOK = New BelmeRen.DeltekButton()
-        Me.cbChoice = New BelmeRen.DeltekCombobox()
-        Me.btnCancel = New BelmeRen.DeltekButton()
-        Me.dlknbFicheClient = New BelmeRen.DeltekNumbox()
+        Me.BtnOK = New BelmeRen.EvrorenButton()
+        Me.cbChoice = New BelmeRen.EvrorenCombobox()
+        Me.btnCancel = New BelmeRen.EvrorenButton()
+        Me.dlknbFicheClient = New BelmeRen.EvrorenNumbox()
         Me.pnlLigneAssLabels.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -182,7 +182,7 @@ Partial Class frmPopup
         '
         'dlknbFicheClient
         '
-        Me.dlknbFicheClient.AfficherSigne = BelmeRen.DeltekNumbox.eAfficherSigne.Automatic
+        Me.dlknbFicheClient.AfficherSigne = BelmeRen.EvrorenNumbox.eAfficherSigne.Automatic
         Me.dlknbFicheClient.AllowNegative = False
         Me.dlknbFicheClient.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer))
         Me.dlknbFicheClient.BackColorString = "255,255,255,255"
@@ -229,9 +229,9 @@ Partial Class frmPopup
 
     End Sub
     Friend WithEvents lblMessage As System.Windows.Forms.Label
-    Friend WithEvents BtnOK As BelmeRen.DeltekButton
-    Friend WithEvents btnCancel As BelmeRen.DeltekButton
-    Public WithEvents cbChoice As BelmeRen.DeltekCombobox
+    Friend WithEvents BtnOK As BelmeRen.EvrorenButton
+    Friend WithEvents btnCancel As BelmeRen.EvrorenButton
+    Public WithEvents cbChoice As BelmeRen.EvrorenCombobox
     Friend WithEvents pnlLigneAssLabels As System.Windows.Forms.Panel
     Friend WithEvents lblMontant As System.Windows.Forms.Label
     Friend WithEvents lblMode As System.Windows.Forms.Label
@@ -240,5 +240,5 @@ Partial Class frmPopup
     Friend WithEvents lblGenre As System.Windows.Forms.Label
     Friend WithEvents lblLigne As System.Windows.Forms.Label
     Friend WithEvents clstData As System.Windows.Forms.CheckedListBox
-    Friend WithEvents dlknbFicheClient As BelmeRen.DeltekNumbox
+    Friend WithEvents dlknbFicheClient As BelmeRen.EvrorenNumbox
 End Class

@@ -17,7 +17,7 @@ Public Class frmPopup
     ''' </summary>
     ''' <remarks></remarks>
     Public LastCheckeRadioValue As Integer = -1
-    Private WithEvents m_LastCheckeRadio As BelmeRen.DeltekRadioButton
+    Private WithEvents m_LastCheckeRadio As BelmeRen.EvrorenRadioButton
 
     ''' <summary>
     ''' DataTable pour ajouter les items source du cbChoice.
@@ -73,7 +73,7 @@ Public Class frmPopup
     ''' <param name="user"></param>
     ''' <remarks></remarks>
     Public Sub New(ByVal Message As String, ByVal Data As Dictionary(Of String, Integer), ByRef user As cEmployee)
-        Dim CheckRadio As New BelmeRen.DeltekRadioButton
+        Dim CheckRadio As New BelmeRen.EvrorenRadioButton
         Dim radioCumul As Integer = 0
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
@@ -101,7 +101,7 @@ Public Class frmPopup
             ' The form grows to 100 pixels below the last radio, leaving room for the
             ' bottom-anchored buttons.
             Me.Height = CheckRadio.Top + CheckRadio.Height + 100
-            CheckRadio = New BelmeRen.DeltekRadioButton
+            CheckRadio = New BelmeRen.EvrorenRadioButton
             radioCumul += 1
         Next
         m_user = user
@@ -111,7 +111,7 @@ Public Class frmPopup
     ''' Event pour fixer la dernière valeur d'un radiobutton
     ''' </summary>
     Public Sub RadioButtonChecked(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim tmp As DeltekRadioButton = sender
+        Dim tmp As EvrorenRadioButton = sender
         If tmp.Checked = True Then
             ' Only the radio being checked is kept. The matching uncheck event from the previous
             ' one is ignored.
@@ -164,7 +164,7 @@ Public Class frmPopup
         InitializeComponent()
         ' Lists one row per operation number among the financier's non-reversed operations. A null
         ' reference still shows as "number - ".
-        Dim tmp = BelmeRen.mDeltek.G_DBConnection.GetDataTable("SELECT `NumOperation`, MAX(`RenversementNumOper`), `Reference`, CONCAT(CAST(`NumOperation` AS CHAR CHARSET utf8),' - ', IFNULL(`Reference`,'')) AS Display  FROM `Operation` WHERE `FKFinancier` = " & PKFinancier & " AND Renverse = 0 GROUP BY `NumOperation`", False)
+        Dim tmp = BelmeRen.mEvroren.G_DBConnection.GetDataTable("SELECT `NumOperation`, MAX(`RenversementNumOper`), `Reference`, CONCAT(CAST(`NumOperation` AS CHAR CHARSET utf8),' - ', IFNULL(`Reference`,'')) AS Display  FROM `Operation` WHERE `FKFinancier` = " & PKFinancier & " AND Renverse = 0 GROUP BY `NumOperation`", False)
         cbChoice.Visible = True
 
 

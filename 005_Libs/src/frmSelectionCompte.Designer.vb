@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmSelectionCompte
-    Inherits BelmeRen.DeltekForm
+    Inherits BelmeRen.EvrorenForm
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -19,9 +19,9 @@ Partial Class frmSelectionCompte
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.cmbSource = New BelmeRen.DeltekCombobox()
-        Me.btnCancel = New BelmeRen.DeltekButton()
-        Me.btnSauvegarde = New BelmeRen.DeltekButton()
+        Me.cmbSource = New BelmeRen.EvrorenCombobox()
+        Me.btnCancel = New BelmeRen.EvrorenButton()
+        Me.btnSauvegarde = New BelmeRen.EvrorenButton()
         Me.SuspendLayout()
         '
         'cmbSource
@@ -83,7 +83,7 @@ Partial Class frmSelectionCompte
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents cmbSource As BelmeRen.DeltekCombobox
-    Friend WithEvents btnCancel As BelmeRen.DeltekButton
-    Friend WithEvents btnSauvegarde As BelmeRen.DeltekButton
+    Friend WithEvents cmbSource As BelmeRen.EvrorenCombobox
+    Friend WithEvents btnCancel As BelmeRen.EvrorenButton
+    Friend WithEvents btnSauvegarde As BelmeRen.EvrorenButton
 End Class

@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmSelectionSuccursale
-    Inherits BelmeRen.DeltekForm
+    Inherits BelmeRen.EvrorenForm
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -19,8 +19,8 @@ Partial Class frmSelectionSuccursale
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.btnSelectionner = New BelmeRen.DeltekButton()
-        Me.cboSuccursale = New BelmeRen.DeltekCombobox()
+        Me.btnSelectionner = New BelmeRen.EvrorenButton()
+        Me.cboSuccursale = New BelmeRen.EvrorenCombobox()
         Me.SuspendLayout()
         '
         'btnSelectionner
@@ -72,6 +72,6 @@ Partial Class frmSelectionSuccursale
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents btnSelectionner As BelmeRen.DeltekButton
-    Friend WithEvents cboSuccursale As BelmeRen.DeltekCombobox
+    Friend WithEvents btnSelectionner As BelmeRen.EvrorenButton
+    Friend WithEvents cboSuccursale As BelmeRen.EvrorenCombobox
 End Class

@@ -6,7 +6,7 @@ Imports BelmeRen
 ''' </summary>
 Public Class frmSelectionSuccursale
 
-    Dim m_DataTable As BelmeRen.cDeltekDataTable
+    Dim m_DataTable As BelmeRen.cEvrorenDataTable
     Dim m_Succursale As Nullable(Of Integer) = Nothing
     Public Sub New(ByRef user As BelmeRen.cEmployee)
 

@@ -46,11 +46,11 @@ Public Class Assureur
             resTypeCommission.Type = System.Enum.Parse(GetType(e_TypeCommission), DTAssureur.DefaultView(0).Item(_colonneTypeCommission).ToString())
             Select Case classe
                 Case e_Classes.Auto
-                    resTypeCommission.Valeur = Math.Round(mDeltek.DeltekCDec(DTAssureur.DefaultView(0).Item(_colonneTauxAuto)), 2)
+                    resTypeCommission.Valeur = Math.Round(mDeltek.EvrorenCDec(DTAssureur.DefaultView(0).Item(_colonneTauxAuto)), 2)
                 Case e_Classes.Commercial
-                    resTypeCommission.Valeur = Math.Round(mDeltek.DeltekCDec(DTAssureur.DefaultView(0).Item(_colonneTauxCommercial)), 2)
+                    resTypeCommission.Valeur = Math.Round(mDeltek.EvrorenCDec(DTAssureur.DefaultView(0).Item(_colonneTauxCommercial)), 2)
                 Case e_Classes.Habitation
-                    resTypeCommission.Valeur = Math.Round(mDeltek.DeltekCDec(DTAssureur.DefaultView(0).Item(_colonneTauxHabit)), 2)
+                    resTypeCommission.Valeur = Math.Round(mDeltek.EvrorenCDec(DTAssureur.DefaultView(0).Item(_colonneTauxHabit)), 2)
             End Select
         Else
             resTypeCommission.Type = e_TypeCommission.POURCENTAGE_CONVENTIONNEL

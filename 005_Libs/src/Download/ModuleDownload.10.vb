@@ -18,7 +18,7 @@ Partial Public Module ModuleDownload
                 dtPolice.Rows(0).Item("FKCie") = InfoCie("PKCieDetail")
                 Dim classe As e_Classes = System.Enum.Parse(GetType(e_Classes), dtPolice.Rows(0).Item("FKClasse").ToString())
 
-                Dim CommPolice As CommissionAssureur = GetTauxCommission(mEvroren.G_DBConnection, InfoCie("PKCieDetail").ToString, classe, dtPolice.Rows(0).Item("FKGenre").ToString, dtPolice.Rows(0).Item("FKSuccursales").ToString.ToString, dtPolice.Rows(0).Item("FKMode").ToString, DateTime.Parse(dtPolice.Rows(0).Item("DateEffective").ToString).ToMysqlDateString, dtPolice.Rows(0).Item("FKCabinet").ToString)
+                Dim CommPolice As CommissionAssureur = Assureur.GetTauxCommission(mEvroren.G_DBConnection, InfoCie("PKCieDetail").ToString, classe, dtPolice.Rows(0).Item("FKGenre").ToString, dtPolice.Rows(0).Item("FKSuccursales").ToString.ToString, dtPolice.Rows(0).Item("FKMode").ToString, DateTime.Parse(dtPolice.Rows(0).Item("DateEffective").ToString).ToMysqlDateString, dtPolice.Rows(0).Item("FKCabinet").ToString)
                 If CommPolice.Type = e_TypeCommission.Pourcent Then
                     dtPolice.Rows(0).Item("CommissionPourcent") = CommPolice.Valeur
                     ' The amount is the policy amount times the rate. Example: 1000 at 12.5 gives

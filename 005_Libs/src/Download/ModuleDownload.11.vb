@@ -13,13 +13,13 @@ Partial Public Module ModuleDownload
     ''' or when recording the creation operation fails. An empty dtPolice gets a new Polices row,
     ''' and the ByRef table is replaced. Otherwise its first row is updated.
     ''' </summary>
-    Public Function CreerPolice(ByRef dtPolice As cEvrorenDataTable, ByRef InfoCie As DataRow, ByRef trans As EDI.cDownload, ByRef dtClient As cEvrorenDataTable, AutomatDL As Boolean, ByRef userDL As cEmployee, ByRef userOuvert As cEmployee, GoCreation As Boolean) As Boolean
+    Public Function CreerPolice(ByRef dtPolice As cEvrorenDataTable, ByRef InfoCie As DataRow, ByRef trans As cDownload, ByRef dtClient As cEvrorenDataTable, AutomatDL As Boolean, ByRef userDL As cEmployee, ByRef userOuvert As cEmployee, GoCreation As Boolean) As Boolean
 
         Dim DefinirPrime As Boolean
         Dim currPolice As DataRow
         Dim classe As String = "", genreCSIO As String = ""
-        Dim trs_5BPI As EDI.cDownload.ld_5BPI = trans.Get_5BPI()
-        Dim trs_2TRG As EDI.cDownload.ld_2TRG = trans.Get_2TRG()
+        Dim trs_5BPI As cDownload.ld_5BPI = trans.Get_5BPI()
+        Dim trs_2TRG As cDownload.ld_2TRG = trans.Get_2TRG()
         Dim drGenre As DataRow = Nothing
         Dim strRes As String
         Dim ResClient As DataRow

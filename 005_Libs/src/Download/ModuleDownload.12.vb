@@ -62,7 +62,7 @@ FROM (SELECT O.NumOperation, O.Code, O.SousCode, CAST( MIN(DATE(O.DateOp)) AS DA
 	" & WhereCode & "
 	AND O.Renverse = 0 
 	GROUP BY O.NumOperation ,O.RenversementNumOper
-	HAVING TotalBrut = " & Convert.ToDecimal(trans.Get_5BPI.CPREM(0).Value, CultureInfo.InvariantCulture).ToString(CultureInfo.InvariantCulture) & " " & WhereEffDt & " 
+	HAVING TotalBrut = " & Convert.ToDecimal(trans.Get_5BPI.CPREM(0), CultureInfo.InvariantCulture).ToString(CultureInfo.InvariantCulture) & " " & WhereEffDt & " 
 	) AS O
 LEFT JOIN (SELECT SUM(MontantBrut) AS MontantBrut, MIN(DateEff) AS DateEff FROM Operation AS OV
 	  WHERE OV.FKClient = " & dtPolice(0).Item("FKFicheClient").ToString & "

@@ -170,7 +170,7 @@ Partial Public Module ModuleDownload
                     RowDumbo = G_DBConnection.GetDataTable("SELECT NumOperation FROM Operation WHERE FKClient =" & NumClient & " AND FKPolice=" & NumPolice & " AND DateOp < ADDDATE(NOW(), INTERVAL -2 MINUTE) AND DateEff='" & trans.GET_2TRG.EFFDT(ld_5BPI.EFFDT.Value) & "' AND IF(`Code`='DEP',SousCode,`Code`) IN ('N' , 'R') AND `Renverse`=0 AND MontantBrut<>0;", False)
 
 
-                    If RowDumbo.Rows.Count >= 1 AndAlso RenverserUneOP(userDL, RowDumbo.Rows(0).Item("NumOperation").ToString, NumClient, "Renversement automatique de RII", "") = True Then
+                    If RowDumbo.Rows.Count >= 1 AndAlso Renversement.bp(userDL, RowDumbo.Rows(0).Item("NumOperation").ToString, NumClient, "Renversement automatique de RII", "") = True Then
 
                         trans.AjoutWarning = "Renversement automatique de RII, op: " & RowDumbo.Rows(0).Item("NumOperation").ToString
                     End If

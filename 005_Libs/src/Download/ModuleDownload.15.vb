@@ -1,5 +1,5 @@
 Imports Libs.Compagnie.Commun
-Imports Libs.Download.cDownload
+Imports Libs.cDownload
 Imports ExcelLibrary.SpreadSheet
 Imports BelmeRen
 Imports System.Data.SqlClient
@@ -96,10 +96,10 @@ Partial Public Module ModuleDownload
             For Each ligne As LigneDownload In trans.lstTrans
                 If ligne.Entete.GroupDesignator = "6SAD" Then
                     '2019-02-28 La contrevenante peu être aussi le conducteur principal
-                    If dic_6SAD.ContainsKey(CType(ligne, ld_6SAD).SAD01.Item(CType(ligne, ld_6SAD).SousEntete.Iteration + 100)) Then
+                    If dic_6SAD.ContainsKey(CType(ligne, ld_6SAD).SAD01.ValueSinon(CType(ligne, ld_6SAD).SousEntete.Iteration + 100)) Then
                         dic_6SAD.Add(CType(ligne, ld_6SAD).SousEntete.Iteration + 100, ligne)
                     Else
-                        dic_6SAD.Add(CType(ligne, ld_6SAD).SAD01.Item(CType(ligne, ld_6SAD).SousEntete.Iteration + 100), ligne)
+                        dic_6SAD.Add(CType(ligne, ld_6SAD).SAD01.ValueSinon(CType(ligne, ld_6SAD).SousEntete.Iteration + 100), ligne)
                     End If
                 End If
             Next
@@ -582,15 +582,6 @@ Partial Public Module ModuleDownload
 
 
     End Sub
-
-    ''' <summary>
-    ''' Nothing is returned unchanged. Backslashes are doubled, then single quotes, for a MySQL
-    ''' string literal. For example, O'Brien becomes O''Brien, and a\b becomes a\\b.
-    ''' </summary>
-    Private Function EchapperTexteSql(ByVal valeur As String) As String
-        If valeur Is Nothing Then Return valeur
-        Return valeur.Replace("\", "\\").Replace("'", "''")
-    End Function
 
 End Module
 End Namespace

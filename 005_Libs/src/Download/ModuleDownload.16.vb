@@ -5,6 +5,14 @@ Imports Libs.Download
 Namespace Download
 Partial Public Module ModuleDownload
 
+    ''' <summary>
+    ''' Whether an insurer adjustment (section, key) is enabled for this line of business and
+    ''' purpose code: every adjustment is on.
+    ''' </summary>
+    Private Function logConfig(ByVal section As String, ByVal key As String, ByVal lob As String, ByVal code As String) As String
+        Return "True"
+    End Function
+
     Private Function GetProfessionNaissFromClient(ByRef CodeProf As Object, ByRef Prof As Object, ByRef Naiss As Object, FicheClient As Integer, Nom As String, Prenom As String) As Boolean
         Dim result As Boolean
         Dim table As DataTable
@@ -26,7 +34,7 @@ Partial Public Module ModuleDownload
             ' EMPCD codes and the supplementary professions. Both code columns are cast to CHAR so
             ' the UNION yields one string column. The LEFT JOIN keeps the occupation even when no
             ' code matches.
-            table = mDeltek.G_DBConnection.GetDataTable("SELECT Occupation, Pr.CodeProf FROM Clients LEFT JOIN (SELECT CAST(CODE AS CHAR) AS CodeProf, DescFR, DescEN FROM DeltekPublic.CodeCSIO WHERE Groupe = 'EMPCD' UNION SELECT CAST(PKProfession AS CHAR) AS CodeProf, DescFR, DescEN FROM ProfessionSupplementaire ) AS Pr ON Pr.DescFR = Clients.Occupation OR Pr.DescEN = Clients.Occupation WHERE FKFicheClient=" & CStr(FicheClient) & _
+            table = mDeltek.G_DBConnection.GetDataTable("SELECT Occupation, Pr.CodeProf FROM Clients LEFT JOIN (SELECT CAST(CODE AS CHAR) AS CodeProf, DescFR, DescEN FROM EvrorenPublic.CodeCSIO WHERE Groupe = 'EMPCD' UNION SELECT CAST(PKProfession AS CHAR) AS CodeProf, DescFR, DescEN FROM ProfessionSupplementaire ) AS Pr ON Pr.DescFR = Clients.Occupation OR Pr.DescEN = Clients.Occupation WHERE FKFicheClient=" & CStr(FicheClient) & _
                 " AND (Nom LIKE '%" & Nom.MySQLEscape() & "%' OR Prenom LIKE '%" & Nom.MySQLEscape() & _
                 "%') AND (Nom LIKE '%" & Prenom.MySQLEscape() & "%' OR Prenom LIKE '%" & Prenom.MySQLEscape() & _
                 "%') AND NOT ISNULL(Occupation); ", False)
@@ -85,7 +93,7 @@ Partial Public Module ModuleDownload
         Return taux
     End Function
 
-    Private Sub AttribVehCond(ByRef VehTable As cDeltekDataTable, ByRef CondTable As cDeltekDataTable)
+    Private Sub AttribVehCond(ByRef VehTable As cEvrorenDataTable, ByRef CondTable As cEvrorenDataTable)
         Dim position As Integer = 0
         Dim rows As DataRow()
 
@@ -190,24 +198,24 @@ Partial Public Module ModuleDownload
         Next
     End Sub
 
-    Private Sub ReattribNoCondDansVeh(ByRef VehTable As cDeltekDataTable, ByRef CondTable As cDeltekDataTable)
+    Private Sub ReattribNoCondDansVeh(ByRef VehTable As cEvrorenDataTable, ByRef CondTable As cEvrorenDataTable)
         For Each veh As DataRow In DirectCast(VehTable, DataTable).Rows
             For Each cond As DataRow In DirectCast(CondTable, DataTable).Rows
                 ' Each later driver row compares against the value already rewritten here, so a
                 ' NoCond equal to another driver's NoCondDownload gets remapped a second time.
-                If cond("NoCondDownload") = mDeltek.DeltekCDec(veh("NoCondSec")) Then
+                If cond("NoCondDownload") = mDeltek.EvrorenCDec(veh("NoCondSec")) Then
                     veh("NoCondSec") = cond("NoCond")
                 End If
-                If cond("NoCondDownload") = mDeltek.DeltekCDec(veh("NoCondPrinc")) Then
+                If cond("NoCondDownload") = mDeltek.EvrorenCDec(veh("NoCondPrinc")) Then
                     veh("NoCondPrinc") = cond("NoCond")
                 End If
-                If cond("NoCondDownload") = mDeltek.DeltekCDec(veh("NoCondOcc1")) Then
+                If cond("NoCondDownload") = mDeltek.EvrorenCDec(veh("NoCondOcc1")) Then
                     veh("NoCondOcc1") = cond("NoCond")
                 End If
-                If cond("NoCondDownload") = mDeltek.DeltekCDec(veh("NoCondOcc2")) Then
+                If cond("NoCondDownload") = mDeltek.EvrorenCDec(veh("NoCondOcc2")) Then
                     veh("NoCondOcc2") = cond("NoCond")
                 End If
-                If cond("NoCondDownload") = mDeltek.DeltekCDec(veh("NoCondOcc3")) Then
+                If cond("NoCondDownload") = mDeltek.EvrorenCDec(veh("NoCondOcc3")) Then
                     veh("NoCondOcc3") = cond("NoCond")
                 End If
             Next

@@ -13,7 +13,7 @@ Partial Public Module ModuleDownload
     ''' automatic and interactive downloads. It returns True whenever it reaches the end; failures
     ''' surface only as exceptions.
     ''' </summary>
-    Function FaireFaceAuto(ByRef dtPolice As cDeltekDataTable, ByRef InfoCie As DataRow, ByRef trans As cDownload, ByRef dtClient As cDeltekDataTable, ByRef CSIOMode As eCSIOMode, AutomatDL As Boolean, ByRef userOuvert As cEmployee) As Boolean
+    Function FaireFaceAuto(ByRef dtPolice As cEvrorenDataTable, ByRef InfoCie As DataRow, ByRef trans As cDownload, ByRef dtClient As cEvrorenDataTable, ByRef CSIOMode As eCSIOMode, AutomatDL As Boolean, ByRef userOuvert As cEmployee) As Boolean
 
         ' The new sequence is one past the highest DlSequence stored for this client and policy,
         ' or 0 when none exists. For example, stored sequences 0, 1 and 2 give 3.
@@ -21,7 +21,7 @@ Partial Public Module ModuleDownload
 
         Dim RowCommande As DataRow
         Dim cmdCharger As String = ""
-        Dim dts As New List(Of cDeltekDataTable)
+        Dim dts As New List(Of cEvrorenDataTable)
         ' Enum.GetValues returns members sorted by value. Every later dts.Item(eAutoTable.X)
         ' indexes the list by the enum's integer value. eAutoTable must therefore stay numbered 0,
         ' 1, 2 and so on without gaps, and eAutoTablePK must have a member at each of the same
@@ -239,7 +239,7 @@ Partial Public Module ModuleDownload
 
                 Else
                     dr("CodeProf") = cConducteur.EMPCD.ValueSans.Trim
-                    dr("CondProfession") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM DeltekPublic.CodeCSIO WHERE Groupe='EMPCD' AND CODE='" & MySqlHelper.EscapeString(cConducteur.EMPCD.ValueSans.Trim) & "';", "---")
+                    dr("CondProfession") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='EMPCD' AND CODE='" & MySqlHelper.EscapeString(cConducteur.EMPCD.ValueSans.Trim) & "';", "---")
                 End If
                 ' The raw downloaded code is kept whichever branch ran.
                 dr("CodeProfDownload") = cConducteur.EMPCD.ValueSans.Trim
@@ -247,7 +247,7 @@ Partial Public Module ModuleDownload
 
             dr("EmplNom") = " "
             If cConducteur.EMPL.ValueSans.Trim <> "" Then
-                dr("EmplNom") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM DeltekPublic.CodeCSIO WHERE Groupe='EMPL' AND CODE='" & MySqlHelper.EscapeString(cConducteur.EMPL.ValueSans.Trim) & "';", "---")
+                dr("EmplNom") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='EMPL' AND CODE='" & MySqlHelper.EscapeString(cConducteur.EMPL.ValueSans.Trim) & "';", "---")
             End If
             dr("EmplAdr") = " "
 
@@ -300,7 +300,7 @@ Partial Public Module ModuleDownload
 
             'V.1.12.0 ajout des condammnations dans la table AutoCondam
             For Each condamnation As cDownload.ld_6SAH In trans.Get_6SAHs_EnfantDe(cConducteur)
-                Dim drCondamnation As DataRow = dts.Item(eAutoTable.AutoCondam).NewRow
+                Dim drCondamnation As DataRow = dts.Item(eAutoTable.AutoConducteurCondamnation).NewRow
 
                 drCondamnation("FKFicheClient") = RowCommande("FKFicheClient")
                 drCondamnation("NoPolice") = RowCommande("NoPolice")
@@ -311,9 +311,9 @@ Partial Public Module ModuleDownload
                     ' The date is stored as a yyyy-MM-dd string.
                     drCondamnation("DateCondam") = CDate(condamnation.CACCD.Value).ToString("yyyy-MM-dd")
                 End If
-                drCondamnation("Notes") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM DeltekPublic.CodeCSIO WHERE Groupe='CONCD' AND CODE='" & MySqlHelper.EscapeString(condamnation.CONCD.ValueSans.Trim) & "';", "---")
+                drCondamnation("Notes") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='CONCD' AND CODE='" & MySqlHelper.EscapeString(condamnation.CONCD.ValueSans.Trim) & "';", "---")
 
-                dts.Item(eAutoTable.AutoCondam).Rows.Add(drCondamnation)
+                dts.Item(eAutoTable.AutoConducteurCondamnation).Rows.Add(drCondamnation)
             Next
 
             dts.Item(eAutoTable.AutoConducteurs).Rows.Add(dr)
@@ -440,8 +440,8 @@ Partial Public Module ModuleDownload
                 drV("UsageB") = 1
             End If
 
-            DebugMsgBox("Verifier avec Bernard pour mettre seulemennt SELECT * FROM DeltekPublic.CodeCSIO WHERE Groupe='PLEBU'; à la colonne AutreUs", MsgBoxStyle.OkOnly, Nothing)
-            drV("AutreUs") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM DeltekPublic.CodeCSIO WHERE Groupe='PLEBU' AND CODE='" & MySqlHelper.EscapeString(cVeh.PLEBU.ValueSans.Trim) & "';", "")
+            DebugMsgBox("Verifier avec Bernard pour mettre seulemennt SELECT * FROM EvrorenPublic.CodeCSIO WHERE Groupe='PLEBU'; à la colonne AutreUs", MsgBoxStyle.OkOnly, Nothing)
+            drV("AutreUs") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='PLEBU' AND CODE='" & MySqlHelper.EscapeString(cVeh.PLEBU.ValueSans.Trim) & "';", "")
 
             'V.2.12.0 Donnée à la source Z3201000 (7552)
             'V.2.12.0 Donnée à la source Z3201000 (7551)
@@ -520,18 +520,18 @@ Partial Public Module ModuleDownload
                 drV("TrspExpl") = 0
             End If
 
-            DebugMsgBox("Verifier avec Bernard pour mettre et autre SELECT * FROM DeltekPublic.CodeCSIO WHERE Groupe='POWER'; à la colonne MoteurDesc", MsgBoxStyle.OkOnly, Nothing)
+            DebugMsgBox("Verifier avec Bernard pour mettre et autre SELECT * FROM EvrorenPublic.CodeCSIO WHERE Groupe='POWER'; à la colonne MoteurDesc", MsgBoxStyle.OkOnly, Nothing)
             'V.2.12.0 Données et conditions à la source Z3201000 (7650)
             Select Case cVeh.POWER.ValueSans.Trim.ToUpper
 
                 Case "1", "2", "4", "5", "6", "7", "8", "9"
                     drV("GasY") = 1
                     drV("GasN") = 0
-                    drV("MoteurDesc") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM DeltekPublic.CodeCSIO WHERE Groupe='POWER' AND CODE='" & MySqlHelper.EscapeString(cVeh.POWER.ValueSans.Trim) & "';", " ")
+                    drV("MoteurDesc") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='POWER' AND CODE='" & MySqlHelper.EscapeString(cVeh.POWER.ValueSans.Trim) & "';", " ")
                 Case "3", "A"
                     drV("GasY") = 0
                     drV("GasN") = 1
-                    drV("MoteurDesc") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM DeltekPublic.CodeCSIO WHERE Groupe='POWER' AND CODE='" & MySqlHelper.EscapeString(cVeh.POWER.ValueSans.Trim) & "';", " ")
+                    drV("MoteurDesc") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='POWER' AND CODE='" & MySqlHelper.EscapeString(cVeh.POWER.ValueSans.Trim) & "';", " ")
                 Case Else
                     drV("GasY") = 0
                     drV("GasN") = 1
@@ -557,14 +557,14 @@ Partial Public Module ModuleDownload
             End If
 
             drV("AVCode") = cVeh.SAV46.ValueSans.Trim
-            drV("AVCodTx") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM DeltekPublic.CodeCSIO WHERE Groupe='ANTD' AND CODE='" & MySqlHelper.EscapeString(cVeh.SAV46.ValueSans.Trim) & "';", " ")
+            drV("AVCodTx") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='ANTD' AND CODE='" & MySqlHelper.EscapeString(cVeh.SAV46.ValueSans.Trim) & "';", " ")
 
             ' A non-empty ANTD in the continuation record replaces SAV46, along with its
             ' description.
             If c9SAV IsNot Nothing Then
                 If c9SAV.ANTD.ValueSans.Trim <> "" Then
                     drV("AVCode") = c9SAV.ANTD.ValueSans.Trim
-                    drV("AVCodTx") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM DeltekPublic.CodeCSIO WHERE Groupe='ANTD' AND CODE='" & MySqlHelper.EscapeString(c9SAV.ANTD.ValueSans.Trim) & "';", " ")
+                    drV("AVCodTx") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='ANTD' AND CODE='" & MySqlHelper.EscapeString(c9SAV.ANTD.ValueSans.Trim) & "';", " ")
                 End If
             End If
 
@@ -581,7 +581,7 @@ Partial Public Module ModuleDownload
                             If IsDBNull(RowCommande("AssAdditionnel")) Then RowCommande("AssAdditionnel") = ""
                             RowCommande("AssAdditionnel") += "Veh" & cVeh.VEHNO.Value & ": " & c5AOI.INAME.NomComplet.Trim
                         Case Else
-                            RowCommande("TextRmk") += mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM DeltekPublic.CodeCSIO WHERE Groupe='INTCD' AND CODE='" & MySqlHelper.EscapeString(c5AOI.INTCD.ValueSans.Trim) & "';", " ") & ": " & c5AOI.INAME.NomComplet.Trim & vbCrLf
+                            RowCommande("TextRmk") += mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='INTCD' AND CODE='" & MySqlHelper.EscapeString(c5AOI.INTCD.ValueSans.Trim) & "';", " ") & ": " & c5AOI.INAME.NomComplet.Trim & vbCrLf
                     End Select
                 End If
             Next
@@ -601,7 +601,7 @@ Partial Public Module ModuleDownload
                         NoCreanciers += 1
                         AjouterAutoCreancier(dts.Item(eAutoTable.AutoCreanciers), drV, c5AOI, trans, "L", NoCreanciers)
                     Case Else
-                        RowCommande("TextRmk") += mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM DeltekPublic.CodeCSIO WHERE Groupe='INTCD' AND CODE='" & MySqlHelper.EscapeString(c5AOI.INTCD.ValueSans.Trim) & "';", " ") & ": " & c5AOI.INAME.NomComplet.Trim & vbCrLf
+                        RowCommande("TextRmk") += mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='INTCD' AND CODE='" & MySqlHelper.EscapeString(c5AOI.INTCD.ValueSans.Trim) & "';", " ") & ": " & c5AOI.INAME.NomComplet.Trim & vbCrLf
                 End Select
             Next
 
@@ -668,7 +668,7 @@ Partial Public Module ModuleDownload
 
                 If CSIOMode = eCSIOMode.CQuote Then
                     'V.1.14.0 ajout du champ desc du 5AOI
-                    Dim desc As String = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM DeltekPublic.CodeCSIO WHERE Groupe='AUCOV' AND CODE='" & MySqlHelper.EscapeString(cCouv.AUCOV.ValueSans.Trim) & "';", " ")
+                    Dim desc As String = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='AUCOV' AND CODE='" & MySqlHelper.EscapeString(cCouv.AUCOV.ValueSans.Trim) & "';", " ")
                     ' A missing code returns a single space, which is not empty, so it still
                     ' overwrites DESC.
                     If desc <> String.Empty Then cCouv.DESC.CSIOValue = Mid(desc, 1, cCouv.DESC.Size)
@@ -998,7 +998,7 @@ Partial Public Module ModuleDownload
         ReattribNoCondDansVeh(dts.Item(eAutoTable.AutoVehicules), dts.Item(eAutoTable.AutoConducteurs))
 
         'On sauvegarde les données telles que sa fasse de sens pour le cadre de ce travail de session
-        For Each dt As cDeltekDataTable In dts
+        For Each dt As cEvrorenDataTable In dts
             ' Tables are saved in enum order, and empty ones are skipped.
             If dt.Rows.Count > 0 Then mDeltek.G_DBConnection.UpdateDataTableWithCommand(dt, True)
         Next

@@ -35,7 +35,7 @@ Partial Public Module ModuleDownload
 
         ' This column exists only on the in-memory table. It is added before any row is created so
         ' that NoEmplDownload can be set on each location.
-        ListDtDeclarationFederales(eHabiTable.HabiEmpl).Columns.Add("NoEmplDownload", GetType(Integer))
+        ListDtDeclarationFederales(eHabiTable.HabiEmplacements).Columns.Add("NoEmplDownload", GetType(Integer))
         ' The header row is added to its table only after the location loop, because locations
         ' still append to AssAdditionnel and TextRmk on it.
         Dim dr As DataRow = ListDtDeclarationFederales(eHabiTable.HabiProp).NewRow
@@ -107,10 +107,10 @@ Partial Public Module ModuleDownload
 
 
         Dim j As Short
-        If (ListDtDeclarationFederales(eHabiTable.HabiVehi).Rows.Count > 0) Then
+        If (ListDtDeclarationFederales(eHabiTable.HabiEmplacements).Rows.Count > 0) Then
             MsgBoxDownload(AutomatDL, "erreur, on a déjà des AutoVehicules dans la nouvelle face", MsgBoxStyle.OkOnly, Nothing)
-            For j = 0 To (ListDtDeclarationFederales(eHabiTable.HabiVehi).Rows.Count - 1) Step 1
-                ListDtDeclarationFederales(eHabiTable.HabiVehi).Rows.RemoveAt(0)
+            For j = 0 To (ListDtDeclarationFederales(eHabiTable.HabiEmplacements).Rows.Count - 1) Step 1
+                ListDtDeclarationFederales(eHabiTable.HabiEmplacements).Rows.RemoveAt(0)
             Next
         End If
 
@@ -129,8 +129,8 @@ Partial Public Module ModuleDownload
             DebugMsgBox("quoi faire avec les 9HRU", MsgBoxStyle.OkOnly, Nothing)
             intsousBatiment = intsousBatiment + 1
             DebugMsgBox("Aller chercher l'info de l'emplacement de la face active", MsgBoxStyle.OkOnly, Nothing) '120210
-            Dim drNew As DataRow = ListDtDeclarationFederales(eHabiTable.HabiEmpl).NewRow
-            drNew("NoEmplDownload") = st6HRU.FXID4.Value(intsousBatiment)
+            Dim drNew As DataRow = ListDtDeclarationFederales(eHabiTable.HabiEmplacements).NewRow
+            drNew("NoEmplDownload") = st6HRU.FXID4.ValueSinon(intsousBatiment)
             drNew("FKFicheClient") = dr("FKFicheClient")
             drNew("NoClient") = dr("NoClient")
             drNew("NoPolice") = dr("NoPolice")
@@ -176,7 +176,7 @@ Partial Public Module ModuleDownload
                 drNew("DescrRevetement") = mEvroren.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='CTCD' AND CODE='" & EchapperSqlHabi(st9HRU.CTCD.ValueSans.Trim) & "';", "---")
                 If st9HRU.YRBLT.AvecData Then drNew("AnneeConst") = st9HRU.YRBLT.Value.Year
 
-                drNew("NbFamille") = st9HRU.NOFAM.Value(1)
+                drNew("NbFamille") = st9HRU.NOFAM.ValueSinon(1)
 
                 ' NbFamille is never stored below 1.
                 If drNew("NbFamille") < 1 Then 'si moins de 1, je met a un
@@ -204,7 +204,7 @@ Partial Public Module ModuleDownload
                             If st9HRU.FIRHD.ValueSans = "H" Then st9HRU.FIRHD.CSIOValue = "2"
                     End Select
                 End If
-                drNew("NbLogis") = st9HRU.NOAPT.Value(1)
+                drNew("NbLogis") = st9HRU.NOAPT.ValueSinon(1)
                 drNew("CodePompier") = st9HRU.FIRHD.ValueSans
                 drNew("DescrPompier") = mEvroren.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='FIRHD' AND CODE='" & EchapperSqlHabi(st9HRU.FIRHD.ValueSans.Trim) & "';", "---")
                 drNew("CodeIncendie") = st9HRU.PDVCD.ValueSans
@@ -624,7 +624,7 @@ Partial Public Module ModuleDownload
 
             ' Added last, so Prime already reflects the quote override and the discount
             ' subtraction.
-            ListDtDeclarationFederales(eHabiTable.HabiEmpl).Rows.Add(drNew)
+            ListDtDeclarationFederales(eHabiTable.HabiEmplacements).Rows.Add(drNew)
         Next
 
         'MAJ Total de la prime pour be gain de calcul, puisque que le calcul a deja ete fais par assembleur

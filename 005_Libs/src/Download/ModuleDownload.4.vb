@@ -1,4 +1,4 @@
-Imports BelmeRen.cDeltekFct
+Imports BelmeRen.cEvrorenFct
 Imports ExcelLibrary.SpreadSheet		'(Pour l'écriture de Excel)
 Imports BelmeRen
 Imports MySql.Data.MySqlClient
@@ -12,9 +12,9 @@ Partial Public Module ModuleDownload
     '***********************************************************************************************
     ' Function	    : AddProp
     ' Job	  	    : Remplir la rangée de la face de la police à partir des données du download
-    Private Function AddProp(ByRef RowProp As DataRow, ByRef NoSeqNew As Integer, ByRef dtPolice As cDeltekDataTable, _
-                             ByRef InfoCie As DataRow, ByRef trans As Libs.Download.cDownload, _
-                             ByRef dtClient As cDeltekDataTable, ByRef CSIOMode As eCSIOMode, ByVal AutomatDL As Boolean, _
+    Private Function AddProp(ByRef RowProp As DataRow, ByRef NoSeqNew As Integer, ByRef dtPolice As cEvrorenDataTable, _
+                             ByRef InfoCie As DataRow, ByRef trans As Libs.cDownload, _
+                             ByRef dtClient As cEvrorenDataTable, ByRef CSIOMode As eCSIOMode, ByVal AutomatDL As Boolean, _
                              ByRef userOuvert As cEmployee) As Boolean
 
         Dim DateRecep As Date = trans.DateReception
@@ -123,7 +123,7 @@ Partial Public Module ModuleDownload
         ' the user's language and the 5BPI carries a code.
         If RowProp.Item("Cie").ToString = "" AndAlso bil5BPI.COCD.ValueSans.Trim <> "" Then
 
-            Dim dtCies As DataTable = mDeltek.G_DBConnection.GetDataTable("SELECT * FROM DeltekPublic.CodeCSIO WHERE Groupe='COCD' AND Code='" & MySqlHelper.EscapeString(bil5BPI.COCD.ValueSans.Trim) & "';", False)
+            Dim dtCies As DataTable = mDeltek.G_DBConnection.GetDataTable("SELECT * FROM EvrorenPublic.CodeCSIO WHERE Groupe='COCD' AND Code='" & MySqlHelper.EscapeString(bil5BPI.COCD.ValueSans.Trim) & "';", False)
 
             If dtCies.Rows.Count > 0 Then
                 RowProp.Item("Cie") = dtCies.Rows(0).Item("Desc" & userOuvert.CodeLangueCourrante)
@@ -140,7 +140,7 @@ Partial Public Module ModuleDownload
         RowProp.Item("Rn") = 0
         ' The reference is "C" + FKFicheClient + "P" + PoliceNum. FKFicheClient 42 with PoliceNum
         ' 3 gives "C42P3".
-        RowProp.Item("DeltekRef") = "C" & dtPolice.Rows(0).Item("FKFicheClient") & "P" & dtPolice.Rows(0).Item("PoliceNum")
+        RowProp.Item("EvrorenRef") = "C" & dtPolice.Rows(0).Item("FKFicheClient") & "P" & dtPolice.Rows(0).Item("PoliceNum")
 
 
         '----------------------------------------------------------------------------------
@@ -171,7 +171,7 @@ Partial Public Module ModuleDownload
         '---------------------------#####-------------------------------------------------------
 
         If mDeltek.G_DBConnection.TableExist("PhoneNumber", "DATABASE()") = True Then
-            Dim DTTelephones As cDeltekDataTable = Nothing
+            Dim DTTelephones As cEvrorenDataTable = Nothing
 
             Try
 
@@ -340,8 +340,8 @@ Partial Public Module ModuleDownload
         RowProp.Item("DateAssDepuis") = DateNull             '13 oct 2009
         RowProp.Item("AutrePolid") = " "                     '13 oct 2009
 
-        Dim bil5PPH As Download.cDownload.ld_5PPH                   '13 oct 2009
-        Dim bil5OIC As Download.cDownload.ld_5OIC                   '13 oct 2009
+        Dim bil5PPH As cDownload.ld_5PPH                   '13 oct 2009
+        Dim bil5OIC As cDownload.ld_5OIC                   '13 oct 2009
 
         ' In quote mode the 5PPH and 5OIC fields keep the blank and DateNull defaults set above.
         If Not (CSIOMode = eCSIOMode.CQuote) Then
@@ -390,18 +390,18 @@ Partial Public Module ModuleDownload
         End If
 
         ' RC2TRG 5RMK
-        For Each bil5RMK As Libs.Download.cDownload.ld_5RMK In trans.Get_5RMKs
+        For Each bil5RMK As Libs.cDownload.ld_5RMK In trans.Get_5RMKs
 
             RowProp.Item("TextRmk") += bil5RMK.RMKTX.ValueSans.Trim & vbCrLf
         Next
         '
         ' RC2TRG 5AMI
-        For Each bil5AMI As Libs.Download.cDownload.ld_5AMI In trans.Get_5AMIs
+        For Each bil5AMI As Libs.cDownload.ld_5AMI In trans.Get_5AMIs
 
             ' A 5AMI line with no ITER starts with a space, giving "  - code : description
             ' (ASSNO)".
             RowProp.Item("TextRmk") += (If(bil5AMI.ITER.AvecData, bil5AMI.ITER.Value, " ") & " - " & bil5AMI.MEMCD.ValueSans.Trim & " : ") _
-                                        & mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM DeltekPublic.CodeCSIO WHERE Groupe='MEMCD' AND CODE='" & MySqlHelper.EscapeString(bil5AMI.MEMCD.Value.Trim) & "';").ToString.Trim _
+                                        & mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='MEMCD' AND CODE='" & MySqlHelper.EscapeString(bil5AMI.MEMCD.Value.Trim) & "';").ToString.Trim _
                                         & " (" & bil5AMI.ASSNO.ValueSans.Trim & ")" & vbCrLf
 
         Next
@@ -421,7 +421,7 @@ Partial Public Module ModuleDownload
                     If .Table.Columns.Contains("MPNbPaiement") Then
 
                         RowProp.Item("MPNbPaiement") = bil5PAY.PAYCD.ValueSans.Trim
-                        RowProp.Item("MPNbPaiemDescr") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM DeltekPublic.CodeCSIO WHERE Groupe='PAYCD' AND CODE='" & MySqlHelper.EscapeString(bil5PAY.PAYCD.ValueSans.Trim) & "';").ToString.Trim
+                        RowProp.Item("MPNbPaiemDescr") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='PAYCD' AND CODE='" & MySqlHelper.EscapeString(bil5PAY.PAYCD.ValueSans.Trim) & "';").ToString.Trim
 
                         ' Codes 01, 02, 03 and MO leave MPAutre unchanged. Any other code copies
                         ' its description into MPAutre.
@@ -443,8 +443,8 @@ Partial Public Module ModuleDownload
 
             ' Each present part ends with ", ". An absent code or value adds nothing.
             RowProp.Item("TextRmk") += "Plan de paiement: " _
-                                    & If(bil5PAY.PAYCD.ValueSans.Trim = "", "", mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM DeltekPublic.CodeCSIO WHERE Groupe='PAYCD' AND CODE='" & MySqlHelper.EscapeString(bil5PAY.PAYCD.ValueSans.Trim) & "';").ToString.Trim & " (Plan), ") _
-                                    & If(bil5PAY.MPAY.ValueSans.Trim = "", "", mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM DeltekPublic.CodeCSIO WHERE Groupe='MPAY' AND CODE='" & MySqlHelper.EscapeString(bil5PAY.MPAY.ValueSans.Trim) & "';").ToString.Trim & " (Mode), ") _
+                                    & If(bil5PAY.PAYCD.ValueSans.Trim = "", "", mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='PAYCD' AND CODE='" & MySqlHelper.EscapeString(bil5PAY.PAYCD.ValueSans.Trim) & "';").ToString.Trim & " (Plan), ") _
+                                    & If(bil5PAY.MPAY.ValueSans.Trim = "", "", mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='MPAY' AND CODE='" & MySqlHelper.EscapeString(bil5PAY.MPAY.ValueSans.Trim) & "';").ToString.Trim & " (Mode), ") _
                                     & If(bil5PAY.DEPOS.AvecData, bil5PAY.DEPOS.Value & " $, ", "") _
                                     & If(bil5PAY.DAYDU.AvecData, bil5PAY.DAYDU.Value & " (Jour du mois), ", "") _
                                     & If(bil5PAY.NOPMT.AvecData, bil5PAY.NOPMT.Value & " (Nombre de paiement), ", "") _
@@ -482,7 +482,7 @@ Partial Public Module ModuleDownload
             RowProp.Item("DlRmk") = "DN-" & bil2TRG.CBPUR.ValueSans.Trim & "-" & NoSeqNew 'Exemple "DN-NEW-1"
         End If
         ' "---" is stored when the CBPUR code has no description.
-        RowProp.Item("MajLog") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM DeltekPublic.CodeCSIO WHERE Groupe='CBPUR' AND Code='" & MySqlHelper.EscapeString(bil2TRG.CBPUR.ValueSans.Trim) & "';", "---")
+        RowProp.Item("MajLog") = mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='CBPUR' AND Code='" & MySqlHelper.EscapeString(bil2TRG.CBPUR.ValueSans.Trim) & "';", "---")
         ' ORGRF is appended unless it is blank or equals "DELTEK".
         If bil2TRG.ORGRF.ValueSans.Trim <> "" And bil2TRG.ORGRF.ValueSans.Trim <> "DELTEK" Then
             RowProp.Item("DlRmk") += " - " & bil2TRG.ORGRF.ValueSans.Trim
@@ -514,7 +514,7 @@ Partial Public Module ModuleDownload
         If (CSIOMode <> eCSIOMode.CQuote) Then
 
             'FICCLI-596 31/03/09
-            Dim billBISns9 As Libs.Download.cDownload.ld_9BIS = trans.Get_9BIS
+            Dim billBISns9 As Libs.cDownload.ld_9BIS = trans.Get_9BIS
             '
             If Not billBISns9 Is Nothing Then
                 Dim Adres As String = "" : Dim Ville As String = "" : Dim Province As String = "" : Dim CodPostal As String = ""
@@ -545,7 +545,7 @@ Partial Public Module ModuleDownload
                 ' A 5BIS name replaces the Nom, Prenom value built from the Clients row.
                 RowProp.Item("AssNom") = bil5BIS.INAME.NomComplet.Trim
                 'SNG Download CSIO, mis apres le BIS
-                Dim bil5SNGAss As Libs.Download.cDownload.ld_5SNG
+                Dim bil5SNGAss As Libs.cDownload.ld_5SNG
                 For Each bil5SNGAss In trans.Get_5SNGs
 
                     ' Co-insured joining rule: when the 5BIS name ends with "ET", each ADI name is
@@ -579,7 +579,7 @@ Partial Public Module ModuleDownload
             RowProp.Item("AssAdditionnel") = ""  'Forcer le type de la data à "string"
         End If
 
-        Dim bil5SNG As Libs.Download.cDownload.ld_5SNG
+        Dim bil5SNG As Libs.cDownload.ld_5SNG
         For Each bil5SNG In trans.Get_5SNGs
 
             Dim txNomType As String = ""
@@ -587,9 +587,9 @@ Partial Public Module ModuleDownload
             ' code itself. The LECD part is added only when present, e.g. "Name (type -
             ' relation)".
             txNomType = bil5SNG.INAME.NomComplet.Trim & " (" &
-                        mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM DeltekPublic.CodeCSIO WHERE Groupe='NAMTP' AND CODE='" & MySqlHelper.EscapeString(bil5SNG.NAMTP.ValueSans.Trim.ToUpper) & "';", bil5SNG.NAMTP.ValueSans.Trim.ToUpper) &
+                        mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='NAMTP' AND CODE='" & MySqlHelper.EscapeString(bil5SNG.NAMTP.ValueSans.Trim.ToUpper) & "';", bil5SNG.NAMTP.ValueSans.Trim.ToUpper) &
                         If(bil5SNG.LECD.ValueSans.Trim = "", "", " - " &
-                        mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM DeltekPublic.CodeCSIO WHERE Groupe='LECD' AND CODE='" & MySqlHelper.EscapeString(bil5SNG.LECD.ValueSans.Trim.ToUpper) & "';", bil5SNG.LECD.ValueSans.Trim.ToUpper)) & ")"
+                        mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='LECD' AND CODE='" & MySqlHelper.EscapeString(bil5SNG.LECD.ValueSans.Trim.ToUpper) & "';", bil5SNG.LECD.ValueSans.Trim.ToUpper)) & ")"
 
             ' ADI names go to AssAdditionnel. Every other name type goes to TextRmk, so an ADI
             ' name can appear both here and inside AssNom.

@@ -3,11 +3,11 @@ Imports BelmeRen
 Namespace Download
 Partial Public Module ModuleDownload
 
-    Private Sub AddSinistresAuto(ByRef dsAuto As List(Of cDeltekDataTable), _
-                                        ByRef dtPolice As cDeltekDataTable, _
+    Private Sub AddSinistresAuto(ByRef dsAuto As List(Of cEvrorenDataTable), _
+                                        ByRef dtPolice As cEvrorenDataTable, _
                                         ByRef InfoCie As DataRow, _
                                         ByRef trans As cDownload, _
-                                        ByRef dtClient As cDeltekDataTable, _
+                                        ByRef dtClient As cEvrorenDataTable, _
                                         ByRef CSIOMode As eCSIOMode)
 
         Dim nComplimentCond As Long = -1
@@ -19,9 +19,9 @@ Partial Public Module ModuleDownload
 
             Dim ld6SAD As cDownload.ld_6SAD
             For Each ld6SAD In trans.Get_6SADs
-                If ld6ACH.FXID4_1.Item(-1) = ld6SAD.FXID4.Item(-2) Then
+                If ld6ACH.FXID4_1.ValueSinon(-1) = ld6SAD.FXID4.ValueSinon(-2) Then
 
-                    nComplimentCond = ld6SAD.FXID4.Item(-2)
+                    nComplimentCond = ld6SAD.FXID4.ValueSinon(-2)
 
                     For Each CondRow As DataRow In dsAuto(2).Rows
                         If CondRow.Item("NoCondDownload") = nComplimentCond Then
@@ -54,9 +54,9 @@ Partial Public Module ModuleDownload
                 rowSinistre("Assure") = RowPolice("AssNom")
 
                 'SINISTRES
-                rowSinistre("Vh") = ld6ACH.FXID4.Item(-1)
+                rowSinistre("Vh") = ld6ACH.FXID4.ValueSinon(-1)
                 For Each VehRow As DataRow In dsAuto(6).Rows
-                    If VehRow.Item("NoVehDownload") = ld6ACH.FXID4.Item(-1) Then
+                    If VehRow.Item("NoVehDownload") = ld6ACH.FXID4.ValueSinon(-1) Then
 
                         rowSinistre("Vh") = VehRow.Item("VehNo")
 
@@ -78,7 +78,7 @@ Partial Public Module ModuleDownload
                 rowSinistre("NoCond") = nComplimentCond
                 rowSinistre("CondNom") = Left(ld6ACH.DRVNM.NomComplet.Trim, 50)
                 For Each CondRow As DataRow In dsAuto(2).Rows
-                    If CondRow.Item("NoCondDownload") = ld6ACH.FXID4_1.Item(-1) Then
+                    If CondRow.Item("NoCondDownload") = ld6ACH.FXID4_1.ValueSinon(-1) Then
                         rowSinistre("CondNoPermis") = CondRow.Item("Permis").ToString
                         rowSinistre("CondCodeOccupation") = CondRow.Item("CodeProf").ToString
                         rowSinistre("CondOccupation") = CondRow.Item("CondProfession").ToString
@@ -148,11 +148,11 @@ Partial Public Module ModuleDownload
                     End If
                 End If
 
-                If ld6ACH.BIAMT.Item(0) > 0 Then rowSinistre("BI") = ld6ACH.BIAMT.Item(0)
-                If ld6ACH.PDAMT.Item(0) > 0 Then rowSinistre("PD") = ld6ACH.PDAMT.Item(0)
-                If ld6ACH.ACCAP.Item(0) > 0 Then rowSinistre("Acc") = ld6ACH.ACCAP.Item(0)
-                If ld6ACH.COLAT.Item(0) > 0 Then rowSinistre("Col") = ld6ACH.COLAT.Item(0)
-                If ld6ACH.OPDAT.Item(0) > 0 Then rowSinistre("OPD") = ld6ACH.OPDAT.Item(0)
+                If ld6ACH.BIAMT.ValueSinon(0) > 0 Then rowSinistre("BI") = ld6ACH.BIAMT.ValueSinon(0)
+                If ld6ACH.PDAMT.ValueSinon(0) > 0 Then rowSinistre("PD") = ld6ACH.PDAMT.ValueSinon(0)
+                If ld6ACH.ACCAP.ValueSinon(0) > 0 Then rowSinistre("Acc") = ld6ACH.ACCAP.ValueSinon(0)
+                If ld6ACH.COLAT.ValueSinon(0) > 0 Then rowSinistre("Col") = ld6ACH.COLAT.ValueSinon(0)
+                If ld6ACH.OPDAT.ValueSinon(0) > 0 Then rowSinistre("OPD") = ld6ACH.OPDAT.ValueSinon(0)
 
                 rowSinistre("Montant") = _
                     (If(IsNumeric(rowSinistre("BI")), rowSinistre("BI"), 0) _
@@ -162,7 +162,7 @@ Partial Public Module ModuleDownload
                     + If(IsNumeric(rowSinistre("OPD")), rowSinistre("OPD"), 0))
                 If Not IsNumeric(rowSinistre("Montant")) Then rowSinistre("Montant") = 0
 
-                If rowSinistre("Montant") = 0 AndAlso Not IsNothing(ld9ACH) Then rowSinistre("Montant") = ld9ACH.NLSAM.Item(0)
+                If rowSinistre("Montant") = 0 AndAlso Not IsNothing(ld9ACH) Then rowSinistre("Montant") = ld9ACH.NLSAM.ValueSinon(0)
 
                 dsAuto(7).Rows.Add(rowSinistre)
             End If
@@ -235,11 +235,11 @@ Partial Public Module ModuleDownload
 
     End Sub
 
-    Private Sub AddSinistresHabi(ByRef dsHabi As List(Of cDeltekDataTable), _
-                                        ByRef dtPolice As cDeltekDataTable, _
+    Private Sub AddSinistresHabi(ByRef dsHabi As List(Of cEvrorenDataTable), _
+                                        ByRef dtPolice As cEvrorenDataTable, _
                                         ByRef InfoCie As DataRow, _
                                         ByRef trans As cDownload, _
-                                        ByRef dtClient As cDeltekDataTable, _
+                                        ByRef dtClient As cEvrorenDataTable, _
                                         ByRef CSIOMode As eCSIOMode)
 
 
@@ -250,7 +250,7 @@ Partial Public Module ModuleDownload
 
 
             If ld5LHG.LLCD.ValueSans = "N" Then
-                nEmplacement = ld5LHG.LOCNO.Item(1)
+                nEmplacement = ld5LHG.LOCNO.ValueSinon(1)
             Else
                 nEmplacement = 1
                 trans.AjoutWarning = "Sinistre: Emplacement inconnue"
@@ -292,7 +292,7 @@ Partial Public Module ModuleDownload
                 End If
 
                 For Each Rowlocation As DataRow In dsHabi(4).Rows
-                    If Rowlocation.Item("NoEmplDownload") = ld5LHG.LOCNO.Item(-1) Then
+                    If Rowlocation.Item("NoEmplDownload") = ld5LHG.LOCNO.ValueSinon(-1) Then
 
                         rowSinistre("HabiAdress") = Rowlocation.Item("Rue").ToString
                         rowSinistre("HabiVille") = Rowlocation.Item("Ville").ToString
@@ -339,7 +339,7 @@ Partial Public Module ModuleDownload
             Else
                 rowSinistre("Ferme") = 0
             End If
-            rowSinistre("Montant") = ld5LHG.LSPAD.Item(0)
+            rowSinistre("Montant") = ld5LHG.LSPAD.ValueSinon(0)
 
             If ld5LHG.FILNO.ValueSans.Trim <> "" Then rowSinistre("CieRef") = ld5LHG.FILNO.ValueSans.Trim
         Next

@@ -18,7 +18,7 @@ Partial Public Module ModuleDownload
                 ' to an existing table shares that operation number. If several rows match, the
                 ' last one wins.
                 NumOper = Oper("NumOperation")
-                If DateEffOper = mDeltek.DeltekCDate(Oper("DateEff")) And TauxCom = mDeltek.DeltekCDec(Oper("TauxComiComp")) Then
+                If DateEffOper = mDeltek.EvrorenCDate(Oper("DateEff")) And TauxCom = mDeltek.EvrorenCDec(Oper("TauxComiComp")) Then
                     Row_Oper = Oper
                 End If
             Next
@@ -155,7 +155,7 @@ Partial Public Module ModuleDownload
         End If
 
         ' Every client of the file receives the same downloaded address.
-        Dim dtClient As BelmeRen.cDeltekDataTable = mDeltek.G_DBConnection.GetDataTableWithCommands(
+        Dim dtClient As BelmeRen.cEvrorenDataTable = mDeltek.G_DBConnection.GetDataTableWithCommands(
             "SELECT PKClient,TRIM(CONCAT(IFNULL(Prenom,''), ' ',IFNULL(Nom,''))) AS NomComplet,Rue,App,Ville,CodePostal,Province FROM Clients WHERE FKFicheClient=" & FKFicheClient & ";",
             "FKFicheClient", "Clients")
 

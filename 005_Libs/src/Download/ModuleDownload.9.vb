@@ -20,10 +20,10 @@ Partial Public Module ModuleDownload
     ''' commission rules chosen by the sender address MSADD and saves. It returns True whenever it
     ''' finishes; any failure leaves as an exception.
     ''' </summary>
-    Private Function UpdatePolice(ByRef dtPolice As cDeltekDataTable, ByRef InfoCie As DataRow _
-       , ByVal rProducteur As DataRow, ByRef tbFraisDivers As cDeltekDataTable _
-       , ByRef tbOper As cDeltekDataTable, ByRef trans As cDownload _
-       , ByRef dtClient As cDeltekDataTable _
+    Private Function UpdatePolice(ByRef dtPolice As cEvrorenDataTable, ByRef InfoCie As DataRow _
+       , ByVal rProducteur As DataRow, ByRef tbFraisDivers As cEvrorenDataTable _
+       , ByRef tbOper As cEvrorenDataTable, ByRef trans As cDownload _
+       , ByRef dtClient As cEvrorenDataTable _
        , ByVal AutomatDL As Boolean, ByRef userDL As cEmployee) As Boolean
 
         MsgBoxDownload(AutomatDL, "Faire la routine UpdatePolice", MsgBoxStyle.OkOnly, Nothing)
@@ -49,10 +49,10 @@ Partial Public Module ModuleDownload
                 'Nouveau status de police
                 NewStatus = mDeltek.g_Config.PoliceStatus.NewPolice
 
-                dtPolice.Rows(0).Item("DateEffective") = tmp5BPI.EFFDT.Item(dtPolice.Rows(0).Item("DateEffective"))
-                dtPolice.Rows(0).Item("DateEcheance") = tmp5BPI.EXPDT.Item(dtPolice.Rows(0).Item("DateEcheance"))
+                dtPolice.Rows(0).Item("DateEffective") = tmp5BPI.EFFDT.ValueSinon(dtPolice.Rows(0).Item("DateEffective"))
+                dtPolice.Rows(0).Item("DateEcheance") = tmp5BPI.EXPDT.ValueSinon(dtPolice.Rows(0).Item("DateEcheance"))
 
-                dtPolice.Rows(0)("NonTaxable") = tmp5BPI.NTAMT.Item(0)
+                dtPolice.Rows(0)("NonTaxable") = tmp5BPI.NTAMT.ValueSinon(0)
 
 
                 'Modification si c'est un renouvellement 
@@ -71,10 +71,10 @@ Partial Public Module ModuleDownload
                 NewStatus = mDeltek.g_Config.PoliceStatus.Renew
 
                 'Mise à jour des dates
-                dtPolice.Rows(0).Item("DateEffective") = tmp5BPI.EFFDT.Item(dtPolice.Rows(0).Item("DateEffective"))
-                dtPolice.Rows(0).Item("DateEcheance") = tmp5BPI.EXPDT.Item(dtPolice.Rows(0).Item("DateEcheance"))
+                dtPolice.Rows(0).Item("DateEffective") = tmp5BPI.EFFDT.ValueSinon(dtPolice.Rows(0).Item("DateEffective"))
+                dtPolice.Rows(0).Item("DateEcheance") = tmp5BPI.EXPDT.ValueSinon(dtPolice.Rows(0).Item("DateEcheance"))
 
-                dtPolice.Rows(0)("NonTaxable") = tmp5BPI.NTAMT.Item(0)
+                dtPolice.Rows(0)("NonTaxable") = tmp5BPI.NTAMT.ValueSinon(0)
 
 
                 'Mise à jour de la police
@@ -85,10 +85,10 @@ Partial Public Module ModuleDownload
             Case "XLN" 'Annulation
                 NewStatus = mDeltek.g_Config.PoliceStatus.Annul
                 'Date Effective
-                If dtPolice.Rows(0).Item("DateEffective") > trans.Get_2TRG.EFFDT.Item(tmp5BPI.EFFDT.Item(dtPolice.Rows(0).Item("DateEcheance"))) Then
-                    dtPolice.Rows(0).Item("DateEffective") = trans.Get_2TRG.EFFDT.Item(tmp5BPI.EFFDT.Item(dtPolice.Rows(0).Item("DateEcheance")))
+                If dtPolice.Rows(0).Item("DateEffective") > trans.Get_2TRG.EFFDT.ValueSinon(tmp5BPI.EFFDT.ValueSinon(dtPolice.Rows(0).Item("DateEcheance"))) Then
+                    dtPolice.Rows(0).Item("DateEffective") = trans.Get_2TRG.EFFDT.ValueSinon(tmp5BPI.EFFDT.ValueSinon(dtPolice.Rows(0).Item("DateEcheance")))
                 End If
-                dtPolice.Rows(0).Item("DateEcheance") = trans.Get_2TRG.EFFDT.Item(tmp5BPI.EFFDT.Item(dtPolice.Rows(0).Item("DateEcheance")))
+                dtPolice.Rows(0).Item("DateEcheance") = trans.Get_2TRG.EFFDT.ValueSinon(tmp5BPI.EFFDT.ValueSinon(dtPolice.Rows(0).Item("DateEcheance")))
             Case "PCH", "PCQ" 'Changement 'L'upport 5BPI n'est pas le dernier
                 ' A change keeps the current status, except that a proposal or quote being billed
                 ' becomes NewPolice and the transaction gets a warning.
@@ -99,37 +99,37 @@ Partial Public Module ModuleDownload
                     ' For this one database name, a follow-up task is also created for the users
                     ' from GetAQuis. It carries the CBPUR description and the premium.
                     If g_Settings("CurrentDBName").ToUpper = "BRINELIX" Then
-                        Dim intFiche As Integer = mDeltek.DeltekCInt(dtPolice.Rows(0).Item("FKFicheClient"), 0)
-                        Dim intPolice As Integer = mDeltek.DeltekCInt(dtPolice.Rows(0).Item("PoliceNum"), 0)
+                        Dim intFiche As Integer = mDeltek.EvrorenCInt(dtPolice.Rows(0).Item("FKFicheClient"), 0)
+                        Dim intPolice As Integer = mDeltek.EvrorenCInt(dtPolice.Rows(0).Item("PoliceNum"), 0)
                         Dim AdressIP As List(Of String)
                         Dim liste As List(Of String) = TacheModule.GetAQuis(intFiche, intPolice)
                         Dim Detaildescription As String
                         ' The code is escaped because it is concatenated into the SQL text.
-                        Detaildescription = mDeltek.G_DBConnection.GetDataScalar("SELECT DescFR FROM DeltekPublic.CodeCSIO WHERE Groupe='CBPUR' AND `Code`='" & MySqlHelper.EscapeString(trans.Get_2TRG.CBPUR.Value.ToUpper) & "';", "téléchargement")
+                        Detaildescription = mDeltek.G_DBConnection.GetDataScalar("SELECT DescFR FROM EvrorenPublic.CodeCSIO WHERE Groupe='CBPUR' AND `Code`='" & MySqlHelper.EscapeString(trans.Get_2TRG.CBPUR.Value.ToUpper) & "';", "téléchargement")
                         Dim assig As New List(Of String)
                         assig.Add(Detaildescription)
-                        assig.Add((tmp5BPI.CPREM.Item(tmp5BPI.FPREM.Item(0))).ToString)
+                        assig.Add((tmp5BPI.CPREM.ValueSinon(tmp5BPI.FPREM.ValueSinon(0))).ToString)
                         AdressIP = assig
-                        Call mDeltek.G_DBConnection.AjoutTache(userDL, liste, "download", mDeltek.DeltekCInt(dtPolice.Rows(0).Item("FKFicheClient"), 0), mDeltek.DeltekCInt(dtPolice.Rows(0).Item("PoliceNum"), 0), AdressIP, Now.Date, "FR", True, "", "", 0, 0, "Facturation d'avenant sur Cot/Prop, police convertie en nouvelle", "Transfers agence", False)
+                        Call mDeltek.G_DBConnection.AjoutTache(userDL, liste, "download", mDeltek.EvrorenCInt(dtPolice.Rows(0).Item("FKFicheClient"), 0), mDeltek.EvrorenCInt(dtPolice.Rows(0).Item("PoliceNum"), 0), AdressIP, Now.Date, "FR", True, "", "", 0, 0, "Facturation d'avenant sur Cot/Prop, police convertie en nouvelle", "Transfers agence", False)
                     End If
 
                 End If
                 'Dates
-                If tmp5BPI.EFFDT.Item(CDate(dtPolice.Rows(0).Item("DateEffective")).Date) = CDate(dtPolice.Rows(0).Item("DateEffective")).Date Then
-                    If tmp5BPI.EXPDT.Item(CDate(dtPolice.Rows(0).Item("DateEcheance")).Date) < CDate(dtPolice.Rows(0).Item("DateEcheance")).Date Then
-                        dtPolice.Rows(0).Item("DateEcheance") = tmp5BPI.EXPDT.Item(dtPolice.Rows(0).Item("DateEcheance"))
+                If tmp5BPI.EFFDT.ValueSinon(CDate(dtPolice.Rows(0).Item("DateEffective")).Date) = CDate(dtPolice.Rows(0).Item("DateEffective")).Date Then
+                    If tmp5BPI.EXPDT.ValueSinon(CDate(dtPolice.Rows(0).Item("DateEcheance")).Date) < CDate(dtPolice.Rows(0).Item("DateEcheance")).Date Then
+                        dtPolice.Rows(0).Item("DateEcheance") = tmp5BPI.EXPDT.ValueSinon(dtPolice.Rows(0).Item("DateEcheance"))
                     End If
                 End If
-                If CDate(dtPolice.Rows(0).Item("DateEcheance")).Date < tmp5BPI.EXPDT.Item(CDate(dtPolice.Rows(0).Item("DateEcheance")).Date) Then
-                    dtPolice.Rows(0).Item("DateEcheance") = tmp5BPI.EXPDT.Item(dtPolice.Rows(0).Item("DateEcheance"))
+                If CDate(dtPolice.Rows(0).Item("DateEcheance")).Date < tmp5BPI.EXPDT.ValueSinon(CDate(dtPolice.Rows(0).Item("DateEcheance")).Date) Then
+                    dtPolice.Rows(0).Item("DateEcheance") = tmp5BPI.EXPDT.ValueSinon(dtPolice.Rows(0).Item("DateEcheance"))
                 End If
 
                 ' For this database name, when expiry already matches, the start moves earlier if
                 ' 5BPI starts earlier.
                 If g_Settings("CurrentDBName").ToUpper = "TORVEREN" Then
-                    If CDate(dtPolice.Rows(0).Item("DateEcheance")).Date = tmp5BPI.EXPDT.Item(dtPolice.Rows(0).Item("DateEffective")) Then
-                        If tmp5BPI.EFFDT.Item(dtPolice.Rows(0).Item("DateEffective")) < CDate(dtPolice.Rows(0).Item("DateEffective")).Date Then
-                            dtPolice.Rows(0).Item("DateEffective") = tmp5BPI.EFFDT.Item(dtPolice.Rows(0).Item("DateEffective"))
+                    If CDate(dtPolice.Rows(0).Item("DateEcheance")).Date = tmp5BPI.EXPDT.ValueSinon(dtPolice.Rows(0).Item("DateEffective")) Then
+                        If tmp5BPI.EFFDT.ValueSinon(dtPolice.Rows(0).Item("DateEffective")) < CDate(dtPolice.Rows(0).Item("DateEffective")).Date Then
+                            dtPolice.Rows(0).Item("DateEffective") = tmp5BPI.EFFDT.ValueSinon(dtPolice.Rows(0).Item("DateEffective"))
                         End If
                     End If
                 End If
@@ -137,7 +137,7 @@ Partial Public Module ModuleDownload
                 ' A transaction effective before the policy start marks bAvenant. The balances are
                 ' still rebuilt, but premium, fee types, commission amount and Periode keep their
                 ' stored values.
-                If trans.Get_2TRG.EFFDT.Item(dtPolice.Rows(0).Item("DateEffective")) < CDate(dtPolice.Rows(0).Item("DateEffective")).Date Then
+                If trans.Get_2TRG.EFFDT.ValueSinon(dtPolice.Rows(0).Item("DateEffective")) < CDate(dtPolice.Rows(0).Item("DateEffective")).Date Then
                     bAvenant = True
                 End If
             Case "REW", "REI", "RII" 'Renouvellement avec changement
@@ -150,10 +150,10 @@ Partial Public Module ModuleDownload
                     NewStatus = mDeltek.g_Config.PoliceStatus.Renew
                 End If
 
-                dtPolice.Rows(0).Item("DateEffective") = tmp5BPI.EFFDT.Item(dtPolice.Rows(0).Item("DateEffective"))
-                dtPolice.Rows(0).Item("DateEcheance") = tmp5BPI.EXPDT.Item(dtPolice.Rows(0).Item("DateEcheance"))
+                dtPolice.Rows(0).Item("DateEffective") = tmp5BPI.EFFDT.ValueSinon(dtPolice.Rows(0).Item("DateEffective"))
+                dtPolice.Rows(0).Item("DateEcheance") = tmp5BPI.EXPDT.ValueSinon(dtPolice.Rows(0).Item("DateEcheance"))
 
-                dtPolice.Rows(0)("NonTaxable") = tmp5BPI.NTAMT.Item(0)
+                dtPolice.Rows(0)("NonTaxable") = tmp5BPI.NTAMT.ValueSinon(0)
 
 
                 'Mise à jour de la police
@@ -193,7 +193,7 @@ Partial Public Module ModuleDownload
         Dim HonPayable As Boolean = True
         If tbOper.Rows.Count > 0 Then
             If tbOper.Columns.Contains("HonPayedByCie") = True Then
-                If mDeltek.DeltekCInt(tbOper.Rows(0).Item("HonPayedByCie"), 0) <> 0 Then
+                If mDeltek.EvrorenCInt(tbOper.Rows(0).Item("HonPayedByCie"), 0) <> 0 Then
                     HonPayable = False
                 End If
             End If
@@ -245,15 +245,15 @@ Partial Public Module ModuleDownload
                 Next
             End If
             'Prime
-            dtPolice.Rows(0)("Montant") = MyRound(tmp5BPI.FPREM.Item(0), InfoCie("ArrondirPrime"), 0)
+            dtPolice.Rows(0)("Montant") = MyRound(tmp5BPI.FPREM.ValueSinon(0), InfoCie("ArrondirPrime"), 0)
             'Prime total
-            dtPolice.Rows(0)("PrimeTotal") = MyRound(tmp5BPI.FPREM.Item(0), InfoCie("ArrondirPrime"), 0)
+            dtPolice.Rows(0)("PrimeTotal") = MyRound(tmp5BPI.FPREM.ValueSinon(0), InfoCie("ArrondirPrime"), 0)
             'Prime annuel
-            dtPolice.Rows(0)("PrimeAnnuel") = MyRound(tmp5BPI.FPREM.Item(0), InfoCie("ArrondirPrime"), 0)
+            dtPolice.Rows(0)("PrimeAnnuel") = MyRound(tmp5BPI.FPREM.ValueSinon(0), InfoCie("ArrondirPrime"), 0)
             ' This uses CommissionPourcent before the insurer rules further down change it; those
             ' rules never recompute this amount. For example, a rounded premium of 1000 at 12.5
             ' gives 125.00.
-            dtPolice.Rows(0)("CommissionMontant") = Math.Round((MyRound(tmp5BPI.FPREM.Item(0), InfoCie("ArrondirPrime"), 0) * dtPolice.Rows(0)("CommissionPourcent")) / 100, 2)
+            dtPolice.Rows(0)("CommissionMontant") = Math.Round((MyRound(tmp5BPI.FPREM.ValueSinon(0), InfoCie("ArrondirPrime"), 0) * dtPolice.Rows(0)("CommissionPourcent")) / 100, 2)
             ' The Taxe and Honoraire totals are written only for new and renewal codes, and only
             ' where those columns exist.
             If MajFicheClient Then
@@ -274,9 +274,9 @@ Partial Public Module ModuleDownload
             End If
 
             '3 Sep 2014
-            dtPolice.Rows(0)("Periode") = Math.Abs(DateDiff(DateInterval.Month, tmp5BPI.EFFDT.Item("2001-01-01"), tmp5BPI.EXPDT.Item("2000-01-01")))
+            dtPolice.Rows(0)("Periode") = Math.Abs(DateDiff(DateInterval.Month, tmp5BPI.EFFDT.ValueSinon("2001-01-01"), tmp5BPI.EXPDT.ValueSinon("2000-01-01")))
             If dtPolice.Rows(0)("Periode") > 12 Then
-                dtPolice.Rows(0)("PrimeAnnuel") = MyRound(tmp5BPI.FPREM.Item(0), InfoCie("ArrondirPrime"), 0) / (CDbl(dtPolice.Rows(0)("Periode")) / 12.0)
+                dtPolice.Rows(0)("PrimeAnnuel") = MyRound(tmp5BPI.FPREM.ValueSinon(0), InfoCie("ArrondirPrime"), 0) / (CDbl(dtPolice.Rows(0)("Periode")) / 12.0)
             End If
 
         End If
@@ -302,12 +302,12 @@ Partial Public Module ModuleDownload
 
         '29 janvier 2015 - IAF-074
         If trans.Get_1MHG.MSADD.ValueSans.Trim.ToUpper = "IBM905PEMB05" Or trans.Get_1MHG.MSADD.ValueSans.Trim.ToUpper = "IBM905PAFC10" Then
-            dtPolice.Rows(0).Item("CommissionPourcent") = GetTauxCommPafco(trans, mDeltek.DeltekCDec(dtPolice.Rows(0).Item("CommissionPourcent")), dtPolice.Rows(0).Item("FKFicheClient"), dtPolice.Rows(0).Item("PoliceNum"))
+            dtPolice.Rows(0).Item("CommissionPourcent") = GetTauxCommPafco(trans, mDeltek.EvrorenCDec(dtPolice.Rows(0).Item("CommissionPourcent")), dtPolice.Rows(0).Item("FKFicheClient"), dtPolice.Rows(0).Item("PoliceNum"))
         End If
 
         '16 Avril 2019 - 3970
         If (trans.Get_1MHG.MSADD.ValueSans.Trim.ToUpper.Contains("IBM905ECHEL")) Then
-            dtPolice.Rows(0).Item("CommissionPourcent") = GetTauxCommEchelon(trans, mDeltek.DeltekCDec(dtPolice.Rows(0).Item("CommissionPourcent")), dtPolice.Rows(0).Item("FKFicheClient"), dtPolice.Rows(0).Item("PoliceNum"))
+            dtPolice.Rows(0).Item("CommissionPourcent") = GetTauxCommEchelon(trans, mDeltek.EvrorenCDec(dtPolice.Rows(0).Item("CommissionPourcent")), dtPolice.Rows(0).Item("FKFicheClient"), dtPolice.Rows(0).Item("PoliceNum"))
         End If
 
         Try ' 22 Fev 2019 - Modification du taux de commission
@@ -318,7 +318,7 @@ Partial Public Module ModuleDownload
                         '5CHG.COMRT
                         Dim Pourcentage As Decimal
                         If CType(trans.Get_5CHGs(False)(0).COMRT, cDownload.NSX).AvecData Then
-                            Pourcentage = trans.Get_5CHGs(False)(0).COMRT.Item(dtPolice.Rows(0).Item("CommissionPourcent"))
+                            Pourcentage = trans.Get_5CHGs(False)(0).COMRT.ValueSinon(dtPolice.Rows(0).Item("CommissionPourcent"))
                             ' A fraction is turned into a percent, and larger values are divided
                             ' by 100 until they are at most 100. For example, 0.15 becomes 15 and
                             ' 1250 becomes 12.5.

@@ -1,5 +1,5 @@
 Imports System.Data.SqlClient
-Imports BelmeRen.mDeltek
+Imports BelmeRen.mEvroren
 Imports Microsoft.VisualBasic.ErrObject
 
 Namespace Download
@@ -7,7 +7,7 @@ Public Module ModuleDownload
     ''' <summary>
     ''' Copied once at first use; later g_DateNull changes aren't reflected.
     ''' </summary>
-    Private DateNull As Date = BelmeRen.mDeltek.g_DateNull
+    Private DateNull As Date = BelmeRen.mEvroren.g_DateNull
 
 End Module
 End Namespace
