@@ -247,9 +247,9 @@ WHERE C.PKClient = {0}) AS C"
     ''' each auto or home owner row uses its own key with NoClient, or 0 when NoClient is NULL.
     ''' </summary>
     Private Sub ConvertEmail()
-        Dim tableClientEmail As cEvrorenDataTable = G_DBConnection.GetDataTable("SELECT 0 AS FKProp, " & FaceType.AppliesToClient & " AS FaceType, C.`PKClient` AS FKClient,C.`Courriel` AS Email FROM Clients AS C WHERE TRIM(C.`Courriel`) <> '';", False)
-        Dim tableAutoEmail As cEvrorenDataTable = G_DBConnection.GetDataTable("SELECT AP.`PKAutoProp` AS FKProp, " & FaceType.AppliesToAuto & " AS FaceType, IFNULL(AP.NoClient,0) AS FKClient, AP.`Internet` AS Email FROM AutoProp AS AP WHERE TRIM(AP.`Internet`) <> '';", False)
-        Dim tableHabiEmail As cEvrorenDataTable = G_DBConnection.GetDataTable("SELECT HP.`PKHabiProp` AS FKProp, " & FaceType.AppliesToHabi & " AS FaceType, IFNULL(HP.NoClient,0) AS FKClient, HP.`Internet` AS Email FROM HabiProp AS HP WHERE TRIM(HP.`Internet`) <> '';", False)
+        Dim tableClientEmail As cEvrorenDataTable = G_DBConnection.GetDataTable("SELECT 0 AS FKProp, " & e_TypeFace.Aucun & " AS FaceType, C.`PKClient` AS FKClient,C.`Courriel` AS Email FROM Clients AS C WHERE TRIM(C.`Courriel`) <> '';", False)
+        Dim tableAutoEmail As cEvrorenDataTable = G_DBConnection.GetDataTable("SELECT AP.`PKAutoProp` AS FKProp, " & e_TypeFace.Auto & " AS FaceType, IFNULL(AP.NoClient,0) AS FKClient, AP.`Internet` AS Email FROM AutoProp AS AP WHERE TRIM(AP.`Internet`) <> '';", False)
+        Dim tableHabiEmail As cEvrorenDataTable = G_DBConnection.GetDataTable("SELECT HP.`PKHabiProp` AS FKProp, " & e_TypeFace.Habi & " AS FaceType, IFNULL(HP.NoClient,0) AS FKClient, HP.`Internet` AS Email FROM HabiProp AS HP WHERE TRIM(HP.`Internet`) <> '';", False)
 
         ' The three type keys are looked up by their English acronyms 'Oth', 'Per' and 'Off' in
         ' eMailType.

@@ -6,7 +6,7 @@ Partial Public Module Changement_1_09
         Dim Value As mEvroren.Routine
 
         Value = New mEvroren.Routine
-        Value.RoutineType = mEvroren.e_RoutineType.StoredProc
+        Value.RoutineType = e_RoutineType.StoredProc
         Value.RoutineVariables = "(pWhere TEXT, pOrder TEXT, pChamps TEXT, pGroup TEXT)"
         ' The procedure pastes pWhere, pGroup and pOrder verbatim after the FROM clause, so
         ' each must be a full clause with its own keyword, or an empty string. MySQL CONCAT

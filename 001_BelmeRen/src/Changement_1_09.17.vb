@@ -360,7 +360,7 @@ SUM(IF(O.NSF = 3, O.MontantBrut+MontantTaxe+IFNULL(O.Honoraire,0), 0)) + SUM(IF(
 
 #Region "1_9_113"
     Private Sub Changements_1_9_113()
-        ChangementZenmelia_1_9_113()
+        ChangementMaxime_1_9_113()
         ChangementStoredProc_1_9_113()
     End Sub
 

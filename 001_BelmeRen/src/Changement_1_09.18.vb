@@ -140,7 +140,7 @@ END"
 
     Private Sub Changements_1_9_125()
         ChangementDavid_1_9_125()
-        ChangementMaxime_1_9_125()
+        ChangementZenmelia_1_9_125()
     End Sub
 
     Private Sub ChangementDavid_1_9_125()

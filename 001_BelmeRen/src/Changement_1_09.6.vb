@@ -318,7 +318,7 @@ Partial Public Module Changement_1_09
 
     Private Sub Changements_1_9_21()
         ChangementMaxime_1_9_21()
-        ChangementKevin_1_9_21()
+        ChangementSeldador_1_9_21()
         ChangementDavid_1_9_21()
         ChangementStoredProc_1_9_21()
     End Sub

@@ -251,8 +251,8 @@ Partial Public Module Changement_1_09
     Private Sub Changements_1_9_24()
         ChangementZenmelia_1_9_24()
         ChangementStoredProc_1_9_24()
-        ChangementIxmelix_1_9_24()
-        ChangementSeldador_1_9_24()
+        ChangementDavid_1_9_24()
+        ChangementKevin_1_9_24()
     End Sub
 
     Private Sub ChangementZenmelia_1_9_24()

@@ -11,7 +11,7 @@ Partial Public Module Changement_1_09
         '---
         R = New mEvroren.Routine
         '---
-        R.RoutineType = mEvroren.e_RoutineType.StoredProc
+        R.RoutineType = e_RoutineType.StoredProc
         R.RoutineVariables = "(pWhere TEXT,pOrder TEXT,pChamps TEXT,pGroup TEXT)"
 
         R.RoutineDefinition = "BEGIN" & _
@@ -364,7 +364,7 @@ Partial Public Module Changement_1_09
         '---
         R = New mEvroren.Routine
         '---
-        R.RoutineType = mEvroren.e_RoutineType.StoredProc
+        R.RoutineType = e_RoutineType.StoredProc
         R.RoutineVariables = "(pWhere TEXT,pOrder TEXT,pChamps TEXT,pGroup TEXT)"
 
         R.RoutineDefinition = "BEGIN" & _

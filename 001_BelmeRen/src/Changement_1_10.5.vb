@@ -135,7 +135,7 @@ END"
     End Sub
 
     Private Sub Changement_1_10_51()
-        ChangementStoredProc_1_10_51()
+        ' Step absent from the sources, its work unknown: ChangementStoredProc_1_10_51()
         ChangementZenmelia_1_10_51()
     End Sub
 

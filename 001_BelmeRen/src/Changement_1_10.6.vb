@@ -2,6 +2,10 @@ Imports EvrorenFunctionControl
 
 Partial Public Module Changement_1_10
 
+    Private Sub Changement_1_10_60()
+        ChangementIxmelix_1_10_60()
+    End Sub
+
     ''' <summary>
     ''' Creates PoliceAvecSource by copying each PoliceEnVigueur row and appending a
     ''' source-reference column, so it starts from that report's definition as it stands when this

@@ -45,7 +45,7 @@ Partial Public Module Changement_1_10
         Changement_1_10_42() 'OK
         Changement_1_10_45() 'OK
         Changement_1_10_51()
-        Changement_1_10_54()
+        ' Step absent from the sources, its work unknown: Changement_1_10_54()
         Changement_1_10_60()
         Changement_1_10_63()
         Changement_1_10_67()

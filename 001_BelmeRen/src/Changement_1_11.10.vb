@@ -7,7 +7,7 @@ Partial Public Module Changement_1_11
     ' --------------- SP_V_FactureInfo ----------------
     lRoutine = Nothing
     lRoutine.ChangeTab = False
-    lRoutine.RoutineType = mEvroren.e_RoutineType.StoredProc
+    lRoutine.RoutineType = e_RoutineType.StoredProc
     lRoutine.RoutineVariables = "(pWhere TEXT, pOrder TEXT, pChamps TEXT, pGroup TEXT)"
     lRoutine.RoutineDefinition =
       "BEGIN" & vbCrLf &
@@ -195,7 +195,7 @@ Partial Public Module Changement_1_11
     ' --------------- SP_V_FactureInfo ----------------
     lRoutine = Nothing
     lRoutine.ChangeTab = False
-    lRoutine.RoutineType = mEvroren.e_RoutineType.StoredProc
+    lRoutine.RoutineType = e_RoutineType.StoredProc
     lRoutine.RoutineVariables = "(pWhere TEXT, pOrder TEXT, pChamps TEXT, pGroup TEXT)"
     lRoutine.RoutineDefinition =
       "BEGIN" & vbCrLf &
@@ -382,7 +382,7 @@ Partial Public Module Changement_1_11
     ' --------------- SP_V_ListEmplacementGestionMultimediaFicheClient ----------------
     lRoutine = Nothing
     lRoutine.ChangeTab = False
-    lRoutine.RoutineType = mEvroren.e_RoutineType.StoredProc
+    lRoutine.RoutineType = e_RoutineType.StoredProc
     lRoutine.RoutineVariables = "(pWhere TEXT)"
     lRoutine.RoutineDefinition =
       "BEGIN  " & vbCrLf &

@@ -4,7 +4,7 @@ Public Module Changement_1_11
     ''' keep that order when adding steps to either.
     ''' </summary>
     Private Sub Changement_1_11_43()
-        ChangementZenmelia_1_11_43()
+        ChangementMaxime_1_11_43()
         ChangementIxmelix_1_11_43()
     End Sub
 

@@ -300,7 +300,7 @@ COUNT(O.PKOperation) AS NbTrans", UpdateRapportCol.FooterSum)
     End Sub
 
     Private Sub Changement_1_11_59()
-        ChangementZenmelia_1_11_59()
+        ChangementMaxime_1_11_59()
     End Sub
 
 End Module

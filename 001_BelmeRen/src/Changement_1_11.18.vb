@@ -363,7 +363,7 @@ e.CodeUtil", UpdateRapportCol.SelectColumns)
     ''' </summary>
     Private Sub Changement_1_11_80()
 
-        ChangementZenmelia_1_11_80()
+        ChangementMaxime_1_11_80()
         ChangementIxmelix_1_11_80()
 
     End Sub

@@ -11,46 +11,46 @@ Partial Public Module Changement_1_11
         ' width and collation.
         mEvroren.G_DBConnection.AlterColumnToTable("HabiProp", "TAAlarmeVolDescr", "VARCHAR(30)", "ALTER TABLE `HabiProp` CHANGE `TAAlarmeVolDescr` `TAAlarmeVolDescr` VARCHAR(30) CHARSET utf8 COLLATE utf8_unicode_ci NULL, CHANGE `TAAlarmeFeuDescr` `TAAlarmeFeuDescr` VARCHAR(30) CHARSET utf8 COLLATE utf8_unicode_ci NULL;", False)
 
-        UpdateRapportTable.UpdateTable(ReportName:="HonParPol",
-                             Pattern:="Honorary by policy",
-                             colToUpdate:=UpdateRapportCol.DescEN)
+        UpdateRapportTable.UpdateTable(Ident:="HonParPol",
+                             NewTexte:="Honorary by policy",
+                             ColumnToUpdate:=UpdateRapportCol.DescEN)
 
         ' Titles and text descriptions are stored per language, so each of the four columns is
         ' updated separately.
-        UpdateRapportTable.UpdateTable(ReportName:="Activite",
-                                     Pattern:="Activitées",
-                                     colToUpdate:=UpdateRapportCol.DescFR)
-        UpdateRapportTable.UpdateTable(ReportName:="Activite",
-                             Pattern:="Activities",
-                             colToUpdate:=UpdateRapportCol.DescEN)
-        UpdateRapportTable.UpdateTable(ReportName:="Activite",
-                             Pattern:="Activitées",
-                             colToUpdate:=UpdateRapportCol.DescTxtFR)
-        UpdateRapportTable.UpdateTable(ReportName:="Activite",
-                             Pattern:="Activities",
-                             colToUpdate:=UpdateRapportCol.DescTxtEN)
+        UpdateRapportTable.UpdateTable(Ident:="Activite",
+                                     NewTexte:="Activitées",
+                                     ColumnToUpdate:=UpdateRapportCol.DescFR)
+        UpdateRapportTable.UpdateTable(Ident:="Activite",
+                             NewTexte:="Activities",
+                             ColumnToUpdate:=UpdateRapportCol.DescEN)
+        UpdateRapportTable.UpdateTable(Ident:="Activite",
+                             NewTexte:="Activitées",
+                             ColumnToUpdate:=UpdateRapportCol.DescTxtFR)
+        UpdateRapportTable.UpdateTable(Ident:="Activite",
+                             NewTexte:="Activities",
+                             ColumnToUpdate:=UpdateRapportCol.DescTxtEN)
 
         ' SommChronFour below gets the same query; {0} stays as a placeholder.
-        UpdateRapportTable.UpdateTable(ReportName:="SommaireChrono",
-                                       Pattern:="SELECT `FKPourEntity`,`PourEntityName`,`Solde`,`Solde90`,`Solde60`,`Solde30`,`SoldeCurrent`, 0 AS NeeToBeBold
+        UpdateRapportTable.UpdateTable(Ident:="SommaireChrono",
+                                       NewTexte:="SELECT `FKPourEntity`,`PourEntityName`,`Solde`,`Solde90`,`Solde60`,`Solde30`,`SoldeCurrent`, 0 AS NeeToBeBold
 FROM GLCar
 WHERE FKEmploye = {0}
 HAVING Solde <> 0",
-                                       colToUpdate:=UpdateRapportCol.FooterSum)
+                                       ColumnToUpdate:=UpdateRapportCol.FooterSum)
 
 
-        UpdateRapportTable.UpdateTable(ReportName:="SommChronFour",
-                                     Pattern:="SELECT `FKPourEntity`,`PourEntityName`,`Solde`,`Solde90`,`Solde60`,`Solde30`,`SoldeCurrent`, 0 AS NeeToBeBold
+        UpdateRapportTable.UpdateTable(Ident:="SommChronFour",
+                                     NewTexte:="SELECT `FKPourEntity`,`PourEntityName`,`Solde`,`Solde90`,`Solde60`,`Solde30`,`SoldeCurrent`, 0 AS NeeToBeBold
 FROM GLCar
 WHERE FKEmploye = {0}
 HAVING Solde <> 0",
-                                     colToUpdate:=UpdateRapportCol.FooterSum)
+                                     ColumnToUpdate:=UpdateRapportCol.FooterSum)
 
         ' This pattern has no SELECT at its start because it fills the Tables column. {0} and {1}
         ' appear in both halves of the UNION, so the detail rows are filtered the same way as the
         ' summary rows.
-        UpdateRapportTable.UpdateTable(ReportName:="JournalEncaissement",
-                             Pattern:="GLOperation AS GO 
+        UpdateRapportTable.UpdateTable(Ident:="JournalEncaissement",
+                             NewTexte:="GLOperation AS GO 
 JOIN GLTransaction AS GT
   ON GT.PKGLTransaction = GO.`FKGLTransaction`
 JOIN Employers AS E
@@ -71,7 +71,7 @@ JOIN GLOperation AS GO
   ON GO.FKGLTransaction = GT.PKGLTransaction  
 JOIN GLCode AS GC
   ON GC.PKGLCode = IF(GO.FKCodeSource = 0, GO.FKCodeDestination, GO.FKCodeSource)",
-                             colToUpdate:=UpdateRapportCol.Tables)
+                             ColumnToUpdate:=UpdateRapportCol.Tables)
 
         ' Textes lives in the shared EvrorenPublic schema, so its column is checked there
         ' directly rather than in the current database; the check lets this step run again without
@@ -82,7 +82,7 @@ JOIN GLCode AS GC
     End Sub
 
     Private Sub Changement_1_11_89()
-        ChangementMaxime_1_11_89()
+        ChangementZenmelia_1_11_89()
         ChangementDavid_1_11_89()
     End Sub
 

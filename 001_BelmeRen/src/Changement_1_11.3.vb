@@ -363,7 +363,7 @@ Partial Public Module Changement_1_11
         G_DBConnection.AlterColumnToTable("VersementsDetails", "Part", "decimal(8,5)", "alter table `VersementsDetails` change `Part` `Part` decimal(8,5) NULL ", False)
     End Sub
     Private Sub Changement_1_11_15()
-        ChangementMaxime_1_11_15()
+        ChangementZenmelia_1_11_15()
         ChangementStoredProc_1_11_15()
         ChangementDavid_1_11_15()
     End Sub

@@ -249,7 +249,7 @@ Partial Public Module Changement_1_12
     ''' routine does nothing else.
     ''' </summary>
     Private Sub Changement_1_12_73()
-        ChangementZenmelia_1_12_73()
+        ChangementMaxime_1_12_73()
         ChangementIxmelix_1_12_73()
     End Sub
 End Module

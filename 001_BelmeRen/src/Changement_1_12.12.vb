@@ -260,7 +260,7 @@ VALUES('ADD','UNITE','Unité','Unit',NULL,NULL,NULL,'A vérifier',NULL);")
 
     Private Sub changement_1_12_80()
 
-        ChangementZenmelia_1_12_80()
+        ChangementMaxime_1_12_80()
 
     End Sub
 

@@ -180,8 +180,8 @@ WHERE IFNULL(FKCodeDestination,0) <> 0
     ''' Maxime's changes run before David's.
     ''' </summary>
     Private Sub Changement_1_12_95()
-        ChangementMaxime_1_12_95()
-        ChangementDavid_1_12_95()
+        ChangementZenmelia_1_12_95()
+        ChangementIxmelix_1_12_95()
     End Sub
 
 End Module

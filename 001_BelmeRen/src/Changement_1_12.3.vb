@@ -461,7 +461,7 @@ Partial Public Module Changement_1_12
 
     Private Sub Changement_1_12_30()
         Call ChangementMaxime_1_12_30()
-        Call ChangementDavid_1_12_30()
+        Call ChangementIxmelix_1_12_30()
     End Sub
 
 

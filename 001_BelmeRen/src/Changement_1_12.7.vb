@@ -116,8 +116,8 @@ Partial Public Module Changement_1_12
     ''' </summary>
     Private Sub Changement_1_12_57()
 
-        ChangementMaxime_1_12_57()
-        ChangementDavid_1_12_57()
+        ChangementZenmelia_1_12_57()
+        ChangementIxmelix_1_12_57()
 
 
     End Sub

@@ -362,8 +362,8 @@ WHERE ident LIKE '%bordereauEmetteur%'; ")
     ''' Runs the two 1.13.31 steps in this fixed order.
     ''' </summary>
     Private Sub Changement_1_13_31()
-        ChangementMaxime_1_13_31()
-        ChangementDavid_1_13_31()
+        ChangementZenmelia_1_13_31()
+        ChangementIxmelix_1_13_31()
     End Sub
 
 End Module

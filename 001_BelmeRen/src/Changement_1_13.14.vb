@@ -232,8 +232,8 @@ JOIN Licences AS L", UpdateRapportCol.Tables)
 #Region "1.13.37"
 
   Private Sub Changement_1_13_37()
-    ChangementZenmelia_1_13_37()
-    ChangementIxmelix_1_13_37()
+    ChangementMaxime_1_13_37()
+    ChangementDavid_1_13_37()
   End Sub
 
 #End Region

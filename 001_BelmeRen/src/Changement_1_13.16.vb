@@ -49,8 +49,8 @@ VALUES
   ''' </summary>
   Private Sub Changement_1_13_48()
 
-    ChangementMaxime_1_13_48()
-    ChangementDavid_1_13_48()
+    ChangementZenmelia_1_13_48()
+    ChangementIxmelix_1_13_48()
 
   End Sub
 

@@ -83,7 +83,7 @@ E.CodeUtil,CONCAT(E.Prenom,' ',E.Nom) AS E_Nom,
     Private Sub Changement_1_13_56()
         ' Zenmelia changes run before Ixmelix changes.
         ChangementZenmelia_1_13_1_56()
-        ChangementIxmelix_1_13_56()
+        ChangementDavid_1_13_56()
     End Sub
 
 End Module

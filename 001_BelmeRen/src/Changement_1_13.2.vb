@@ -329,8 +329,8 @@ CP.NoteInfoSup", UpdateRapportCol.SelectColumns)
    ''' Runs the 1.13.5 steps in the order listed.
    ''' </summary>
    Private Sub Changement_1_13_5()
-      ChangementMaxime_1_13_5()
-      ChangementDavid_1_13_5()
+      ChangementZenmelia_1_13_5()
+      ChangementIxmelix_1_13_5()
    End Sub
 
 End Module

@@ -255,7 +255,7 @@ insert into `TacheListOrderBy` (`DisplayFR`, `DisplayEN`, `OrderBy`) values('Ord
     End Sub
 
     Private Sub Changement_1_13_70()
-        ChangementMaxime_1_13_70()
+        ChangementZenmelia_1_13_70()
     End Sub
 
 End Module

@@ -107,7 +107,7 @@ Partial Public Module Changement_1_13
     ''' </summary>
     Private Sub Changement_1_13_9()
         ChangementZenmelia_1_13_9()
-        ChangementIxmelix_1_13_9()
+        ChangementDavid_1_13_9()
     End Sub
 
 #End Region

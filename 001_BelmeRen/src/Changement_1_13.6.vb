@@ -121,7 +121,7 @@ WHERE M.FkSuccursale = {0};"
     Private Sub Changement_1_13_17()
         ChangementMaxime_1_13_17()
 
-        ChangementDavid_1_13_17()
+        ChangementIxmelix_1_13_17()
     End Sub
 
 #End Region

@@ -257,7 +257,7 @@ vbTab & vbTab & vbTab & vbTab & "    ON `Sa_Cli`.`Code` = `C`.`CodeSalut`" & vbN
 
         ' The definition above is stored under this procedure name, which must stay the same for
         ' callers of SP_V_DetailsPolicesAvecAssure.
-        mEvroren.AddToDictio("SP_V_DetailsPolicesAvecAssure", cRoutine)
+        AddToDictio("SP_V_DetailsPolicesAvecAssure", cRoutine)
 
 
         ' Each report key gets four texts: the short description and the longer text, each in

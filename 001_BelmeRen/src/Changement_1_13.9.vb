@@ -11,7 +11,7 @@ Partial Public Module Changement_1_13
         ChangementMaxime_1_13_19()
 
         ' Never reached if the first group throws.
-        ChangementDavid_1_13_19()
+        ChangementIxmelix_1_13_19()
 
     End Sub
 

@@ -38,7 +38,7 @@ Partial Public Module Changement_1_13
 #Region "1.13000 à 1.14000"
     Private Sub Changement_1_13_1()
         ChangementZenmelia_1_13_1()
-        ChangementIxmelix_1_13_1()
+        ChangementDavid_1_13_1()
     End Sub
     Private Sub ChangementZenmelia_1_13_1()
         Dim req As String

@@ -413,7 +413,7 @@ SUM(LCSC.DebitCredit*((O.FDMontant))) AS FD,
 '' as Prod_Nom,	  
 '' as LCSC_DescFR,	  
 '' as LCSC_DescEN, 
-SUM(ifnull(FDI.Interet,0)) as Interet", "SP_V_OperationDetailInteret", UpdateRapportCol.FooterSum)
+SUM(ifnull(FDI.Interet,0)) as Interet", UpdateRapportCol.FooterSum)
 
         ' Adding the column with DEFAULT 0 fills existing RapportConfig rows with 0, so the
         ' month-end Excel output stays off until a row is set to 1. Per the column comment, 1

@@ -75,7 +75,7 @@ Partial Public Module Changement_1_14
     End Sub
 
     Private Sub Changement_1_14_10()
-        ChangementZenmelia_1_14_10()
+        ChangementMaxime_1_14_10()
         ChangementIxmelix_1_14_10()
 
     End Sub

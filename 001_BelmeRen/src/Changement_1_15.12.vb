@@ -232,8 +232,8 @@ WHERE FSP.B2B2CNoTel IS NULL;")
     ''' Zenmelia runs before Ixmelix, and SubUpdate is written only after both return.
     ''' </summary>
     Private Sub Changement_1_15_40()
-        ChangementZenmelia_1_15_40()
-        ChangementIxmelix_1_15_40()
+        ChangementMaxime_1_15_40()
+        ChangementDavid_1_15_40()
         G_DBConnection.ExecuteNonQueryDistant("UPDATE Licences SET SubUpdate = 45;")
     End Sub
 #End Region

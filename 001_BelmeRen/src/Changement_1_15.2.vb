@@ -202,7 +202,7 @@ Partial Public Module Changement_1_15
     ''' has no WHERE and sets every Licences row.
     ''' </summary>
     Private Sub Changement_1_15_10()
-        ChangementZenmelia_1_15_10()
+        ChangementMaxime_1_15_10()
         ChangementIxmelix_1_15_10()
         G_DBConnection.ExecuteNonQueryDistant("UPDATE Licences SET SubUpdate = 18;")
     End Sub

@@ -35,7 +35,7 @@ Partial Public Module Changement_1_15
     ''' This step records SubUpdate 85.
     ''' </summary>
     Private Sub Changement_1_15_80()
-        ChangementZenmelia_1_15_80()
+        ChangementMaxime_1_15_80()
         ChangementIxmelix_1_15_80()
 
         ''''' Tjrs a la fin '''''

@@ -154,7 +154,7 @@ Partial Public Module Changement_1_15
     ''' Marker 20 is written only after both steps return.
     ''' </summary>
     Private Sub Changement_1_15_18()
-        ChangementMaxime_1_15_18()
+        ChangementZenmelia_1_15_18()
         ChangementDavid_1_15_18()
         mEvroren.G_DBConnection.ExecuteNonQueryDistant("UPDATE Licences SET SubUpdate = 20;")
     End Sub

@@ -135,7 +135,7 @@ Partial Public Module Changement_1_15
     ''' level follows the applied changes.
     ''' </summary>
     Private Sub Changement_1_15_25()
-        ChangementZenmelia_1_15_25()
+        ChangementMaxime_1_15_25()
         ChangementIxmelix_1_15_25()
 
         G_DBConnection.ExecuteNonQueryDistant("UPDATE Licences SET SubUpdate = 30;")

@@ -314,7 +314,7 @@ Partial Public Module Changement_1_15
 
         ' Registration name for the procedure built above.
         NameStoredProc = "SP_V_BordereauCombineComm"
-        Changement_1_15.AddToDictio(NameStoredProc, pRoutine)
+        AddToDictio(NameStoredProc, pRoutine)
 
         ' Here NameStoredProc holds the report Ident and the Default variable holds the value.
         NameStoredProc = "BorderoEmtCombineCom"
@@ -597,7 +597,7 @@ Partial Public Module Changement_1_15
             "END"
         ' Registration name for the location details procedure.
         NameStoredProc = "SP_V_DetailsEmplacement"
-        Changement_1_15.AddToDictio(NameStoredProc, pRoutine)
+        AddToDictio(NameStoredProc, pRoutine)
     End Sub
 
 End Module

@@ -7,9 +7,9 @@ Partial Public Module Changement_1_15
 
     Private Sub Changement_1_15_30()
 
-        ChangementMaxime_1_15_30()
+        ChangementZenmelia_1_15_30()
 
-        ChangementDavid_1_15_30()
+        ChangementIxmelix_1_15_30()
 
 
         ' Runs only after both change routines return, so a throw leaves SubUpdate unchanged.

@@ -315,7 +315,7 @@ Partial Public Module Changement_1_15
     End Sub
 
     Private Sub changement_1_15_07()
-        ChangementMaxime_1_15_07()
+        ChangementZenmelia_1_15_07()
         ChangementDavid_1_15_07()
 
         ' Storing 10 makes a resumed run skip this step; an interruption before it reruns both

@@ -215,8 +215,8 @@ END"
 
 #Region "1.16.10"
     Private Sub changement_1_16_10()
-        changementZenmelia_1_16_10()
-        ChangementIxmelix_1_16_10()
+        ChangementMaxime_1_16_10()
+        ' Step absent from the sources, its work unknown: ChangementIxmelix_1_16_10()
         mEvroren.G_DBConnection.ExecuteNonQueryDistant("UPDATE Licences SET SubUpdate = 25;")
     End Sub
 

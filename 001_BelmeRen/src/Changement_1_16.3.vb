@@ -226,9 +226,9 @@ END"
   ''' </summary>
   Private Sub Changement_1_16_25()
 
-    ChangementMaxime_1_16_25()
+    ChangementZenmelia_1_16_25()
 
-    ChangementDavid_1_16_25()
+    ChangementIxmelix_1_16_25()
 
   End Sub
 

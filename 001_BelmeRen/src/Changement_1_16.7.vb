@@ -254,7 +254,7 @@ vbTab & "EXECUTE stmt; " & vbCrLf &
     ''' </summary>
     Private Sub changement_1_16_70()
 
-        ChangementZenmelia_1_16_70()
+        ChangementMaxime_1_16_70()
         ChangementIxmelix_1_16_70()
 
     End Sub

@@ -13,7 +13,7 @@ Partial Public Module Changement_1_16
 #Region "1.16.80"
     Private Sub changement_1_16_80()
         ' Maxime's steps run before David's.
-        ChangementMaxime_1_16_80()
+        ChangementZenmelia_1_16_80()
         ChangementDavid_1_16_80()
     End Sub
 #End Region

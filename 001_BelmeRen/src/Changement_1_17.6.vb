@@ -6,10 +6,10 @@ Partial Module Changement_1_17
     Private Sub Changement_1_17_40()
 
 		'Ajout de code
-		ChangementDavid_1_17_40()
+		ChangementIxmelix_1_17_40()
 
 		'Ajout de code
-		ChangementMaxime_1_17_40()
+		ChangementZenmelia_1_17_40()
 
 	End Sub
 End Module

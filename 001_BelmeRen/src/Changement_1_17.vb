@@ -250,7 +250,7 @@ AOS.DescFR AS AddiOrStand", UpdateRapportCol.SelectColumns)
 #Region "1.17.10"
 
     Private Sub Changement_1_17_10()
-        Call ChangementIxmelix_1_17_10()
+        ' Step absent from the sources, its work unknown: ChangementIxmelix_1_17_10()
         Call ChangementZenmelia_1_17_10()
         ' The marker is written only after both parts finish, so an interruption repeats all of
         ' step 10.

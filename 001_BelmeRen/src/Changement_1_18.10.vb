@@ -289,7 +289,7 @@ VALUES('Employés','Employees','btEmployer',1),
     ''' David's step runs before Maxime's.
     ''' </summary>
     Private Sub Changement_1_18_50()
-        ChangementDavid_1_18_50()
+        ' Step absent from the sources, its work unknown: ChangementDavid_1_18_50()
         ChangementMaxime_1_18_50()
     End Sub
 

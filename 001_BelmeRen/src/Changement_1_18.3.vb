@@ -294,7 +294,7 @@ Partial Module Changement_1_18
     ''' </summary>
     Private Sub Changement_1_18_10()
 
-        ChangementDavid_1_18_10()
+        ChangementIxmelix_1_18_10()
         ChangementMaxime_1_18_10()
         ' The level is written only after both change sets return. If either one throws, this line
         ' is not reached and SubUpdate keeps its previous value.

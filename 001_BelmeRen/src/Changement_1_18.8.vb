@@ -28,7 +28,7 @@ VALUES ('Aucun', 'None');", "0", "DATABASE()")
 #Region "Update"
 
     Private Sub Changement_1_18_40()
-        ChangementDavid_1_18_40()
+        ChangementIxmelix_1_18_40()
         ChangementMaxime_1_18_40()
 
         ' Runs after both routines return, so the new update level is recorded last.

@@ -52,7 +52,7 @@ Partial Module Changement_1_18
 
 	Private Sub Changement_1_18_01()
 		ChangementMaxime_1_18_01()
-		ChangementDavid_1_18_01()
+		ChangementIxmelix_1_18_01()
 
 		' Recording progress lets a later run resume from here.
 		mEvroren.G_DBConnection.ExecuteNonQueryDistant("UPDATE Licences SET SubUpdate = 1;")

@@ -66,7 +66,7 @@ Partial Module Changement_1_19
     Private Sub Changement_1_19_01()
 
         ChangementIxmelix_1_19_01()
-        ChangementZenmelia_1_19_01()
+        ChangementMaxime_1_19_01()
         ' Records level 20 so a later start skips step 01.
         mEvroren.G_DBConnection.ExecuteNonQueryDistant("UPDATE Licences SET SubUpdate = 20;")
     End Sub
