@@ -1,0 +1,129 @@
+''' <summary>
+''' One database loaded from the 1.09 schema and brought up by ChangementBDAll and UpdateSMS, once per
+''' test run. The settings use "localhost;port=3308": ChangementBDAll skips the upgrade when CurrentIP
+''' holds the tunnel marker "127.0.0.1;port=".
+''' </summary>
+Public Class UpgradedDb
+    Public Const Name As String = "t_chg_upgrade"
+    Public Const Direct As String = "localhost;port=3308"
+
+    Public Sub New()
+        SchemaDb.Create(Name)
+        Use()
+        mEvroren.g_Licence.LoadLicence(1)
+        ChangementBD.ChangementBDAll()
+        ChangementBD.UpdateSMS()
+    End Sub
+
+    ''' <summary>Points the settings and the global connection at this database again.</summary>
+    Public Sub Use()
+        mEvroren.g_Settings("CurrentIP") = Direct
+        mEvroren.g_Settings("CurrentDBName") = Name
+        mEvroren.G_DBConnection = New cConnectDatabase(Direct, TestDb.User, TestDb.Password, Name, False, 3308)
+    End Sub
+
+    ''' <summary>Every column (type, default, null) and every routine body of the database, one per line.</summary>
+    Public Function Snapshot() As String
+        Dim Lines As New List(Of String)
+        For Each r As DataRow In mEvroren.G_DBConnection.GetDataTable("SELECT CONCAT_WS('|', TABLE_NAME, COLUMN_NAME, COLUMN_TYPE, IFNULL(COLUMN_DEFAULT, '~'), IS_NULLABLE) FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = DATABASE() ORDER BY 1").Rows
+            Lines.Add(r(0).ToString)
+        Next
+        For Each r As DataRow In mEvroren.G_DBConnection.GetDataTable("SELECT CONCAT_WS('|', ROUTINE_NAME, ROUTINE_DEFINITION) FROM INFORMATION_SCHEMA.ROUTINES WHERE ROUTINE_SCHEMA = DATABASE() ORDER BY ROUTINE_NAME").Rows
+            Lines.Add(r(0).ToString)
+        Next
+        Return String.Join(vbLf, Lines)
+    End Function
+
+    Public Function Scalar(ByVal sSql As String) As Object
+        Return mEvroren.G_DBConnection.GetDataScalar(sSql)
+    End Function
+End Class
+
+''' <summary>B2: the database upgrade from 1.09 and its schema helpers.</summary>
+Public Class UpgradeTests
+    Implements IClassFixture(Of UpgradedDb)
+
+    Private ReadOnly Db As UpgradedDb
+
+    Public Sub New(ByVal Db As UpgradedDb)
+        Me.Db = Db
+        Db.Use()
+    End Sub
+
+    <Fact>
+    Public Sub B2_UpgradeBringsFreshDatabaseUp()
+        ' Tables from 1.10, 1.17, 1.19 and the SMS changes; columns from 1.15 and 1.19; routines from
+        ' 1.10, 1.19 and the SMS changes, created with the Licences definer.
+        For Each Table In {"DistributionVolume", "DroitUserRapport", "TAF", "SMSConvo", "ClientChangementAdresseFuture"}
+            Assert.Equal(1L, Db.Scalar("SELECT COUNT(*) FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_SCHEMA = DATABASE() AND TABLE_NAME = '" & Table & "'"))
+        Next
+        Assert.Equal(3L, Db.Scalar("SELECT COUNT(*) FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = DATABASE() AND (TABLE_NAME, COLUMN_NAME) IN (('eDocs','Concilier'), ('Licences','SubUpdate'), ('ConciliationTableLog','UserCompleted'))"))
+        Assert.Equal(4L, Db.Scalar("SELECT COUNT(*) FROM INFORMATION_SCHEMA.ROUTINES WHERE ROUTINE_SCHEMA = DATABASE() AND DEFINER LIKE 'evroren@%' AND ROUTINE_NAME IN ('SP_V_InfoChequeGL', 'SP_WebAssurerDetailInfo', 'SP_V_SimpleSearch', 'SP_V_SMSAsigned')"))
+        ' 1.18 is the last module that writes FinishedUpdateFor (1.19 never does).
+        Assert.Equal(1.18D, CDec(Db.Scalar("SELECT FinishedUpdateFor FROM Licences")))
+    End Sub
+
+    <Fact>
+    Public Sub B2_SecondRunLeavesSchemaAsItWas()
+        Dim Before = Db.Snapshot()
+        ChangementBD.ChangementBDAll()
+        ChangementBD.UpdateSMS()
+        Assert.Equal(Before, Db.Snapshot())
+    End Sub
+
+    <Fact>
+    Public Sub B2_DueAddressChangeAppliedToClientAndCoClients()
+        Dim cn = mEvroren.G_DBConnection
+        Dim Old As New Dictionary(Of String, String) From {{"FKFicheClient", "900"}, {"Rue", "1 rue Ancienne"}, {"App", "3"}, {"Ville", "Québec"}, {"Province", "QC"}, {"CodePostal", "G1A 1A1"}}
+        Old("FKRelIndividu") = "1" : Old("SameAsPrinc") = "0"
+        Dim Princ = cn.Insert("Clients", Old)
+        Old("FKRelIndividu") = "2" : Old("SameAsPrinc") = "1"
+        Dim CoClient = cn.Insert("Clients", Old)
+        Old("FKFicheClient") = "901" : Old("FKRelIndividu") = "1" : Old("SameAsPrinc") = "0"
+        Dim Other = cn.Insert("Clients", Old)
+        Dim Change = cn.Insert("ClientChangementAdresseFuture", New Dictionary(Of String, String) From {
+            {"FKClient", Princ}, {"Rue", "2 rue Nouvelle"}, {"App", ""}, {"Ville", "Lévis"}, {"Province", "QC"}, {"CodePostal", "G6V 1A1"},
+            {"DateChangement", Today.AddDays(-1).ToString("yyyy-MM-dd")}, {"Statut", "ToChange"}})
+
+        ChangementBD.ChangementBDAll()
+
+        Assert.Equal("2 rue Nouvelle|Lévis|G6V 1A1", Db.Scalar("SELECT CONCAT_WS('|', Rue, Ville, CodePostal) FROM Clients WHERE PKClient = " & Princ))
+        Assert.Equal("2 rue Nouvelle|Lévis|G6V 1A1", Db.Scalar("SELECT CONCAT_WS('|', Rue, Ville, CodePostal) FROM Clients WHERE PKClient = " & CoClient))
+        Assert.Equal("1 rue Ancienne", Db.Scalar("SELECT Rue FROM Clients WHERE PKClient = " & Other))
+        Assert.Equal(Princ & "," & CoClient, Db.Scalar("SELECT GROUP_CONCAT(FKClient ORDER BY FKClient) FROM ClientOldAdress WHERE Rue = '1 rue Ancienne' AND App = '3' AND FKClientChangementAdresseFuture = " & Change))
+        Assert.Equal("Applied|1", Db.Scalar("SELECT CONCAT_WS('|', Statut, FKEmployerModif) FROM ClientChangementAdresseFuture WHERE PKClientChangementAdresseFuture = " & Change))
+    End Sub
+
+    <Fact>
+    Public Sub B2_AddColumnAndCreateTableRunOnlyOnce()
+        Dim cn = SchemaDb.Create("t_chg_helpers")
+        mEvroren.G_DBConnection = cn
+        Assert.True(cn.CreateTableWhitSql("Essai", "CREATE TABLE Essai (PKEssai INT AUTO_INCREMENT PRIMARY KEY)"))
+        Assert.False(cn.CreateTableWhitSql("Essai", "CREATE TABLE Autre (PKAutre INT)"))
+        cn.ExecuteNonQueryDistant("INSERT INTO Versions (Nom, `Version`) VALUES ('Essai', '1')")
+
+        cn.AddColumnToTable("Essai", "Nom", "ALTER TABLE Essai ADD COLUMN Nom VARCHAR(50)")
+        cn.AddColumnToTable("Essai", "Nom", "ALTER TABLE Essai ADD COLUMN Nom2 VARCHAR(50)")
+
+        Assert.Equal("PKEssai,Nom", cn.GetDataScalar("SELECT GROUP_CONCAT(COLUMN_NAME ORDER BY ORDINAL_POSITION) FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = DATABASE() AND TABLE_NAME IN ('Essai', 'Autre')"))
+        Assert.Equal("11", cn.GetDataScalar("SELECT `Version` FROM Versions WHERE Nom = 'Essai'"))
+    End Sub
+
+    <Fact>
+    Public Sub B2_GenerateRoutineDictioCreatesThenReplaces()
+        Dim cn = SchemaDb.Create("t_chg_routines")
+        mEvroren.G_DBConnection = cn
+        Dim r As mEvroren.Routine
+        r.RoutineType = e_RoutineType.Fonction
+        r.RoutineVariables = "(a INT) RETURNS INT"
+        r.RoutineDefinition = "BEGIN RETURN a + 1; END"
+        Dim Dictio As New Dictionary(Of String, mEvroren.Routine) From {{"fctEssai", r}}
+        cn.GenerateRoutineDictio(Dictio)
+        Assert.Equal("2|evroren@%", cn.GetDataScalar("SELECT CONCAT_WS('|', fctEssai(1), (SELECT DEFINER FROM INFORMATION_SCHEMA.ROUTINES WHERE ROUTINE_SCHEMA = DATABASE() AND ROUTINE_NAME = 'fctEssai'))"))
+
+        r.RoutineDefinition = "BEGIN RETURN a + 2; END"
+        Dictio("fctEssai") = r
+        cn.GenerateRoutineDictio(Dictio)
+        Assert.Equal(3L, cn.GetDataScalar("SELECT fctEssai(1)"))
+    End Sub
+End Class
