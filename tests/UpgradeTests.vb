@@ -6,6 +6,8 @@
 Public Class UpgradedDb
     Public Const Name As String = "t_chg_upgrade"
     Public Const Direct As String = "localhost;port=3308"
+    ''' <summary>The schema right after the first run.</summary>
+    Public ReadOnly FirstRun As String
 
     Public Sub New()
         SchemaDb.Create(Name)
@@ -13,6 +15,7 @@ Public Class UpgradedDb
         mEvroren.g_Licence.LoadLicence(1)
         ChangementBD.ChangementBDAll()
         ChangementBD.UpdateSMS()
+        FirstRun = Snapshot()
     End Sub
 
     ''' <summary>Points the settings and the global connection at this database again.</summary>
@@ -22,13 +25,13 @@ Public Class UpgradedDb
         mEvroren.G_DBConnection = New cConnectDatabase(Direct, TestDb.User, TestDb.Password, Name, False, 3308)
     End Sub
 
-    ''' <summary>Every column (type, default, null) and every routine body of the database, one per line.</summary>
+    ''' <summary>Every column (type, default, null) and every routine (definer, body) of the database, one per line.</summary>
     Public Function Snapshot() As String
         Dim Lines As New List(Of String)
         For Each r As DataRow In mEvroren.G_DBConnection.GetDataTable("SELECT CONCAT_WS('|', TABLE_NAME, COLUMN_NAME, COLUMN_TYPE, IFNULL(COLUMN_DEFAULT, '~'), IS_NULLABLE) FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = DATABASE() ORDER BY 1").Rows
             Lines.Add(r(0).ToString)
         Next
-        For Each r As DataRow In mEvroren.G_DBConnection.GetDataTable("SELECT CONCAT_WS('|', ROUTINE_NAME, ROUTINE_DEFINITION) FROM INFORMATION_SCHEMA.ROUTINES WHERE ROUTINE_SCHEMA = DATABASE() ORDER BY ROUTINE_NAME").Rows
+        For Each r As DataRow In mEvroren.G_DBConnection.GetDataTable("SELECT CONCAT_WS('|', ROUTINE_NAME, DEFINER, ROUTINE_DEFINITION) FROM INFORMATION_SCHEMA.ROUTINES WHERE ROUTINE_SCHEMA = DATABASE() ORDER BY ROUTINE_NAME").Rows
             Lines.Add(r(0).ToString)
         Next
         Return String.Join(vbLf, Lines)
@@ -58,17 +61,16 @@ Public Class UpgradeTests
             Assert.Equal(1L, Db.Scalar("SELECT COUNT(*) FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_SCHEMA = DATABASE() AND TABLE_NAME = '" & Table & "'"))
         Next
         Assert.Equal(3L, Db.Scalar("SELECT COUNT(*) FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = DATABASE() AND (TABLE_NAME, COLUMN_NAME) IN (('eDocs','Concilier'), ('Licences','SubUpdate'), ('ConciliationTableLog','UserCompleted'))"))
-        Assert.Equal(4L, Db.Scalar("SELECT COUNT(*) FROM INFORMATION_SCHEMA.ROUTINES WHERE ROUTINE_SCHEMA = DATABASE() AND DEFINER LIKE 'evroren@%' AND ROUTINE_NAME IN ('SP_V_InfoChequeGL', 'SP_WebAssurerDetailInfo', 'SP_V_SimpleSearch', 'SP_V_SMSAsigned')"))
+        Assert.Equal(4L, Db.Scalar("SELECT COUNT(*) FROM INFORMATION_SCHEMA.ROUTINES WHERE ROUTINE_SCHEMA = DATABASE() AND DEFINER = 'evroren@%' AND ROUTINE_NAME IN ('SP_V_InfoChequeGL', 'SP_WebAssurerDetailInfo', 'SP_V_SimpleSearch', 'SP_V_SMSAsigned')"))
         ' 1.18 is the last module that writes FinishedUpdateFor (1.19 never does).
         Assert.Equal(1.18D, CDec(Db.Scalar("SELECT FinishedUpdateFor FROM Licences")))
     End Sub
 
     <Fact>
     Public Sub B2_SecondRunLeavesSchemaAsItWas()
-        Dim Before = Db.Snapshot()
         ChangementBD.ChangementBDAll()
         ChangementBD.UpdateSMS()
-        Assert.Equal(Before, Db.Snapshot())
+        Assert.Equal(Db.FirstRun, Db.Snapshot())
     End Sub
 
     <Fact>

@@ -75,11 +75,11 @@ Public Module ChangementBD
 
     Private Sub VerifyDefiner()
         ' An empty ConnectionName skips the fix. Otherwise every routine of the current database
-        ' gets a definer made of that name with an empty host part, and rows that already match
+        ' gets the definer GenerateRoutineDictio gives (that name at host %), and rows that already match
         ' are left alone.
         Dim USER_MYSQL_DOMAINE As String = G_DBConnection.GetDataScalar("SELECT ConnectionName FROM Licences LIMIT 1;", "").ToString()
         If Not USER_MYSQL_DOMAINE.IsNullOrEmpty() Then
-            Dim QryUpDefine As String = "UPDATE `mysql`.`proc` p SET DEFINER = '{0}@' WHERE DEFINER <> '{0}@' AND db = '{1}';"
+            Dim QryUpDefine As String = "UPDATE `mysql`.`proc` p SET DEFINER = '{0}@%' WHERE DEFINER <> '{0}@%' AND db = '{1}';"
             G_DBConnection.ExecuteNonQueryDistant(String.Format(QryUpDefine, USER_MYSQL_DOMAINE, g_Settings("CurrentDBName")))
         End If
 

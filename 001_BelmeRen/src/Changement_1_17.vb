@@ -254,7 +254,7 @@ AOS.DescFR AS AddiOrStand", UpdateRapportCol.SelectColumns)
         Call ChangementZenmelia_1_17_10()
         ' The marker is written only after both parts finish, so an interruption repeats all of
         ' step 10.
-        G_DBConnection.ExecuteNonQueryDistant("UPDATE Licences SET SubUpdate = 10;")
+        G_DBConnection.ExecuteNonQueryDistant("UPDATE Licences SET SubUpdate = 11;")
     End Sub
 
 #End Region

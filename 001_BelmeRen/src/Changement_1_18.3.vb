@@ -298,7 +298,7 @@ Partial Module Changement_1_18
         ChangementMaxime_1_18_10()
         ' The level is written only after both change sets return. If either one throws, this line
         ' is not reached and SubUpdate keeps its previous value.
-        G_DBConnection.ExecuteNonQueryDistant("UPDATE Licences SET SubUpdate = 10;")
+        G_DBConnection.ExecuteNonQueryDistant("UPDATE Licences SET SubUpdate = 11;")
 
     End Sub
 

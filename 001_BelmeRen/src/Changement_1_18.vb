@@ -55,7 +55,7 @@ Partial Module Changement_1_18
 		ChangementIxmelix_1_18_01()
 
 		' Recording progress lets a later run resume from here.
-		mEvroren.G_DBConnection.ExecuteNonQueryDistant("UPDATE Licences SET SubUpdate = 1;")
+		mEvroren.G_DBConnection.ExecuteNonQueryDistant("UPDATE Licences SET SubUpdate = 2;")
 	End Sub
 
 End Module
