@@ -15,7 +15,7 @@ prepare_db() {
     my $db < 001_BelmeRen/src/Schema_1_09.sql
   fi
   mkdir -p .run/Evroren
-  printf 'CurrentIP=127.0.0.1;port=3308\nCurrentDBName=%s\nCurrentDBUserName=evroren\nCurrentDBUserPass=evroren\n' $db > .run/Evroren/Settings.ini
+  printf 'CurrentIP=localhost;port=3308\nCurrentDBName=%s\nCurrentDBUserName=evroren\nCurrentDBUserPass=evroren\n' $db > .run/Evroren/Settings.ini
 }
 case $part in
   002) dotnet build 002_IniVerifierUpdater/src/IniVerifierUpdater.vbproj -v q -nologo >/dev/null

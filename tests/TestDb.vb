@@ -5,7 +5,7 @@ Imports MySql.Data.MySqlClient
 ''' Each test takes a fresh database of its own through Create.
 ''' </summary>
 Public Module TestDb
-    Public Const Host As String = "127.0.0.1;port=3308"
+    Public Const Host As String = "localhost;port=3308"
     Public Const User As String = "evroren"
     Public Const Password As String = "evroren"
 
