@@ -1,7 +1,8 @@
 #!/usr/bin/env bash
 # Starts one program under Mono and Xvfb on this machine's MariaDB (bash .ci/db-start first):
 #   bash start.sh 002            IniVerifierUpdater
-# It builds the program, makes its database from the 1.09 schema when missing, and writes the
+# It builds the program, makes its database when missing (the 1.09 schema, brought to 1.19 by the
+# upgrade), and writes the
 # settings file (XDG_CONFIG_HOME=$PWD/.run) pointing at it.
 set -eu
 cd "$(dirname "$0")"
@@ -13,9 +14,14 @@ prepare_db() {
   if ! my -e "USE $db" 2>/dev/null; then
     my -e "CREATE DATABASE $db"
     my $db < 001_BelmeRen/src/Schema_1_09.sql
+    fresh=1
   fi
   mkdir -p .run/Evroren
   printf 'CurrentIP=localhost;port=3308\nCurrentDBName=%s\nCurrentDBUserName=evroren\nCurrentDBUserPass=evroren\n' $db > .run/Evroren/Settings.ini
+  if [ -n "${fresh:-}" ]; then  # 1.09 to 1.19 through ChangementBD, as the library's example does
+    dotnet build 001_BelmeRen/example/Example.vbproj -v q -nologo >/dev/null
+    mono 001_BelmeRen/example/bin/Debug/net48/Example.exe .run/Evroren/Settings.ini
+  fi
 }
 case $part in
   002) dotnet build 002_IniVerifierUpdater/src/IniVerifierUpdater.vbproj -v q -nologo >/dev/null
