@@ -1,4 +1,6 @@
+Imports DocumentFormat.OpenXml
 Imports DocumentFormat.OpenXml.Packaging
+Imports DocumentFormat.OpenXml.Wordprocessing
 
 ''' <summary>
 ''' The .docx twin of FusionODT: merge fields in a Word document.
@@ -12,7 +14,7 @@ Public Class FusionDocxs
 "FROM EvrorenPublic.`ColumnDisplayName` AS DC " &
 "LEFT JOIN (SELECT PKEmployer AS Nb FROM Employers ORDER BY PKEmployer LIMIT 8) AS TP ON DC.ChampName LIKE '%#@%' " &
 "WHERE ChampName LIKE '@%';", False)
-        Dim texte As New Text.StringBuilder
+        Dim texte As New System.Text.StringBuilder
         Using document = WordprocessingDocument.Open(fileStream, False)
             Dim main = document.MainDocumentPart
             texte.Append(main.Document.InnerText)
@@ -26,4 +28,72 @@ Public Class FusionDocxs
         Dim contenu As String = texte.ToString
         Return String.Join(",", table.Rows.Cast(Of DataRow).Select(Function(r) r("champ").ToString).Where(Function(c) c <> "" AndAlso contenu.Contains(c)).Distinct)
     End Function
+
+    ''' <summary>Replaces each key by its value in the document's body, headers and footers; a key split across runs is joined into the paragraph's first text.</summary>
+    Public Shared Sub Replace(ByRef docStream As IO.Stream, FusionedData As Dictionary(Of String, String), CalledFunction As g_FunctionStocker, ByRef i As Integer, NumberOfElement As Integer)
+        Using document = WordprocessingDocument.Open(docStream, True)
+            Dim main = document.MainDocumentPart
+            Dim racines As New List(Of OpenXmlElement) From {main.Document}
+            racines.AddRange(main.HeaderParts.Select(Function(p) CType(p.Header, OpenXmlElement)))
+            racines.AddRange(main.FooterParts.Select(Function(p) CType(p.Footer, OpenXmlElement)))
+            For Each item As KeyValuePair(Of String, String) In FusionedData
+                For Each racine In racines
+                    For Each paragraphe In racine.Descendants(Of Paragraph)()
+                        If Not paragraphe.InnerText.Contains(item.Key) Then Continue For
+                        Dim textes = paragraphe.Descendants(Of Text)().ToList
+                        For Each t In textes
+                            t.Text = t.Text.Replace(item.Key, item.Value)
+                        Next
+                        If paragraphe.InnerText.Contains(item.Key) Then
+                            textes(0).Text = String.Concat(textes.Select(Function(t) t.Text)).Replace(item.Key, item.Value)
+                            For Each t In textes.Skip(1)
+                                t.Text = String.Empty
+                            Next
+                        End If
+                        textes(0).Space = SpaceProcessingModeValues.Preserve
+                    Next
+                Next
+                i += 1
+                CalledFunction(New ArrayList From {i, NumberOfElement})
+                Application.DoEvents()
+            Next
+        End Using
+    End Sub
+
+    Public Shared Sub ReplaceImageSignature(ByRef docStream As IO.Stream, pathToImage As String, CalledFunction As g_FunctionStocker, ByRef i As Integer, NumberOfElement As Integer)
+        ReplaceImage(docStream, cFusion._SignaturePng, pathToImage, CalledFunction, i, NumberOfElement)
+    End Sub
+
+    Public Shared Sub ReplaceImageLogo(ByRef docStream As IO.Stream, pathToImage As String, CalledFunction As g_FunctionStocker, ByRef i As Integer, NumberOfElement As Integer)
+        ReplaceImage(docStream, cFusion._LogoPng, pathToImage, CalledFunction, i, NumberOfElement)
+    End Sub
+
+    ''' <summary>Swaps the data of every image part equal to the placeholder image for the file's bytes; an empty or missing path leaves the placeholder.</summary>
+    Private Shared Sub ReplaceImage(docStream As IO.Stream, placeholderPng As String, pathToImage As String, CalledFunction As g_FunctionStocker, ByRef i As Integer, NumberOfElement As Integer)
+        If pathToImage.IsNullOrEmpty OrElse Not IO.File.Exists(pathToImage) Then Return
+        Dim image As Byte() = IO.File.ReadAllBytes(pathToImage)
+        Using document = WordprocessingDocument.Open(docStream, True)
+            Dim main = document.MainDocumentPart
+            Dim parts = main.ImageParts.Concat(main.HeaderParts.SelectMany(Function(p) p.ImageParts)).Concat(main.FooterParts.SelectMany(Function(p) p.ImageParts)).ToList
+            Dim replaced As Boolean = False
+            For Each part In parts
+                Dim data As String
+                Using s = part.GetStream(), m As New IO.MemoryStream
+                    s.CopyTo(m)
+                    data = Convert.ToBase64String(m.ToArray)
+                End Using
+                If data = placeholderPng Then
+                    Using m As New IO.MemoryStream(image)
+                        part.FeedData(m)
+                    End Using
+                    replaced = True
+                End If
+            Next
+            If replaced Then
+                i += 1
+                CalledFunction(New ArrayList From {i, NumberOfElement})
+                Application.DoEvents()
+            End If
+        End Using
+    End Sub
 End Class

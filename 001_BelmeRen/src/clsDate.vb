@@ -177,7 +177,7 @@ Public Class clsDate
 
         End Function
         Public Overrides Function DateToString(ByVal dt_Date As Date, ByVal e_Lang As Lang_Date, ByVal e_Case As Case_Date) As String
-            Return Format(Day(dt_Date), "00") & m_DateSeparateur & MonthToString(Month(dt_Date), e_Lang, e_Case) & m_DateSeparateur & Microsoft.VisualBasic.Right(Year(dt_Date).ToString, m_LenYear)
+            Return Format(DateAndTime.Day(dt_Date), "00") & m_DateSeparateur & MonthToString(Month(dt_Date), e_Lang, e_Case) & m_DateSeparateur & Microsoft.VisualBasic.Right(Year(dt_Date).ToString, m_LenYear)
         End Function
         ''' <summary>
         ''' True when some month begins with MotADate and the key is that month's next letter. Only
@@ -1033,7 +1033,7 @@ Public Class clsDate
 
         End Function
         Public Overrides Function DateToString(ByVal dt_Date As Date, ByVal e_Lang As Lang_Date, ByVal e_Case As Case_Date) As String
-            Return Format(Day(dt_Date), "00") & m_DateSeparateur & MonthToString(Month(dt_Date), e_Lang, e_Case) & m_DateSeparateur & Microsoft.VisualBasic.Right(Year(dt_Date).ToString, m_LenYear)
+            Return Format(DateAndTime.Day(dt_Date), "00") & m_DateSeparateur & MonthToString(Month(dt_Date), e_Lang, e_Case) & m_DateSeparateur & Microsoft.VisualBasic.Right(Year(dt_Date).ToString, m_LenYear)
         End Function
         Public Overrides Function MonthToString(ByVal i_Month As Integer, ByVal e_Lang As Lang_Date, ByVal e_Case As Case_Date) As String
             Return Format(i_Month, "00").ToString
@@ -1213,7 +1213,7 @@ Public Class clsDate
         End Function
 
         Public Overrides Function DateToString(ByVal dt_Date As Date, ByVal e_Lang As Lang_Date, ByVal e_Case As Case_Date) As String
-            Return Microsoft.VisualBasic.Right(Year(dt_Date).ToString, m_LenYear) & m_DateSeparateur & MonthToString(Month(dt_Date), e_Lang, e_Case) & m_DateSeparateur & Format(Day(dt_Date), "00")
+            Return Microsoft.VisualBasic.Right(Year(dt_Date).ToString, m_LenYear) & m_DateSeparateur & MonthToString(Month(dt_Date), e_Lang, e_Case) & m_DateSeparateur & Format(DateAndTime.Day(dt_Date), "00")
         End Function
 
         Public Overrides Function MonthToString(ByVal i_Month As Integer, ByVal e_Lang As Lang_Date, ByVal e_Case As Case_Date) As String
@@ -1389,7 +1389,7 @@ Public Class clsDate
         End Function
 
         Public Overrides Function DateToString(ByVal dt_Date As Date, ByVal e_Lang As Lang_Date, ByVal e_Case As Case_Date) As String
-            Return MonthToString(Month(dt_Date), e_Lang, e_Case) & m_DateSeparateur & Format(Day(dt_Date), "00") & m_DateSeparateur & Microsoft.VisualBasic.Right(Year(dt_Date).ToString, m_LenYear)
+            Return MonthToString(Month(dt_Date), e_Lang, e_Case) & m_DateSeparateur & Format(DateAndTime.Day(dt_Date), "00") & m_DateSeparateur & Microsoft.VisualBasic.Right(Year(dt_Date).ToString, m_LenYear)
         End Function
 
         Public Overrides Function MonthToString(ByVal i_Month As Integer, ByVal e_Lang As Lang_Date, ByVal e_Case As Case_Date) As String
@@ -1582,7 +1582,7 @@ Public Class clsDate
         End Function
 
         Public Overrides Function DateToString(ByVal dt_Date As Date, ByVal e_Lang As Lang_Date, ByVal e_Case As Case_Date) As String
-            Return FormaterAnnee(Year(dt_Date)) & m_DateSeparateur & MonthToString(Month(dt_Date), e_Lang, e_Case) & m_DateSeparateur & Format(Day(dt_Date), "00")
+            Return FormaterAnnee(Year(dt_Date)) & m_DateSeparateur & MonthToString(Month(dt_Date), e_Lang, e_Case) & m_DateSeparateur & Format(DateAndTime.Day(dt_Date), "00")
         End Function
 
         ''' <summary>
@@ -2101,7 +2101,7 @@ Public Class clsDate
             ' The setters rebuild the date with DateSerial, so the time of day is dropped. A day
             ' missing in the new year rolls over: February 29, 2024 with Annee = 2023 gives March
             ' 1, 2023.
-            mvarDate_System = DateSerial(data, Month(mvarDate_System), Day(mvarDate_System))
+            mvarDate_System = DateSerial(data, Month(mvarDate_System), DateAndTime.Day(mvarDate_System))
         End Set
     End Property
     Public ReadOnly Property AnneeTxt() As String
@@ -2179,7 +2179,7 @@ Public Class clsDate
     End Property
     Public Property Jour() As Integer
         Get
-            Return Day(mvarDate_System)
+            Return DateAndTime.Day(mvarDate_System)
         End Get
         Set(ByVal data As Integer)
             ' A day past the end of the month rolls into the next: Jour = 31 in April gives May 1.
@@ -2188,7 +2188,7 @@ Public Class clsDate
     End Property
     Public ReadOnly Property JourTxt() As String
         Get
-            Return Format(Day(mvarDate_System), "00")
+            Return Format(DateAndTime.Day(mvarDate_System), "00")
         End Get
     End Property
     Public Property Langue() As Lang_Date
@@ -2232,7 +2232,7 @@ Public Class clsDate
         End Get
         Set(ByVal data As Integer)
             ' The day is kept, so January 31 with Mois = 2 rolls into March.
-            mvarDate_System = DateSerial(Year(mvarDate_System), data, Day(mvarDate_System))
+            mvarDate_System = DateSerial(Year(mvarDate_System), data, DateAndTime.Day(mvarDate_System))
         End Set
     End Property
     Public ReadOnly Property MoisTxt() As String
