@@ -1,0 +1,76 @@
+Imports System.IO.Compression
+Imports DocumentFormat.OpenXml.Packaging
+Imports MySql.Data.MySqlClient
+Imports W = DocumentFormat.OpenXml.Wordprocessing
+
+''' <summary>B18-B22: document merge, Word and Excel export, SimplePIN, dates.</summary>
+Public Class DocumentsTests
+
+    Private Shared Sub Rien(Args As Object)
+    End Sub
+
+    ''' <summary>
+    ''' A schema database holding client "Côté & Fils", Émilie, of Montréal; returns its FicheClient key.
+    ''' The base schema lacks the 1.09 procedure SP_V_FicheClientDetail (Changement_1_09.2), so a
+    ''' reduced one with the same parameters and column names is created here.
+    ''' </summary>
+    Private Shared Function ClientDb(Name As String) As Integer
+        mEvroren.G_DBConnection = SchemaDb.Create(Name)
+        Using cn As New MySqlConnection("Server=" & TestDb.Host & ";Database=" & Name & ";Uid=evroren;Pwd=evroren;SSL Mode=none;Allow User Variables=true")
+            cn.Open()
+            Call New MySqlCommand("CREATE PROCEDURE SP_V_FicheClientDetail(pWhere TEXT, pOrder TEXT, pChamps TEXT, pGroup TEXT) BEGIN " &
+                "SET @q = CONCAT('SELECT FC.FKModule AS FC_FKModule, C.Nom AS Cli_Nom, C.Prenom AS Cli_Prenom, C.Ville AS Cli_Ville " &
+                "FROM FicheClient FC JOIN Clients C ON C.PKClient = FC.FKClient ', pWhere); PREPARE s FROM @q; EXECUTE s; END;" &
+                "ALTER TABLE HabiFlottantes ADD GarantieTotale DECIMAL(15,2), ADD Franchise DECIMAL(15,2), ADD Prime DECIMAL(15,2);" &
+                "DELETE FROM EvrorenPublic.ColumnDisplayName WHERE TableName = 'Fusion-FC' AND ChampName IN ('@NOMCLIENT@','@PRENOMCLIENT@','@VILLECLIENT@');" &
+                "INSERT INTO EvrorenPublic.ColumnDisplayName (TableName, ChampName, Display_FR, Display_EN) VALUES " &
+                "('Fusion-FC','@NOMCLIENT@','Cli_Nom','Cli_Nom'),('Fusion-FC','@PRENOMCLIENT@','Cli_Prenom','Cli_Prenom'),('Fusion-FC','@VILLECLIENT@','Cli_Ville','Cli_Ville')", cn).ExecuteNonQuery()
+        End Using
+        Dim Fiche = G_DBConnection.Insert("FicheClient", New Dictionary(Of String, String) From {{"FKModule", "1"}, {"FKEmploye", "2"}, {"FKSucc", "1"}, {"FKCabinet", "1"}})
+        Dim Client = G_DBConnection.Insert("Clients", New Dictionary(Of String, String) From {{"Nom", "Côté & Fils"}, {"Prenom", "Émilie"}, {"Ville", "Montréal"}, {"FKFicheClient", Fiche.ToString}})
+        G_DBConnection.Update("FicheClient", New Dictionary(Of String, String) From {{"FKClient", Client.ToString}}, "PKFicheClient = " & Fiche)
+        Return Fiche
+    End Function
+
+    Private Shared Function Utilisateur() As cEmployee
+        Dim User As New cEmployee
+        User.LoadEmploye(2)
+        Return User
+    End Function
+
+    <Fact>
+    Public Sub B18_MergeRtfFodtOdtDocxWithClientValues()
+        Dim Fiche = ClientDb("t_doc_fusion")
+        Dim User = Utilisateur()
+        Dim Polices As New List(Of Integer) From {0}
+
+        Dim Rtf = "{\rtf1\ansi @PRENOMCLIENT@ @NOMCLIENT@, @VILLECLIENT@ (@UTILISATEUR@)\par}"
+        cFusion.FusionRTF(Rtf, Fiche, Polices, 0, 0, "FR", User, e_FusionType.FicheClient, AddressOf Rien, False, "", False, False)
+        Assert.Equal("{\rtf1\ansi \u201?milie C\u244?t\u233? & Fils, Montr\u233?al (Test Utilisateur)\par}", Rtf)
+
+        Dim Fodt = "<office:document xmlns:office=""urn:oasis:names:tc:opendocument:xmlns:office:1.0"" xmlns:text=""urn:oasis:names:tc:opendocument:xmlns:text:1.0""><office:body><office:text><text:p>@NOMCLIENT@</text:p></office:text></office:body></office:document>"
+        cFusion.FusionRTF(Fodt, Fiche, Polices, 0, 0, "FR", User, e_FusionType.FicheClient, AddressOf Rien, True, "", False, False)
+        Dim Xml As New Xml.XmlDocument
+        Xml.LoadXml(Fodt)
+        Assert.Equal("Côté & Fils", Xml.DocumentElement.InnerText)
+
+        Dim Odt = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString & ".odt")
+        Using Zip = ZipFile.Open(Odt, ZipArchiveMode.Create), W = New StreamWriter(Zip.CreateEntry("content.xml").Open())
+            W.Write("<office:document-content><text:p>@PRENOMCLIENT@ de @VILLECLIENT@</text:p></office:document-content>")
+        End Using
+        FusionODT.Replace(G_DBConnection, Odt, cFusion.GetChampFusion(Fiche, Polices, 0, 0, "FR", e_FusionType.FicheClient, Nothing, Nothing, Nothing, Nothing, User, "", False))
+        Using Zip = ZipFile.OpenRead(Odt), R = New StreamReader(Zip.GetEntry("content.xml").Open())
+            Assert.Contains("<text:p>Émilie de Montréal</text:p>", R.ReadToEnd)
+        End Using
+
+        Dim Docx As Stream = New MemoryStream
+        Using Doc = WordprocessingDocument.Create(Docx, DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
+            Doc.AddMainDocumentPart().Document = New W.Document(New W.Body(New W.Paragraph(
+                New W.Run(New W.Text("Client : @NOM")), New W.Run(New W.Text("CLIENT@ ")), New W.Run(New W.Text("(@VILLECLIENT@)")))))
+        End Using
+        cFusion.FusionDocx(Docx, Fiche, Polices, 0, 0, "FR", User, e_FusionType.FicheClient, AddressOf Rien, "", False)
+        Using Doc = WordprocessingDocument.Open(Docx, False)
+            Assert.Equal("Client : Côté & Fils (Montréal)", Doc.MainDocumentPart.Document.Body.InnerText)
+        End Using
+    End Sub
+End Class
