@@ -73,4 +73,28 @@ Public Class DocumentsTests
             Assert.Equal("Client : Côté & Fils (Montréal)", Doc.MainDocumentPart.Document.Body.InnerText)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub B19_TableExportsToDocxAndXls()
+        Dim Table As New cEvrorenDataTable With {.TableName = "Clients"}
+        Table.Columns.Add("Nom")
+        Table.Columns.Add("Ville")
+        Table.Rows.Add("Côté", "Montréal")
+        Table.Rows.Add("Roy", "Laval")
+
+        Dim Docx = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString & ".docx")
+        WordDocX.CreateWordDocx.CreateDocXFromTable(Table, Docx)
+        Using Doc = WordprocessingDocument.Open(Docx, False)
+            Dim Lignes = Doc.MainDocumentPart.Document.Body.Descendants(Of W.TableRow).Select(Function(r) String.Join("|", r.Descendants(Of W.TableCell).Select(Function(c) c.InnerText)))
+            Assert.Equal({"Nom|Ville", "Côté|Montréal", "Roy|Laval"}, Lignes)
+        End Using
+
+        Dim Xls = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString & ".xls")
+        Call New DataToExcell().Table2Excell(Xls, Table)
+        Using F = File.OpenRead(Xls)
+            Dim Feuille = New NPOI.HSSF.UserModel.HSSFWorkbook(F).GetSheet("Sheet 1")
+            Assert.Equal({"Nom", "Côté", "Roy"}, Enumerable.Range(0, 3).Select(Function(i) Feuille.GetRow(i).GetCell(0).StringCellValue))
+            Assert.Equal("Laval", Feuille.GetRow(2).GetCell(1).StringCellValue)
+        End Using
+    End Sub
 End Class

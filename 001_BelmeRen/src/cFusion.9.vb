@@ -69,7 +69,7 @@ Partial Public Class cFusion
 
         ' Gives 0 when no policy row matches. GetLogoPath then finds no logo and returns an empty
         ' path.
-        Dim Succursale As Integer = CInt(G_DBConnection.GetDataScalarNumeric($"SELECT FKSuccursales FROM Polices WHERE FKFicheClient = {FKFicheClient} AND NoPolice = {FKPolice(0)}", 0))
+        Dim Succursale As Integer = CInt(G_DBConnection.GetDataScalarNumeric($"SELECT FKSuccursales FROM Polices WHERE FKFicheClient = {FKFicheClient} AND PoliceNum = {FKPolice(0)}", 0))
 
         ' Images are placed after the text replacement and count as the last two progress steps.
         FusionDocxs.ReplaceImageSignature(docStream, user.GetSignaturePath(), CalledFunction, i, NumberOfElement)
