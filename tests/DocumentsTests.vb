@@ -10,7 +10,7 @@ Public Class DocumentsTests
     End Sub
 
     ''' <summary>
-    ''' A schema database holding client "Côté & Fils", Émilie, of Montréal; returns its FicheClient key.
+    ''' A schema database holding client "Côté & {Fils}", Émilie, of Montréal; returns its FicheClient key.
     ''' The base schema lacks the 1.09 procedure SP_V_FicheClientDetail (Changement_1_09.2), so a
     ''' reduced one with the same parameters and column names is created here.
     ''' </summary>
@@ -27,7 +27,7 @@ Public Class DocumentsTests
                 "('Fusion-FC','@NOMCLIENT@','Cli_Nom','Cli_Nom'),('Fusion-FC','@PRENOMCLIENT@','Cli_Prenom','Cli_Prenom'),('Fusion-FC','@VILLECLIENT@','Cli_Ville','Cli_Ville')", cn).ExecuteNonQuery()
         End Using
         Dim Fiche = G_DBConnection.Insert("FicheClient", New Dictionary(Of String, String) From {{"FKModule", "1"}, {"FKEmploye", "2"}, {"FKSucc", "1"}, {"FKCabinet", "1"}})
-        Dim Client = G_DBConnection.Insert("Clients", New Dictionary(Of String, String) From {{"Nom", "Côté & Fils"}, {"Prenom", "Émilie"}, {"Ville", "Montréal"}, {"FKFicheClient", Fiche.ToString}})
+        Dim Client = G_DBConnection.Insert("Clients", New Dictionary(Of String, String) From {{"Nom", "Côté & {Fils}"}, {"Prenom", "Émilie"}, {"Ville", "Montréal"}, {"FKFicheClient", Fiche.ToString}})
         G_DBConnection.Update("FicheClient", New Dictionary(Of String, String) From {{"FKClient", Client.ToString}}, "PKFicheClient = " & Fiche)
         Return Fiche
     End Function
@@ -46,13 +46,13 @@ Public Class DocumentsTests
 
         Dim Rtf = "{\rtf1\ansi @PRENOMCLIENT@ @NOMCLIENT@, @VILLECLIENT@ (@UTILISATEUR@)\par}"
         cFusion.FusionRTF(Rtf, Fiche, Polices, 0, 0, "FR", User, e_FusionType.FicheClient, AddressOf Rien, False, "", False, False)
-        Assert.Equal("{\rtf1\ansi \u201?milie C\u244?t\u233? & Fils, Montr\u233?al (Test Utilisateur)\par}", Rtf)
+        Assert.Equal("{\rtf1\ansi \u201?milie C\u244?t\u233? & \{Fils\}, Montr\u233?al (Test Utilisateur)\par}", Rtf)
 
         Dim Fodt = "<office:document xmlns:office=""urn:oasis:names:tc:opendocument:xmlns:office:1.0"" xmlns:text=""urn:oasis:names:tc:opendocument:xmlns:text:1.0""><office:body><office:text><text:p>@NOMCLIENT@</text:p></office:text></office:body></office:document>"
         cFusion.FusionRTF(Fodt, Fiche, Polices, 0, 0, "FR", User, e_FusionType.FicheClient, AddressOf Rien, True, "", False, False)
         Dim Xml As New Xml.XmlDocument
         Xml.LoadXml(Fodt)
-        Assert.Equal("Côté & Fils", Xml.DocumentElement.InnerText)
+        Assert.Equal("Côté & {Fils}", Xml.DocumentElement.InnerText)
 
         Dim Odt = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString & ".odt")
         Using Zip = ZipFile.Open(Odt, ZipArchiveMode.Create), W = New StreamWriter(Zip.CreateEntry("content.xml").Open())
@@ -70,7 +70,7 @@ Public Class DocumentsTests
         End Using
         cFusion.FusionDocx(Docx, Fiche, Polices, 0, 0, "FR", User, e_FusionType.FicheClient, AddressOf Rien, "", False)
         Using Doc = WordprocessingDocument.Open(Docx, False)
-            Assert.Equal("Client : Côté & Fils (Montréal)", Doc.MainDocumentPart.Document.Body.InnerText)
+            Assert.Equal("Client : Côté & {Fils} (Montréal)", Doc.MainDocumentPart.Document.Body.InnerText)
         End Using
     End Sub
 
@@ -95,6 +95,46 @@ Public Class DocumentsTests
             Dim Feuille = New NPOI.HSSF.UserModel.HSSFWorkbook(F).GetSheet("Sheet 1")
             Assert.Equal({"Nom", "Côté", "Roy"}, Enumerable.Range(0, 3).Select(Function(i) Feuille.GetRow(i).GetCell(0).StringCellValue))
             Assert.Equal("Laval", Feuille.GetRow(2).GetCell(1).StringCellValue)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub B22_DateTextInFrenchAndEnglish()
+        Dim D As New clsDate With {.System = New Date(2024, 8, 5, 9, 5, 7)}
+        Assert.Equal("05-AOÛ-2024 9:05:07", D.TextDateHeure)
+        D.Langue = clsDate.Lang_Date.dt_Anglais
+        D.CaseDate = clsDate.Case_Date.dt_Normal
+        Assert.Equal("05-Aug-2024", D.Text)
+        Assert.Equal("02-29-2024", D.ConvertirDateToString(New Date(2024, 2, 29), clsDate.Type_Date.MMJJAAAA))
+        D.Langue = clsDate.Lang_Date.dt_Francais
+        D.Text = "01-Fév-2023"
+        Assert.Equal(New Date(2023, 2, 1), D.System)
+        Assert.Equal("Février", D.NomMoisComplet())
+    End Sub
+
+    <Fact>
+    Public Sub B22_DateValidityEdges()
+        Dim D As New clsDate
+        Assert.True(D.EstValideDate(2024, 2, 29))
+        Assert.False(D.EstValideDate(1900, 2, 29))
+        Assert.False(D.EstValideDate(2024, 13, 1))
+        Assert.False(D.EstValideDate(2024, 4, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B19_XlsSplitsSheetsAt35000Rows()
+        Dim Table As New cEvrorenDataTable
+        Table.Columns.Add("No", GetType(Integer))
+        For i = 1 To 35001
+            Table.Rows.Add(i)
+        Next
+        Dim Xls = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString & ".xls")
+        Call New DataToExcell().Table2Excell(Xls, Table)
+        Using F = File.OpenRead(Xls)
+            Dim Classeur = New NPOI.HSSF.UserModel.HSSFWorkbook(F)
+            Assert.Equal("34999", Classeur.GetSheet("Sheet 1").GetRow(34999).GetCell(0).StringCellValue)
+            Assert.Equal("35001", Classeur.GetSheet("Sheet 2").GetRow(2).GetCell(0).StringCellValue)
+            Assert.Equal("No", Classeur.GetSheet("Sheet 2").GetRow(0).GetCell(0).StringCellValue)
         End Using
     End Sub
 End Class

@@ -1801,18 +1801,17 @@ Public Class clsDate
     End Function
     ''' <summary>
     ''' Arguments are year, month, day, in that order. Years before 1900 and a day or month of 0 are
-    ''' invalid. The month is looked up in LongueurMois before the range checks, so it must be 0 to
-    ''' 12 or the marker 100 when it arrives.
+    ''' invalid. The month length is looked up only once the month is in range.
     ''' </summary>
     Public Function EstValideDate(ByVal an As Integer, ByVal Mois As Integer, ByVal Jour As Integer) As Boolean
         Dim bValid As Boolean
 
         bValid = True
-        If Jour > LongueurMois(Mois, an) Then bValid = False
         If Jour = 0 Then bValid = False
         If Mois > 12 Then bValid = False
         If Mois = 0 Then bValid = False
         If an < 1900 Then bValid = False
+        If bValid AndAlso Jour > LongueurMois(Mois, an) Then bValid = False
 
         EstValideDate = bValid
 

@@ -41,7 +41,7 @@ WHERE F.Integration='SimplePIN' AND Fa.`NoFacture`='" & MySqlHelper.EscapeString
   End Function
   Public Function LoadInfoSimplePIN(FKFicancier As Integer) As InfoSimplePin
     Dim inf = G_DBConnection.GetDataScalar("SELECT F.`ConfigSimplePIN` FROM `Financiers` AS F 
-WHERE F.Integration='SimplePIN' AND F.PKFicancier= " & FKFicancier & " LIMIT 1;").ToString
+WHERE F.Integration='SimplePIN' AND F.PKFinancier= " & FKFicancier & " LIMIT 1;").ToString
     Return ExtractInfoSimplePIN(inf.ToString)
   End Function
   ''' <summary>
@@ -60,7 +60,7 @@ WHERE F.Integration='SimplePIN' AND F.PKFicancier= " & FKFicancier & " LIMIT 1;"
       End If
       ' The configured URL must contain "V2" in any case. Otherwise a warning is shown and the
       ' whole structure is reset to empty values.
-      If InfoSimplePin.MessageWebServiceURL.ToUpper.Contains("V2") = False Then
+      If If(InfoSimplePin.MessageWebServiceURL, "").ToUpper.Contains("V2") = False Then
         MsgBox("Config pas sur API v2!!")
         InfoSimplePin = Nothing
       End If
@@ -220,6 +220,8 @@ WHERE C.PKClient = " & PKClient & ";", False)
 
       Retour = DemandeXML(Demande, urlAdd, InfSimplePin)
     End If
+    ' No client row: nothing was sent, reported as an error to AddOrUpdateCustommer.
+    If Retour Is Nothing Then Return "ERROR"
     Return Retour.InnerXml
   End Function
 

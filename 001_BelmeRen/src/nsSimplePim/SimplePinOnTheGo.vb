@@ -20,6 +20,7 @@ Public Module SimplePinOnTheGo
             ' link's host is built from the current database name.
             swap1 = "NF=" & NoFacture & "&NuO=" & NumOper & "&PC=" & PKClient & "&PFn=" & PkFinancier & ""
             swap = "https://" & g_Settings("CurrentDBName") & ".evroren.example/SimplePin/Demande.php?" & swap1
+            result = swap
 
             G_DBConnection.ExecuteNonQueryDistant("UPDATE Operation AS O  SET O.SimplePinUrl='" & EscapeSql(swap) & "', O.SimplePinUuid='" & EscapeSql(swap1) & "'" & _
                                                   " WHERE O.NumOperation = '" & EscapeSql(NumOper) & "' AND O.NoFacture='" & EscapeSql(NoFacture) & "';")
