@@ -27,10 +27,17 @@ Public Class DocumentsTests
                 "('Fusion-FC','@NOMCLIENT@','Cli_Nom','Cli_Nom'),('Fusion-FC','@PRENOMCLIENT@','Cli_Prenom','Cli_Prenom'),('Fusion-FC','@VILLECLIENT@','Cli_Ville','Cli_Ville')", cn).ExecuteNonQuery()
         End Using
         Dim Fiche = G_DBConnection.Insert("FicheClient", New Dictionary(Of String, String) From {{"FKModule", "1"}, {"FKEmploye", "2"}, {"FKSucc", "1"}, {"FKCabinet", "1"}})
-        Dim Client = G_DBConnection.Insert("Clients", New Dictionary(Of String, String) From {{"Nom", "Côté & {Fils}"}, {"Prenom", "Émilie"}, {"Ville", "Montréal"}, {"FKFicheClient", Fiche.ToString}})
+        Dim Client = G_DBConnection.Insert("Clients", New Dictionary(Of String, String) From {{"Nom", "Côté & {Fils}"}, {"Prenom", "Émilie"}, {"Ville", "Montréal"}, {"Province", "QC"}, {"FKFicheClient", Fiche.ToString}})
         G_DBConnection.Update("FicheClient", New Dictionary(Of String, String) From {{"FKClient", Client.ToString}}, "PKFicheClient = " & Fiche)
         Return Fiche
     End Function
+
+    Private Shared Sub Sql(Name As String, Texte As String)
+        Using cn As New MySqlConnection("Server=" & TestDb.Host & ";Database=" & Name & ";Uid=evroren;Pwd=evroren;SSL Mode=none;Allow User Variables=true")
+            cn.Open()
+            Call New MySqlCommand(Texte, cn).ExecuteNonQuery()
+        End Using
+    End Sub
 
     Private Shared Function Utilisateur() As cEmployee
         Dim User As New cEmployee
@@ -135,6 +142,39 @@ Public Class DocumentsTests
             Assert.Equal("34999", Classeur.GetSheet("Sheet 1").GetRow(34999).GetCell(0).StringCellValue)
             Assert.Equal("35001", Classeur.GetSheet("Sheet 2").GetRow(2).GetCell(0).StringCellValue)
             Assert.Equal("No", Classeur.GetSheet("Sheet 2").GetRow(0).GetCell(0).StringCellValue)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub B21_SimplePinInvoiceSentAndStored()
+        Dim Fiche = ClientDb("t_doc_simplepin")
+        Dim Client = G_DBConnection.GetDataScalar("SELECT FKClient FROM FicheClient WHERE PKFicheClient = " & Fiche)
+        Using Service As New SimplePinService(Port.GetAvailablePort(), "Basic ZXZyb3Jlbg==", "jeton")
+            ' The 1.14-1.19 upgrade pieces the SimplePIN calls read, with the invoice procedure
+            ' reduced to the columns they use (the base schema is at 1.09).
+            Sql("t_doc_simplepin", "ALTER TABLE Financiers ADD ConfigSimplePIN VARCHAR(500); ALTER TABLE Operation ADD SimplePinUrl VARCHAR(500), ADD SimplePinUuid VARCHAR(500);" &
+                "CREATE TABLE SimplePinDemande (PKSimplePinDemande INT AUTO_INCREMENT PRIMARY KEY, Demande TEXT, UrlToUse VARCHAR(500), Retour TEXT);" &
+                "CREATE TABLE PhoneNumber (PKPhoneNumber INT AUTO_INCREMENT PRIMARY KEY, FKClient INT, Number VARCHAR(15), Actif TINYINT(1) DEFAULT 1, Main TINYINT(1) DEFAULT 0);" &
+                "CREATE FUNCTION GetEmailsFormated(FKList VARCHAR(20)) RETURNS TEXT RETURN (SELECT GROUP_CONCAT(eMail SEPARATOR ';') FROM eMail WHERE PKeMail = FKList);" &
+                "CREATE PROCEDURE SP_V_FactureInfo(pWhere TEXT, pOrder TEXT, pChamps TEXT, pGroup TEXT) SELECT NoFacture AS FA_NoFacture, NoPolice AS FA_NoPolice, " &
+                "FORMAT(MontantTotal,2) AS FA_MontantTotal, '' AS FA_TaxableTotal, '' AS FA_HonTotal, '' AS FA_FDMontant, '' AS FA_ListSelectionVersement, DateEff AS FA_DateEff, " &
+                "DateEch AS FA_DateEch, DateFact AS FA_DateFact, Commentaire AS FA_Commentaire, Notes AS FA_Notes, Memo AS FA_Memo, FORMAT(TaxeMontan,2) AS FA_TaxeMontan, " &
+                "CONCAT(TaxeTaux,' %') AS FA_TaxeTaux, 'Police No:' AS str_PolNo_FR, 'TPA' AS str_TPA_FR, '' AS G_DescLong_FR, '' AS CO_Notes_FR, '' AS CIE_NomMoyen_FR " &
+                "FROM Factures WHERE NoFacture = pWhere AND FkFicheClient = pOrder;" &
+                "INSERT INTO Financiers (PKFinancier, Integration, ConfigSimplePIN) VALUES (1, 'SimplePIN', '" & Service.Url & ";Basic ZXZyb3Jlbg==;jeton');" &
+                "INSERT INTO Polices (FKFicheClient, PoliceNum, FKMode, FKFinancier) VALUES (" & Fiche & ", 1, 1, 1);" &
+                "INSERT INTO Factures (NoFacture, FkFicheClient, PKPolice, NoPolice, MontantTotal, TaxeMontan, TaxeTaux, DateEff, DateEch, DateFact) VALUES " &
+                "('F-100', " & Fiche & ", 1, 'P-1', 1000, 90, 9, '2024-01-01', '2025-01-01', '2023-12-15');" &
+                "INSERT INTO Operation (NoFacture, FKClient) VALUES ('F-100', " & Fiche & ")")
+
+            Dim Lien = nsSimplePim.SimplePINv2.AddNewInvoice(Client, Fiche, "F-100", False)
+
+            Assert.StartsWith(Service.Url & "customer/payment-form?invoiceId=", Lien)
+            Assert.Equal(Lien, G_DBConnection.GetDataScalar("SELECT SimplePinUrl FROM Operation WHERE NoFacture = 'F-100'"))
+            Dim Demandes = G_DBConnection.GetDataTable("SELECT UrlToUse, Retour FROM SimplePinDemande ORDER BY PKSimplePinDemande")
+            Assert.Equal({"customer/list", "customer/add", "invoice/add"}, Demandes.Rows.Cast(Of DataRow).Select(Function(r) r("UrlToUse").ToString))
+            Assert.Contains("<customer_id>C" & Fiche & "-A" & Client & "</customer_id>", Demandes.Rows(2)("Retour").ToString)
+            Assert.Contains("<total>1090.00</total>", Demandes.Rows(2)("Retour").ToString)
         End Using
     End Sub
 End Class
