@@ -32,7 +32,8 @@ Public Module RemoteDownload
 
         AddLog("connect ", txtlog)
 
-        Dim entries As IPAddress() = Dns.GetHostAddresses("updates.example")
+        ' The setting RemoteDownloadHost, when present, names another server holding the same files.
+        Dim entries As IPAddress() = Dns.GetHostAddresses(If(g_Settings.ContainsKey("RemoteDownloadHost"), g_Settings("RemoteDownloadHost"), "updates.example"))
         Dim ipaddress As IPAddress = Nothing
         If entries.Count > 0 Then
             For Each item As IPAddress In entries
@@ -115,6 +116,8 @@ Public Module RemoteDownload
             System.IO.File.Delete(fichier.FullName)
         Next
         Dim _script2 As MySqlScript
+        ' The employers are in the restored database, whichever dump came last.
+        m_connstring = "Database=" & g_Settings("CurrentDBName") & ";server=" & g_Settings("CurrentIP") & ";User Id=" & g_Settings("CurrentDBUserName") & ";Password=" & g_Settings("CurrentDBUserPass") & ";default command timeout=10000;Charset=utf8;SSL Mode=none;"
         _script2 = New MySqlScript(New MySqlConnection(m_connstring))
         _script2.Query = "UPDATE `Employers` SET `ConsultationOnly`=1;"
         _script2.Delimiter = ";"
