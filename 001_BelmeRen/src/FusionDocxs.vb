@@ -36,22 +36,23 @@ Public Class FusionDocxs
             Dim racines As New List(Of OpenXmlElement) From {main.Document}
             racines.AddRange(main.HeaderParts.Select(Function(p) CType(p.Header, OpenXmlElement)))
             racines.AddRange(main.FooterParts.Select(Function(p) CType(p.Footer, OpenXmlElement)))
+            ' The texts of each paragraph, without those of paragraphs nested in it (text boxes).
+            Dim paragraphes = racines.SelectMany(Function(r) r.Descendants(Of Paragraph)()).
+                Select(Function(p) p.Descendants(Of Text)().Where(Function(t) t.Ancestors(Of Paragraph)().First() Is p).ToList).
+                Where(Function(l) l.Count > 0).ToList
             For Each item As KeyValuePair(Of String, String) In FusionedData
-                For Each racine In racines
-                    For Each paragraphe In racine.Descendants(Of Paragraph)()
-                        If Not paragraphe.InnerText.Contains(item.Key) Then Continue For
-                        Dim textes = paragraphe.Descendants(Of Text)().ToList
-                        For Each t In textes
-                            t.Text = t.Text.Replace(item.Key, item.Value)
-                        Next
-                        If paragraphe.InnerText.Contains(item.Key) Then
-                            textes(0).Text = String.Concat(textes.Select(Function(t) t.Text)).Replace(item.Key, item.Value)
-                            For Each t In textes.Skip(1)
-                                t.Text = String.Empty
-                            Next
-                        End If
-                        textes(0).Space = SpaceProcessingModeValues.Preserve
+                For Each textes In paragraphes
+                    If Not String.Concat(textes.Select(Function(t) t.Text)).Contains(item.Key) Then Continue For
+                    For Each t In textes
+                        t.Text = t.Text.Replace(item.Key, item.Value)
                     Next
+                    If String.Concat(textes.Select(Function(t) t.Text)).Contains(item.Key) Then
+                        textes(0).Text = String.Concat(textes.Select(Function(t) t.Text)).Replace(item.Key, item.Value)
+                        For Each t In textes.Skip(1)
+                            t.Text = String.Empty
+                        Next
+                    End If
+                    textes(0).Space = SpaceProcessingModeValues.Preserve
                 Next
                 i += 1
                 CalledFunction(New ArrayList From {i, NumberOfElement})
