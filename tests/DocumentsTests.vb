@@ -82,6 +82,20 @@ Public Class DocumentsTests
     End Sub
 
     <Fact>
+    Public Sub B18_FieldsUsedByStoredDocxIndexed()
+        ClientDb("t_doc_champs")
+        Dim Docx As New MemoryStream
+        Using Doc = WordprocessingDocument.Create(Docx, DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
+            Doc.AddMainDocumentPart().Document = New W.Document(New W.Body(New W.Paragraph(New W.Run(New W.Text("@NOM")), New W.Run(New W.Text("CLIENT@")))))
+        End Using
+        Docx.Position = 0
+        G_DBConnection.SaveFileToBD(Docx, "Files", "1", "1", "0", "0", "lettre.docx", Nothing, "docx", 2)
+        G_DBConnection.ExecuteNonQueryDistant("INSERT INTO FileFusionList (FkFileFR, UpdateDate) SELECT FileID, FilesDate FROM Files")
+        cFunctions.UpdateAllFusionMissingChampUsed()
+        Assert.Equal("'@NOMCLIENT@'", G_DBConnection.GetDataScalar("SELECT ChampFR FROM FileFusionList"))
+    End Sub
+
+    <Fact>
     Public Sub B19_TableExportsToDocxAndXls()
         Dim Table As New cEvrorenDataTable With {.TableName = "Clients"}
         Table.Columns.Add("Nom")

@@ -276,7 +276,8 @@ GROUP BY (BINARY champ);"
             'Verify if this is a docx, Old docx does not have champ fusion in the document, so the above will be blank.
             'New docx create with EvrorenFusion will have champ fusion like "@2_1000X"
             If G_DBConnection.GetDataScalarNumeric("SELECT UCASE(TRIM(REPLACE(FileType,'.','')))='DOCX' FROM `Files` WHERE FileID = " & FileID & " AND DATE_FORMAT(FilesDate,'%Y_%m')='" & TableName.Substring(TableName.IndexOf("Chunk") + 5) & "';", 0) Then
-                Return FusionDocxs.GetChampsFusionUsed(G_DBConnection, G_DBConnection.GetFileFromBD(FileID, TableName, New g_FunctionStocker(AddressOf empty), ""))
+                ' Quoted like the text scan's list below, since the list goes into an SQL IN.
+                Return "'" & Join(Split(FusionDocxs.GetChampsFusionUsed(G_DBConnection, G_DBConnection.GetFileFromBD(FileID, TableName, New g_FunctionStocker(AddressOf empty), "")), ","), "','") & "'"
             End If
         End If
         ' The result is a quoted, comma-separated list, e.g. "@A" and "@B" give "'@A','@B'". When
