@@ -1,0 +1,194 @@
+Imports System.IO.Compression
+Imports DocumentFormat.OpenXml.Packaging
+Imports MySql.Data.MySqlClient
+Imports W = DocumentFormat.OpenXml.Wordprocessing
+
+''' <summary>B18-B22: document merge, Word and Excel export, SimplePIN, dates.</summary>
+Public Class DocumentsTests
+
+    Private Shared Sub Rien(Args As Object)
+    End Sub
+
+    ''' <summary>
+    ''' A schema database holding client "Côté & {Fils}", Émilie, of Montréal; returns its FicheClient key.
+    ''' The base schema lacks the 1.09 procedure SP_V_FicheClientDetail (Changement_1_09.2), so a
+    ''' reduced one with the same parameters and column names is created here.
+    ''' </summary>
+    Private Shared Function ClientDb(Name As String) As Integer
+        mEvroren.G_DBConnection = SchemaDb.Create(Name)
+        Using cn As New MySqlConnection("Server=" & TestDb.Host & ";Database=" & Name & ";Uid=evroren;Pwd=evroren;SSL Mode=none;Allow User Variables=true")
+            cn.Open()
+            Call New MySqlCommand("CREATE PROCEDURE SP_V_FicheClientDetail(pWhere TEXT, pOrder TEXT, pChamps TEXT, pGroup TEXT) BEGIN " &
+                "SET @q = CONCAT('SELECT FC.FKModule AS FC_FKModule, C.Nom AS Cli_Nom, C.Prenom AS Cli_Prenom, C.Ville AS Cli_Ville " &
+                "FROM FicheClient FC JOIN Clients C ON C.PKClient = FC.FKClient ', pWhere); PREPARE s FROM @q; EXECUTE s; END;" &
+                "ALTER TABLE HabiFlottantes ADD GarantieTotale DECIMAL(15,2), ADD Franchise DECIMAL(15,2), ADD Prime DECIMAL(15,2);" &
+                "DELETE FROM EvrorenPublic.ColumnDisplayName WHERE TableName = 'Fusion-FC' AND ChampName IN ('@NOMCLIENT@','@PRENOMCLIENT@','@VILLECLIENT@');" &
+                "INSERT INTO EvrorenPublic.ColumnDisplayName (TableName, ChampName, Display_FR, Display_EN) VALUES " &
+                "('Fusion-FC','@NOMCLIENT@','Cli_Nom','Cli_Nom'),('Fusion-FC','@PRENOMCLIENT@','Cli_Prenom','Cli_Prenom'),('Fusion-FC','@VILLECLIENT@','Cli_Ville','Cli_Ville')", cn).ExecuteNonQuery()
+        End Using
+        Dim Fiche = G_DBConnection.Insert("FicheClient", New Dictionary(Of String, String) From {{"FKModule", "1"}, {"FKEmploye", "2"}, {"FKSucc", "1"}, {"FKCabinet", "1"}})
+        Dim Client = G_DBConnection.Insert("Clients", New Dictionary(Of String, String) From {{"Nom", "Côté & {Fils}"}, {"Prenom", "Émilie"}, {"Ville", "Montréal"}, {"Province", "QC"}, {"FKFicheClient", Fiche.ToString}})
+        G_DBConnection.Update("FicheClient", New Dictionary(Of String, String) From {{"FKClient", Client.ToString}}, "PKFicheClient = " & Fiche)
+        Return Fiche
+    End Function
+
+    Private Shared Sub Sql(Name As String, Texte As String)
+        Using cn As New MySqlConnection("Server=" & TestDb.Host & ";Database=" & Name & ";Uid=evroren;Pwd=evroren;SSL Mode=none;Allow User Variables=true")
+            cn.Open()
+            Call New MySqlCommand(Texte, cn).ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Private Shared Function Utilisateur() As cEmployee
+        Dim User As New cEmployee
+        User.LoadEmploye(2)
+        Return User
+    End Function
+
+    <Fact>
+    Public Sub B18_MergeRtfFodtOdtDocxWithClientValues()
+        Dim Fiche = ClientDb("t_doc_fusion")
+        Dim User = Utilisateur()
+        Dim Polices As New List(Of Integer) From {0}
+
+        Dim Rtf = "{\rtf1\ansi @PRENOMCLIENT@ @NOMCLIENT@, @VILLECLIENT@ (@UTILISATEUR@)\par}"
+        cFusion.FusionRTF(Rtf, Fiche, Polices, 0, 0, "FR", User, e_FusionType.FicheClient, AddressOf Rien, False, "", False, False)
+        Assert.Equal("{\rtf1\ansi \u201?milie C\u244?t\u233? & \{Fils\}, Montr\u233?al (Test Utilisateur)\par}", Rtf)
+
+        Dim Fodt = "<office:document xmlns:office=""urn:oasis:names:tc:opendocument:xmlns:office:1.0"" xmlns:text=""urn:oasis:names:tc:opendocument:xmlns:text:1.0""><office:body><office:text><text:p>@NOMCLIENT@</text:p></office:text></office:body></office:document>"
+        cFusion.FusionRTF(Fodt, Fiche, Polices, 0, 0, "FR", User, e_FusionType.FicheClient, AddressOf Rien, True, "", False, False)
+        Dim Xml As New Xml.XmlDocument
+        Xml.LoadXml(Fodt)
+        Assert.Equal("Côté & {Fils}", Xml.DocumentElement.InnerText)
+
+        Dim Odt = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString & ".odt")
+        Using Zip = ZipFile.Open(Odt, ZipArchiveMode.Create), W = New StreamWriter(Zip.CreateEntry("content.xml").Open())
+            W.Write("<office:document-content><text:p>@PRENOMCLIENT@ de @VILLECLIENT@</text:p></office:document-content>")
+        End Using
+        FusionODT.Replace(G_DBConnection, Odt, cFusion.GetChampFusion(Fiche, Polices, 0, 0, "FR", e_FusionType.FicheClient, Nothing, Nothing, Nothing, Nothing, User, "", False))
+        Using Zip = ZipFile.OpenRead(Odt), R = New StreamReader(Zip.GetEntry("content.xml").Open())
+            Assert.Contains("<text:p>Émilie de Montréal</text:p>", R.ReadToEnd)
+        End Using
+
+        Dim Docx As Stream = New MemoryStream
+        Using Doc = WordprocessingDocument.Create(Docx, DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
+            Doc.AddMainDocumentPart().Document = New W.Document(New W.Body(New W.Paragraph(
+                New W.Run(New W.Text("Client : @NOM")), New W.Run(New W.Text("CLIENT@ ")), New W.Run(New W.Text("(@VILLECLIENT@)")))))
+        End Using
+        cFusion.FusionDocx(Docx, Fiche, Polices, 0, 0, "FR", User, e_FusionType.FicheClient, AddressOf Rien, "", False)
+        Using Doc = WordprocessingDocument.Open(Docx, False)
+            Assert.Equal("Client : Côté & {Fils} (Montréal)", Doc.MainDocumentPart.Document.Body.InnerText)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub B18_FieldsUsedByStoredDocxIndexed()
+        ClientDb("t_doc_champs")
+        Dim Docx As New MemoryStream
+        Using Doc = WordprocessingDocument.Create(Docx, DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
+            Doc.AddMainDocumentPart().Document = New W.Document(New W.Body(New W.Paragraph(New W.Run(New W.Text("@NOM")), New W.Run(New W.Text("CLIENT@")))))
+        End Using
+        Docx.Position = 0
+        G_DBConnection.SaveFileToBD(Docx, "Files", "1", "1", "0", "0", "lettre.docx", Nothing, "docx", 2)
+        G_DBConnection.ExecuteNonQueryDistant("INSERT INTO FileFusionList (FkFileFR, UpdateDate) SELECT FileID, FilesDate FROM Files")
+        cFunctions.UpdateAllFusionMissingChampUsed()
+        Assert.Equal("'@NOMCLIENT@'", G_DBConnection.GetDataScalar("SELECT ChampFR FROM FileFusionList"))
+    End Sub
+
+    <Fact>
+    Public Sub B19_TableExportsToDocxAndXls()
+        Dim Table As New cEvrorenDataTable With {.TableName = "Clients"}
+        Table.Columns.Add("Nom")
+        Table.Columns.Add("Ville")
+        Table.Rows.Add("Côté", "Montréal")
+        Table.Rows.Add("Roy", "Laval")
+
+        Dim Docx = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString & ".docx")
+        WordDocX.CreateWordDocx.CreateDocXFromTable(Table, Docx)
+        Using Doc = WordprocessingDocument.Open(Docx, False)
+            Dim Lignes = Doc.MainDocumentPart.Document.Body.Descendants(Of W.TableRow).Select(Function(r) String.Join("|", r.Descendants(Of W.TableCell).Select(Function(c) c.InnerText)))
+            Assert.Equal({"Nom|Ville", "Côté|Montréal", "Roy|Laval"}, Lignes)
+        End Using
+
+        Dim Xls = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString & ".xls")
+        Call New DataToExcell().Table2Excell(Xls, Table)
+        Using F = File.OpenRead(Xls)
+            Dim Feuille = New NPOI.HSSF.UserModel.HSSFWorkbook(F).GetSheet("Sheet 1")
+            Assert.Equal({"Nom", "Côté", "Roy"}, Enumerable.Range(0, 3).Select(Function(i) Feuille.GetRow(i).GetCell(0).StringCellValue))
+            Assert.Equal("Laval", Feuille.GetRow(2).GetCell(1).StringCellValue)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub B22_DateTextInFrenchAndEnglish()
+        Dim D As New clsDate With {.System = New Date(2024, 8, 5, 9, 5, 7)}
+        Assert.Equal("05-AOÛ-2024 9:05:07", D.TextDateHeure)
+        D.Langue = clsDate.Lang_Date.dt_Anglais
+        D.CaseDate = clsDate.Case_Date.dt_Normal
+        Assert.Equal("05-Aug-2024", D.Text)
+        Assert.Equal("02-29-2024", D.ConvertirDateToString(New Date(2024, 2, 29), clsDate.Type_Date.MMJJAAAA))
+        D.Langue = clsDate.Lang_Date.dt_Francais
+        D.Text = "01-Fév-2023"
+        Assert.Equal(New Date(2023, 2, 1), D.System)
+        Assert.Equal("Février", D.NomMoisComplet())
+    End Sub
+
+    <Fact>
+    Public Sub B22_DateValidityEdges()
+        Dim D As New clsDate
+        Assert.True(D.EstValideDate(2024, 2, 29))
+        Assert.False(D.EstValideDate(1900, 2, 29))
+        Assert.False(D.EstValideDate(2024, 13, 1))
+        Assert.False(D.EstValideDate(2024, 4, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B19_XlsSplitsSheetsAt35000Rows()
+        Dim Table As New cEvrorenDataTable
+        Table.Columns.Add("No", GetType(Integer))
+        For i = 1 To 35001
+            Table.Rows.Add(i)
+        Next
+        Dim Xls = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString & ".xls")
+        Call New DataToExcell().Table2Excell(Xls, Table)
+        Using F = File.OpenRead(Xls)
+            Dim Classeur = New NPOI.HSSF.UserModel.HSSFWorkbook(F)
+            Assert.Equal("34999", Classeur.GetSheet("Sheet 1").GetRow(34999).GetCell(0).StringCellValue)
+            Assert.Equal("35001", Classeur.GetSheet("Sheet 2").GetRow(2).GetCell(0).StringCellValue)
+            Assert.Equal("No", Classeur.GetSheet("Sheet 2").GetRow(0).GetCell(0).StringCellValue)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub B21_SimplePinInvoiceSentAndStored()
+        Dim Fiche = ClientDb("t_doc_simplepin")
+        Dim Client = G_DBConnection.GetDataScalar("SELECT FKClient FROM FicheClient WHERE PKFicheClient = " & Fiche)
+        Using Service As New SimplePinService(Port.GetAvailablePort(), "Basic ZXZyb3Jlbg==", "jeton")
+            ' The 1.14-1.19 upgrade pieces the SimplePIN calls read, with the invoice procedure
+            ' reduced to the columns they use (the base schema is at 1.09).
+            Sql("t_doc_simplepin", "ALTER TABLE Financiers ADD ConfigSimplePIN VARCHAR(500); ALTER TABLE Operation ADD SimplePinUrl VARCHAR(500), ADD SimplePinUuid VARCHAR(500);" &
+                "CREATE TABLE SimplePinDemande (PKSimplePinDemande INT AUTO_INCREMENT PRIMARY KEY, Demande TEXT, UrlToUse VARCHAR(500), Retour TEXT);" &
+                "CREATE TABLE PhoneNumber (PKPhoneNumber INT AUTO_INCREMENT PRIMARY KEY, FKClient INT, Number VARCHAR(15), Actif TINYINT(1) DEFAULT 1, Main TINYINT(1) DEFAULT 0);" &
+                "CREATE FUNCTION GetEmailsFormated(FKList VARCHAR(20)) RETURNS TEXT RETURN (SELECT GROUP_CONCAT(eMail SEPARATOR ';') FROM eMail WHERE PKeMail = FKList);" &
+                "CREATE PROCEDURE SP_V_FactureInfo(pWhere TEXT, pOrder TEXT, pChamps TEXT, pGroup TEXT) SELECT NoFacture AS FA_NoFacture, NoPolice AS FA_NoPolice, " &
+                "FORMAT(MontantTotal,2) AS FA_MontantTotal, '' AS FA_TaxableTotal, '' AS FA_HonTotal, '' AS FA_FDMontant, '' AS FA_ListSelectionVersement, DateEff AS FA_DateEff, " &
+                "DateEch AS FA_DateEch, DateFact AS FA_DateFact, Commentaire AS FA_Commentaire, Notes AS FA_Notes, Memo AS FA_Memo, FORMAT(TaxeMontan,2) AS FA_TaxeMontan, " &
+                "CONCAT(TaxeTaux,' %') AS FA_TaxeTaux, 'Police No:' AS str_PolNo_FR, 'TPA' AS str_TPA_FR, '' AS G_DescLong_FR, '' AS CO_Notes_FR, '' AS CIE_NomMoyen_FR " &
+                "FROM Factures WHERE NoFacture = pWhere AND FkFicheClient = pOrder;" &
+                "INSERT INTO Financiers (PKFinancier, Integration, ConfigSimplePIN) VALUES (1, 'SimplePIN', '" & Service.Url & ";Basic ZXZyb3Jlbg==;jeton');" &
+                "INSERT INTO Polices (FKFicheClient, PoliceNum, FKMode, FKFinancier) VALUES (" & Fiche & ", 1, 1, 1);" &
+                "INSERT INTO Factures (NoFacture, FkFicheClient, PKPolice, NoPolice, MontantTotal, TaxeMontan, TaxeTaux, DateEff, DateEch, DateFact) VALUES " &
+                "('F-100', " & Fiche & ", 1, 'P-1', 1000, 90, 9, '2024-01-01', '2025-01-01', '2023-12-15');" &
+                "INSERT INTO Operation (NoFacture, FKClient) VALUES ('F-100', " & Fiche & ")")
+
+            Dim Lien = nsSimplePim.SimplePINv2.AddNewInvoice(Client, Fiche, "F-100", False)
+
+            Assert.StartsWith(Service.Url & "customer/payment-form?invoiceId=", Lien)
+            Assert.Equal(Lien, G_DBConnection.GetDataScalar("SELECT SimplePinUrl FROM Operation WHERE NoFacture = 'F-100'"))
+            Dim Demandes = G_DBConnection.GetDataTable("SELECT UrlToUse, Retour FROM SimplePinDemande ORDER BY PKSimplePinDemande")
+            Assert.Equal({"customer/list", "customer/add", "invoice/add"}, Demandes.Rows.Cast(Of DataRow).Select(Function(r) r("UrlToUse").ToString))
+            Assert.Contains("<customer_id>C" & Fiche & "-A" & Client & "</customer_id>", Demandes.Rows(2)("Retour").ToString)
+            Assert.Contains("<total>1090.00</total>", Demandes.Rows(2)("Retour").ToString)
+        End Using
+    End Sub
+End Class
