@@ -1,4 +1,4 @@
-Imports System.ComponentModel
+﻿Imports System.ComponentModel
 Imports System.Windows.Forms
 Imports System.Runtime.InteropServices
 Imports System.Data
@@ -338,10 +338,36 @@ Partial Public Class EvrorenForm
         Next
     End Sub
 
+    ''' <summary>Attaches the change-tracking handlers (AjoutEventPonctuel*) to the controls inside ctrl, once each unless Replace.</summary>
     Public Sub SetAjoutEventPonctuel(ByRef ctrl As Control, ByVal Parent As String, Optional ByVal Replace As Boolean = False)
+        For Each item As Control In ctrl.Controls
+            If TypeOf (item) Is EvrorenForm Then Continue For
+            Dim Known As Boolean = m_ListEventSupplementaire.Exists(Function(x) x.ctr Is item)
+            If Known And Replace Then
+                RemoveHandler item.GotFocus, AddressOf AjoutEventPonctuelGotFocus
+                RemoveHandler item.LostFocus, AddressOf AjoutEventPonctuelLostFocus
+                RemoveHandler item.Click, AddressOf AjoutEventPonctuelClick
+                m_ListEventSupplementaire.RemoveAll(Function(x) x.ctr Is item)
+                Known = False
+            End If
+            If Not Known Then
+                AddHandler item.GotFocus, AddressOf AjoutEventPonctuelGotFocus
+                AddHandler item.LostFocus, AddressOf AjoutEventPonctuelLostFocus
+                m_ListEventSupplementaire.Add(New MesEvents(item, MesHandles.GotFocus, AddressOf AjoutEventPonctuelGotFocus))
+                m_ListEventSupplementaire.Add(New MesEvents(item, MesHandles.LostFocus, AddressOf AjoutEventPonctuelLostFocus))
+                If TypeOf item Is EvrorenButton OrElse TypeOf item Is TabControl Then
+                    AddHandler item.Click, AddressOf AjoutEventPonctuelClick
+                    m_ListEventSupplementaire.Add(New MesEvents(item, MesHandles.Click, AddressOf AjoutEventPonctuelClick))
+                End If
+            End If
+            If item.Controls.Count > 0 And TypeOf item Is DataGridView = False Then
+                SetAjoutEventPonctuel(item, Parent, Replace)
+            End If
+        Next
     End Sub
 
     Public Sub SetAjoutEventPonctuelNoInsert(ByRef ctrl As Control, Optional ByVal Replace As Boolean = False)
+        SetAjoutEventPonctuel(ctrl, ctrl.Name, Replace)
     End Sub
 
     Public Sub AjoutEventPonctuelLostFocus(ByVal sender As Object, ByVal e As EventArgs)
@@ -914,6 +940,23 @@ fin:
 
     Private Sub ToolStripSplitButton1_ButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tssWindowsOption.ButtonClick
 
+    End Sub
+
+    Private Sub CouleurToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CouleurToolStripMenuItem.Click
+        Dim OldColor As Color = Me.BackColor
+        ColorDialog1 = New frmColorPicker(OldColor.R, OldColor.G, OldColor.B)
+        If ColorDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
+            If m_user IsNot Nothing Then
+                m_user.GetBackFormColor = Me.BackColor
+                m_user.SaveBackFormColor()
+            End If
+        Else
+            Me.BackColor = OldColor
+        End If
+    End Sub
+
+    Private Sub ColorDialog1_ColorChanged(ByVal NewColor As System.Drawing.Color) Handles ColorDialog1.ColorChanged
+        Me.BackColor = NewColor
     End Sub
 
     Private Sub BackGroundToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BackGroundToolStripMenuItem.Click
