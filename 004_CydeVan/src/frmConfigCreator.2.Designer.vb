@@ -3,65 +3,65 @@ Partial Class frmConfigCreator
 
     Friend WithEvents ofdFileBrowser As System.Windows.Forms.OpenFileDialog
     Friend WithEvents fbdBrowser As System.Windows.Forms.FolderBrowserDialog
-    Friend WithEvents dtcConfigs As BelmeRen.DeltekTabControl
+    Friend WithEvents dtcConfigs As BelmeRen.EvrorenTabControl
     Friend WithEvents tpVELVOVO As System.Windows.Forms.TabPage
     Friend WithEvents gbPW As System.Windows.Forms.GroupBox
-    Friend WithEvents btPWExe As BelmeRen.DeltekButton
-    Friend WithEvents txtPWExe As BelmeRen.DeltekTextbox
-    Friend WithEvents lblPWExe As BelmeRen.DeltekLabel
+    Friend WithEvents btPWExe As BelmeRen.EvrorenButton
+    Friend WithEvents txtPWExe As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblPWExe As BelmeRen.EvrorenLabel
     Friend WithEvents gbCQ As System.Windows.Forms.GroupBox
-    Friend WithEvents btCQPath As BelmeRen.DeltekButton
-    Friend WithEvents btCQexe As BelmeRen.DeltekButton
-    Friend WithEvents txtCQPath As BelmeRen.DeltekTextbox
-    Friend WithEvents lblCQPath As BelmeRen.DeltekLabel
-    Friend WithEvents txtCQExe As BelmeRen.DeltekTextbox
-    Friend WithEvents lblCQExe As BelmeRen.DeltekLabel
+    Friend WithEvents btCQPath As BelmeRen.EvrorenButton
+    Friend WithEvents btCQexe As BelmeRen.EvrorenButton
+    Friend WithEvents txtCQPath As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblCQPath As BelmeRen.EvrorenLabel
+    Friend WithEvents txtCQExe As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblCQExe As BelmeRen.EvrorenLabel
     Friend WithEvents gbInfoBD As System.Windows.Forms.GroupBox
-    Friend WithEvents txtBDName As BelmeRen.DeltekTextbox
-    Friend WithEvents lblBDName As BelmeRen.DeltekLabel
-    Friend WithEvents txtBDUserPass As BelmeRen.DeltekTextbox
-    Friend WithEvents lblDBUserPass As BelmeRen.DeltekLabel
-    Friend WithEvents txtBDUserName As BelmeRen.DeltekTextbox
-    Friend WithEvents lblDBUserName As BelmeRen.DeltekLabel
-    Friend WithEvents txtBDIP As BelmeRen.DeltekTextbox
-    Friend WithEvents lblBDIP As BelmeRen.DeltekLabel
+    Friend WithEvents txtBDName As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblBDName As BelmeRen.EvrorenLabel
+    Friend WithEvents txtBDUserPass As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblDBUserPass As BelmeRen.EvrorenLabel
+    Friend WithEvents txtBDUserName As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblDBUserName As BelmeRen.EvrorenLabel
+    Friend WithEvents txtBDIP As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblBDIP As BelmeRen.EvrorenLabel
     Friend WithEvents tpLite As System.Windows.Forms.TabPage
     Friend WithEvents gbInfoLiteBD As System.Windows.Forms.GroupBox
-    Friend WithEvents txtLiteBDName As BelmeRen.DeltekTextbox
-    Friend WithEvents lblLiteBDName As BelmeRen.DeltekLabel
-    Friend WithEvents txtLiteBDPass As BelmeRen.DeltekTextbox
-    Friend WithEvents lblLiteBDUserPass As BelmeRen.DeltekLabel
-    Friend WithEvents txtLiteBDUser As BelmeRen.DeltekTextbox
-    Friend WithEvents lblLiteBDUser As BelmeRen.DeltekLabel
-    Friend WithEvents txtLiteIP As BelmeRen.DeltekTextbox
-    Friend WithEvents lblLiteIP As BelmeRen.DeltekLabel
+    Friend WithEvents txtLiteBDName As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblLiteBDName As BelmeRen.EvrorenLabel
+    Friend WithEvents txtLiteBDPass As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblLiteBDUserPass As BelmeRen.EvrorenLabel
+    Friend WithEvents txtLiteBDUser As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblLiteBDUser As BelmeRen.EvrorenLabel
+    Friend WithEvents txtLiteIP As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblLiteIP As BelmeRen.EvrorenLabel
     Friend WithEvents tpUpdate As System.Windows.Forms.TabPage
     Friend WithEvents gbUpdatePath As System.Windows.Forms.GroupBox
-    Friend WithEvents btVelvovoLocation As BelmeRen.DeltekButton
-    Friend WithEvents txtVelvovoLocation As BelmeRen.DeltekTextbox
-    Friend WithEvents lblUpdatePath As BelmeRen.DeltekLabel
+    Friend WithEvents btVelvovoLocation As BelmeRen.EvrorenButton
+    Friend WithEvents txtVelvovoLocation As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblUpdatePath As BelmeRen.EvrorenLabel
     Friend WithEvents gbInfoUpdateBD As System.Windows.Forms.GroupBox
-    Friend WithEvents txtUpdateBDName As BelmeRen.DeltekTextbox
-    Friend WithEvents lblUpdateBDName As BelmeRen.DeltekLabel
-    Friend WithEvents txtUpdateUserPass As BelmeRen.DeltekTextbox
-    Friend WithEvents lblUpdateUserPass As BelmeRen.DeltekLabel
-    Friend WithEvents txtUpdateUser As BelmeRen.DeltekTextbox
-    Friend WithEvents lblUpdateUser As BelmeRen.DeltekLabel
-    Friend WithEvents txtUpdateIP As BelmeRen.DeltekTextbox
-    Friend WithEvents lblUpdateIP As BelmeRen.DeltekLabel
-    Friend WithEvents btVELVOVOAnnuler As BelmeRen.DeltekButton
-    Friend WithEvents btVELVOVOOk As BelmeRen.DeltekButton
-    Friend WithEvents btLiteAnnuler As BelmeRen.DeltekButton
-    Friend WithEvents btLiteOk As BelmeRen.DeltekButton
-    Friend WithEvents btUpdateAnnuler As BelmeRen.DeltekButton
-    Friend WithEvents btUpdateOk As BelmeRen.DeltekButton
+    Friend WithEvents txtUpdateBDName As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblUpdateBDName As BelmeRen.EvrorenLabel
+    Friend WithEvents txtUpdateUserPass As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblUpdateUserPass As BelmeRen.EvrorenLabel
+    Friend WithEvents txtUpdateUser As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblUpdateUser As BelmeRen.EvrorenLabel
+    Friend WithEvents txtUpdateIP As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblUpdateIP As BelmeRen.EvrorenLabel
+    Friend WithEvents btVELVOVOAnnuler As BelmeRen.EvrorenButton
+    Friend WithEvents btVELVOVOOk As BelmeRen.EvrorenButton
+    Friend WithEvents btLiteAnnuler As BelmeRen.EvrorenButton
+    Friend WithEvents btLiteOk As BelmeRen.EvrorenButton
+    Friend WithEvents btUpdateAnnuler As BelmeRen.EvrorenButton
+    Friend WithEvents btUpdateOk As BelmeRen.EvrorenButton
     Friend WithEvents tpRepository As System.Windows.Forms.TabPage
     Friend WithEvents gbSSH As System.Windows.Forms.GroupBox
-    Friend WithEvents txtSSHUserPass As BelmeRen.DeltekTextbox
-    Friend WithEvents DeltekLabel6 As BelmeRen.DeltekLabel
-    Friend WithEvents txtSSHUserName As BelmeRen.DeltekTextbox
-    Friend WithEvents DeltekLabel7 As BelmeRen.DeltekLabel
-    Friend WithEvents txtSSHIP As BelmeRen.DeltekTextbox
-    Friend WithEvents DeltekLabel8 As BelmeRen.DeltekLabel
+    Friend WithEvents txtSSHUserPass As BelmeRen.EvrorenTextbox
+    Friend WithEvents DeltekLabel6 As BelmeRen.EvrorenLabel
+    Friend WithEvents txtSSHUserName As BelmeRen.EvrorenTextbox
+    Friend WithEvents DeltekLabel7 As BelmeRen.EvrorenLabel
+    Friend WithEvents txtSSHIP As BelmeRen.EvrorenTextbox
+    Friend WithEvents DeltekLabel8 As BelmeRen.EvrorenLabel
     Friend WithEvents gbRepSQL As System.Windows.Forms.GroupBox
 End Class

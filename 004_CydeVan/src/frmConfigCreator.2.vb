@@ -6,7 +6,7 @@ Partial Public Class frmConfigCreator
         DictioValue = New Dictionary(Of String, String)
         ' FileExist is fixed here, before any control exists, from whether g_Settings already has
         ' entries; Load reads it to pick which branch runs.
-        FileExist = BelmeRen.mDeltek.g_Settings.Count > 0
+        FileExist = BelmeRen.mEvroren.g_Settings.Count > 0
         ' This call is required by the designer.
         InitializeComponent()
 
@@ -104,7 +104,7 @@ Partial Public Class frmConfigCreator
 
         Else
             ' The trailing backslash lets file names be appended straight onto this folder path.
-            txtCQPath.Text = belmeren.mdeltek.g_FolderIntermediaireTemp & "CQ\"
+            txtCQPath.Text = BelmeRen.mEvroren.g_FolderIntermediaireTemp & "CQ\"
             GenerateGSettings()
             DissabledCancel()
 
@@ -112,6 +112,7 @@ Partial Public Class frmConfigCreator
 
         ' This runs in both branches, after the settings are either completed or generated.
         AssignData()
+        SetEnableOk(RequiredFilled())
 
         lblVersion.Text = "v. " & Reflection.Assembly.GetExecutingAssembly().GetName().Version.ToString()
     End Sub

@@ -88,6 +88,7 @@ Partial Public Class frmConfigCreator
         ' "D:\Tmp\CQ\", so the folder value needs its trailing separator.
         If Not mDeltek.g_Settings.ContainsKey("CQIntegrationEnt") Then mDeltek.g_Settings.Add("CQIntegrationEnt", mDeltek.g_FolderIntermediaireTemp + "CQ\")
         If Not mDeltek.g_Settings.ContainsKey("PolicyWorkPath") Then mDeltek.g_Settings.Add("PolicyWorkPath", "")
+        If Not mDeltek.g_Settings.ContainsKey("ScanStoragePath") Then mDeltek.g_Settings.Add("ScanStoragePath", "")
         If Not mDeltek.g_Settings.ContainsKey("TraitementTexte") Then mDeltek.g_Settings.Add("TraitementTexte", "")
         If Not mDeltek.g_Settings.ContainsKey("ApplicationCourriel") Then
             ' The mail client default is used only if that exact file exists; otherwise the
@@ -136,7 +137,7 @@ Partial Public Class frmConfigCreator
         DictioValue.Add(txtBDName.Name, "")
         DictioValue.Add(txtBDUserName.Name, "")
         DictioValue.Add(txtBDUserPass.Name, "")
-        DictioValue.Add(chkRunOnClientMachine.Name, "")
+        DictioValue.Add(chkRunOnClientMachine.Name, "False")
         DictioValue.Add(txtCQExe.Name, "")
         DictioValue.Add(txtCQPath.Name, "")
         DictioValue.Add(txtCQMain.Name, "")
@@ -253,6 +254,30 @@ Partial Public Class frmConfigCreator
         txtPWExe.Text = ofdFileBrowser.FileName
     End Sub
 
+    Private Sub btnTraitementDeTexte_Click(sender As System.Object, e As System.EventArgs) Handles btnTraitementDeTexte.Click
+        If txtTraitementDeTexte.Text.Trim <> "" Then
+            ofdFileBrowser.FileName = txtTraitementDeTexte.Text.Trim
+        Else
+            ofdFileBrowser.FileName = ""
+        End If
+
+        ofdFileBrowser.ShowDialog()
+
+        txtTraitementDeTexte.Text = ofdFileBrowser.FileName
+    End Sub
+
+    Private Sub btnCourriel_Click(sender As System.Object, e As System.EventArgs) Handles btnCourriel.Click
+        If txtCourriel.Text.Trim <> "" Then
+            ofdFileBrowser.FileName = txtCourriel.Text.Trim
+        Else
+            ofdFileBrowser.FileName = ""
+        End If
+
+        ofdFileBrowser.ShowDialog()
+
+        txtCourriel.Text = ofdFileBrowser.FileName
+    End Sub
+
     ''' <summary>
     ''' fbdBrowser is shared by all folder fields, so SelectedPath is reset for empty fields in the
     ''' same way.
@@ -343,8 +368,8 @@ Partial Public Class frmConfigCreator
         mDeltek.g_Settings("DBUserName") = DictioValue(txtBDUserName.Name)
         mDeltek.g_Settings("DBUserPass") = DictioValue(txtBDUserPass.Name)
         mDeltek.g_Settings("DBName") = DictioValue(txtBDName.Name)
-        ' DictioValue holds "True" or "False" for this key only after CheckedChanged has fired;
-        ' setting Checked to the value it already has in AssignData does not raise the event.
+        ' DictioValue holds "False" from GenerateDictionary until CheckedChanged fires; setting
+        ' Checked to the value it already has in AssignData does not raise the event.
         mDeltek.g_Settings("NormalVelvovoIsLocal") = DictioValue(chkRunOnClientMachine.Name)
         mDeltek.g_Settings("CQIntegration") = DictioValue(txtCQExe.Name)
         mDeltek.g_Settings("CQIntegrationEnt") = DictioValue(txtCQPath.Name)
@@ -390,15 +415,23 @@ Partial Public Class frmConfigCreator
         btUpdateOk.Enabled = enable
     End Sub
 
+    ''' <summary>
+    ''' True when every field GiveFocus checks holds text.
+    ''' </summary>
+    Private Function RequiredFilled() As Boolean
+        Return {txtBDIP, txtBDUserName, txtBDUserPass, txtBDName, txtUpdateBDName, txtUpdateIP, txtVelvovoLocation, txtUpdateUser, txtUpdateUserPass}.All(Function(t) t.Text.Trim <> "")
+    End Function
+
     Private Sub txtBDIP_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBDIP.TextChanged, txtBDName.TextChanged, txtBDUserName.TextChanged, txtBDUserPass.TextChanged, txtCQExe.TextChanged, txtCQPath.TextChanged, txtVelvovoLocation.TextChanged, txtLiteBDName.TextChanged, txtLiteBDPass.TextChanged, txtLiteBDUser.TextChanged, txtLiteIP.TextChanged, txtPWExe.TextChanged, txtSQLBDName.TextChanged, txtSQLIP.TextChanged, txtSQLUser.TextChanged, txtSQLUserPass.TextChanged, txtSSHIP.TextChanged, txtSSHUserName.TextChanged, txtSSHUserPass.TextChanged, txtUpdateBDName.TextChanged, txtUpdateIP.TextChanged, txtUpdateUser.TextChanged, txtUpdateUserPass.TextChanged, txtCourriel.TextChanged, txtFichierLocation.TextChanged, txtUpdateGenBDName.TextChanged, txtUpdateGenIP.TextChanged, txtUpdateGenUserName.TextChanged, txtUpdateGenUserPass.TextChanged, txtZipLocation.TextChanged, txtSSHForwardIP.TextChanged, txtSSHForwardPort.TextChanged, txtSSHPort.TextChanged, txtEntrepotScan.TextChanged, txtCQMain.TextChanged, txtTraitementDeTexte.TextChanged
-        ' Every control wired to this handler must be a DeltekTextbox, or the cast fails. The
+        ' Every control wired to this handler must be an EvrorenTextbox, or the cast fails. The
         ' control Name is the DictioValue key that UpdateSettings reads, so a renamed control
         ' breaks the mapping.
-        DictioValue(DirectCast(sender, DeltekTextbox).Name) = DirectCast(sender, DeltekTextbox).Text
+        DictioValue(DirectCast(sender, EvrorenTextbox).Name) = DirectCast(sender, EvrorenTextbox).Text
+        SetEnableOk(RequiredFilled())
     End Sub
 
     Private Sub chkRunOnClientMachine_CheckedChanged(sender As Object, e As EventArgs) Handles chkRunOnClientMachine.CheckedChanged
-        Dim chk As DeltekCheckBox = sender
+        Dim chk As EvrorenCheckBox = sender
         ' IIf returns Object. The literal strings keep the stored value in the form Boolean.Parse
         ' accepts.
         DictioValue(chk.Name) = IIf(chk.Checked = True, "True", "False")

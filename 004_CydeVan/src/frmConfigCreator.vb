@@ -36,54 +36,54 @@ Partial Public Class frmConfigCreator
     'Requise par le Concepteur Windows Form
     Private components As System.ComponentModel.IContainer
 
-    Friend WithEvents txtSQLBDName As BelmeRen.DeltekTextbox
-    Friend WithEvents DeltekLabel1 As BelmeRen.DeltekLabel
-    Friend WithEvents txtSQLUserPass As BelmeRen.DeltekTextbox
-    Friend WithEvents DeltekLabel2 As BelmeRen.DeltekLabel
-    Friend WithEvents txtSQLUser As BelmeRen.DeltekTextbox
-    Friend WithEvents DeltekLabel3 As BelmeRen.DeltekLabel
-    Friend WithEvents txtSQLIP As BelmeRen.DeltekTextbox
-    Friend WithEvents DeltekLabel4 As BelmeRen.DeltekLabel
+    Friend WithEvents txtSQLBDName As BelmeRen.EvrorenTextbox
+    Friend WithEvents DeltekLabel1 As BelmeRen.EvrorenLabel
+    Friend WithEvents txtSQLUserPass As BelmeRen.EvrorenTextbox
+    Friend WithEvents DeltekLabel2 As BelmeRen.EvrorenLabel
+    Friend WithEvents txtSQLUser As BelmeRen.EvrorenTextbox
+    Friend WithEvents DeltekLabel3 As BelmeRen.EvrorenLabel
+    Friend WithEvents txtSQLIP As BelmeRen.EvrorenTextbox
+    Friend WithEvents DeltekLabel4 As BelmeRen.EvrorenLabel
     Friend WithEvents tpUpdaterGen As System.Windows.Forms.TabPage
-    Friend WithEvents txtSSHForwardPort As BelmeRen.DeltekTextbox
-    Friend WithEvents DeltekLabel10 As BelmeRen.DeltekLabel
-    Friend WithEvents txtSSHForwardIP As BelmeRen.DeltekTextbox
-    Friend WithEvents DeltekLabel9 As BelmeRen.DeltekLabel
+    Friend WithEvents txtSSHForwardPort As BelmeRen.EvrorenTextbox
+    Friend WithEvents DeltekLabel10 As BelmeRen.EvrorenLabel
+    Friend WithEvents txtSSHForwardIP As BelmeRen.EvrorenTextbox
+    Friend WithEvents DeltekLabel9 As BelmeRen.EvrorenLabel
     Friend WithEvents gbProgLocation As System.Windows.Forms.GroupBox
-    Friend WithEvents btZipLocation As BelmeRen.DeltekButton
-    Friend WithEvents txtZipLocation As BelmeRen.DeltekTextbox
-    Friend WithEvents btFileLocation As BelmeRen.DeltekButton
-    Friend WithEvents DeltekLabel17 As BelmeRen.DeltekLabel
-    Friend WithEvents txtFichierLocation As BelmeRen.DeltekTextbox
-    Friend WithEvents DeltekLabel18 As BelmeRen.DeltekLabel
+    Friend WithEvents btZipLocation As BelmeRen.EvrorenButton
+    Friend WithEvents txtZipLocation As BelmeRen.EvrorenTextbox
+    Friend WithEvents btFileLocation As BelmeRen.EvrorenButton
+    Friend WithEvents DeltekLabel17 As BelmeRen.EvrorenLabel
+    Friend WithEvents txtFichierLocation As BelmeRen.EvrorenTextbox
+    Friend WithEvents DeltekLabel18 As BelmeRen.EvrorenLabel
     Friend WithEvents gbUpdaterGen As System.Windows.Forms.GroupBox
-    Friend WithEvents txtUpdateGenBDName As BelmeRen.DeltekTextbox
-    Friend WithEvents DeltekLabel11 As BelmeRen.DeltekLabel
-    Friend WithEvents txtUpdateGenUserPass As BelmeRen.DeltekTextbox
-    Friend WithEvents DeltekLabel12 As BelmeRen.DeltekLabel
-    Friend WithEvents txtUpdateGenUserName As BelmeRen.DeltekTextbox
-    Friend WithEvents DeltekLabel13 As BelmeRen.DeltekLabel
-    Friend WithEvents txtUpdateGenIP As BelmeRen.DeltekTextbox
-    Friend WithEvents DeltekLabel14 As BelmeRen.DeltekLabel
-    Friend WithEvents txtSSHPort As BelmeRen.DeltekTextbox
-    Friend WithEvents lblPort As BelmeRen.DeltekLabel
+    Friend WithEvents txtUpdateGenBDName As BelmeRen.EvrorenTextbox
+    Friend WithEvents DeltekLabel11 As BelmeRen.EvrorenLabel
+    Friend WithEvents txtUpdateGenUserPass As BelmeRen.EvrorenTextbox
+    Friend WithEvents DeltekLabel12 As BelmeRen.EvrorenLabel
+    Friend WithEvents txtUpdateGenUserName As BelmeRen.EvrorenTextbox
+    Friend WithEvents DeltekLabel13 As BelmeRen.EvrorenLabel
+    Friend WithEvents txtUpdateGenIP As BelmeRen.EvrorenTextbox
+    Friend WithEvents DeltekLabel14 As BelmeRen.EvrorenLabel
+    Friend WithEvents txtSSHPort As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblPort As BelmeRen.EvrorenLabel
     Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
-    Friend WithEvents btnEntrepotScan As BelmeRen.DeltekButton
-    Friend WithEvents txtEntrepotScan As BelmeRen.DeltekTextbox
-    Friend WithEvents DeltekLabel15 As BelmeRen.DeltekLabel
-    Friend WithEvents chkRunOnClientMachine As BelmeRen.DeltekCheckBox
-    Friend WithEvents lblRunOnClientMachine As BelmeRen.DeltekLabel
-    Friend WithEvents btCQMain As BelmeRen.DeltekButton
-    Friend WithEvents txtCQMain As BelmeRen.DeltekTextbox
-    Friend WithEvents lblCQMain As BelmeRen.DeltekLabel
-    Friend WithEvents lblVersion As BelmeRen.DeltekLabel
+    Friend WithEvents btnEntrepotScan As BelmeRen.EvrorenButton
+    Friend WithEvents txtEntrepotScan As BelmeRen.EvrorenTextbox
+    Friend WithEvents DeltekLabel15 As BelmeRen.EvrorenLabel
+    Friend WithEvents chkRunOnClientMachine As BelmeRen.EvrorenCheckBox
+    Friend WithEvents lblRunOnClientMachine As BelmeRen.EvrorenLabel
+    Friend WithEvents btCQMain As BelmeRen.EvrorenButton
+    Friend WithEvents txtCQMain As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblCQMain As BelmeRen.EvrorenLabel
+    Friend WithEvents lblVersion As BelmeRen.EvrorenLabel
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
-    Friend WithEvents btnTraitementDeTexte As BelmeRen.DeltekButton
-    Friend WithEvents txtTraitementDeTexte As BelmeRen.DeltekTextbox
-    Friend WithEvents lblTraitementDeTexte As BelmeRen.DeltekLabel
+    Friend WithEvents btnTraitementDeTexte As BelmeRen.EvrorenButton
+    Friend WithEvents txtTraitementDeTexte As BelmeRen.EvrorenTextbox
+    Friend WithEvents lblTraitementDeTexte As BelmeRen.EvrorenLabel
     Friend WithEvents gbApplicationCourriel As System.Windows.Forms.GroupBox
-    Friend WithEvents btnCourriel As BelmeRen.DeltekButton
-    Friend WithEvents txtCourriel As BelmeRen.DeltekTextbox
-    Friend WithEvents DeltekLabel5 As BelmeRen.DeltekLabel
+    Friend WithEvents btnCourriel As BelmeRen.EvrorenButton
+    Friend WithEvents txtCourriel As BelmeRen.EvrorenTextbox
+    Friend WithEvents DeltekLabel5 As BelmeRen.EvrorenLabel
 
 End Class
