@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # Starts one program under Mono and Xvfb on this machine's MariaDB (bash .ci/db-start first):
 #   bash start.sh 002            IniVerifierUpdater
+#   bash start.sh 004            CydeVan, on the same settings file (no file yet: a first run)
 # It builds the program, makes its database when missing (the 1.09 schema, brought to 1.19 by the
 # upgrade), and writes the
 # settings file (XDG_CONFIG_HOME=$PWD/.run) pointing at it.
@@ -27,5 +28,7 @@ case $part in
   002) dotnet build 002_IniVerifierUpdater/src/IniVerifierUpdater.vbproj -v q -nologo >/dev/null
        prepare_db
        exec xvfb-run -a mono 002_IniVerifierUpdater/src/bin/Debug/net48/IniVerifierUpdater.exe "$@" ;;
+  004) dotnet build 004_CydeVan/src/CydeVan.vbproj -v q -nologo >/dev/null
+       exec xvfb-run -a mono 004_CydeVan/src/bin/Debug/net48/CydeVan.exe "$@" ;;
   *) echo "unknown part $part" >&2; exit 2 ;;
 esac
