@@ -1,4 +1,5 @@
 Imports System.Data.SqlServerCe
+Imports System.Drawing
 Imports System.Windows.Forms
 
 ''' <summary>B4 log in, B5 base window, B6 translate, B7 search, B17 pickers: the real forms on a 1.09 database.</summary>
@@ -27,6 +28,38 @@ Public Class ControlsTests
                            End Sub
         t.Start()
         Return t
+    End Function
+
+    ''' <summary>The user TEST (French), as the login loads it.</summary>
+    Private Shared Function TestUser() As cEmployee
+        Dim user As New cEmployee
+        user.LoadEmploye(2)
+        Return user
+    End Function
+
+    ''' <summary>Raises a protected On* method of a control, as its mouse or selection would.</summary>
+    Private Shared Sub Raise(ByVal ctrl As Object, ByVal OnMethod As String, ByVal e As EventArgs)
+        ctrl.GetType.GetMethod(OnMethod, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic, Nothing, {e.GetType}, Nothing).Invoke(ctrl, {e})
+    End Sub
+
+    Private Shared Function Find(Of T As Control)(ByVal frm As Control, ByVal Name As String) As T
+        Return CType(frm.Controls.Find(Name, True)(0), T)
+    End Function
+
+    ''' <summary>A base window named frmCtlTest whose title has a French and an English text.</summary>
+    Private Shared Function BaseWindow(ByVal cn As cConnectDatabase) As EvrorenForm
+        If mEvroren.g_Langue.Columns.Count = 0 Then
+            mEvroren.g_Langue.Columns.Add("Nom")
+            mEvroren.g_Langue.Columns.Add("PKLangue", GetType(Integer))
+            mEvroren.g_Langue.Rows.Add("Français", 0)
+            mEvroren.g_Langue.Rows.Add("English", 1)
+        End If
+        cn.ExecuteNonQueryDistant("DELETE FROM EvrorenPublic.Textes WHERE NomForm = 'frmCtlTest'")
+        cn.Insert("EvrorenPublic.Textes", New Dictionary(Of String, Object) From {{"NomForm", "frmCtlTest"}, {"NomControl", "MeText"}, {"Francais", "Fenêtre"}, {"Anglais", "Window"}})
+        Dim frm As New EvrorenForm With {.Name = "frmCtlTest", .m_user = TestUser()}
+        frm.Show()
+        Application.DoEvents()
+        Return frm
     End Function
 
     <Fact>
@@ -70,6 +103,120 @@ Public Class ControlsTests
             Insert.ExecuteNonQuery()
         End Using
         Assert.Equal("TEST", EvrorenLogin.GetUser(False).CodeUtil)
+    End Sub
+
+    <Fact>
+    Public Sub B5_BaseWindowSwitchesLanguageZoomsAndShowsMessage()
+        Dim cn = Open("t_ctl_base")
+        Using frm = BaseWindow(cn)
+            Assert.Equal("Fenêtre", frm.Text)
+            frm.tsdbLangues.ComboBox.SelectedValue = 1
+            Assert.Equal("Window", frm.Text)
+            Assert.Equal(e_Langue.English, frm.m_LangueCourrante)
+
+            Dim Width = frm.Width
+            frm.ToolStripMenuItem4.PerformClick()
+            Assert.Equal(CInt(Width * 1.28), frm.Width)
+
+            mEvroren.g_ShowMessages(frm).Invoke("Enregistré")
+            Assert.Equal("Enregistré", frm.tsslMessage.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub B6_LabelsTranslatedAndSaved()
+        Dim cn = Open("t_ctl_trad")
+        Using frm = BaseWindow(cn), trad As New frmTraduction(frm)
+            trad.Show()
+            Application.DoEvents()
+            Dim grid = Find(Of DataGridView)(trad, "dgvData")
+            Assert.Equal(1, grid.Rows.Count)
+            grid.CurrentCell = grid.Rows(0).Cells("Francais")
+            grid.Rows(0).Cells("Francais").Value = "Fenêtre principale"
+            Find(Of Button)(trad, "EvrorenButton2").PerformClick()
+
+            Assert.Equal("Fenêtre principale", cn.GetDataScalar("SELECT Francais FROM EvrorenPublic.Textes WHERE NomForm = 'frmCtlTest' AND NomControl = 'MeText'"))
+            Assert.Equal(cn.GetDBNameUsed, cn.GetDataScalar("SELECT NomBDMod FROM EvrorenPublic.Textes WHERE NomForm = 'frmCtlTest'"))
+            Assert.Equal("Fenêtre principale", frm.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub B17_PickersReturnWhatWasPicked()
+        Open("t_ctl_pick")
+        Using host As New Form
+            ' Date box: the popup calendar's pick becomes the value.
+            Dim dateBox As New ucDropDownCalandar
+            host.Controls.Add(dateBox)
+            host.Show()
+            Application.DoEvents()
+            Raise(Find(Of Label)(dateBox, "lblPopupCalendar"), "OnClick", EventArgs.Empty)
+            Dim cal = Application.OpenForms.OfType(Of frmSmallCalendar).Single
+            Assert.True(cal.Visible)
+            Raise(cal.mcPoPupCalendar, "OnDateSelected", New DateRangeEventArgs(#3/15/2026#, #3/15/2026#))
+            Assert.Equal(#3/15/2026#, dateBox.Value.Date)
+            Assert.False(cal.Visible)
+
+            ' Filtered drop-down: a click in the list picks the row.
+            Dim Villes As New DataTable
+            Villes.Columns.Add("ID")
+            Villes.Columns.Add("Nom")
+            Villes.Columns.Add("ForeColor")
+            Villes.Rows.Add("1", "Montréal", "")
+            Villes.Rows.Add("2", "Québec", "")
+            Dim filter As New ucFilterCombobox
+            host.Controls.Add(filter)
+            Application.DoEvents()
+            filter.DataSource = Villes
+            filter.DisplayMember = "Nom"
+            filter.ValueMember = "ID"
+            filter.SearchMember = "Nom"
+            Find(Of Button)(filter, "btnPopupCalendar").PerformClick()
+            Dim list = Application.OpenForms.OfType(Of frmDropDownList).Single
+            Dim lb = Find(Of ListBox)(list, "ListBox1")
+            lb.SelectedIndex = 1
+            Raise(lb, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+            Assert.Equal("Québec", filter.SelectedText)
+            Assert.Equal("2", filter.SelectedValue)
+        End Using
+
+        ' Colour picker: the sliders give the colour, OK closes.
+        Using picker As New frmColorPicker(10, 20, 30)
+            Dim Seen As Color
+            AddHandler picker.ColorChanged, Sub(c) Seen = c
+            picker.Show()
+            Find(Of TrackBar)(picker, "tbR").Value = 200
+            Find(Of Button)(picker, "EvrorenButton2").PerformClick()
+            Assert.Equal(DialogResult.OK, picker.DialogResult)
+            Assert.Equal({200, 20, 30}, {picker.R, picker.G, picker.B})
+            Assert.Equal(Color.FromArgb(255, 200, 20, 30), Seen)
+        End Using
+
+        ' Two-layer list: the first list filters the second, OK returns both picks.
+        Dim Groupes As New cEvrorenDataTable
+        Groupes.Columns.Add("PKGroupe", GetType(Integer))
+        Groupes.Columns.Add("Nom")
+        Groupes.Rows.Add(1, "Auto")
+        Groupes.Rows.Add(2, "Habitation")
+        Dim Genres As New cEvrorenDataTable
+        Genres.Columns.Add("PKGenre", GetType(Integer))
+        Genres.Columns.Add("FKGroupe", GetType(Integer))
+        Genres.Columns.Add("Nom")
+        Genres.Rows.Add(10, 1, "Promenade")
+        Genres.Rows.Add(20, 2, "Propriétaire")
+        Genres.Rows.Add(21, 2, "Locataire")
+        Using selector As New frm2LayerListSelector(TestUser(), Groupes, Genres, "PKGroupe", "Nom", "PKGroupe", "PKGenre", "Nom", "FKGroupe")
+            selector.Show()
+            Application.DoEvents()
+            Find(Of ListBox)(selector, "lbFilter").SelectedIndex = 1
+            Dim lbSelector = Find(Of ListBox)(selector, "lbSelector")
+            Assert.Equal(2, lbSelector.Items.Count)
+            lbSelector.SelectedIndex = 1
+            Find(Of Button)(selector, "btOk").PerformClick()
+            Assert.Equal(DialogResult.OK, selector.DialogResult)
+            Assert.Equal("2", selector.GetFilterInfo)
+            Assert.Equal("21", selector.GetSelectedInfo)
+        End Using
     End Sub
 
 End Class

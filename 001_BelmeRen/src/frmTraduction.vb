@@ -129,6 +129,10 @@ Public Class frmTraduction
         End If
     End Sub
 
+    Private Sub EvrorenButton1_Click(sender As Object, e As EventArgs) Handles EvrorenButton1.Click
+        Me.Close()
+    End Sub
+
     Private Sub EvrorenButton3_Click(sender As Object, e As EventArgs) Handles EvrorenButton3.Click
         ' The binding position is used as the row index, which holds only while grid rows follow
         ' table order.

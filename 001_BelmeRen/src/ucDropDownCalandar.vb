@@ -501,12 +501,12 @@ Public Class ucDropDownCalandar
         RaiseEvent ValueChange(Me, Value)
     End Sub
 
-    Private Sub lblPopupCalendar_MouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub lblPopupCalendar_MouseDown(sender As Object, e As MouseEventArgs) Handles lblPopupCalendar.MouseDown
         btnEtatPress = True
         Refresh()
     End Sub
 
-    Private Sub lblPopupCalendar_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub lblPopupCalendar_MouseUp(sender As Object, e As MouseEventArgs) Handles lblPopupCalendar.MouseUp
         btnEtatPress = False
         Refresh()
     End Sub
@@ -522,7 +522,7 @@ Public Class ucDropDownCalandar
         End If
     End Sub
 
-    Private Sub mskCalandarText_FontChanged(sender As Object, e As EventArgs)
+    Private Sub mskCalandarText_FontChanged(sender As Object, e As EventArgs) Handles mskCalandarText.FontChanged
         Size = Me.mskCalandarText.Size
     End Sub
 
@@ -530,7 +530,7 @@ Public Class ucDropDownCalandar
 
     End Sub
 
-    Private Sub mskCalandarText_SizeChanged(sender As Object, e As EventArgs)
+    Private Sub mskCalandarText_SizeChanged(sender As Object, e As EventArgs) Handles mskCalandarText.SizeChanged
         Size = Me.mskCalandarText.Size
     End Sub
 
