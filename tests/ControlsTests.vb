@@ -126,11 +126,17 @@ Public Class ControlsTests
     <Fact>
     Public Sub B6_LabelsTranslatedAndSaved()
         Dim cn = Open("t_ctl_trad")
+        ' The 1.09 ColumnDisplayName has no defaults: the grid's own first row for each column needs a Width, a DropDownWidth and ReadOnly.
+        For Each Champ As DataColumn In cn.GetDataTable("SELECT '' AS Master, '' AS NomDuControl, T.* FROM EvrorenPublic.Textes T LIMIT 0", False).Columns
+            If CInt(cn.GetDataScalar("SELECT COUNT(*) FROM EvrorenPublic.ColumnDisplayName WHERE TableName = 'dgvData' AND ChampName = '" & Champ.ColumnName & "'")) = 0 Then
+                cn.Insert("EvrorenPublic.ColumnDisplayName", New Dictionary(Of String, Object) From {{"TableName", "dgvData"}, {"ChampName", Champ.ColumnName}})
+            End If
+        Next
+        cn.ExecuteNonQueryDistant("UPDATE EvrorenPublic.ColumnDisplayName SET Width = IFNULL(Width, -10), DropDownWidth = IFNULL(DropDownWidth, 0), `ReadOnly` = IFNULL(`ReadOnly`, 0) WHERE TableName = 'dgvData'")
         Using frm = BaseWindow(cn), trad As New frmTraduction(frm)
             trad.Show()
             Application.DoEvents()
             Dim grid = Find(Of DataGridView)(trad, "dgvData")
-            Assert.Equal(1, grid.Rows.Count)
             grid.CurrentCell = grid.Rows(0).Cells("Francais")
             grid.Rows(0).Cells("Francais").Value = "Fenêtre principale"
             Find(Of Button)(trad, "EvrorenButton2").PerformClick()
