@@ -62,6 +62,47 @@ Public Class ControlsTests
         Return frm
     End Function
 
+    ''' <summary>The SQL text an update file of 001 holds as the string literal after the given markers.</summary>
+    Private Shared Function UpdateSql(ByVal FileName As String, ParamArray Markers() As String) As String
+        Dim Src = File.ReadAllText(Path.Combine(Path.GetDirectoryName(SchemaDb.SchemaFile), FileName))
+        Dim At = 0
+        For Each Marker In Markers
+            At = Src.IndexOf(Marker, At) + Marker.Length
+        Next
+        Return System.Text.RegularExpressions.Regex.Match(Src.Substring(At), "^\s*""((?:[^""]|"""")*)""").Groups(1).Value.Replace("""""", """")
+    End Function
+
+    ''' <summary>Runs one statement on the test database, its values as parameters; returns the new key.</summary>
+    Private Shared Function Exec(ByVal cn As cConnectDatabase, ByVal Sql As String, Optional ByVal Values As Dictionary(Of String, Object) = Nothing) As Integer
+        Using db As New MySql.Data.MySqlClient.MySqlConnection("Server=" & TestDb.Host & ";Database=" & cn.GetDBNameUsed & ";Uid=" & TestDb.User & ";Pwd=" & TestDb.Password & ";SSL Mode=none;Allow User Variables=true")
+            db.Open()
+            Dim cmd As New MySql.Data.MySqlClient.MySqlCommand(Sql, db)
+            If Values IsNot Nothing Then
+                For Each kv In Values
+                    cmd.Parameters.AddWithValue("@" & kv.Key, kv.Value)
+                Next
+            End If
+            cmd.ExecuteNonQuery()
+            Return CInt(cmd.LastInsertedId)
+        End Using
+    End Function
+
+    Private Shared Function InsertRow(ByVal cn As cConnectDatabase, ByVal Table As String, ByVal Values As Dictionary(Of String, Object)) As Integer
+        Return Exec(cn, "INSERT INTO `" & Table & "` (`" & String.Join("`, `", Values.Keys) & "`) VALUES (@" & String.Join(", @", Values.Keys) & ")", Values)
+    End Function
+
+    ''' <summary>
+    ''' The 1.09 EvrorenPublic.ColumnDisplayName has no column defaults, so the row a grid adds for a new
+    ''' column fails its own reading (Width, DropDownWidth, ReadOnly, PermetNegatif): give the grid's columns their rows first.
+    ''' </summary>
+    Private Shared Sub GridDisplayRows(ByVal cn As cConnectDatabase, ByVal Grid As String, ByVal Shape As DataTable)
+        For Each Champ As DataColumn In Shape.Columns
+            Dim Values As New Dictionary(Of String, Object) From {{"TableName", Grid}, {"ChampName", Champ.ColumnName}}
+            Exec(cn, "INSERT INTO EvrorenPublic.ColumnDisplayName (TableName, ChampName) SELECT @TableName, @ChampName FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM EvrorenPublic.ColumnDisplayName WHERE TableName = @TableName AND ChampName = @ChampName)", Values)
+        Next
+        Exec(cn, "UPDATE EvrorenPublic.ColumnDisplayName SET Width = IFNULL(Width, -10), DropDownWidth = IFNULL(DropDownWidth, 0), `ReadOnly` = IFNULL(`ReadOnly`, 0), PermetNegatif = IFNULL(PermetNegatif, 1) WHERE TableName = @TableName", New Dictionary(Of String, Object) From {{"TableName", Grid}})
+    End Sub
+
     <Fact>
     Public Sub B4_WrongPasswordRefusedThenUserLogsIn()
         Dim cn = Open("t_ctl_login")
@@ -126,13 +167,7 @@ Public Class ControlsTests
     <Fact>
     Public Sub B6_LabelsTranslatedAndSaved()
         Dim cn = Open("t_ctl_trad")
-        ' The 1.09 ColumnDisplayName has no defaults: the grid's own first row for each column needs a Width, a DropDownWidth and ReadOnly.
-        For Each Champ As DataColumn In cn.GetDataTable("SELECT '' AS Master, '' AS NomDuControl, T.* FROM EvrorenPublic.Textes T LIMIT 0", False).Columns
-            If CInt(cn.GetDataScalar("SELECT COUNT(*) FROM EvrorenPublic.ColumnDisplayName WHERE TableName = 'dgvData' AND ChampName = '" & Champ.ColumnName & "'")) = 0 Then
-                cn.Insert("EvrorenPublic.ColumnDisplayName", New Dictionary(Of String, Object) From {{"TableName", "dgvData"}, {"ChampName", Champ.ColumnName}})
-            End If
-        Next
-        cn.ExecuteNonQueryDistant("UPDATE EvrorenPublic.ColumnDisplayName SET Width = IFNULL(Width, -10), DropDownWidth = IFNULL(DropDownWidth, 0), `ReadOnly` = IFNULL(`ReadOnly`, 0) WHERE TableName = 'dgvData'")
+        GridDisplayRows(cn, "dgvData", cn.GetDataTable("SELECT '' AS Master, '' AS NomDuControl, T.* FROM EvrorenPublic.Textes T LIMIT 0", False))
         Using frm = BaseWindow(cn), trad As New frmTraduction(frm)
             trad.Show()
             Application.DoEvents()
@@ -145,6 +180,46 @@ Public Class ControlsTests
             Assert.Equal(cn.GetDBNameUsed, cn.GetDataScalar("SELECT NomBDMod FROM EvrorenPublic.Textes WHERE NomForm = 'frmCtlTest'"))
             Assert.Equal("Fenêtre principale", frm.Text)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub B7_SearchFindsClientByNameAndByPhone()
+        Dim cn = Open("t_ctl_search")
+        ' What the later updates add for the search (1.12.3, 1.12.4, 1.19.6, 1.19.10), with their own statements (ShowInSearch without its AFTER, a column 1.09 lacks).
+        cn.ExecuteNonQueryDistant("ALTER TABLE `Clients` ADD COLUMN `Active` TINYINT(1) DEFAULT 1  NULL AFTER `AttDe`;")
+        cn.ExecuteNonQueryDistant("ALTER TABLE `Clients` ADD COLUMN `ShowInSearch` TINYINT(1) DEFAULT 1  NULL;")
+        cn.ExecuteNonQueryDistant(UpdateSql("Changement_1_19.6.vb", "CreateTableWhitSql(""PhoneNumberType"","))
+        cn.ExecuteNonQueryDistant(UpdateSql("Changement_1_19.6.vb", "CreateTableWhitSql(""PhoneNumber"","))
+        Exec(cn, "CREATE PROCEDURE SP_V_SimpleSearch" & UpdateSql("Changement_1_19.10.vb", "Sub UpdateSimpleSearch", "RoutineVariables =") & " " & UpdateSql("Changement_1_19.10.vb", "Sub UpdateSimpleSearch", "RoutineDefinition ="))
+
+        ' The user's consultation right that cEmployee.LoadDroits reads; Schema_1_09.sql lacks the column.
+        cn.ExecuteNonQueryDistant("ALTER TABLE `DroitUtilisateurs` ADD COLUMN `D_Client_Consultation` TINYINT(1) DEFAULT 0")
+        InsertRow(cn, "DroitUtilisateurs", New Dictionary(Of String, Object) From {{"FKEmployer", 2}, {"FKModule", 1}, {"FkSuccursale", 1}, {"D_Client_Consultation", 1}})
+        InsertRow(cn, "EmployesPreference", New Dictionary(Of String, Object) From {{"FKEmploye", 2}, {"SearchShowCancelPolicies", 1}})
+        Dim Rel = InsertRow(cn, "LstRelationIndividu", New Dictionary(Of String, Object) From {{"DescFR", "Principal"}, {"DescEN", "Main"}, {"Active", 1}})
+        Dim Fiche = InsertRow(cn, "FicheClient", New Dictionary(Of String, Object) From {{"FKCabinet", 1}, {"FKModule", 1}, {"FKSucc", 1}, {"FKEmploye", 2}})
+        Dim Client = InsertRow(cn, "Clients", New Dictionary(Of String, Object) From {{"FKFicheClient", Fiche}, {"FKRelIndividu", Rel}, {"Prenom", "Julie"}, {"Nom", "Tremblay"}})
+        InsertRow(cn, "PhoneNumber", New Dictionary(Of String, Object) From {{"FKClient", Client}, {"FKPhoneNumberType", 1}, {"Number", "5145551234"}, {"Main", 1}})
+        InsertRow(cn, "Clients", New Dictionary(Of String, Object) From {{"FKFicheClient", Fiche + 1}, {"FKRelIndividu", Rel}, {"Prenom", "Marc"}, {"Nom", "Gagnon"}})
+
+        GridDisplayRows(cn, "dgvResult", cn.GetDataTableFromStoredProcedure("SP_V_SimpleSearch", New Dictionary(Of String, Object) From {{"pWhere", " WHERE 1 = 0"}, {"pOrder", ""}, {"pChamps", ""}, {"pGroup", ""}}))
+        For Each Critere In {"txtNom:julie trem", "txtNoTel:(514) 555-1234"}
+            Using frm As New frmRecherche(TestUser(), True)
+                Dim Returned As Integer
+                AddHandler frm.ReturnPKFicheClient, Sub(pk) Returned = pk
+                frm.Show()
+                Application.DoEvents()
+                Find(Of TextBox)(frm, Critere.Split(":"c)(0)).Text = Critere.Split(":"c)(1)
+                Find(Of Button)(frm, "btnSearch").PerformClick()
+                Dim grid = Find(Of DataGridView)(frm, "dgvResult")
+                Assert.Equal(1, grid.Rows.Count)
+                grid.Rows(0).Selected = True
+                Find(Of Button)(frm, "btnOuvrirSelection").PerformClick()
+                Assert.Equal(Fiche, Returned)
+                Assert.Equal(Fiche, frm.GetSelectedFC)
+                Assert.Equal(Client, frm.GetPKClient)
+            End Using
+        Next
     End Sub
 
     <Fact>
