@@ -35,6 +35,7 @@ Public Class EvrorenNumbox
         Aucun = 0
         OuiPlus = 1
         OuiMoin = 2
+        Automatic = 3
     End Enum
     Private Enum eSigneIndex
         plus = 0

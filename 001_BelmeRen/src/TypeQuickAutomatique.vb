@@ -13,4 +13,5 @@ Public Enum TypeQuickAutomatique
     Ajustement
     Courriel
     IntegrationTelephonique
+    SaveSP
 End Enum

@@ -111,6 +111,8 @@ Public Enum e_Mode
     AnnulVie = 43
     AvenantVie = 44
     FinancementParModule = 45
+    OUVERTUREUNILOCK = 46
+    Radio = 47
 End Enum
 
 #End Region
@@ -232,6 +234,11 @@ End Enum
 Public Enum e_ControlStatus
    Normal = 0
    ValidatedNotOK = 1
+   Read = 2
+   Edit = 3
+   OK = 4
+   Unknown = 5
+   none = 6
 End Enum
 
 Public Enum e_Duplicata
@@ -325,6 +332,10 @@ End Enum
 Public Enum e_PolicePlusDunAn
    Tous = 0
    PremiereSeulement = 1
+   ' The callers read Cabinets.NouvelPolPlusDunAnTousPareil under these names for the "all the same" choice.
+   OuiPareil = Tous
+   NouvelPolDateLaMemePLusUnAn = Tous
+   DateFin = Tous
 End Enum
 
 Public Enum e_PositionBouttonNoteAttention
@@ -403,6 +414,7 @@ End Enum
 Public Enum e_TypeCommission
    Fixe = 1
    Pourcent = 2
+   POURCENTAGE_CONVENTIONNEL = 3
 End Enum
 
 ''' <summary>
@@ -425,6 +437,8 @@ Public Enum e_TypeFace
    [Auto] = 1
    Habi = 2
    Comm = 3
+   Hab = Habi
+   Propritetaire = 4
 End Enum
 
 Public Enum e_TypeModel
@@ -477,6 +491,9 @@ Public Enum e_acompte
    AcomptZero = 0
    OperZero = 1
    AcompteNOperZero = 2
+   transaction = 3
+   MultipleAcompte = 4
+   soldeAcompte = 5
 End Enum
 
 Public Enum e_chart
