@@ -40,10 +40,10 @@ Partial Public Class ucPoliceAddEdit
             ' code and log action inside it.
             If m_Mode = e_Mode.Duplicata Then
                 dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), CInt(G_Config.Codes.PropDuplicata), CInt(G_Config.CommisionTauxType.NewPolice), NumOperation, "", True, ""), 0))
-                Log(m_user.ID, CInt(e_LogAction.PoliceDuplicata), PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
+                Log(m_user.ID, CInt(LogNameSpace.cLogType.duplicata), PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
             Else
                 dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), CInt(G_Config.Codes.PropDeplace), CInt(G_Config.CommisionTauxType.NewPolice), NumOperation, "", True, ""), 0))
-                Log(m_user.ID, CInt(e_LogAction.PoliceDeplace), PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
+                Log(m_user.ID, CInt(LogNameSpace.cLogType.deplace), PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
             End If
 
             ' A caller passing 0 starts a new operation group numbered by the operation just
@@ -62,10 +62,10 @@ Partial Public Class ucPoliceAddEdit
             ' Both sides record the NewQuote code; only the log action differs.
             If m_Mode = e_Mode.Duplicata Then
                 dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), CInt(G_Config.Codes.NewQuote), CInt(G_Config.CommisionTauxType.NewPolice), NumOperation, "", True, ""), 0))
-                Log(m_user.ID, CInt(e_LogAction.PoliceDuplicata), PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
+                Log(m_user.ID, CInt(LogNameSpace.cLogType.duplicata), PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
             Else
                 dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), CInt(G_Config.Codes.NewQuote), CInt(G_Config.CommisionTauxType.NewPolice), NumOperation, "", True, ""), 0))
-                Log(m_user.ID, CInt(e_LogAction.PoliceDeplace), PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
+                Log(m_user.ID, CInt(LogNameSpace.cLogType.deplace), PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
             End If
 
             If NumOperation = 0 Then
@@ -101,12 +101,12 @@ Partial Public Class ucPoliceAddEdit
                 ' m_Mode is switched to the cancellation mode only around SaveOperation and Log.
                 m_Mode = mode
                 dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), CInt(G_Config.Codes.AnnulDuplicata), CInt(G_Config.CommisionTauxType.CancelPolice), NumOperation, NoFacture.ToString, True, NumPolice), 0))
-                Log(m_user.ID, CInt(e_LogAction.PoliceDuplicata), EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
+                Log(m_user.ID, CInt(LogNameSpace.cLogType.duplicata), EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
                 m_Mode = e_Mode.Duplicata
             Else
                 m_Mode = mode
                 dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), CInt(G_Config.Codes.AnnulDeplace), CInt(G_Config.CommisionTauxType.CancelPolice), NumOperation, NoFacture.ToString, True, NumPolice), 0))
-                Log(m_user.ID, CInt(e_LogAction.PoliceDeplace), EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
+                Log(m_user.ID, CInt(LogNameSpace.cLogType.deplace), EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
                 ' This leaves m_Mode as Deplace rather than its earlier value, so the profile
                 ' upgrade below is skipped after a cancellation; OldMode restores it later.
                 m_Mode = e_Mode.Deplace
@@ -144,7 +144,7 @@ Partial Public Class ucPoliceAddEdit
             ' This branch is chosen by m_Mode, not the mode argument: it runs when mode is not
             ' Proposition, Quotation or Annulation and the control is in Deplace mode, so the
             ' Ajout branch never runs while m_Mode is Deplace.
-            Log(m_user.ID, CInt(e_LogAction.PoliceDeplace), EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
+            Log(m_user.ID, CInt(LogNameSpace.cLogType.deplace), EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
 
             'INSERT FACTURE.
             If HasToMakeFacture() Then
@@ -209,7 +209,7 @@ Partial Public Class ucPoliceAddEdit
             'INSERT POLICE.
             dicRet.Add("PoliceNum", EvrorenCInt(SavePolice(Notes, PKAssure, CInt(G_Config.PoliceStatus.NewPolice), Groupe), 0))
 
-            Log(m_user.ID, CInt(e_LogAction.PoliceAjout), PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
+            Log(m_user.ID, CInt(LogNameSpace.cLogType.AddNewPolice), PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
 
             'INSERT OPERATION.
             If m_Mode = e_Mode.Duplicata Then
