@@ -52,7 +52,7 @@ Public Class ucTextboxChoix
     'Savoir si la liste se déplace
     Private mOriginalPos As System.Drawing.Point
 
-    Private mColors As mEvroren.Colors
+    Private mColors As New mEvroren.Colors
 #End Region
 
 #Region "Accesseurs"
