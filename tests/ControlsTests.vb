@@ -1,4 +1,5 @@
 Imports System.Data.SqlServerCe
+Imports System.Drawing
 Imports System.Windows.Forms
 
 ''' <summary>B4 log in, B5 base window, B6 translate, B7 search, B17 pickers: the real forms on a 1.09 database.</summary>
@@ -28,6 +29,79 @@ Public Class ControlsTests
         t.Start()
         Return t
     End Function
+
+    ''' <summary>The user TEST (French), as the login loads it.</summary>
+    Private Shared Function TestUser() As cEmployee
+        Dim user As New cEmployee
+        user.LoadEmploye(2)
+        Return user
+    End Function
+
+    ''' <summary>Raises a protected On* method of a control, as its mouse or selection would.</summary>
+    Private Shared Sub Raise(ByVal ctrl As Object, ByVal OnMethod As String, ByVal e As EventArgs)
+        ctrl.GetType.GetMethod(OnMethod, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic, Nothing, {e.GetType}, Nothing).Invoke(ctrl, {e})
+    End Sub
+
+    Private Shared Function Find(Of T As Control)(ByVal frm As Control, ByVal Name As String) As T
+        Return CType(frm.Controls.Find(Name, True)(0), T)
+    End Function
+
+    ''' <summary>A base window named frmCtlTest whose title has a French and an English text.</summary>
+    Private Shared Function BaseWindow(ByVal cn As cConnectDatabase) As EvrorenForm
+        If mEvroren.g_Langue.Columns.Count = 0 Then
+            mEvroren.g_Langue.Columns.Add("Nom")
+            mEvroren.g_Langue.Columns.Add("PKLangue", GetType(Integer))
+            mEvroren.g_Langue.Rows.Add("Français", 0)
+            mEvroren.g_Langue.Rows.Add("English", 1)
+        End If
+        cn.ExecuteNonQueryDistant("DELETE FROM EvrorenPublic.Textes WHERE NomForm = 'frmCtlTest'")
+        cn.Insert("EvrorenPublic.Textes", New Dictionary(Of String, Object) From {{"NomForm", "frmCtlTest"}, {"NomControl", "MeText"}, {"Francais", "Fenêtre"}, {"Anglais", "Window"}})
+        Dim frm As New EvrorenForm With {.Name = "frmCtlTest", .m_user = TestUser()}
+        frm.Show()
+        Application.DoEvents()
+        Return frm
+    End Function
+
+    ''' <summary>The SQL text an update file of 001 holds as the string literal after the given markers.</summary>
+    Private Shared Function UpdateSql(ByVal FileName As String, ParamArray Markers() As String) As String
+        Dim Src = File.ReadAllText(Path.Combine(Path.GetDirectoryName(SchemaDb.SchemaFile), FileName))
+        Dim At = 0
+        For Each Marker In Markers
+            At = Src.IndexOf(Marker, At) + Marker.Length
+        Next
+        Return System.Text.RegularExpressions.Regex.Match(Src.Substring(At), "^\s*""((?:[^""]|"""")*)""").Groups(1).Value.Replace("""""", """")
+    End Function
+
+    ''' <summary>Runs one statement on the test database, its values as parameters; returns the new key.</summary>
+    Private Shared Function Exec(ByVal cn As cConnectDatabase, ByVal Sql As String, Optional ByVal Values As Dictionary(Of String, Object) = Nothing) As Integer
+        Using db As New MySql.Data.MySqlClient.MySqlConnection("Server=" & TestDb.Host & ";Database=" & cn.GetDBNameUsed & ";Uid=" & TestDb.User & ";Pwd=" & TestDb.Password & ";SSL Mode=none;Allow User Variables=true")
+            db.Open()
+            Dim cmd As New MySql.Data.MySqlClient.MySqlCommand(Sql, db)
+            If Values IsNot Nothing Then
+                For Each kv In Values
+                    cmd.Parameters.AddWithValue("@" & kv.Key, kv.Value)
+                Next
+            End If
+            cmd.ExecuteNonQuery()
+            Return CInt(cmd.LastInsertedId)
+        End Using
+    End Function
+
+    Private Shared Function InsertRow(ByVal cn As cConnectDatabase, ByVal Table As String, ByVal Values As Dictionary(Of String, Object)) As Integer
+        Return Exec(cn, "INSERT INTO `" & Table & "` (`" & String.Join("`, `", Values.Keys) & "`) VALUES (@" & String.Join(", @", Values.Keys) & ")", Values)
+    End Function
+
+    ''' <summary>
+    ''' The 1.09 EvrorenPublic.ColumnDisplayName has no column defaults, so the row a grid adds for a new
+    ''' column fails its own reading (Width, DropDownWidth, ReadOnly, PermetNegatif): give the grid's columns their rows first.
+    ''' </summary>
+    Private Shared Sub GridDisplayRows(ByVal cn As cConnectDatabase, ByVal Grid As String, ByVal Shape As DataTable)
+        For Each Champ As DataColumn In Shape.Columns
+            Dim Values As New Dictionary(Of String, Object) From {{"TableName", Grid}, {"ChampName", Champ.ColumnName}}
+            Exec(cn, "INSERT INTO EvrorenPublic.ColumnDisplayName (TableName, ChampName) SELECT @TableName, @ChampName FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM EvrorenPublic.ColumnDisplayName WHERE TableName = @TableName AND ChampName = @ChampName)", Values)
+        Next
+        Exec(cn, "UPDATE EvrorenPublic.ColumnDisplayName SET Width = IFNULL(Width, -10), DropDownWidth = IFNULL(DropDownWidth, 0), `ReadOnly` = IFNULL(`ReadOnly`, 0), PermetNegatif = IFNULL(PermetNegatif, 1) WHERE TableName = @TableName", New Dictionary(Of String, Object) From {{"TableName", Grid}})
+    End Sub
 
     <Fact>
     Public Sub B4_WrongPasswordRefusedThenUserLogsIn()
@@ -70,6 +144,160 @@ Public Class ControlsTests
             Insert.ExecuteNonQuery()
         End Using
         Assert.Equal("TEST", EvrorenLogin.GetUser(False).CodeUtil)
+    End Sub
+
+    <Fact>
+    Public Sub B5_BaseWindowSwitchesLanguageZoomsAndShowsMessage()
+        Dim cn = Open("t_ctl_base")
+        Using frm = BaseWindow(cn)
+            Assert.Equal("Fenêtre", frm.Text)
+            frm.tsdbLangues.ComboBox.SelectedValue = 1
+            Assert.Equal("Window", frm.Text)
+            Assert.Equal(e_Langue.English, frm.m_LangueCourrante)
+
+            Dim Width = frm.Width
+            frm.ToolStripMenuItem4.PerformClick()
+            Assert.Equal(CInt(Width * 1.28), frm.Width)
+
+            mEvroren.g_ShowMessages(frm).Invoke("Enregistré")
+            Assert.Equal("Enregistré", frm.tsslMessage.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub B6_LabelsTranslatedAndSaved()
+        Dim cn = Open("t_ctl_trad")
+        GridDisplayRows(cn, "dgvData", cn.GetDataTable("SELECT '' AS Master, '' AS NomDuControl, T.* FROM EvrorenPublic.Textes T LIMIT 0", False))
+        Using frm = BaseWindow(cn), trad As New frmTraduction(frm)
+            trad.Show()
+            Application.DoEvents()
+            Dim grid = Find(Of DataGridView)(trad, "dgvData")
+            grid.CurrentCell = grid.Rows(0).Cells("Francais")
+            grid.Rows(0).Cells("Francais").Value = "Fenêtre principale"
+            Find(Of Button)(trad, "EvrorenButton2").PerformClick()
+
+            Assert.Equal("Fenêtre principale", cn.GetDataScalar("SELECT Francais FROM EvrorenPublic.Textes WHERE NomForm = 'frmCtlTest' AND NomControl = 'MeText'"))
+            Assert.Equal(cn.GetDBNameUsed, cn.GetDataScalar("SELECT NomBDMod FROM EvrorenPublic.Textes WHERE NomForm = 'frmCtlTest'"))
+            Assert.Equal("Fenêtre principale", frm.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub B7_SearchFindsClientByNameAndByPhone()
+        Dim cn = Open("t_ctl_search")
+        ' What the later updates add for the search (1.12.3, 1.12.4, 1.19.6, 1.19.10), with their own statements (ShowInSearch without its AFTER, a column 1.09 lacks).
+        cn.ExecuteNonQueryDistant("ALTER TABLE `Clients` ADD COLUMN `Active` TINYINT(1) DEFAULT 1  NULL AFTER `AttDe`;")
+        cn.ExecuteNonQueryDistant("ALTER TABLE `Clients` ADD COLUMN `ShowInSearch` TINYINT(1) DEFAULT 1  NULL;")
+        cn.ExecuteNonQueryDistant(UpdateSql("Changement_1_19.6.vb", "CreateTableWhitSql(""PhoneNumberType"","))
+        cn.ExecuteNonQueryDistant(UpdateSql("Changement_1_19.6.vb", "CreateTableWhitSql(""PhoneNumber"","))
+        Exec(cn, "CREATE PROCEDURE SP_V_SimpleSearch" & UpdateSql("Changement_1_19.10.vb", "Sub UpdateSimpleSearch", "RoutineVariables =") & " " & UpdateSql("Changement_1_19.10.vb", "Sub UpdateSimpleSearch", "RoutineDefinition ="))
+
+        ' The user's consultation right that cEmployee.LoadDroits reads; Schema_1_09.sql lacks the column.
+        cn.ExecuteNonQueryDistant("ALTER TABLE `DroitUtilisateurs` ADD COLUMN `D_Client_Consultation` TINYINT(1) DEFAULT 0")
+        InsertRow(cn, "DroitUtilisateurs", New Dictionary(Of String, Object) From {{"FKEmployer", 2}, {"FKModule", 1}, {"FkSuccursale", 1}, {"D_Client_Consultation", 1}})
+        InsertRow(cn, "EmployesPreference", New Dictionary(Of String, Object) From {{"FKEmploye", 2}, {"SearchShowCancelPolicies", 1}})
+        Dim Rel = InsertRow(cn, "LstRelationIndividu", New Dictionary(Of String, Object) From {{"DescFR", "Principal"}, {"DescEN", "Main"}, {"Active", 1}})
+        Dim Fiche = InsertRow(cn, "FicheClient", New Dictionary(Of String, Object) From {{"FKCabinet", 1}, {"FKModule", 1}, {"FKSucc", 1}, {"FKEmploye", 2}})
+        Dim Client = InsertRow(cn, "Clients", New Dictionary(Of String, Object) From {{"FKFicheClient", Fiche}, {"FKRelIndividu", Rel}, {"Prenom", "Julie"}, {"Nom", "Tremblay"}})
+        InsertRow(cn, "PhoneNumber", New Dictionary(Of String, Object) From {{"FKClient", Client}, {"FKPhoneNumberType", 1}, {"Number", "5145551234"}, {"Main", 1}})
+        InsertRow(cn, "Clients", New Dictionary(Of String, Object) From {{"FKFicheClient", Fiche + 1}, {"FKRelIndividu", Rel}, {"Prenom", "Marc"}, {"Nom", "Gagnon"}})
+
+        GridDisplayRows(cn, "dgvResult", cn.GetDataTableFromStoredProcedure("SP_V_SimpleSearch", New Dictionary(Of String, Object) From {{"pWhere", " WHERE 1 = 0"}, {"pOrder", ""}, {"pChamps", ""}, {"pGroup", ""}}))
+        For Each Critere In {"txtNom:julie trem", "txtNoTel:(514) 555-1234"}
+            Using frm As New frmRecherche(TestUser(), True)
+                Dim Returned As Integer
+                AddHandler frm.ReturnPKFicheClient, Sub(pk) Returned = pk
+                frm.Show()
+                Application.DoEvents()
+                Find(Of TextBox)(frm, Critere.Split(":"c)(0)).Text = Critere.Split(":"c)(1)
+                Find(Of Button)(frm, "btnSearch").PerformClick()
+                Dim grid = Find(Of DataGridView)(frm, "dgvResult")
+                Assert.Equal(1, grid.Rows.Count)
+                grid.Rows(0).Selected = True
+                Find(Of Button)(frm, "btnOuvrirSelection").PerformClick()
+                Assert.Equal(Fiche, Returned)
+                Assert.Equal(Fiche, frm.GetSelectedFC)
+                Assert.Equal(Client, frm.GetPKClient)
+            End Using
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub B17_PickersReturnWhatWasPicked()
+        Open("t_ctl_pick")
+        Using host As New Form
+            ' Date box: the popup calendar's pick becomes the value.
+            Dim dateBox As New ucDropDownCalandar
+            host.Controls.Add(dateBox)
+            host.Show()
+            Application.DoEvents()
+            Raise(Find(Of Label)(dateBox, "lblPopupCalendar"), "OnClick", EventArgs.Empty)
+            Dim cal = Application.OpenForms.OfType(Of frmSmallCalendar).Single
+            Assert.True(cal.Visible)
+            Raise(cal.mcPoPupCalendar, "OnDateSelected", New DateRangeEventArgs(#3/15/2026#, #3/15/2026#))
+            Assert.Equal(#3/15/2026#, dateBox.Value.Date)
+            Assert.False(cal.Visible)
+
+            ' Filtered drop-down: a click in the list picks the row.
+            Dim Villes As New DataTable
+            Villes.Columns.Add("ID")
+            Villes.Columns.Add("Nom")
+            Villes.Columns.Add("ForeColor")
+            Villes.Rows.Add("1", "Montréal", "")
+            Villes.Rows.Add("2", "Québec", "")
+            Dim filter As New ucFilterCombobox
+            host.Controls.Add(filter)
+            Application.DoEvents()
+            filter.DataSource = Villes
+            filter.DisplayMember = "Nom"
+            filter.ValueMember = "ID"
+            filter.SearchMember = "Nom"
+            Find(Of Button)(filter, "btnPopupCalendar").PerformClick()
+            Dim list = Application.OpenForms.OfType(Of frmDropDownList).Single
+            Dim lb = Find(Of ListBox)(list, "ListBox1")
+            lb.SelectedIndex = 1
+            Raise(lb, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+            Assert.Equal("Québec", filter.SelectedText)
+            Assert.Equal("2", filter.SelectedValue)
+        End Using
+
+        ' Colour picker: the sliders give the colour, OK closes.
+        Using picker As New frmColorPicker(10, 20, 30)
+            Dim Seen As Color
+            AddHandler picker.ColorChanged, Sub(c) Seen = c
+            picker.Show()
+            Find(Of TrackBar)(picker, "tbR").Value = 200
+            Find(Of Button)(picker, "EvrorenButton2").PerformClick()
+            Assert.Equal(DialogResult.OK, picker.DialogResult)
+            Assert.Equal({200, 20, 30}, {picker.R, picker.G, picker.B})
+            Assert.Equal(Color.FromArgb(255, 200, 20, 30), Seen)
+        End Using
+
+        ' Two-layer list: the first list filters the second, OK returns both picks.
+        Dim Groupes As New cEvrorenDataTable
+        Groupes.Columns.Add("PKGroupe", GetType(Integer))
+        Groupes.Columns.Add("Nom")
+        Groupes.Rows.Add(1, "Auto")
+        Groupes.Rows.Add(2, "Habitation")
+        Dim Genres As New cEvrorenDataTable
+        Genres.Columns.Add("PKGenre", GetType(Integer))
+        Genres.Columns.Add("FKGroupe", GetType(Integer))
+        Genres.Columns.Add("Nom")
+        Genres.Rows.Add(10, 1, "Promenade")
+        Genres.Rows.Add(20, 2, "Propriétaire")
+        Genres.Rows.Add(21, 2, "Locataire")
+        Using selector As New frm2LayerListSelector(TestUser(), Groupes, Genres, "PKGroupe", "Nom", "PKGroupe", "PKGenre", "Nom", "FKGroupe")
+            selector.Show()
+            Application.DoEvents()
+            Find(Of ListBox)(selector, "lbFilter").SelectedIndex = 1
+            Dim lbSelector = Find(Of ListBox)(selector, "lbSelector")
+            Assert.Equal(2, lbSelector.Items.Count)
+            lbSelector.SelectedIndex = 1
+            Find(Of Button)(selector, "btOk").PerformClick()
+            Assert.Equal(DialogResult.OK, selector.DialogResult)
+            Assert.Equal("2", selector.GetFilterInfo)
+            Assert.Equal("21", selector.GetSelectedInfo)
+        End Using
     End Sub
 
 End Class

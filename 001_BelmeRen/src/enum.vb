@@ -12,8 +12,6 @@ End Enum
 Public Enum e_Langue
    Français
    English
-   FR = 0
-   Francais = 0
 End Enum
 ''' <summary>
 ''' Enumeration contenant les assureurs existants de la DB

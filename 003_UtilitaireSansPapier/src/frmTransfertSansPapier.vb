@@ -1209,7 +1209,7 @@ Public Class frmTransfertSansPapier
                              mDeltek.GetTraduction("CustomStringImpossibleDOuvrirLeFicher", Me.Name, m_user.GetLangueCode),
                              MessageBoxButtons.OK,
                              MessageBoxIcon.Error,
-                             e_Langue.Francais)
+                             e_Langue.Français)
         End Try
     End Sub
 

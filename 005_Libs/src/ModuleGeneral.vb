@@ -250,7 +250,7 @@ Public Module ModuleGeneral
     If CheckForCC Then
       Dim dtCC As cEvrorenDataTable = CheckIfCC(client.ID)
       If dtCC.Rows.Count > 0 Then
-        If cMessageBox.Show("Ajouter des courriel en CC?", MessageBoxButtons.YesNo, e_Langue.Francais) = DialogResult.Yes Then
+        If cMessageBox.Show("Ajouter des courriel en CC?", MessageBoxButtons.YesNo, e_Langue.Français) = DialogResult.Yes Then
           Dim fPop As New frmPopupCheckListBox("Adresse en CC")
           fPop.chklbChoix.DataSource = dtCC
           fPop.chklbChoix.DisplayMember = "eMail"

@@ -310,7 +310,7 @@ Public Class Police
             "&premium=" & Decimal.Parse(dr("MontantBrut").ToString()).ToString("0.00") & _
             "&taxes=" & Decimal.Parse(dr("MontantTaxe").ToString()).ToString("0.00") & _
             "&trackingnumber=C" & dr("FKFicheClient").ToString() & "P" & dr("PoliceNum").ToString() & _
-            "&language=" & IIf(language = e_Langue.FR, "FRENCH", "ENGLISH").ToString() & _
+            "&language=" & IIf(language = e_Langue.Français, "FRENCH", "ENGLISH").ToString() & _
             "&phone=" & dr("Telephone").ToString() & _
             "&brokerage=" & dr("SuccName").ToString() & _
             "&csio=" & dr("CiesCSIO").ToString() & _
@@ -378,7 +378,7 @@ Public Class Police
                     "&premium=" & Decimal.Parse(dr("PrimeTotal").ToString()).ToString("0.00") & _
                     "&taxes=" & Decimal.Parse(dr("Taxe").ToString()).ToString("0.00") & _
                     "&trackingnumber=C" & dr("FKFicheClient").ToString() & "P" & dr("PoliceNum").ToString() & _
-                    "&language=" & IIf(language = e_Langue.FR, "FRENCH", "ENGLISH").ToString() & _
+                    "&language=" & IIf(language = e_Langue.Français, "FRENCH", "ENGLISH").ToString() & _
                     "&phone=" & dr("Telephone").ToString() & _
                     "&brokerage=" & dr("SuccName").ToString() & _
                     "&csio=" & dr("CiesCSIO").ToString() & _

@@ -555,7 +555,7 @@ WHERE NumOperation = {1}
 
         For Each row As DataRow In m_data.Rows
             strCommentaires = String.Empty
-            If m_user.LangueCourrante = e_Langue.FR Then
+            If m_user.LangueCourrante = e_Langue.Français Then
                 strCommentaires = String.Format("Renversement de l'opération: {0} {2}Fiche client: {3}{2}Police: {4} {2}Montant: {1} $",
                                     row("NumOperation").ToString(),
                                     mDeltek.EvrorenCDec(row("MontantBrut")) * -1,
