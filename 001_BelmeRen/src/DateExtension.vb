@@ -64,4 +64,10 @@ Public Module DictionaryExtension
         If Dictio Is Nothing Then Return ""
         Return String.Join("; ", Dictio.Select(Function(kv) kv.Key.ToString & "=" & Convert.ToString(kv.Value)))
     End Function
+
+    ''' <summary>The value under Key, or Fallback when the key is absent (a setting with its default).</summary>
+    <Extension()>
+    Public Function ValueOr(Of TKey, TValue)(ByVal Dictio As Dictionary(Of TKey, TValue), ByVal Key As TKey, ByVal Fallback As TValue) As TValue
+        Return If(Dictio.ContainsKey(Key), Dictio(Key), Fallback)
+    End Function
 End Module

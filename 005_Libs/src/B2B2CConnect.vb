@@ -48,7 +48,7 @@ Public Module B2B2CConnect
         End If
 
         Dim cred As NetworkCredential = GetCreds(FKSucc)
-        Dim url As String = "https://" & GetB2B2CAdress(FKSucc) & ".vpbx.b2b2c.ca/ci/click2Call.php"
+        Dim url As String = String.Format(g_Settings.ValueOr("B2B2CUrl", "https://{0}.vpbx.b2b2c.ca"), GetB2B2CAdress(FKSucc)) & "/ci/click2Call.php"
         ' Only digits are kept, e.g. "(555) 123-4567" becomes "5551234567".
         Dim NewNoTel As String = System.Text.RegularExpressions.Regex.Replace(NoTel, "[^0-9]", "")
         Dim par As New System.Collections.Specialized.NameValueCollection()
@@ -63,7 +63,7 @@ Public Module B2B2CConnect
 
     Public Sub B2B2CGetMissingDay(ByVal FKSucc As Integer, ByVal DateStart As Date, ByVal DateEnd As Date)
         Dim cred As NetworkCredential = GetCreds(FKSucc)
-        Dim url As String = "https://" & GetB2B2CAdress(FKSucc) & ".vpbx.b2b2c.ca/ci/sendCDR.php"
+        Dim url As String = String.Format(g_Settings.ValueOr("B2B2CUrl", "https://{0}.vpbx.b2b2c.ca"), GetB2B2CAdress(FKSucc)) & "/ci/sendCDR.php"
         Dim par As New System.Collections.Specialized.NameValueCollection()
         par.Add("Debut", DateStart.ToMysqlDateString)
         ' Fin is sent as the day after DateEnd, so equal start and end dates still span one day.
@@ -85,7 +85,7 @@ Public Module B2B2CConnect
     End Sub
 
     Public Sub FonecoClickToCall(ByVal NoTel As String, ByVal Poste As String, ByVal FKSucc As Integer, ByVal IDName As String)
-        Dim str_URL As String = "https://api.konexim.net/v2/click2dial.php"
+        Dim str_URL As String = g_Settings.ValueOr("FonecoUrl", "https://api.konexim.net") & "/v2/click2dial.php"
         Dim NewNoTel As String = NoTel.FormatedSMSNumber()
         Dim aaa As String = getWebRequest(str_URL & "?number=" & NewNoTel &
                                           "&user=" & Poste &
@@ -139,7 +139,7 @@ Public Module B2B2CConnect
         End If
 
         Dim cred As NetworkCredential = GetCreds(FKSucc)
-        Dim url As String = "https://" & GetB2B2CAdress(FKSucc) & ".vpbx.b2b2c.ca/ci/click2Listen.php"
+        Dim url As String = String.Format(g_Settings.ValueOr("B2B2CUrl", "https://{0}.vpbx.b2b2c.ca"), GetB2B2CAdress(FKSucc)) & "/ci/click2Listen.php"
 
         Dim par As New System.Collections.Specialized.NameValueCollection()
         par.Add("UniqueID", UniqueID)
@@ -176,7 +176,7 @@ Public Module B2B2CConnect
 
     Public Sub FonecoClickListen(ByVal UniqueID As String, ByVal RecordingFile As String, ByVal Poste As String, ByVal FKSucc As Integer)
         Dim cred As NetworkCredential = GetCreds(FKSucc)
-        Dim url As String = "https://api.konexim.net/v2/playrecording.php"
+        Dim url As String = g_Settings.ValueOr("FonecoUrl", "https://api.konexim.net") & "/v2/playrecording.php"
 
         Dim par As New System.Collections.Specialized.NameValueCollection()
         par.Add("calluid", UniqueID)
@@ -193,7 +193,7 @@ Public Module B2B2CConnect
         End If
 
         Dim cred As NetworkCredential = GetCreds(FKSucc)
-        Dim url As String = "https://" & GetB2B2CAdress(FKSucc) & ".vpbx.b2b2c.ca/ci/click2Listen.php"
+        Dim url As String = String.Format(g_Settings.ValueOr("B2B2CUrl", "https://{0}.vpbx.b2b2c.ca"), GetB2B2CAdress(FKSucc)) & "/ci/click2Listen.php"
 
         Dim file As FileInfo = New FileInfo(RecordingFile)
         Dim fs As FileStream = New FileStream(RecordingFile, FileMode.Open, FileAccess.Read)
@@ -222,7 +222,7 @@ Public Module B2B2CConnect
         End If
 
         Dim cred As NetworkCredential = GetCreds(FKSucc)
-        Dim url As String = "https://" & GetB2B2CAdress(FKSucc) & ".vpbx.b2b2c.ca/ci/click2Listen.php"
+        Dim url As String = String.Format(g_Settings.ValueOr("B2B2CUrl", "https://{0}.vpbx.b2b2c.ca"), GetB2B2CAdress(FKSucc)) & "/ci/click2Listen.php"
 
         ' "wav" becomes ".wav", giving a part named "temp.wav", while ".wav" is kept as is. The
         ' content type stays audio/wav whatever the extension.
@@ -246,7 +246,7 @@ Public Module B2B2CConnect
     ''' </summary>
     Public Function B2B2cClickDownload(ByVal UniqueID As String, ByVal RecordingFile As String, ByVal Poste As String, ByVal FKSucc As Integer, Optional ByVal Path As String = "") As String
         Dim cred As NetworkCredential = GetCreds(FKSucc)
-        Dim url As String = "https://" & GetB2B2CAdress(FKSucc) & ".vpbx.b2b2c.ca/ci/click2Download.php"
+        Dim url As String = String.Format(g_Settings.ValueOr("B2B2CUrl", "https://{0}.vpbx.b2b2c.ca"), GetB2B2CAdress(FKSucc)) & "/ci/click2Download.php"
 
         Dim par As System.Collections.Specialized.NameValueCollection
         Dim param1 As New System.Collections.Specialized.NameValueCollection()
@@ -258,7 +258,7 @@ Public Module B2B2CConnect
         ' collection, no HTTP credentials are sent, and the file is saved as .mp3 instead of .WAV.
         If g_Licence.HasAccessToFoneco Then
             cred = Nothing
-            url = "https://api.konexim.net/v2/getrecording.php?key=" & GetFonecoKey(FKSucc) & "&calluid=" & UniqueID
+            url = g_Settings.ValueOr("FonecoUrl", "https://api.konexim.net") & "/v2/getrecording.php?key=" & GetFonecoKey(FKSucc) & "&calluid=" & UniqueID
             par = New System.Collections.Specialized.NameValueCollection()
             ext_file = ".mp3"
         End If

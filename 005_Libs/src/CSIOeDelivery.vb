@@ -18,8 +18,8 @@ Public Class CSIOeDelivery
     Dim m_Progress As ProgressBar
     Dim m_txtLog As TextBox
     Dim m_Token As String = String.Empty
-    Dim m_MessageWebServiceURLSignIn As String = "https://web.myproofofinsurance.ca/api/integration/login"
-    Dim m_MessageWebServiceURLSend As String = "https://web.myproofofinsurance.ca/api/integration/eslip"
+    Dim m_MessageWebServiceURLSignIn As String = mEvroren.g_Settings.ValueOr("eDeliveryUrl", "https://web.myproofofinsurance.ca") & "/api/integration/login"
+    Dim m_MessageWebServiceURLSend As String = mEvroren.g_Settings.ValueOr("eDeliveryUrl", "https://web.myproofofinsurance.ca") & "/api/integration/eslip"
     Dim m_LogFles As String
 
 

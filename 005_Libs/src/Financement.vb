@@ -90,8 +90,8 @@ Public Class Financement
                 ' caught and this financier is skipped.
                 Dim integration As FinancierIntegrationPossible = CType([Enum].Parse(GetType(Libs.FinancierIntegrationPossible), row("Integration").ToString), FinancierIntegrationPossible)
                 Dim currentFinancier As Financier
-                Dim dateFrom As Date? = Financier.GetLastFetchDate(connexion, integration)
-                If dateFrom.HasValue Then
+                Dim dateFrom As Date? = Financier.GetLastFetchDate(connexion, Financier.GetPKFinancier(connexion, integration))
+                If Not dateFrom.HasValue Then
                     dateFrom = New Date(2013, 10, 1)
                 End If
                 ' Only Vellatix downloads anything. Other integrations reach no case and fetch

@@ -15,7 +15,7 @@ Public Class TextSender
         Dim data As Collections.Specialized.NameValueCollection = coll  'executing the query and posting to url using post method
         Using client = New Net.WebClient
             Try
-                client.UploadValues("http://sms-gateway.example/caution/sms/test.php", data)
+                client.UploadValues(mEvroren.g_Settings.ValueOr("SmsGatewayUrl", "http://sms-gateway.example/caution/sms/test.php"), data)
             Catch ex As Exception
                 res = False
             End Try

@@ -22,6 +22,8 @@ Public Class Transfert
                 Dim showAttributes As DataTable = connexion.GetDataTable("SHOW COLUMNS FROM `" & tableRow("table_name").ToString.Replace("`", "``") & "`", False)
                 For Each attributeRow As DataRow In showAttributes.Rows
                     bufferCreateTable.Append(attributeRow("Field").ToString & " " & attributeRow("Type").ToString & " " & attributeRow("Extra").ToString)
+                    ' An auto_increment column must be the key, or the CREATE is refused on restore.
+                    If attributeRow("Key").ToString = "PRI" Then bufferCreateTable.Append(" PRIMARY KEY")
                     If Not String.IsNullOrEmpty(attributeRow("Default").ToString) Then
                         bufferCreateTable.Append(" DEFAULT " & attributeRow("Default").ToString)
                     End If
@@ -53,7 +55,7 @@ Public Class Transfert
                     Dim lineI As Integer = 0
                     For Each dataRow As DataRow In datas.Rows
                         bufferCreateTable.Append("INSERT INTO " & tableRow("table_name").ToString & " VALUES (")
-                        For i As Integer = 1 To datas.Columns.Count - 1
+                        For i As Integer = 0 To datas.Columns.Count - 1
                             ' Every value is written as a quoted string, with embedded single
                             ' quotes doubled.
                             bufferCreateTable.Append("'" & dataRow(i).ToString.Replace("'", "''") & "'")

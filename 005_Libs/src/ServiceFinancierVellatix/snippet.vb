@@ -373,11 +373,10 @@ Public Class FinancementClient
     Implements Libs.ServiceFinancierVellatix.IFinancement
     
     ''' <summary>
-    ''' Takes the only client endpoint for IFinancement from configuration; throws when there is
-    ''' none or more than one.
+    ''' The endpoint configuration is absent: a basic HTTP binding to the VellatixService setting's address.
     ''' </summary>
     Public Sub New()
-        MyBase.New
+        MyBase.New(New System.ServiceModel.BasicHttpBinding, New System.ServiceModel.EndpointAddress(mEvroren.g_Settings("VellatixService")))
     End Sub
     
     ''' <summary>

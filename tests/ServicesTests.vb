@@ -1,0 +1,88 @@
+Imports Libs
+Imports Libs.ServiceFinancierVellatix
+
+''' <summary>005_Libs services (L8, L11-L20), each against its loopback stand-in in stubs/Servers.</summary>
+Public Class ServicesTests
+
+    Private Shared Function User(ByVal Code As String) As cEmployee
+        Return New cEmployee With {.ID = CInt(mEvroren.G_DBConnection.GetDataScalar("SELECT PKEmployer FROM Employers WHERE CodeUtil = '" & Code & "'"))}
+    End Function
+
+    <Fact>
+    Public Sub L13_TextSender_SmsAcceptedByTheGateway_RefusedToken()
+        Using Gateway As New Servers.SmsGateway
+            Gateway.Accounts("AC1") = "tok"
+            mEvroren.g_Settings("SmsGatewayUrl") = Gateway.Url & "/caution/sms/test.php"
+            Assert.True(TextSender.Send("AC1", "tok", "5145550000", "5145551234", "Votre police est prête"))
+            Assert.False(TextSender.Send("AC1", "bad", "5145550000", "5145551234", "x"))
+            Assert.Equal("5145551234", Gateway.Queue.Single()("numTo"))
+            Assert.Equal("Votre police est prête", Gateway.Queue.Single()("body"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub L8_CSIOeDelivery_SlipSentAfterLogin_RefusedLogin()
+        Using Service As New Servers.ESlipService
+            Service.Accounts("broker") = "pw"
+            mEvroren.g_Settings("eDeliveryUrl") = Service.Url
+            Dim dt As New DataTable
+            For Each c In "Flotte NomSucc_FR RueCourtier AppCourtier VilleCourtier ProvCourtier CPCourtier NomAssure1 NomAssure2 Rue App Ville Province CodePostal NoPolice DateDebutDate DateFinDate CodeCieCSIO NomCie RueCie AppCie VilleCie ProvCie CPCie AutoSerie1 AutoMarque1 AutoAnnee1 AutoSerie2 AutoSerie3 AutoSerie4".Split(" "c)
+                dt.Columns.Add(c)
+            Next
+            Dim Row = dt.Rows.Add("", "Cabinet", "1 rue A", "", "Laval", "QC", "H7A1A1", "Roy", "Marie", "2 rue B", "", "Montréal, QC", "QC", "H2X1X1", "POL-9", "2026-01-01", "2027-01-01", "C01", "Cie", "3 rue C", "", "Québec", "QC", "G1A1A1", "VIN123", "Honda/Civic", "2020", "", "", "")
+            Using Refused As New CSIOeDelivery("broker", "wrong", "", Nothing, Nothing)
+                Assert.False(Refused.Connect())
+            End Using
+            Using Sender As New CSIOeDelivery("broker", "pw", "", Nothing, Nothing)
+                Assert.True(Sender.Connect())
+                Assert.Equal("", Sender.SendCarteRose(Row, True, "BK1", "5145551234", "m@x.ca", "FR", ""))
+            End Using
+            Assert.Contains("<Manufacturer>Honda</Manufacturer>", Service.Slips("POL-9").ToString)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub L11_Financement_PaymentsFetchedAndApplied_RefusedLoginUnknownPolicy()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_fin")
+        Dim db = mEvroren.G_DBConnection
+        mEvroren.g_Settings("PublicKey") = "pk"
+        ' Schema 1.09 gives both transfer tables every column, so the code's joins meet ambiguous names; the
+        ' header keeps its own columns, the detail its own plus Honoraire (read by Police.ApplyFinancementOperation).
+        db.ExecuteNonQueryDistant("ALTER TABLE FinancementTransfert DROP CreatedOn, DROP DateEffective, DROP DateOperation, DROP FKCies, DROP FKCreatedOnByUserID, DROP FKFinancementTransfert, DROP FKFinancementTransfertDetailsStatus, DROP Frais, DROP NoContractFinancement, DROP NomClient, DROP NonTaxable, DROP NoPoliceAssureur, DROP NoTransaction, DROP PrenomClient, DROP Prime, DROP Reference, DROP Taxe, DROP TypePolice")
+        db.ExecuteNonQueryDistant("ALTER TABLE FinancementTransfertDetails DROP FKFinancier, DROP FKUserRequestedBy, DROP RequestedOn, ADD Honoraire DECIMAL(15,2) DEFAULT 0")
+        db.ExecuteNonQueryDistant("INSERT INTO Financiers (Integration, ShortCode) VALUES ('Vellatix', 'VLX')")
+        db.ExecuteNonQueryDistant("INSERT INTO LstMode (PKMode, CodeEN) VALUES (1, 'M'); INSERT INTO LstCodeSousCodes (Code, SousCode) VALUES ('E', 'F'); INSERT INTO FraisDivers (FKCabinet, FKSuccursale) VALUES (0, 0)")
+        db.ExecuteNonQueryDistant("INSERT INTO Polices (PoliceNum, FKFicheClient, FKFinancier, NoContractFinancement, NoPolice, FKMode, Solde, SoldePrime, SoldeTax, SoldeFraisDivers, SoldeHon, SoldeNonTax) VALUES (1, 5, 1, 'VX-1', 'POL-1', 1, 1100, 1000, 90, 10, 0, 0)")
+        Using c As New Cryptographie
+            db.ExecuteNonQueryDistant("UPDATE Employers SET VellatixUserName = 'broker', VellatixPassword = '" & c.Cipher("secret", EncryptionType.Synchronous) & "' WHERE CodeUtil = 'TEST'")
+        End Using
+        Using Service As New Servers.VellatixService
+            Service.Accounts("broker") = "secret"
+            mEvroren.g_Settings("VellatixService") = Service.Url
+            For Each NoVellatix In {"VX-1", "VX-404"}
+                Service.Transactions.Add(New Transaction With {.PKTransaction = Service.Transactions.Count + 1, .DateOperation = Today.AddDays(-1), .NoVellatix = NoVellatix, .NomClient = "Roy", .PrenomClient = "Marie",
+                                         .PoliceDetails = New List(Of PoliceDetail) From {New PoliceDetail With {.PoliceID = "POL-1", .TypePolice = "Auto", .Prime = 1000, .Taxe = 90, .Frais = 10}}})
+            Next
+            Financement.TreatDownload(db, User("TEST"), True)
+            Assert.ThrowsAny(Of Exception)(Sub() Call New Vellatix().GetAllEncaissements(db, 1, "broker", "wrong", Today.AddDays(-9), Today))
+        End Using
+        Assert.Equal(0D, CDec(db.GetDataScalar("SELECT Solde FROM Polices WHERE PoliceNum = 1")))
+        Dim Details = db.GetDataTable("SELECT NoContractFinancement, FKFinancementTransfertDetailsStatus FROM FinancementTransfertDetails ORDER BY NoContractFinancement", False)
+        Assert.Equal(CInt(FinancementDetailsStatus.Process), CInt(Details(0)("FKFinancementTransfertDetailsStatus")))
+        Assert.Equal(CInt(FinancementDetailsStatus.InError), CInt(Details(1)("FKFinancementTransfertDetailsStatus")))
+    End Sub
+
+    <Fact>
+    Public Sub L19_Transfert_DumpRestores()
+        Dim db = SchemaDb.Create("t_svc_dump")
+        mEvroren.G_DBConnection = db
+        db.ExecuteNonQueryDistant("INSERT INTO Financiers (PKFinancier, NomLongFR, Actif) VALUES (7, 'L''Union', 1)")
+        Dim Folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName & Path.DirectorySeparatorChar
+        Transfert.Download(db, Folder, "t_svc_dump")
+        Dim Copy = TestDb.Connect(TestDb.Create("t_svc_dump2"))
+        For Each f In Directory.GetFiles(Folder, "Dump*-Financiers*.sql").OrderBy(Function(n) n)
+            Copy.ExecuteNonQueryDistant(File.ReadAllText(f))
+        Next
+        Assert.Equal("L'Union", Copy.GetDataScalar("SELECT NomLongFR FROM Financiers WHERE PKFinancier = 7").ToString)
+    End Sub
+End Class
