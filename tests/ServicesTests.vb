@@ -73,6 +73,34 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
+    Public Sub L12_B2B2C_CallPlacedAndRecordingFiled_UnknownCallNotFiled()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_tel")
+        Dim db = mEvroren.G_DBConnection
+        ' Columns and table the 1.1x changes add (Changement_1_1x).
+        db.ExecuteNonQueryDistant("ALTER TABLE Succursales ADD B2B2CUser VARCHAR(100), ADD B2B2CPwd VARCHAR(100), ADD B2B2CAddressIP VARCHAR(200); ALTER TABLE FilesSansPapier ADD B2B2CUniqueId VARCHAR(200);" &
+                                  "CREATE TABLE B2B2CActionDone (PKB2B2CActionDone INT AUTO_INCREMENT PRIMARY KEY, Poste VARCHAR(11), URL VARCHAR(250), Extra TEXT, MessageExtra TEXT);" &
+                                  "UPDATE Succursales SET B2B2CUser = 'succ1', B2B2CPwd = 'pw1', B2B2CAddressIP = 'branch1' WHERE ID = 1;" &
+                                  "INSERT INTO FilesSansPapier (FileName, FKFicheClient, FKPolice, `Desc`, Assigned) VALUES ('appel', 5, 2, 'Appel client', 1)")
+        ' cConnectDatabase.SaveFileToBD strips "/" from the path it reads: a backslashed folder (MONO_IOMAP) survives it.
+        mEvroren.g_FolderIntermediaireTemp = Path.GetTempPath.Replace("/", "\") & "Evroren\"
+        Using Phone As New Servers.TelephonyService With {.User = "succ1", .Password = "pw1"}
+            mEvroren.g_Settings("B2B2CUrl") = Phone.Url & "/{0}"
+            B2B2CConnect.B2B2cClickToCall("(514) 555-1234", "101", 1, "Roy Marie")
+            Dim Reply = db.GetDataScalar("SELECT MessageExtra FROM B2B2CActionDone").ToString
+            Dim UniqueID = Text.RegularExpressions.Regex.Match(Reply, "UniqueID=(\S+)").Groups(1).Value
+            Assert.Equal("5145551234", Phone.Calls.Single(Function(c) c.UniqueID = UniqueID).Number)
+            Dim Info = db.GetDataTable("SELECT *, Ordre AS OrdreListe FROM FilesSansPapier", False).Rows(0)
+            Assert.False(B2B2CConnect.SaveCallToBD("0.0", Info, 101, 1, 1))
+            Assert.True(B2B2CConnect.SaveCallToBD(UniqueID, Info, 101, 1, 1))
+        End Using
+        Dim Filed = db.GetDataTable("SELECT * FROM FilesSansPapier WHERE B2B2CUniqueId IS NOT NULL", False).Rows(0)
+        Assert.Equal(5, CInt(Filed("FKFicheClient")))
+        Assert.Equal("WAV", Filed("FileType"))
+        Assert.True(CInt(Filed("FileSize")) > 500)
+        Assert.True(CBool(db.GetDataScalar("SELECT Deleted FROM FilesSansPapier WHERE FileName = 'appel'")))
+    End Sub
+
+    <Fact>
     Public Sub L19_Transfert_DumpRestores()
         Dim db = SchemaDb.Create("t_svc_dump")
         mEvroren.G_DBConnection = db

@@ -22,7 +22,7 @@ Public Class TelephonyService
     End Sub
 
     Protected Overrides Function Answer(ByVal Path As String, ByVal Fields As NameValueCollection, ByVal Body As Byte(), ByVal Context As HttpListenerContext) As Byte()
-        If Path.StartsWith("/ci/") Then
+        If Path.Contains("/ci/") Then
             If Not BasicAuth(Context, User, Password) Then Return Text("Unauthorized")
         ElseIf If(Fields("secret"), Fields("key")) <> Password Then
             Context.Response.StatusCode = 403
