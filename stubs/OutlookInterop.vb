@@ -1,10 +1,13 @@
 ' Stands in for Microsoft.Office.Interop.Outlook (the Outlook object model): the application,
 ' its active explorer, the selection and mail items, with only the members the callers use.
-' An item saves its subject and body as a text file.
+' An item saves its subject and body as a text file. Mono's GetObject/CreateObject find a loaded
+' class by its ProgId, so GetObject("", "Outlook.Application") hands out this class.
 Namespace Microsoft.Office.Interop.Outlook
 
+    <System.Runtime.InteropServices.ProgId("Outlook.Application")>
     Public Class Application
-        Public Property Explorer As New Explorer
+        ''' <summary>The running Outlook's window: every instance shares it, so the items dropped there reach GetObject's caller.</summary>
+        Public Shared ReadOnly Property Explorer As New Explorer
 
         Public Function ActiveExplorer() As Explorer
             Return Explorer

@@ -101,6 +101,29 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
+    Public Sub L14_MailHandedOverAndOutlookDropSaved_EmptySelectionRefused()
+        mEvroren.g_FolderIntermediaireUser = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName & "/"
+        NotifyEvroren.SendMail("Erreur 42", "Détails")
+        Dim Mails = mEvroren.g_FolderIntermediaireUser & "outlookMail"
+        For i = 1 To 50
+            If Directory.Exists(Mails) AndAlso Directory.GetFiles(Mails, "*.eml").Any Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Dim Mail = File.ReadAllText(Directory.GetFiles(Mails, "*.eml").Single)
+        Assert.Contains("To: dev@support.example", Mail)
+        Assert.Contains("Subject: Erreur 42", Mail)
+
+        Dim Selection = New Microsoft.Office.Interop.Outlook.Application().ActiveExplorer.Selection
+        Assert.Throws(Of OutlookRequestNotFoundException)(Sub() OutlookIntegration.GetMails("Subject" & vbTab & "From" & vbCrLf & "Sinistre" & vbTab & "a@b.ca"))
+        Selection.Add(New Microsoft.Office.Interop.Outlook.MailItem With {.Subject = "Sinistre", .Body = "Photos jointes"})
+        Selection.Add(New Microsoft.Office.Interop.Outlook.MailItem With {.Subject = "", .Body = "Sans sujet"})
+        Dim Saved = OutlookIntegration.GetMails("Subject" & vbCrLf & "Sinistre" & vbCrLf & "(aucun)")
+        Assert.Equal({"Sinistre.msg", "aucun.msg"}, Saved.Select(Function(p) Path.GetFileName(p.Replace("\", "/"))))
+        Assert.Contains("Photos jointes", File.ReadAllText(Saved(0)))
+        Selection.Clear()
+    End Sub
+
+    <Fact>
     Public Sub L19_Transfert_DumpRestores()
         Dim db = SchemaDb.Create("t_svc_dump")
         mEvroren.G_DBConnection = db
