@@ -124,6 +124,44 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
+    Public Sub L15_Excel_ImportedAsClientFileAndExported_RequiredCellRefused()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_xls")
+        Dim db = mEvroren.G_DBConnection
+        ' Schema 1.09's type table lacks columns the code reads and repeats FKExcelModelColumnType (ambiguous in
+        ' the model join); EvrorenPublic lacks the column letters export looks up.
+        db.ExecuteNonQueryDistant("ALTER TABLE ExcelModelColumnType DROP FKExcelModelColumnType, ADD Required INT DEFAULT 0, ADD DescFR VARCHAR(255), ADD ValidationColumnFR VARCHAR(255), ADD ValidationColumnEN VARCHAR(255);" &
+            "INSERT INTO EvrorenPublic.CodeNonCSIO (Groupe, Code, DescFR) SELECT 'GroupColumnExcel', n, CHAR(65 + n) FROM (SELECT 0 AS n UNION SELECT 1 UNION SELECT 2) c WHERE NOT EXISTS (SELECT 1 FROM EvrorenPublic.CodeNonCSIO WHERE Groupe = 'GroupColumnExcel');" &
+            "INSERT INTO lstStatusPolice (Code, Active) VALUES ('Q', 1); INSERT INTO ExcelModel VALUES (1);" &
+            "INSERT INTO ExcelModelColumnType (TableName, TableColumn, ExcelSheet, ExcelRow, ExcelColumn, Type, Required) VALUES ('Clients', 'Nom', 'Client', 2, 1, 'Texte', 1), ('Clients', 'Ville', 'Client', 3, 1, 'Texte', 0), ('Polices', 'NoPolice', 'Client', 4, 1, 'Texte', 0), ('Polices', 'Montant', 'Client', 5, 1, 'Nombre', 0);" &
+            "INSERT INTO ExcelModelColumn (FKExcelModel, FKExcelModelColumnType) VALUES (1, 1), (1, 2), (1, 3), (1, 4)")
+        Dim Source = Path.GetTempFileName() & ".xls"
+        Dim Book As New ExcelLibrary.SpreadSheet.Workbook
+        Dim Sheet As New ExcelLibrary.SpreadSheet.Worksheet("Client")
+        Book.Worksheets.Add(Sheet)
+        For Each c In {Tuple.Create(1, "Tremblay"), Tuple.Create(2, "Laval"), Tuple.Create(3, "POL-77"), Tuple.Create(4, "1250.5")}
+            Sheet.Cells(c.Item1, 1) = New ExcelLibrary.SpreadSheet.Cell(c.Item2)
+        Next
+        Book.Save(Source)
+        Dim None As New Dictionary(Of String, String)
+        Dim Fiche = ExcelIntegration.Import(db, 1, Source, Nothing, e_LangueCode.FR, ExcelModelAction.NouveauProspectCotation, New Dictionary(Of String, String) From {{"PoliceNum", "1"}}, None, New Dictionary(Of String, String) From {{"FKSucc", "1"}})
+        Assert.Equal("Laval", db.GetDataScalar("SELECT Ville FROM Clients JOIN FicheClient ON FKClient = PKClient WHERE PKFicheClient = " & Fiche).ToString)
+        Assert.Equal(1250.5D, CDec(db.GetDataScalar("SELECT Montant FROM Polices WHERE NoPolice = 'POL-77' AND FKFicheClient = " & Fiche)))
+
+        Dim Target = Path.GetTempFileName() & ".xls"
+        Dim Blank As New ExcelLibrary.SpreadSheet.Workbook
+        Blank.Worksheets.Add(New ExcelLibrary.SpreadSheet.Worksheet("Client"))
+        Blank.Save(Target)
+        ExcelIntegration.Export(db, 1, Fiche, 1, Target, e_LangueCode.FR)
+        Dim Cells = ExcelLibrary.SpreadSheet.Workbook.Load(Target).Worksheets(0).Cells
+        Assert.Equal({"Tremblay", "Laval", "POL-77", "1250.50"}, {1, 2, 3, 4}.Select(Function(r) Cells(r, 1).Value.ToString))
+
+        Sheet.Cells(1, 1) = New ExcelLibrary.SpreadSheet.Cell(Nothing)
+        Book.Save(Source)
+        Assert.Throws(Of ExcelIntegrationException)(Sub() ExcelIntegration.Import(db, 1, Source, Nothing, e_LangueCode.FR, ExcelModelAction.NouveauProspectCotation, None, None, None))
+        Assert.Equal(1, CInt(db.GetDataScalar("SELECT COUNT(*) FROM Clients")))
+    End Sub
+
+    <Fact>
     Public Sub L19_Transfert_DumpRestores()
         Dim db = SchemaDb.Create("t_svc_dump")
         mEvroren.G_DBConnection = db
