@@ -162,6 +162,29 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
+    Public Sub L16_EtiquettePDF_LabelsWithTheClientsAddresses()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_pdf")
+        Dim db = mEvroren.G_DBConnection
+        ' Sheet geometry and field columns that schema 1.09 leaves out.
+        db.ExecuteNonQueryDistant("ALTER TABLE EtiquetteEvroren ADD NbrEtiquette INT, ADD LeftBorder DECIMAL(6,3), ADD RightBorder DECIMAL(6,3), ADD TopBorder DECIMAL(6,3), ADD SizeHeight DECIMAL(6,3), ADD SizeWidth DECIMAL(6,3);" &
+            "ALTER TABLE EtiquetteModel ADD NomChamp VARCHAR(50), ADD FontName VARCHAR(50), ADD FontSize DECIMAL(5,2), ADD FontColor VARCHAR(30), ADD FontUnderline INT, ADD FontStrikeout INT, ADD FontItalic INT, ADD TextAlign INT, ADD `Left` DOUBLE, ADD `Top` DOUBLE, ADD Width DOUBLE, ADD Height DOUBLE;" &
+            "INSERT INTO EtiquetteEvroren VALUES (1, 2, 0.2, 0.2, 0.5, 1, 4);" &
+            "INSERT INTO EtiquetteModel (Model, NomChamp, FontName, FontSize, FontColor, FontBold, FontUnderline, FontStrikeout, FontItalic, TextAlign, `Left`, `Top`, Width, Height) VALUES " &
+            "(1, 'Nom', 'Arial', 10, '', 1, 0, 0, 0, 0, 5, 5, 250, 14), (1, 'Adresse', 'Arial', 9, '', 0, 0, 0, 0, 0, 5, 20, 250, 14), (1, 'Ville', 'Arial', 9, '', 0, 0, 0, 0, 0, 5, 35, 250, 14);" &
+            "INSERT INTO Clients (Nom, Adresse, Ville) VALUES ('Tremblay', '12 rue Principale', 'Laval'), ('Roy', '5 avenue du Parc', 'Gatineau'), ('Gagnon', '8 chemin du Lac', 'Sherbrooke')")
+        Dim Doc As New PdfSharp.Pdf.PdfDocument
+        Doc.Options.CompressContentStreams = False
+        EtiquettePDF.chkLstBox2PDF(New cEmployee, db.GetDataTable("SELECT Nom, Adresse, Ville, 1 AS NbrOfCopy FROM Clients", False), 1, Doc)
+        Assert.Equal(2, Doc.PageCount)
+        Dim Pdf = Path.GetTempFileName()
+        Doc.Save(Pdf)
+        Dim Content = Text.Encoding.ASCII.GetString(File.ReadAllBytes(Pdf))
+        For Each a In {"(Tremblay)", "(Principale)", "(Gagnon)", "(Parc)", "(Sherbrooke)"} ' XTextFormatter writes word by word
+            Assert.Contains(a, Content)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub L19_Transfert_DumpRestores()
         Dim db = SchemaDb.Create("t_svc_dump")
         mEvroren.G_DBConnection = db

@@ -36,6 +36,7 @@ Public Module EtiquettePDF
         ' (EtiquetteEvroren). If no geometry row exists, Rows(0) throws before any page is added.
         model = mEvroren.G_DBConnection.GetDataTable("Select * From EtiquetteModel Where Model = " & PKEtiquetteModel, False)
         rowSchema = DirectCast(mEvroren.G_DBConnection.GetDataTable("Select * from EtiquetteEvroren where PKEtiquetteEvroren = " & PKEtiquetteModel, False), DataTable).Rows(0)
+        If PdfSharp.Fonts.GlobalFontSettings.FontResolver Is Nothing AndAlso Environment.OSVersion.Platform = PlatformID.Unix Then PdfSharp.Fonts.GlobalFontSettings.FontResolver = New DebianFontResolver
         'Ajout de propriétés petites typo
         m_user = user
         m_plage = plage     'plage horizontale
