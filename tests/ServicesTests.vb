@@ -185,6 +185,23 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
+    Public Sub L20_ExceptionAndReportLogged()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_log")
+        Dim db = mEvroren.G_DBConnection
+        Dim Who = "user-" & Guid.NewGuid.ToString("N")
+        ExceptionLogger.Log("frmTest", New InvalidOperationException("boom"), Who, "Cab1", "extra")
+        Assert.StartsWith("boom", db.GetDataScalar("SELECT Exception FROM EvrorenPublic.ExceptionLog WHERE UserName = '" & Who & "'").ToString)
+
+        db.ExecuteNonQueryDistant("CREATE TABLE AskedRapportLog (PKAskedRapportLog INT AUTO_INCREMENT PRIMARY KEY, FKEmployer INT, FKRapports INT, ChampsVisibleDefault TEXT, DateAsked DATETIME, DescFR TEXT, DescEN TEXT, Ident TEXT, Parametre TEXT, TableMain LONGBLOB, TableTotal LONGBLOB, TableResume LONGBLOB)")
+        Dim Pk = LogRapport.PreSaveRapportLog(1, "R1", 4, "Rapport", "Report", "A;B")
+        Dim Body As New cEvrorenDataTable
+        Body.Columns.Add("Police")
+        Body.Rows.Add("POL-1")
+        LogRapport.UpdateTables(Pk, Body, Nothing, Nothing, db)
+        Assert.Equal("POL-1", LogRapport.XmlByteToDataTable(CType(db.GetDataScalar("SELECT UNCOMPRESS(TableMain) FROM AskedRapportLog WHERE PKAskedRapportLog = " & Pk), Byte()))(0)("Police"))
+    End Sub
+
+    <Fact>
     Public Sub L19_Transfert_DumpRestores()
         Dim db = SchemaDb.Create("t_svc_dump")
         mEvroren.G_DBConnection = db
