@@ -229,6 +229,21 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
+    Public Sub L17_FilePrintedOnTheNamedPrinter_PreferenceSaved()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_prt")
+        Dim Spool = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))
+        Environment.SetEnvironmentVariable("PRINTER_SPOOL", Spool)
+        Environment.SetEnvironmentVariable("PATH", Path.GetFullPath(Path.Combine(SchemaDb.SchemaFile, "..", "..", "..", "stubs")) & ":" & Environment.GetEnvironmentVariable("PATH"))
+        Dim Doc = Path.Combine(Path.GetTempPath(), "facture 12.pdf")
+        File.WriteAllText(Doc, "%PDF-1.4 facture")
+        Assert.Equal("Bureau 2", PrintFiles.Print(Doc, New cEmployee, "Bureau 2"))
+        Assert.Equal("%PDF-1.4 facture", File.ReadAllText(Path.Combine(Spool, "Bureau 2", "facture 12.pdf")))
+
+        ApplicationUser.SavePreferedPrintMethode(2, PreferedPrintMethod.PrintAndEmail, mEvroren.G_DBConnection)
+        Assert.Equal("PrintAndEmail", mEvroren.G_DBConnection.GetDataScalar("SELECT ChoixImpFacture FROM Employers WHERE PKEmployer = 2").ToString)
+    End Sub
+
+    <Fact>
     Public Sub L19_Transfert_DumpRestores()
         Dim db = SchemaDb.Create("t_svc_dump")
         mEvroren.G_DBConnection = db

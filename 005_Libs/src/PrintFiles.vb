@@ -45,6 +45,10 @@ Public Module PrintFiles
     psi.StartInfo.Arguments = "" & Chr(34) + "" & PrinterName & Chr(34) + ""
     psi.StartInfo.Verb = "PrintTo"
     psi.StartInfo.FileName = FilePath
+    If Environment.OSVersion.Platform = PlatformID.Unix Then
+      ' No PrintTo verb off Windows: the CUPS client sends the file to the named queue.
+      psi.StartInfo = New ProcessStartInfo("lp", "-d " & Chr(34) & PrinterName & Chr(34) & " " & Chr(34) & FilePath & Chr(34)) With {.UseShellExecute = False}
+    End If
 
     psi.Start()
     psi.WaitForExit(10000)
