@@ -52,7 +52,8 @@ Public Class ServicesTests
         db.ExecuteNonQueryDistant("ALTER TABLE FinancementTransfertDetails DROP FKFinancier, DROP FKUserRequestedBy, DROP RequestedOn, ADD Honoraire DECIMAL(15,2) DEFAULT 0")
         db.ExecuteNonQueryDistant("INSERT INTO Financiers (Integration, ShortCode) VALUES ('Vellatix', 'VLX')")
         db.ExecuteNonQueryDistant("INSERT INTO LstMode (PKMode, CodeEN) VALUES (1, 'M'); INSERT INTO LstCodeSousCodes (Code, SousCode) VALUES ('E', 'F'); INSERT INTO FraisDivers (FKCabinet, FKSuccursale) VALUES (0, 0)")
-        db.ExecuteNonQueryDistant("INSERT INTO Polices (PoliceNum, FKFicheClient, FKFinancier, NoContractFinancement, NoPolice, FKMode, Solde, SoldePrime, SoldeTax, SoldeFraisDivers, SoldeHon, SoldeNonTax) VALUES (1, 5, 1, 'VX-1', 'POL-1', 1, 1100, 1000, 90, 10, 0, 0)")
+        db.ExecuteNonQueryDistant("INSERT INTO Genres (PKGenre, CodeCSIO) VALUES (1, 'AU;AUTO'); INSERT INTO Clients (PKClient, Nom, Prenom, CodePostal) VALUES (1, 'Roy', 'Marie', 'H7A 1A1');" &
+            "INSERT INTO Polices (PoliceNum, FKFicheClient, FKClient, FKGenre, FKSuccursales, FKFinancier, NoContractFinancement, NoPolice, FKMode, DateEffective, PrimeTotal, Taxe, Solde, SoldePrime, SoldeTax, SoldeFraisDivers, SoldeHon, SoldeNonTax) VALUES (1, 5, 1, 1, 1, 1, 'VX-1', 'POL-1', 1, '2026-06-01', 1000, 90, 1100, 1000, 90, 10, 0, 0)")
         Using c As New Cryptographie
             db.ExecuteNonQueryDistant("UPDATE Employers SET VellatixUserName = 'broker', VellatixPassword = '" & c.Cipher("secret", EncryptionType.Synchronous) & "' WHERE CodeUtil = 'TEST'")
         End Using
@@ -70,6 +71,10 @@ Public Class ServicesTests
         Dim Details = db.GetDataTable("SELECT NoContractFinancement, FKFinancementTransfertDetailsStatus FROM FinancementTransfertDetails ORDER BY NoContractFinancement", False)
         Assert.Equal(CInt(FinancementDetailsStatus.Process), CInt(Details(0)("FKFinancementTransfertDetailsStatus")))
         Assert.Equal(CInt(FinancementDetailsStatus.InError), CInt(Details(1)("FKFinancementTransfertDetailsStatus")))
+        Dim Quote = Police.CreateNewQuoteLinkToVellatixFromPolice(db, 5, 1, e_Langue.FR)
+        Assert.Contains("lastName=Roy&firstName=Marie", Quote)
+        Assert.Contains("&postalCode=H7A1A1&effective=2026-06-01", Quote)
+        Assert.Contains("&trackingnumber=C5P1&language=FRENCH", Quote)
     End Sub
 
     <Fact>
