@@ -65,7 +65,7 @@ Public Class ServicesTests
                                          .PoliceDetails = New List(Of PoliceDetail) From {New PoliceDetail With {.PoliceID = "POL-1", .TypePolice = "Auto", .Prime = 1000, .Taxe = 90, .Frais = 10}}})
             Next
             Financement.TreatDownload(db, User("TEST"), True)
-            Assert.ThrowsAny(Of Exception)(Sub() Call New Vellatix().GetAllEncaissements(db, 1, "broker", "wrong", Today.AddDays(-9), Today))
+            Assert.Throws(Of ServiceModel.FaultException)(Sub() Call New Vellatix().GetAllEncaissements(db, 1, "broker", "wrong", Today.AddDays(-9), Today))
         End Using
         Assert.Equal(0D, CDec(db.GetDataScalar("SELECT Solde FROM Polices WHERE PoliceNum = 1")))
         Dim Details = db.GetDataTable("SELECT NoContractFinancement, FKFinancementTransfertDetailsStatus FROM FinancementTransfertDetails ORDER BY NoContractFinancement", False)
