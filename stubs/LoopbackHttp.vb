@@ -1,6 +1,11 @@
 ' The tiny HTTP helper the loopback stand-ins share (the SMS gateway, the e-slip service, the
 ' telephony services): an HttpListener on 127.0.0.1 that hands each request's path and fields
 ' (query string plus form body) to the stand-in and writes back what it answers.
+Imports System.Collections.Specialized
+Imports System.IO
+Imports System.Net
+Imports System.Text
+
 Public MustInherit Class LoopbackHttp
     Implements IDisposable
 
