@@ -249,6 +249,25 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
+    Public Sub L20_frmPopup_ClientFileOpenedForTheUser_UnknownFileRefused()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_pop")
+        Dim db = mEvroren.G_DBConnection
+        db.ExecuteNonQueryDistant("INSERT INTO FicheClient (PKFicheClient, FKEmployerOuvertPar) VALUES (1, 0)")
+        Using f As New frmPopup(New cEmployee With {.ID = 4}, e_Mode.OUVERTUREUNILOCK)
+            f.Show()
+            Dim Numero = CType(f.Controls.Find("dlknbFicheClient", True)(0), EvrorenNumbox)
+            Dim OK = CType(f.Controls.Find("BtnOK", True)(0), Windows.Forms.Button)
+            Numero.Value = 77
+            OK.PerformClick()
+            Assert.Equal("Numéro de fiche client inexistant", f.Controls.Find("lblMessage", True)(0).Text)
+            Numero.Value = 1
+            OK.PerformClick()
+            Assert.Equal(Windows.Forms.DialogResult.OK, f.DialogResult)
+        End Using
+        Assert.Equal(4, CInt(db.GetDataScalar("SELECT FKEmployerOuvertPar FROM FicheClient WHERE PKFicheClient = 1")))
+    End Sub
+
+    <Fact>
     Public Sub L19_Transfert_DumpRestores()
         Dim db = SchemaDb.Create("t_svc_dump")
         mEvroren.G_DBConnection = db
