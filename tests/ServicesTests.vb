@@ -267,6 +267,20 @@ Public Class ServicesTests
         Assert.Equal(4, CInt(db.GetDataScalar("SELECT FKEmployerOuvertPar FROM FicheClient WHERE PKFicheClient = 1")))
     End Sub
 
+    ''' <summary>Needs EvrorenForm's resources and its SaveMemory off Windows (on main, not on this branch).</summary>
+    <Fact>
+    Public Sub L20_frmSelectionSuccursale_ChosenBranchReturned()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_succ")
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO Succursales (ID, NomLongFR) VALUES (2, 'Laval'); INSERT INTO DroitUtilisateurs (FKEmployer, FKSuccursale) VALUES (7, 1), (7, 2)")
+        Using f As New frmSelectionSuccursale(New cEmployee With {.ID = 7})
+            f.Show()
+            CType(f.Controls.Find("cboSuccursale", True)(0), Windows.Forms.ComboBox).SelectedValue = 2
+            CType(f.Controls.Find("btnSelectionner", True)(0), Windows.Forms.Button).PerformClick()
+            Assert.Equal(Windows.Forms.DialogResult.OK, f.DialogResult)
+            Assert.Equal(2, f.GetSucc)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub L19_Transfert_DumpRestores()
         Dim db = SchemaDb.Create("t_svc_dump")
