@@ -97,6 +97,9 @@ Public Class ServicesTests
             Dim Info = db.GetDataTable("SELECT *, Ordre AS OrdreListe FROM FilesSansPapier", False).Rows(0)
             Assert.False(B2B2CConnect.SaveCallToBD("0.0", Info, 101, 1, 1))
             Assert.True(B2B2CConnect.SaveCallToBD(UniqueID, Info, 101, 1, 1))
+            B2B2CConnect.B2B2cClickListen(UniqueID, "", "102", 1)
+            B2B2CConnect.B2B2cUploadListen(New MemoryStream(New Byte(99) {}), "wav", "103", 1)
+            Assert.Equal({"102: " & UniqueID, "103: temp.wav (100 bytes)"}, Phone.Played)
         End Using
         Dim Filed = db.GetDataTable("SELECT * FROM FilesSansPapier WHERE B2B2CUniqueId IS NOT NULL", False).Rows(0)
         Assert.Equal(5, CInt(Filed("FKFicheClient")))
