@@ -284,6 +284,22 @@ Public Class ServicesTests
         End Using
     End Sub
 
+    ''' <summary>Needs EvrorenForm's resources and its SaveMemory off Windows (on main, not on this branch).</summary>
+    <Fact>
+    Public Sub L12_frmB2B2CGestionPoste_ExtensionAdded_DuplicateRefused()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_poste")
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("CREATE TABLE B2B2CPoste (PKB2B2CPoste INT AUTO_INCREMENT PRIMARY KEY, NoPoste VARCHAR(11), FKEmployer INT, Actif TINYINT(1) DEFAULT 1, TodayOnly TINYINT(1) DEFAULT 0, FollowMe VARCHAR(11))")
+        Using f As New frmB2B2CGestionPoste(New cEmployee With {.ID = 1})
+            f.Show()
+            Dim Poste = f.Controls.Find("txtPoste", True)(0), Add = CType(f.Controls.Find("btAdd", True)(0), Windows.Forms.Button)
+            Poste.Text = "101"
+            Add.PerformClick()
+            Poste.Text = "101"
+            Assert.False(Add.Enabled)
+        End Using
+        Assert.Equal(1, CInt(mEvroren.G_DBConnection.GetDataScalar("SELECT COUNT(*) FROM B2B2CPoste WHERE NoPoste = '101' AND Actif")))
+    End Sub
+
     <Fact>
     Public Sub L19_Transfert_DumpRestores()
         Dim db = SchemaDb.Create("t_svc_dump")
