@@ -1,0 +1,316 @@
+Imports Libs
+Imports Libs.ServiceFinancierVellatix
+
+''' <summary>005_Libs services (L8, L11-L20), each against its loopback stand-in in stubs/Servers.</summary>
+Public Class ServicesTests
+
+    Private Shared Function User(ByVal Code As String) As cEmployee
+        Return New cEmployee With {.ID = CInt(mEvroren.G_DBConnection.GetDataScalar("SELECT PKEmployer FROM Employers WHERE CodeUtil = '" & Code & "'"))}
+    End Function
+
+    <Fact>
+    Public Sub L13_TextSender_SmsAcceptedByTheGateway_RefusedToken()
+        Using Gateway As New Servers.SmsGateway
+            Gateway.Accounts("AC1") = "tok"
+            mEvroren.g_Settings("SmsGatewayUrl") = Gateway.Url & "/caution/sms/test.php"
+            Assert.True(TextSender.Send("AC1", "tok", "5145550000", "5145551234", "Votre police est prête"))
+            Assert.False(TextSender.Send("AC1", "bad", "5145550000", "5145551234", "x"))
+            Assert.Equal("5145551234", Gateway.Queue.Single()("numTo"))
+            Assert.Equal("Votre police est prête", Gateway.Queue.Single()("body"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub L8_CSIOeDelivery_SlipSentAfterLogin_RefusedLogin()
+        Using Service As New Servers.ESlipService
+            Service.Accounts("broker") = "pw"
+            mEvroren.g_Settings("eDeliveryUrl") = Service.Url
+            Dim dt As New DataTable
+            For Each c In "Flotte NomSucc_FR RueCourtier AppCourtier VilleCourtier ProvCourtier CPCourtier NomAssure1 NomAssure2 Rue App Ville Province CodePostal NoPolice DateDebutDate DateFinDate CodeCieCSIO NomCie RueCie AppCie VilleCie ProvCie CPCie AutoSerie1 AutoMarque1 AutoAnnee1 AutoSerie2 AutoSerie3 AutoSerie4".Split(" "c)
+                dt.Columns.Add(c)
+            Next
+            Dim Row = dt.Rows.Add("", "Cabinet", "1 rue A", "", "Laval", "QC", "H7A1A1", "Roy", "Marie", "2 rue B", "", "Montréal, QC", "QC", "H2X1X1", "POL-9", "2026-01-01", "2027-01-01", "C01", "Cie", "3 rue C", "", "Québec", "QC", "G1A1A1", "VIN123", "Honda/Civic", "2020", "", "", "")
+            Using Refused As New CSIOeDelivery("broker", "wrong", "", Nothing, Nothing)
+                Assert.False(Refused.Connect())
+            End Using
+            Using Sender As New CSIOeDelivery("broker", "pw", "", Nothing, Nothing)
+                Assert.True(Sender.Connect())
+                Assert.Equal("", Sender.SendCarteRose(Row, True, "BK1", "5145551234", "m@x.ca", "FR", ""))
+            End Using
+            Assert.Contains("<Manufacturer>Honda</Manufacturer>", Service.Slips("POL-9").ToString)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub L11_Financement_PaymentsFetchedAndApplied_RefusedLoginUnknownPolicy()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_fin")
+        Dim db = mEvroren.G_DBConnection
+        mEvroren.g_Settings("PublicKey") = "pk"
+        ' Schema 1.09 gives both transfer tables every column, so the code's joins meet ambiguous names; the
+        ' header keeps its own columns, the detail its own plus Honoraire (read by Police.ApplyFinancementOperation).
+        db.ExecuteNonQueryDistant("ALTER TABLE FinancementTransfert DROP CreatedOn, DROP DateEffective, DROP DateOperation, DROP FKCies, DROP FKCreatedOnByUserID, DROP FKFinancementTransfert, DROP FKFinancementTransfertDetailsStatus, DROP Frais, DROP NoContractFinancement, DROP NomClient, DROP NonTaxable, DROP NoPoliceAssureur, DROP NoTransaction, DROP PrenomClient, DROP Prime, DROP Reference, DROP Taxe, DROP TypePolice")
+        db.ExecuteNonQueryDistant("ALTER TABLE FinancementTransfertDetails DROP FKFinancier, DROP FKUserRequestedBy, DROP RequestedOn, ADD Honoraire DECIMAL(15,2) DEFAULT 0")
+        db.ExecuteNonQueryDistant("INSERT INTO Financiers (Integration, ShortCode) VALUES ('Vellatix', 'VLX')")
+        db.ExecuteNonQueryDistant("INSERT INTO LstMode (PKMode, CodeEN) VALUES (1, 'M'); INSERT INTO LstCodeSousCodes (Code, SousCode) VALUES ('E', 'F'); INSERT INTO FraisDivers (FKCabinet, FKSuccursale) VALUES (0, 0)")
+        db.ExecuteNonQueryDistant("INSERT INTO Genres (PKGenre, CodeCSIO) VALUES (1, 'AU;AUTO'); INSERT INTO Clients (PKClient, Nom, Prenom, CodePostal) VALUES (1, 'Roy', 'Marie', 'H7A 1A1');" &
+            "INSERT INTO Polices (PoliceNum, FKFicheClient, FKClient, FKGenre, FKSuccursales, FKFinancier, NoContractFinancement, NoPolice, FKMode, DateEffective, PrimeTotal, Taxe, Solde, SoldePrime, SoldeTax, SoldeFraisDivers, SoldeHon, SoldeNonTax) VALUES (1, 5, 1, 1, 1, 1, 'VX-1', 'POL-1', 1, '2026-06-01', 1000, 90, 1100, 1000, 90, 10, 0, 0)")
+        Using c As New Cryptographie
+            db.ExecuteNonQueryDistant("UPDATE Employers SET VellatixUserName = 'broker', VellatixPassword = '" & c.Cipher("secret", EncryptionType.Synchronous) & "' WHERE CodeUtil = 'TEST'")
+        End Using
+        Using Service As New Servers.VellatixService
+            Service.Accounts("broker") = "secret"
+            mEvroren.g_Settings("VellatixService") = Service.Url
+            For Each NoVellatix In {"VX-1", "VX-404"}
+                Service.Transactions.Add(New Transaction With {.PKTransaction = Service.Transactions.Count + 1, .DateOperation = Today.AddDays(-1), .NoVellatix = NoVellatix, .NomClient = "Roy", .PrenomClient = "Marie",
+                                         .PoliceDetails = New List(Of PoliceDetail) From {New PoliceDetail With {.PoliceID = "POL-1", .TypePolice = "Auto", .Prime = 1000, .Taxe = 90, .Frais = 10}}})
+            Next
+            Financement.TreatDownload(db, User("TEST"), True)
+            Assert.Throws(Of ServiceModel.FaultException)(Sub() Call New Vellatix().GetAllEncaissements(db, 1, "broker", "wrong", Today.AddDays(-9), Today))
+        End Using
+        Assert.Equal(0D, CDec(db.GetDataScalar("SELECT Solde FROM Polices WHERE PoliceNum = 1")))
+        Dim Details = db.GetDataTable("SELECT NoContractFinancement, FKFinancementTransfertDetailsStatus FROM FinancementTransfertDetails ORDER BY NoContractFinancement", False)
+        Assert.Equal(CInt(FinancementDetailsStatus.Process), CInt(Details(0)("FKFinancementTransfertDetailsStatus")))
+        Assert.Equal(CInt(FinancementDetailsStatus.InError), CInt(Details(1)("FKFinancementTransfertDetailsStatus")))
+        Dim Quote = Police.CreateNewQuoteLinkToVellatixFromPolice(db, 5, 1, e_Langue.Français)
+        Assert.Contains("lastName=Roy&firstName=Marie", Quote)
+        Assert.Contains("&postalCode=H7A1A1&effective=2026-06-01", Quote)
+        Assert.Contains("&trackingnumber=C5P1&language=FRENCH", Quote)
+    End Sub
+
+    <Fact>
+    Public Sub L12_B2B2C_CallPlacedAndRecordingFiled_UnknownCallNotFiled()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_tel")
+        Dim db = mEvroren.G_DBConnection
+        ' Columns and table the 1.1x changes add (Changement_1_1x).
+        db.ExecuteNonQueryDistant("ALTER TABLE Succursales ADD B2B2CUser VARCHAR(100), ADD B2B2CPwd VARCHAR(100), ADD B2B2CAddressIP VARCHAR(200); ALTER TABLE FilesSansPapier ADD B2B2CUniqueId VARCHAR(200);" &
+                                  "CREATE TABLE B2B2CActionDone (PKB2B2CActionDone INT AUTO_INCREMENT PRIMARY KEY, Poste VARCHAR(11), URL VARCHAR(250), Extra TEXT, MessageExtra TEXT);" &
+                                  "UPDATE Succursales SET B2B2CUser = 'succ1', B2B2CPwd = 'pw1', B2B2CAddressIP = 'branch1' WHERE ID = 1;" &
+                                  "INSERT INTO FilesSansPapier (FileName, FKFicheClient, FKPolice, `Desc`, Assigned) VALUES ('appel', 5, 2, 'Appel client', 1)")
+        ' cConnectDatabase.SaveFileToBD strips "/" from the path it reads: a backslashed folder (MONO_IOMAP) survives it.
+        mEvroren.g_FolderIntermediaireTemp = Path.GetTempPath.Replace("/", "\") & "Evroren\"
+        Using Phone As New Servers.TelephonyService With {.User = "succ1", .Password = "pw1"}
+            mEvroren.g_Settings("B2B2CUrl") = Phone.Url & "/{0}"
+            B2B2CConnect.B2B2cClickToCall("(514) 555-1234", "101", 1, "Roy Marie")
+            Dim Reply = db.GetDataScalar("SELECT MessageExtra FROM B2B2CActionDone").ToString
+            Dim UniqueID = Text.RegularExpressions.Regex.Match(Reply, "UniqueID=(\S+)").Groups(1).Value
+            Assert.Equal("5145551234", Phone.Calls.Single(Function(c) c.UniqueID = UniqueID).Number)
+            Dim Info = db.GetDataTable("SELECT *, Ordre AS OrdreListe FROM FilesSansPapier", False).Rows(0)
+            Assert.False(B2B2CConnect.SaveCallToBD("0.0", Info, 101, 1, 1))
+            Assert.True(B2B2CConnect.SaveCallToBD(UniqueID, Info, 101, 1, 1))
+            B2B2CConnect.B2B2cClickListen(UniqueID, "", "102", 1)
+            B2B2CConnect.B2B2cUploadListen(New MemoryStream(New Byte(99) {}), "wav", "103", 1)
+            Assert.Equal({"102: " & UniqueID, "103: temp.wav (100 bytes)"}, Phone.Played)
+        End Using
+        Dim Filed = db.GetDataTable("SELECT * FROM FilesSansPapier WHERE B2B2CUniqueId IS NOT NULL", False).Rows(0)
+        Assert.Equal(5, CInt(Filed("FKFicheClient")))
+        Assert.Equal("WAV", Filed("FileType"))
+        Assert.True(CInt(Filed("FileSize")) > 500)
+        Assert.True(CBool(db.GetDataScalar("SELECT Deleted FROM FilesSansPapier WHERE FileName = 'appel'")))
+    End Sub
+
+    <Fact>
+    Public Sub L14_MailHandedOverAndOutlookDropSaved_EmptySelectionRefused()
+        mEvroren.g_FolderIntermediaireUser = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName & "/"
+        NotifyEvroren.SendMail("Erreur 42", "Détails")
+        Dim Mails = mEvroren.g_FolderIntermediaireUser & "outlookMail"
+        For i = 1 To 50
+            If Directory.Exists(Mails) AndAlso Directory.GetFiles(Mails, "*.eml").Any Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Dim Mail = File.ReadAllText(Directory.GetFiles(Mails, "*.eml").Single)
+        Assert.Contains("To: dev@support.example", Mail)
+        Assert.Contains("Subject: Erreur 42", Mail)
+
+        Dim Selection = New Microsoft.Office.Interop.Outlook.Application().ActiveExplorer.Selection
+        Assert.Throws(Of OutlookRequestNotFoundException)(Sub() OutlookIntegration.GetMails("Subject" & vbTab & "From" & vbCrLf & "Sinistre" & vbTab & "a@b.ca"))
+        Selection.Add(New Microsoft.Office.Interop.Outlook.MailItem With {.Subject = "Sinistre", .Body = "Photos jointes"})
+        Selection.Add(New Microsoft.Office.Interop.Outlook.MailItem With {.Subject = "", .Body = "Sans sujet"})
+        Dim Saved = OutlookIntegration.GetMails("Subject" & vbCrLf & "Sinistre" & vbCrLf & "(aucun)")
+        Assert.Equal({"Sinistre.msg", "aucun.msg"}, Saved.Select(Function(p) Path.GetFileName(p.Replace("\", "/"))))
+        Assert.Contains("Photos jointes", File.ReadAllText(Saved(0)))
+        Selection.Clear()
+    End Sub
+
+    <Fact>
+    Public Sub L15_Excel_ImportedAsClientFileAndExported_RequiredCellRefused()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_xls")
+        Dim db = mEvroren.G_DBConnection
+        ' Schema 1.09's type table lacks columns the code reads and repeats FKExcelModelColumnType (ambiguous in
+        ' the model join); EvrorenPublic lacks the column letters export looks up.
+        db.ExecuteNonQueryDistant("ALTER TABLE ExcelModelColumnType DROP FKExcelModelColumnType, ADD Required INT DEFAULT 0, ADD DescFR VARCHAR(255), ADD ValidationColumnFR VARCHAR(255), ADD ValidationColumnEN VARCHAR(255);" &
+            "INSERT INTO EvrorenPublic.CodeNonCSIO (Groupe, Code, DescFR) SELECT 'GroupColumnExcel', n, CHAR(65 + n) FROM (SELECT 0 AS n UNION SELECT 1 UNION SELECT 2) c WHERE NOT EXISTS (SELECT 1 FROM EvrorenPublic.CodeNonCSIO WHERE Groupe = 'GroupColumnExcel');" &
+            "INSERT INTO lstStatusPolice (Code, Active) VALUES ('Q', 1); INSERT INTO ExcelModel VALUES (1);" &
+            "INSERT INTO ExcelModelColumnType (TableName, TableColumn, ExcelSheet, ExcelRow, ExcelColumn, Type, Required) VALUES ('Clients', 'Nom', 'Client', 2, 1, 'Texte', 1), ('Clients', 'Ville', 'Client', 3, 1, 'Texte', 0), ('Polices', 'NoPolice', 'Client', 4, 1, 'Texte', 0), ('Polices', 'Montant', 'Client', 5, 1, 'Nombre', 0);" &
+            "INSERT INTO ExcelModelColumn (FKExcelModel, FKExcelModelColumnType) VALUES (1, 1), (1, 2), (1, 3), (1, 4)")
+        Dim Source = Path.GetTempFileName() & ".xls"
+        Dim Book As New ExcelLibrary.SpreadSheet.Workbook
+        Dim Sheet As New ExcelLibrary.SpreadSheet.Worksheet("Client")
+        Book.Worksheets.Add(Sheet)
+        For Each c In {Tuple.Create(1, "Tremblay"), Tuple.Create(2, "Laval"), Tuple.Create(3, "POL-77"), Tuple.Create(4, "1250.5")}
+            Sheet.Cells(c.Item1, 1) = New ExcelLibrary.SpreadSheet.Cell(c.Item2)
+        Next
+        Book.Save(Source)
+        Dim None As New Dictionary(Of String, String)
+        Dim Fiche = ExcelIntegration.Import(db, 1, Source, Nothing, e_LangueCode.FR, ExcelModelAction.NouveauProspectCotation, New Dictionary(Of String, String) From {{"PoliceNum", "1"}}, None, New Dictionary(Of String, String) From {{"FKSucc", "1"}})
+        Assert.Equal("Laval", db.GetDataScalar("SELECT Ville FROM Clients JOIN FicheClient ON FKClient = PKClient WHERE PKFicheClient = " & Fiche).ToString)
+        Assert.Equal(1250.5D, CDec(db.GetDataScalar("SELECT Montant FROM Polices WHERE NoPolice = 'POL-77' AND FKFicheClient = " & Fiche)))
+
+        Dim Target = Path.GetTempFileName() & ".xls"
+        Dim Blank As New ExcelLibrary.SpreadSheet.Workbook
+        Blank.Worksheets.Add(New ExcelLibrary.SpreadSheet.Worksheet("Client"))
+        Blank.Save(Target)
+        ExcelIntegration.Export(db, 1, Fiche, 1, Target, e_LangueCode.FR)
+        Dim Cells = ExcelLibrary.SpreadSheet.Workbook.Load(Target).Worksheets(0).Cells
+        Assert.Equal({"Tremblay", "Laval", "POL-77", "1250.50"}, {1, 2, 3, 4}.Select(Function(r) Cells(r, 1).Value.ToString))
+
+        Sheet.Cells(1, 1) = New ExcelLibrary.SpreadSheet.Cell(Nothing)
+        Book.Save(Source)
+        Assert.Throws(Of ExcelIntegrationException)(Sub() ExcelIntegration.Import(db, 1, Source, Nothing, e_LangueCode.FR, ExcelModelAction.NouveauProspectCotation, None, None, None))
+        Assert.Equal(1, CInt(db.GetDataScalar("SELECT COUNT(*) FROM Clients")))
+    End Sub
+
+    <Fact>
+    Public Sub L16_EtiquettePDF_LabelsWithTheClientsAddresses()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_pdf")
+        Dim db = mEvroren.G_DBConnection
+        ' Sheet geometry and field columns that schema 1.09 leaves out.
+        db.ExecuteNonQueryDistant("ALTER TABLE EtiquetteEvroren ADD NbrEtiquette INT, ADD LeftBorder DECIMAL(6,3), ADD RightBorder DECIMAL(6,3), ADD TopBorder DECIMAL(6,3), ADD SizeHeight DECIMAL(6,3), ADD SizeWidth DECIMAL(6,3);" &
+            "ALTER TABLE EtiquetteModel ADD NomChamp VARCHAR(50), ADD FontName VARCHAR(50), ADD FontSize DECIMAL(5,2), ADD FontColor VARCHAR(30), ADD FontUnderline INT, ADD FontStrikeout INT, ADD FontItalic INT, ADD TextAlign INT, ADD `Left` DOUBLE, ADD `Top` DOUBLE, ADD Width DOUBLE, ADD Height DOUBLE;" &
+            "INSERT INTO EtiquetteEvroren VALUES (1, 2, 0.2, 0.2, 0.5, 1, 4);" &
+            "INSERT INTO EtiquetteModel (Model, NomChamp, FontName, FontSize, FontColor, FontBold, FontUnderline, FontStrikeout, FontItalic, TextAlign, `Left`, `Top`, Width, Height) VALUES " &
+            "(1, 'Nom', 'Arial', 10, '', 1, 0, 0, 0, 0, 5, 5, 250, 14), (1, 'Adresse', 'Arial', 9, '', 0, 0, 0, 0, 0, 5, 20, 250, 14), (1, 'Ville', 'Arial', 9, '', 0, 0, 0, 0, 0, 5, 35, 250, 14);" &
+            "INSERT INTO Clients (Nom, Adresse, Ville) VALUES ('Tremblay', '12 rue Principale', 'Laval'), ('Roy', '5 avenue du Parc', 'Gatineau'), ('Gagnon', '8 chemin du Lac', 'Sherbrooke')")
+        Dim Doc As New PdfSharp.Pdf.PdfDocument
+        Doc.Options.CompressContentStreams = False
+        EtiquettePDF.chkLstBox2PDF(New cEmployee, db.GetDataTable("SELECT Nom, Adresse, Ville, 1 AS NbrOfCopy FROM Clients", False), 1, Doc)
+        Assert.Equal(2, Doc.PageCount)
+        Dim Pdf = Path.GetTempFileName()
+        Doc.Save(Pdf)
+        Dim Content = Text.Encoding.ASCII.GetString(File.ReadAllBytes(Pdf))
+        For Each a In {"(Tremblay)", "(Principale)", "(Gagnon)", "(Parc)", "(Sherbrooke)"} ' XTextFormatter writes word by word
+            Assert.Contains(a, Content)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub L20_ExceptionAndReportLogged()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_log")
+        Dim db = mEvroren.G_DBConnection
+        Dim Who = "user-" & Guid.NewGuid.ToString("N")
+        ExceptionLogger.Log("frmTest", New InvalidOperationException("boom"), Who, "Cab1", "extra")
+        Assert.StartsWith("boom", db.GetDataScalar("SELECT Exception FROM EvrorenPublic.ExceptionLog WHERE UserName = '" & Who & "'").ToString)
+
+        db.ExecuteNonQueryDistant("CREATE TABLE AskedRapportLog (PKAskedRapportLog INT AUTO_INCREMENT PRIMARY KEY, FKEmployer INT, FKRapports INT, ChampsVisibleDefault TEXT, DateAsked DATETIME, DescFR TEXT, DescEN TEXT, Ident TEXT, Parametre TEXT, TableMain LONGBLOB, TableTotal LONGBLOB, TableResume LONGBLOB)")
+        Dim Pk = LogRapport.PreSaveRapportLog(1, "R1", 4, "Rapport", "Report", "A;B")
+        Dim Body As New cEvrorenDataTable
+        Body.Columns.Add("Police")
+        Body.Rows.Add("POL-1")
+        LogRapport.UpdateTables(Pk, Body, Nothing, Nothing, db)
+        Assert.Equal("POL-1", LogRapport.XmlByteToDataTable(CType(db.GetDataScalar("SELECT UNCOMPRESS(TableMain) FROM AskedRapportLog WHERE PKAskedRapportLog = " & Pk), Byte()))(0)("Police"))
+    End Sub
+
+    <Fact>
+    Public Sub L18_FodtTemplateMergedToPdf_LogoStoredAndRead()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_fus")
+        Dim db = mEvroren.G_DBConnection
+        ' The reduced 1.09 client-detail procedure the merge calls (Changement_1_09.2), and SuccursaleLogo's UpdateDate.
+        Using cn As New MySql.Data.MySqlClient.MySqlConnection("Server=" & TestDb.Host & ";Database=t_svc_fus;Uid=evroren;Pwd=evroren;SSL Mode=none;Allow User Variables=true")
+            cn.Open()
+            Call New MySql.Data.MySqlClient.MySqlCommand("CREATE PROCEDURE SP_V_FicheClientDetail(pWhere TEXT, pOrder TEXT, pChamps TEXT, pGroup TEXT) BEGIN " &
+                "SET @q = CONCAT('SELECT FC.FKModule AS FC_FKModule, C.Nom AS Cli_Nom, C.Prenom AS Cli_Prenom, C.Ville AS Cli_Ville FROM FicheClient FC JOIN Clients C ON C.PKClient = FC.FKClient ', pWhere); PREPARE s FROM @q; EXECUTE s; END", cn).ExecuteNonQuery()
+        End Using
+        db.ExecuteNonQueryDistant("ALTER TABLE HabiFlottantes ADD GarantieTotale DECIMAL(15,2), ADD Franchise DECIMAL(15,2), ADD Prime DECIMAL(15,2); ALTER TABLE SuccursaleLogo ADD UpdateDate DATE; INSERT INTO Clients (PKClient, Nom) VALUES (1, 'Roy'); INSERT INTO FicheClient (PKFicheClient, FKClient, FKModule, FKSucc, FKLangue) VALUES (1, 1, 1, 1, 0)")
+        Dim Logo = Path.GetTempFileName()
+        File.WriteAllBytes(Logo, {137, 80, 78, 71, 1, 2, 3})
+        Succursale.SaveLogo(db, e_LogoType.Facture, 1, Logo)
+        Assert.Equal(File.ReadAllBytes(Logo), File.ReadAllBytes(Succursale.GetLogo(db, e_LogoType.Facture, 1, True, Path.GetTempPath())))
+
+        Dim Fodt As New MemoryStream(Text.Encoding.UTF8.GetBytes("<?xml version=""1.0""?><office:document xmlns:office=""urn:oasis:names:tc:opendocument:xmlns:office:1.0"" xmlns:text=""urn:oasis:names:tc:opendocument:xmlns:text:1.0"" office:version=""1.2"" office:mimetype=""application/vnd.oasis.opendocument.text""><office:body><office:text><text:p>Lettre du @DATEDUJOUR@</text:p></office:text></office:body></office:document>"))
+        Dim FileID = db.SaveFileToBD(Fodt, "Files", "1", "1", "0", "0", "lettre.fodt", Nothing, "fodt", 1)
+        db.ExecuteNonQueryDistant("INSERT INTO FileFusionList (FkFileFR, DescFR, FileExtFR, UpdateDate) SELECT FileID, 'Lettre', 'fodt', FilesDate FROM Files")
+        Dim User As New cEmployee
+        User.LoadEmploye(CInt(db.GetDataScalar("SELECT PKEmployer FROM Employers WHERE CodeUtil = 'TEST'")))
+        Dim Folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N")) & "/"
+        Dim Merged = FusionDocFunction.getFusionnedPath(mEvroren.g_Settings, False, e_FusionType.FicheClient, Folder, User, New List(Of Integer) From {0}, 1, db.GetDataTable("SELECT * FROM FileFusionList", False).Rows(0), False, False)
+        Assert.Contains("Lettre du " & Today.ToString("yyyy/MM/dd"), File.ReadAllText(Merged))
+        Assert.True(New FileInfo(Path.ChangeExtension(Merged, ".pdf")).Length > 0)
+    End Sub
+
+    <Fact>
+    Public Sub L17_FilePrintedOnTheNamedPrinter_PreferenceSaved()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_prt")
+        Dim Spool = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))
+        Environment.SetEnvironmentVariable("PRINTER_SPOOL", Spool)
+        Environment.SetEnvironmentVariable("PATH", Path.GetFullPath(Path.Combine(SchemaDb.SchemaFile, "..", "..", "..", "stubs")) & ":" & Environment.GetEnvironmentVariable("PATH"))
+        Dim Doc = Path.Combine(Path.GetTempPath(), "facture 12.pdf")
+        File.WriteAllText(Doc, "%PDF-1.4 facture")
+        Assert.Equal("Bureau 2", PrintFiles.Print(Doc, New cEmployee, "Bureau 2"))
+        Assert.Equal("%PDF-1.4 facture", File.ReadAllText(Path.Combine(Spool, "Bureau 2", "facture 12.pdf")))
+
+        ApplicationUser.SavePreferedPrintMethode(2, PreferedPrintMethod.PrintAndEmail, mEvroren.G_DBConnection)
+        Assert.Equal("PrintAndEmail", mEvroren.G_DBConnection.GetDataScalar("SELECT ChoixImpFacture FROM Employers WHERE PKEmployer = 2").ToString)
+    End Sub
+
+    <Fact>
+    Public Sub L20_frmPopup_ClientFileOpenedForTheUser_UnknownFileRefused()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_pop")
+        Dim db = mEvroren.G_DBConnection
+        db.ExecuteNonQueryDistant("INSERT INTO FicheClient (PKFicheClient, FKEmployerOuvertPar) VALUES (1, 0)")
+        Using f As New frmPopup(New cEmployee With {.ID = 4}, e_Mode.OUVERTUREUNILOCK)
+            f.Show()
+            Dim Numero = CType(f.Controls.Find("dlknbFicheClient", True)(0), EvrorenNumbox)
+            Dim OK = CType(f.Controls.Find("BtnOK", True)(0), Windows.Forms.Button)
+            Numero.Value = 77
+            OK.PerformClick()
+            Assert.Equal("Numéro de fiche client inexistant", f.Controls.Find("lblMessage", True)(0).Text)
+            Numero.Value = 1
+            OK.PerformClick()
+            Assert.Equal(Windows.Forms.DialogResult.OK, f.DialogResult)
+        End Using
+        Assert.Equal(4, CInt(db.GetDataScalar("SELECT FKEmployerOuvertPar FROM FicheClient WHERE PKFicheClient = 1")))
+    End Sub
+
+    ''' <summary>Needs EvrorenForm's resources and its SaveMemory off Windows (on main, not on this branch).</summary>
+    <Fact>
+    Public Sub L20_frmSelectionSuccursale_ChosenBranchReturned()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_succ")
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO Succursales (ID, NomLongFR) VALUES (2, 'Laval'); INSERT INTO DroitUtilisateurs (FKEmployer, FKSuccursale) VALUES (7, 1), (7, 2)")
+        Using f As New frmSelectionSuccursale(New cEmployee With {.ID = 7})
+            f.Show()
+            CType(f.Controls.Find("cboSuccursale", True)(0), Windows.Forms.ComboBox).SelectedValue = 2
+            CType(f.Controls.Find("btnSelectionner", True)(0), Windows.Forms.Button).PerformClick()
+            Assert.Equal(Windows.Forms.DialogResult.OK, f.DialogResult)
+            Assert.Equal(2, f.GetSucc)
+        End Using
+    End Sub
+
+    ''' <summary>Needs EvrorenForm's resources and its SaveMemory off Windows (on main, not on this branch).</summary>
+    <Fact>
+    Public Sub L12_frmB2B2CGestionPoste_ExtensionAdded_DuplicateRefused()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_poste")
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("CREATE TABLE B2B2CPoste (PKB2B2CPoste INT AUTO_INCREMENT PRIMARY KEY, NoPoste VARCHAR(11), FKEmployer INT, Actif TINYINT(1) DEFAULT 1, TodayOnly TINYINT(1) DEFAULT 0, FollowMe VARCHAR(11))")
+        Using f As New frmB2B2CGestionPoste(New cEmployee With {.ID = 1})
+            f.Show()
+            Dim Poste = f.Controls.Find("txtPoste", True)(0), Add = CType(f.Controls.Find("btAdd", True)(0), Windows.Forms.Button)
+            Poste.Text = "101"
+            Add.PerformClick()
+            Poste.Text = "101"
+            Assert.False(Add.Enabled)
+        End Using
+        Assert.Equal(1, CInt(mEvroren.G_DBConnection.GetDataScalar("SELECT COUNT(*) FROM B2B2CPoste WHERE NoPoste = '101' AND Actif")))
+    End Sub
+
+    <Fact>
+    Public Sub L19_Transfert_DumpRestores()
+        Dim db = SchemaDb.Create("t_svc_dump")
+        mEvroren.G_DBConnection = db
+        db.ExecuteNonQueryDistant("INSERT INTO Financiers (PKFinancier, NomLongFR, Actif) VALUES (7, 'L''Union', 1)")
+        Dim Folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName & Path.DirectorySeparatorChar
+        Transfert.Download(db, Folder, "t_svc_dump")
+        Dim Copy = TestDb.Connect(TestDb.Create("t_svc_dump2"))
+        For Each f In Directory.GetFiles(Folder, "Dump*-Financiers*.sql").OrderBy(Function(n) n)
+            Copy.ExecuteNonQueryDistant(File.ReadAllText(f))
+        Next
+        Assert.Equal("L'Union", Copy.GetDataScalar("SELECT NomLongFR FROM Financiers WHERE PKFinancier = 7").ToString)
+    End Sub
+End Class
