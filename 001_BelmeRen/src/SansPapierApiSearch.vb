@@ -6,4 +6,9 @@ Public Enum SansPapierApiSearch
     Boutton
     Enter
     EnterEtBoutton
+    ' The names 003 (frmTransfertSansPapier) reads, for the same four values.
+    Normal = Automatique
+    Refresh_Button = Boutton
+    Refresh_Button_On_search = Enter
+    Refresh_Button_On_search_and_Focus_Lost = EnterEtBoutton
 End Enum

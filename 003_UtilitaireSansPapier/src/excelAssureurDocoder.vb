@@ -6,7 +6,7 @@ Imports BelmeRen
 ''' </summary>
 Module excelAssureurDocoder
 
-    Function ImportUniqueFile(ByRef excelTable As cDeltekDataTable, PKUser As Integer, NomDocument As String, monPath As String) As Integer
+    Function ImportUniqueFile(ByRef excelTable As cEvrorenDataTable, PKUser As Integer, NomDocument As String, monPath As String) As Integer
         Dim res As Integer = 0
         Dim maColumnName As String
 
@@ -59,7 +59,7 @@ Module excelAssureurDocoder
         End If
         Return res
     End Function
-    Function ImportIntactFile(ByRef excelTable As cDeltekDataTable, PKUser As Integer, NomDocument As String, monPath As String) As Integer
+    Function ImportIntactFile(ByRef excelTable As cEvrorenDataTable, PKUser As Integer, NomDocument As String, monPath As String) As Integer
         Dim res As Integer = 0
         Dim maColumnName As String
 
@@ -108,7 +108,7 @@ Module excelAssureurDocoder
         Return res
     End Function
 
-    Function ImportEconomicalFile(ByRef excelTable As cDeltekDataTable, PKUser As Integer, NomDocument As String, monPath As String) As Integer
+    Function ImportEconomicalFile(ByRef excelTable As cEvrorenDataTable, PKUser As Integer, NomDocument As String, monPath As String) As Integer
 
         Dim res As Integer = 0
         Dim maColumnName As String
@@ -158,7 +158,7 @@ Module excelAssureurDocoder
         Return res
     End Function
 
-    Function ImportNovaproFile(ByRef excelTable As cDeltekDataTable, PKUser As Integer, NomDocument As String, monPath As String) As Integer
+    Function ImportNovaproFile(ByRef excelTable As cEvrorenDataTable, PKUser As Integer, NomDocument As String, monPath As String) As Integer
 
         Dim res As Integer = 0
         Dim maColumnName As String
@@ -227,7 +227,7 @@ Module excelAssureurDocoder
         Return G_DBConnection.Insert("ConciliationTableLog", dictioQuery)
     End Function
 
-    Private Sub NovaSaveToBD(ByVal excelTable As cDeltekDataTable, FKLog As Integer, ByRef dictioTranslater As Dictionary(Of String, Integer))
+    Private Sub NovaSaveToBD(ByVal excelTable As cEvrorenDataTable, FKLog As Integer, ByRef dictioTranslater As Dictionary(Of String, Integer))
         ' WHERE 1 = 0 loads the schema with no rows, so every row added below is an insert.
         Dim query As String = "SELECT PKConciliationTable,
 NoPolice,
@@ -240,7 +240,7 @@ TauxCommission,
 MontantCommission
 FROM ConciliationTable
 WHERE 1 = 0"
-        Dim theTable As cDeltekDataTable = G_DBConnection.GetDataTableWithCommands(query, "PKConciliationTable", "")
+        Dim theTable As cEvrorenDataTable = G_DBConnection.GetDataTableWithCommands(query, "PKConciliationTable", "")
         ' Spreadsheet rows are merged per transaction number, the first token of the Transaction
         ' cell. The invoice row and the commission row of one transaction fill a single database
         ' row, and a later row overwrites any field an earlier one set.
@@ -284,19 +284,19 @@ WHERE 1 = 0"
                 "HONORAIRES"
                     }
             If motClé.Contains(Text.RegularExpressions.Regex.Replace(spreadRow(DictioEmplacement("Desc2")).ToString, "\s{2,}", " ").Trim.Split(" "c)(0).ToUpper) Then
-                MaRow("Honoraire") = mDeltek.DeltekCDec(spreadRow(DictioEmplacement("Montant")).ToString.Trim)
+                MaRow("Honoraire") = mDeltek.EvrorenCDec(spreadRow(DictioEmplacement("Montant")).ToString.Trim)
             Else
-                MaRow("PrimeFacture") = mDeltek.DeltekCDec(spreadRow(DictioEmplacement("Montant")).ToString.Trim)
+                MaRow("PrimeFacture") = mDeltek.EvrorenCDec(spreadRow(DictioEmplacement("Montant")).ToString.Trim)
             End If
         Else
             ' The rate is the text before the first "%". For example, "12.5% commission" gives
             ' 12.5.
-            MaRow("TauxCommission") = mDeltek.DeltekCDec(spreadRow(DictioEmplacement("Description")).ToString.Trim.Split("%"c)(0))
-            MaRow("MontantCommission") = mDeltek.DeltekCDec(spreadRow(DictioEmplacement("Montant")).ToString.Trim)
+            MaRow("TauxCommission") = mDeltek.EvrorenCDec(spreadRow(DictioEmplacement("Description")).ToString.Trim.Split("%"c)(0))
+            MaRow("MontantCommission") = mDeltek.EvrorenCDec(spreadRow(DictioEmplacement("Montant")).ToString.Trim)
         End If
     End Sub
 
-    Private Sub SaveToBD(ByRef maTable As cDeltekDataTable, FKConciliationTableLog As Integer,
+    Private Sub SaveToBD(ByRef maTable As cEvrorenDataTable, FKConciliationTableLog As Integer,
                          translatedDictio As Dictionary(Of String, String))
         Dim query As String = "SELECT PKConciliationTable,
 NoPolice,
@@ -309,7 +309,7 @@ TauxCommission,
 MontantCommission
 FROM ConciliationTable
 WHERE 1 = 0"
-        Dim theTable As cDeltekDataTable = G_DBConnection.GetDataTableWithCommands(query, "PKConciliationTable", "")
+        Dim theTable As cEvrorenDataTable = G_DBConnection.GetDataTableWithCommands(query, "PKConciliationTable", "")
 
         For Each spreadRow As DataRow In maTable.Rows
             ' Rows with an empty date cell are skipped.
@@ -329,12 +329,12 @@ WHERE 1 = 0"
                 maDate = CDate(spreadRow(translatedDictio("DateEff")))
             End If
             maRow("DateEff") = maDate.ToMysqlDateString
-            maRow("PrimeFacture") = mDeltek.DeltekCDec(spreadRow(translatedDictio("PrimeFacture")).ToString.Trim)
+            maRow("PrimeFacture") = mDeltek.EvrorenCDec(spreadRow(translatedDictio("PrimeFacture")).ToString.Trim)
             If translatedDictio.ContainsKey("Honoraire") Then
-                maRow("Honoraire") = mDeltek.DeltekCDec(spreadRow(translatedDictio("Honoraire")).ToString.Trim)
+                maRow("Honoraire") = mDeltek.EvrorenCDec(spreadRow(translatedDictio("Honoraire")).ToString.Trim)
             End If
-            maRow("MontantCommission") = mDeltek.DeltekCDec(spreadRow(translatedDictio("MontantCommission")).ToString.Trim)
-            maRow("TauxCommission") = mDeltek.DeltekCDec(spreadRow(translatedDictio("TauxCommission")).ToString.Trim)
+            maRow("MontantCommission") = mDeltek.EvrorenCDec(spreadRow(translatedDictio("MontantCommission")).ToString.Trim)
+            maRow("TauxCommission") = mDeltek.EvrorenCDec(spreadRow(translatedDictio("TauxCommission")).ToString.Trim)
             maRow("FKConciliationTableLog") = FKConciliationTableLog
             theTable.Rows.Add(maRow)
         Next

@@ -3,7 +3,6 @@ Imports Microsoft.Office.Interop
 Imports MySql.Data.MySqlClient
 
 Public Class frmImportExcel
-    Private m_user As cEmployee
 
     Public Sub New(ByRef user As cEmployee)
         m_user = user

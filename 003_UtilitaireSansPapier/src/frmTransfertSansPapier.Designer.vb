@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmTransfertSansPapier
-    Inherits BelmeRen.DeltekForm
+    Inherits BelmeRen.EvrorenForm
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -20,43 +20,43 @@ Partial Class frmTransfertSansPapier
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
-        Me.btClose = New BelmeRen.DeltekButton()
-        Me.btGo = New BelmeRen.DeltekButton()
-        Me.lstFile = New BelmeRen.DeltekListbox()
-        Me.cbFiche = New BelmeRen.DeltekCombobox()
-        Me.lblPolice = New BelmeRen.DeltekLabel()
-        Me.lblFiche = New BelmeRen.DeltekLabel()
+        Me.btClose = New BelmeRen.EvrorenButton()
+        Me.btGo = New BelmeRen.EvrorenButton()
+        Me.lstFile = New BelmeRen.EvrorenListbox()
+        Me.cbFiche = New BelmeRen.EvrorenCombobox()
+        Me.lblPolice = New BelmeRen.EvrorenLabel()
+        Me.lblFiche = New BelmeRen.EvrorenLabel()
         Me.ctmMenuList = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.EnleverToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.RenomerToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.AjouterDescriptionToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.lblVersion = New BelmeRen.DeltekLabel()
-        Me.lstDoc = New BelmeRen.DeltekListbox()
-        Me.btOpen = New BelmeRen.DeltekButton()
-        Me.cbSin = New BelmeRen.DeltekCombobox()
-        Me.lblSin = New BelmeRen.DeltekLabel()
-        Me.btTrfInv = New BelmeRen.DeltekButton()
+        Me.lblVersion = New BelmeRen.EvrorenLabel()
+        Me.lstDoc = New BelmeRen.EvrorenListbox()
+        Me.btOpen = New BelmeRen.EvrorenButton()
+        Me.cbSin = New BelmeRen.EvrorenCombobox()
+        Me.lblSin = New BelmeRen.EvrorenLabel()
+        Me.btTrfInv = New BelmeRen.EvrorenButton()
         Me.fdbBrowser = New System.Windows.Forms.FolderBrowserDialog()
-        Me.chkPoliceAnnul = New BelmeRen.DeltekCheckBox()
+        Me.chkPoliceAnnul = New BelmeRen.EvrorenCheckBox()
         Me.tmrAutoParseFolder = New System.Windows.Forms.Timer(Me.components)
         Me.lblInfoAutoParseFolder = New System.Windows.Forms.Label()
-        Me.btFaireMaintenant = New BelmeRen.DeltekButton()
+        Me.btFaireMaintenant = New BelmeRen.EvrorenButton()
         Me.tmrDecompte = New System.Windows.Forms.Timer(Me.components)
-        Me.rbAlpha = New BelmeRen.DeltekRadioButton()
-        Me.rbDate = New BelmeRen.DeltekRadioButton()
-        Me.btnSousDossier = New BelmeRen.DeltekButton()
+        Me.rbAlpha = New BelmeRen.EvrorenRadioButton()
+        Me.rbDate = New BelmeRen.EvrorenRadioButton()
+        Me.btnSousDossier = New BelmeRen.EvrorenButton()
         Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
-        Me.lblDrag = New BelmeRen.DeltekLabel()
+        Me.lblDrag = New BelmeRen.EvrorenLabel()
         Me.pgbTransfers = New System.Windows.Forms.ProgressBar()
-        Me.cmbTaches = New BelmeRen.DeltekCombobox()
-        Me.btImportExcel = New BelmeRen.DeltekButton()
+        Me.cmbTaches = New BelmeRen.EvrorenCombobox()
+        Me.btImportExcel = New BelmeRen.EvrorenButton()
         Me.bclbPolice = New BelmeRen.BoundCheckedListBox()
-        Me.cbSousDossier = New BelmeRen.DeltekCombobox()
-        Me.btTest = New BelmeRen.DeltekButton()
-        Me.btSearch = New BelmeRen.DeltekButton()
-        Me.btnSupport = New BelmeRen.DeltekButton()
-        Me.btRefresh = New BelmeRen.DeltekButton()
-        Me.btnRefresh = New BelmeRen.DeltekButton()
+        Me.cbSousDossier = New BelmeRen.EvrorenCombobox()
+        Me.btTest = New BelmeRen.EvrorenButton()
+        Me.btSearch = New BelmeRen.EvrorenButton()
+        Me.btnSupport = New BelmeRen.EvrorenButton()
+        Me.btRefresh = New BelmeRen.EvrorenButton()
+        Me.btnRefresh = New BelmeRen.EvrorenButton()
         Me.ctmMenuList.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -624,41 +624,41 @@ Partial Class frmTransfertSansPapier
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents btClose As BelmeRen.DeltekButton
-    Friend WithEvents btGo As BelmeRen.DeltekButton
-    Friend WithEvents lstFile As BelmeRen.DeltekListbox
-    Friend WithEvents cbFiche As BelmeRen.DeltekCombobox
-    Friend WithEvents lblPolice As BelmeRen.DeltekLabel
-    Friend WithEvents lblFiche As BelmeRen.DeltekLabel
+    Friend WithEvents btClose As BelmeRen.EvrorenButton
+    Friend WithEvents btGo As BelmeRen.EvrorenButton
+    Friend WithEvents lstFile As BelmeRen.EvrorenListbox
+    Friend WithEvents cbFiche As BelmeRen.EvrorenCombobox
+    Friend WithEvents lblPolice As BelmeRen.EvrorenLabel
+    Friend WithEvents lblFiche As BelmeRen.EvrorenLabel
     Friend WithEvents ctmMenuList As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents EnleverToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents lblVersion As BelmeRen.DeltekLabel
-    Friend WithEvents lstDoc As BelmeRen.DeltekListbox
-    Friend WithEvents btOpen As BelmeRen.DeltekButton
+    Friend WithEvents lblVersion As BelmeRen.EvrorenLabel
+    Friend WithEvents lstDoc As BelmeRen.EvrorenListbox
+    Friend WithEvents btOpen As BelmeRen.EvrorenButton
     Friend WithEvents RenomerToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents cbSin As BelmeRen.DeltekCombobox
-    Friend WithEvents lblSin As BelmeRen.DeltekLabel
-    Friend WithEvents btTrfInv As BelmeRen.DeltekButton
+    Friend WithEvents cbSin As BelmeRen.EvrorenCombobox
+    Friend WithEvents lblSin As BelmeRen.EvrorenLabel
+    Friend WithEvents btTrfInv As BelmeRen.EvrorenButton
     Friend WithEvents fdbBrowser As System.Windows.Forms.FolderBrowserDialog
-    Friend WithEvents chkPoliceAnnul As BelmeRen.DeltekCheckBox
+    Friend WithEvents chkPoliceAnnul As BelmeRen.EvrorenCheckBox
     Friend WithEvents tmrAutoParseFolder As System.Windows.Forms.Timer
     Friend WithEvents lblInfoAutoParseFolder As System.Windows.Forms.Label
-    Friend WithEvents btFaireMaintenant As BelmeRen.DeltekButton
+    Friend WithEvents btFaireMaintenant As BelmeRen.EvrorenButton
     Friend WithEvents tmrDecompte As System.Windows.Forms.Timer
-    Friend WithEvents rbAlpha As BelmeRen.DeltekRadioButton
-    Friend WithEvents rbDate As BelmeRen.DeltekRadioButton
-    Friend WithEvents btnSousDossier As BelmeRen.DeltekButton
+    Friend WithEvents rbAlpha As BelmeRen.EvrorenRadioButton
+    Friend WithEvents rbDate As BelmeRen.EvrorenRadioButton
+    Friend WithEvents btnSousDossier As BelmeRen.EvrorenButton
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
     Friend WithEvents AjouterDescriptionToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents pgbTransfers As System.Windows.Forms.ProgressBar
-    Friend WithEvents cmbTaches As BelmeRen.DeltekCombobox
-    Friend WithEvents lblDrag As BelmeRen.DeltekLabel
-    Friend WithEvents btImportExcel As BelmeRen.DeltekButton
+    Friend WithEvents cmbTaches As BelmeRen.EvrorenCombobox
+    Friend WithEvents lblDrag As BelmeRen.EvrorenLabel
+    Friend WithEvents btImportExcel As BelmeRen.EvrorenButton
     Friend WithEvents bclbPolice As BelmeRen.BoundCheckedListBox
-    Friend WithEvents cbSousDossier As BelmeRen.DeltekCombobox
-    Friend WithEvents btTest As BelmeRen.DeltekButton
-    Friend WithEvents btSearch As BelmeRen.DeltekButton
-    Friend WithEvents btnSupport As BelmeRen.DeltekButton
-    Friend WithEvents btRefresh As BelmeRen.DeltekButton
-    Friend WithEvents btnRefresh As BelmeRen.DeltekButton
+    Friend WithEvents cbSousDossier As BelmeRen.EvrorenCombobox
+    Friend WithEvents btTest As BelmeRen.EvrorenButton
+    Friend WithEvents btSearch As BelmeRen.EvrorenButton
+    Friend WithEvents btnSupport As BelmeRen.EvrorenButton
+    Friend WithEvents btRefresh As BelmeRen.EvrorenButton
+    Friend WithEvents btnRefresh As BelmeRen.EvrorenButton
 End Class

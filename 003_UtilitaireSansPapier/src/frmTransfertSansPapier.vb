@@ -14,7 +14,7 @@ Imports SevenZip
 ''' opens and drags stored documents, runs the scan-folder auto-import, and exports the archive.
 ''' </summary>
 Public Class frmTransfertSansPapier
-    Inherits DeltekForm
+    Inherits EvrorenForm
 
     Private Structure AjoutEmail
         Dim emailDe As String
@@ -24,10 +24,10 @@ Public Class frmTransfertSansPapier
     End Structure
 #Region "Variables"
     Private FilePath As List(Of String)
-    Private PathTable As cDeltekDataTable
+    Private PathTable As cEvrorenDataTable
     Private FolderList As New List(Of String)
-    Private m_FicheClient As cDeltekDataTable
-    Private m_Police As cDeltekDataTable ''Table contenant les noms policies pour la fiche client selectione
+    Private m_FicheClient As cEvrorenDataTable
+    Private m_Police As cEvrorenDataTable ''Table contenant les noms policies pour la fiche client selectione
     ''' <summary>
     ''' Temporary copies from GetFileBD, deleted when the form closes.
     ''' </summary>
@@ -206,7 +206,7 @@ Public Class frmTransfertSansPapier
     Private Sub CreateTable()
 
         'ne se met pas a jour si ajoute par le code
-        PathTable = New cDeltekDataTable
+        PathTable = New cEvrorenDataTable
 
 
         Dim col As New DataColumn()
@@ -517,7 +517,7 @@ Public Class frmTransfertSansPapier
     ''' <summary>
     ''' Columns copied when one document is attached to several policies.
     ''' </summary>
-    Private Function GetSansPapierTemplate(ByRef PKSansPapier As Integer) As cDeltekDataTable
+    Private Function GetSansPapierTemplate(ByRef PKSansPapier As Integer) As cEvrorenDataTable
         Dim SqlStr As String = "SELECT FSP.`FKCabinet`," & vbCrLf &
                            "FSP.`FKSuccursale`," & vbCrLf &
                            "FSP.`FKFicheClient`," & vbCrLf &
@@ -540,7 +540,7 @@ Public Class frmTransfertSansPapier
     ''' template row and updates that copy instead. FirstOneUpdated is ByRef so this state carries
     ''' across both loops in CopyImageAndPlace.
     ''' </summary>
-    Private Sub UpdateSansPapier(ByRef PKPolice As Integer, ByVal Assigned As String, ByRef TableTemplate As cDeltekDataTable, ByRef FirstOneUpdated As Boolean, ByVal PkToUpdate As Integer)
+    Private Sub UpdateSansPapier(ByRef PKPolice As Integer, ByVal Assigned As String, ByRef TableTemplate As cEvrorenDataTable, ByRef FirstOneUpdated As Boolean, ByVal PkToUpdate As Integer)
         Dim Dico As New Dictionary(Of String, String)
         Dico.Add("Assigned", Assigned)
         Dico.Add(Assigned, PKPolice.ToString)
@@ -578,7 +578,7 @@ Public Class frmTransfertSansPapier
         FeedListVie_Police(ListPK, Listvie)
         Dim FirstOneUpdated As Boolean = False
 
-        Dim TableTemplate As cDeltekDataTable = GetSansPapierTemplate(PKSansPapier)
+        Dim TableTemplate As cEvrorenDataTable = GetSansPapierTemplate(PKSansPapier)
 
         'Update les Police
         For Each IDPolice As String In ListPK
@@ -604,7 +604,7 @@ Public Class frmTransfertSansPapier
     ''' The template is read before any update, so every copy carries the original column values.
     ''' FileID is among them, so copies point to the same stored file and nothing is uploaded again.
     ''' </summary>
-    Private Function CopyNewRow(ByRef RowTemplate As cDeltekDataTable) As Integer
+    Private Function CopyNewRow(ByRef RowTemplate As cEvrorenDataTable) As Integer
         Dim Dico As New Dictionary(Of String, String)
         For Each col As DataColumn In RowTemplate.Columns
             Dico.Add(col.ColumnName, RowTemplate(0)(col.ColumnName))
@@ -725,7 +725,7 @@ Public Class frmTransfertSansPapier
             ' Besides existing, the client record must belong to one of the user's modules and
             ' branches.
             Dim AutoFilter As String = "(" & m_user.UserAvailableModule("FKModule") & ") AND (" & m_user.UserAvailableSuccursales("FKSucc") & ") "
-            Dim TestTable As cDeltekDataTable = G_DBConnection.GetDataTable("Select * FROM FicheClient WHERE PKFicheClient = " & i & " AND " & AutoFilter, False)
+            Dim TestTable As cEvrorenDataTable = G_DBConnection.GetDataTable("Select * FROM FicheClient WHERE PKFicheClient = " & i & " AND " & AutoFilter, False)
             If Not TestTable Is Nothing Then
                 If TestTable.Rows.Count <= 0 Then
                     MsgBox("Veuilliez choisir une fiche de client existant")
@@ -1191,7 +1191,7 @@ Public Class frmTransfertSansPapier
                                     "  AND FKFicheClient = {0} " & vbCrLf &
                                     "  {1};"
 
-            Dim SinTable As cDeltekDataTable = G_DBConnection.GetDataTable(String.Format(sqlStr, Ficheclient, LoadWhereSinistre()), False)
+            Dim SinTable As cEvrorenDataTable = G_DBConnection.GetDataTable(String.Format(sqlStr, Ficheclient, LoadWhereSinistre()), False)
 
             cbSin.DataSource = SinTable
             cbSin.DisplayMember = "Desc" & m_user.CodeLangueCourrante
@@ -1400,7 +1400,7 @@ Public Class frmTransfertSansPapier
                 SQLString = ""
                 Extractype = ""
         End Select
-        Dim OtherTable As cDeltekDataTable = G_DBConnection.GetDataTable(SQLString, False)
+        Dim OtherTable As cEvrorenDataTable = G_DBConnection.GetDataTable(SQLString, False)
 
         Dim LeFileType As String, UnFilename As String
         Dim LeFileStream As FileStream
@@ -1531,8 +1531,8 @@ Public Class frmTransfertSansPapier
         Next
     End Sub
 
-    Private Function getFileType() As cDeltekDataTable
-        Dim lstType As New cDeltekDataTable
+    Private Function getFileType() As cEvrorenDataTable
+        Dim lstType As New cEvrorenDataTable
         lstType.Columns.Add("PKType")
         lstType.Columns.Add("Display")
         Dim row As DataRow
@@ -1661,7 +1661,7 @@ Public Class frmTransfertSansPapier
             "WHERE IFNULL(Folders,'') <> ''" & vbCrLf &
             "  AND FKFicheClient = {0};"
 
-        Dim dt As cDeltekDataTable = G_DBConnection.GetDataTable(String.Format(sqlStr, FKFicheClient.ToString()), False)
+        Dim dt As cEvrorenDataTable = G_DBConnection.GetDataTable(String.Format(sqlStr, FKFicheClient.ToString()), False)
         Dim dr As DataRow = dt.NewRow()
         dr(0) = ""
         dt.Rows.InsertAt(dr, 0)
