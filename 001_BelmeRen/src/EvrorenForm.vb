@@ -1576,6 +1576,8 @@ fin:
 
     Private Declare Function SetProcessWorkingSetSize Lib "kernel32.dll" (ByVal hProcess As IntPtr, ByVal dwMinimumWorkingSetSize As Int32, ByVal dwMaximumWorkingSetSize As Int32) As Integer
     Public Function SaveMemory() As Integer
+        ' kernel32 is Windows only: under Mono there is no working set to trim.
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return 0
         Return SetProcessWorkingSetSize(System.Diagnostics.Process.GetCurrentProcess.Handle, -1, -1)
     End Function
 

@@ -282,11 +282,10 @@ Public Class frmTransfertSansPapier
                                 Case -2 'Le Fichier est cassé ou décompresion du fichier dans le fichier ne peux se faire
                                 Case Else 'Tout est beau au monde
                                     ' MovingFile grows DocumentNonBouge only when File.Move fails.
-                                    ' The message therefore appears only when the upload happened
-                                    ' but the original could not be moved.
+                                    ' The message therefore appears only when the original was moved.
                                     Dim DocNonPossible As Integer = DocumentNonBouge.Count
                                     MovingFile(mySfile.Name, mySfile.FullName.Replace("\", "\\"), mySfile.Extension)
-                                    If DocNonPossible < DocumentNonBouge.Count Then
+                                    If DocNonPossible = DocumentNonBouge.Count Then
                                         If m_user.CodeUtil <> "USR01" Then
                                             MsgBox("Document " & mySfile.Name & " transféré dans le client/police.")
                                         End If
@@ -528,7 +527,8 @@ Public Class frmTransfertSansPapier
                            "FSP.FileSize," & vbCrLf &
                            "FSP.`Folders`," & vbCrLf &
                            "FSP.`Created`," & vbCrLf &
-                           "FSP.`FilesDate`" & vbCrLf &
+                           "FSP.`FilesDate`," & vbCrLf &
+                           "FSP.`Desc`" & vbCrLf &
                            "FROM FilesSansPapier AS FSP" & vbCrLf &
                            "WHERE FSP.PKFile = {0};"
 
@@ -605,7 +605,7 @@ Public Class frmTransfertSansPapier
     ''' FileID is among them, so copies point to the same stored file and nothing is uploaded again.
     ''' </summary>
     Private Function CopyNewRow(ByRef RowTemplate As cEvrorenDataTable) As Integer
-        Dim Dico As New Dictionary(Of String, String)
+        Dim Dico As New Dictionary(Of String, Object)
         For Each col As DataColumn In RowTemplate.Columns
             Dico.Add(col.ColumnName, RowTemplate(0)(col.ColumnName))
         Next
@@ -626,6 +626,9 @@ Public Class frmTransfertSansPapier
                 Dim PkFile As Integer = InsertFile("", SuccursaleForClient, NoFicheClient, row("PathToTransfer"), row("FileName"), row("Extention"))
                 If PkFile > 0 Then 'Tout est beau au monde
                     ListOfUploadPK.Add(PkFile)
+                    If row("DescInfo").ToString <> "" Then
+                        G_DBConnection.Update("FilesSansPapier", New Dictionary(Of String, String) From {{"Desc", row("DescInfo").ToString}}, "PKFile = " & PkFile, False)
+                    End If
                     CopyImageAndPlace(PkFile)
                 End If
             Next
@@ -969,7 +972,7 @@ Public Class frmTransfertSansPapier
         For Each row As DataRow In PathTable.Rows
             ' WAV files are never moved.
             If "wav".Equals(row("Extention").ToString.Replace(".", "").ToLower) = False Then 'Dans OC on supprime le wav
-                MovingFile(row("FileName"), row("PathToTransfer"), row("Extention"))
+                MovingFile(row("FileName") & row("Extention"), row("PathToTransfer"), row("Extention"))
             Else
                 ContientLEmailWavConnu = True
             End If
@@ -1784,7 +1787,6 @@ Public Class frmTransfertSansPapier
 
             ' The handlers are detached while the data source is rebound, so binding doesn't
             ' trigger a policy reload. Removing before adding keeps exactly one handler per event.
-            RemoveHandler cbFiche.SelectedValueChanged, AddressOf cbFiche_SelectedValueChanged
             RemoveHandler cbFiche.TextChanged, AddressOf cbFiche_SelectedValueChanged
 
             cbFiche.DataSource = m_FicheClient
@@ -1792,7 +1794,6 @@ Public Class frmTransfertSansPapier
             cbFiche.DisplayMember = "ClientFullName"
             cbFiche.ValueMember = "PKFicheClient"
 
-            AddHandler cbFiche.SelectedValueChanged, AddressOf cbFiche_SelectedValueChanged
             AddHandler cbFiche.TextChanged, AddressOf cbFiche_SelectedValueChanged
 
             ' No client is preselected after a refresh.
