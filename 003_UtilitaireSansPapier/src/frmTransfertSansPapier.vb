@@ -417,7 +417,7 @@ Public Class frmTransfertSansPapier
                 If IsNumeric(NoPoliceSujet.Item(0)) And IsNumeric(NoPoliceSujet.Item(1)) Then
                     If G_DBConnection.GetDataScalarNumeric("SELECT COUNT(*) FROM Polices WHERE FKFicheClient = " & NoPoliceSujet.Item(0) &
                         " AND PoliceNum=" & NoPoliceSujet.Item(1) & ";", 0) > 0 Then
-                        cbFiche.SelectedValue = NoPoliceSujet.Item(0)
+                        cbFiche.SelectedValue = CInt(NoPoliceSujet.Item(0))
                         ' Lets the combobox finish handling the new selection before
                         ' refreshListPolice reads cbFiche.
                         Application.DoEvents()
