@@ -25,7 +25,7 @@ Module Main
             Dim t As List(Of String) = args
             t.Remove("-AutoInsertTache")
             If t.Count > 0 Then
-                Dim a() As String = Split(t(0), "\")
+                Dim a() As String = Split(t(0).Replace("/", "\"), "\")
                 mEvroren.g_Settings.Item("CurrentDBName") = a(a.Length - 2)
                 mEvroren.g_Settings.Item("DBName") = a(a.Length - 2)
             Else

@@ -1749,7 +1749,7 @@ Public Class frmTransfertSansPapier
             ' Choice 1 starts SupportDeltek.exe from the startup folder. Any other choice calls
             ' SupportContact.
             If frm.SelectedValue = 1 Then
-                Process.Start(Application.StartupPath() & "\SupportDeltek.exe")
+                Process.Start(IO.Path.Combine(Application.StartupPath(), "SupportDeltek.exe"))
             Else
                 SupportContact(m_user)
             End If
