@@ -31,7 +31,7 @@ case $part in
        exec xvfb-run -a mono 002_IniVerifierUpdater/src/bin/Debug/net48/IniVerifierUpdater.exe "$@" ;;
   003) dotnet build 003_UtilitaireSansPapier/src/UtilitaireSansPapier.vbproj -v q -nologo >/dev/null
        prepare_db
-       printf 'ClientUpdateDbName=%s\nScanStoragePath=%s\n' $db "$PWD/.run/scan" >> .run/Evroren/Settings.ini
+       printf 'ClientUpdateDbName=%s\nScanStoragePath=%s\nNormalVelvovoIsLocal=False\n' $db "$PWD/.run/scan" >> .run/Evroren/Settings.ini
        mkdir -p .run/scan
        exec xvfb-run -a mono 003_UtilitaireSansPapier/src/bin/Debug/net48/UtilitaireSansPapier.exe "$@" ;;
   *) echo "unknown part $part" >&2; exit 2 ;;
