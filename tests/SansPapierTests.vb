@@ -30,7 +30,7 @@ Public Class SansPapierDb
         cn.ExecuteNonQueryDistant("INSERT INTO FicheClient (PKFicheClient, FKClient, FKCabinet, FKModule, FKSucc) VALUES (10, 1, 1, 1, 1)")
         cn.ExecuteNonQueryDistant("INSERT INTO Classes (PKClasse, Classe) VALUES (1, 'A')")
         cn.ExecuteNonQueryDistant("INSERT INTO Polices (FKFicheClient, FKCabinet, FKModule, FKClasse, FKStatusPolice, PoliceNum, NoPolice) VALUES (10, 1, 1, 1, 1, 1, 'AU-1'), (10, 1, 1, 1, 1, 2, 'AU-2')")
-        cn.ExecuteNonQueryDistant("INSERT INTO EmployesPreference (FKEmploye, SuppressionImportationAutomatiqueScan) VALUES (2, 1)")
+        cn.ExecuteNonQueryDistant("INSERT INTO EmployesPreference (FKEmploye, SuppressionImportationAutomatiqueScan, SearchShowCancelPolicies) VALUES (2, 1, 0)")
         cn.ExecuteNonQueryDistant("INSERT INTO TachesType (PkType, NomTypeFR, NomTypeEN) VALUES (1, 'Suivi', 'Follow-up')")
         cn.ExecuteNonQueryDistant("INSERT INTO Clients (PKClient, FKFicheClient, Prenom, Nom) VALUES (2, 20, 'Paul', 'Autre')")
         cn.ExecuteNonQueryDistant("INSERT INTO FicheClient (PKFicheClient, FKClient, FKCabinet, FKModule, FKSucc) VALUES (20, 2, 1, 2, 1)")
@@ -316,7 +316,14 @@ Public Class SansPapierTests
             frm.Show()
             Application.DoEvents()
             Assert.False(Ctl(Of Button)(frm, "btRefresh").Visible)
-            Ctl(Of ComboBox)(frm, "cbFiche").Text = "10"
+            ' Recherche: the number given in the search window comes back as the client.
+            Ctl(Of Button)(frm, "btSearch").PerformClick()
+            Using Search = CType(mEvroren.g_OpenForms("Search"), Form)
+                Dim num = Search.Controls.Find("numFicheClient", True)(0)
+                num.Text = "10"
+                GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(num, {New KeyEventArgs(Keys.Enter)})
+            End Using
+            Assert.Equal("10", Ctl(Of ComboBox)(frm, "cbFiche").Text)
             Assert.Equal(2, Ctl(Of BoundCheckedListBox)(frm, "bclbPolice").Items.Count)
             mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO Clients (PKClient, FKFicheClient, Prenom, Nom) VALUES (3, 30, 'Ana', 'Neuve'); INSERT INTO FicheClient (PKFicheClient, FKClient, FKCabinet, FKModule, FKSucc) VALUES (30, 3, 1, 1, 1)")
             Ctl(Of Button)(frm, "btnRefresh").PerformClick()
