@@ -253,6 +253,7 @@ Public Class SansPapierTests
         ' As the start opens it: modal, it closes itself once the message is filed.
         Using t = Answer(), frm As New frmTransfertSansPapier(User, "client@example.invalid", "bureau@example.invalid", "RE: 10-2-Renouvellement", Msg)
             frm.ShowDialog()
+            Assert.False(Ctl(Of ListBox)(frm, "lstDoc").Visible)
         End Using
         Assert.Equal({"CustomStringFileTransferCompleted" & vbCrLf & "C10P2"}, Seen)
         Assert.Equal(2, CInt(Scalar("SELECT FKPolice FROM FilesSansPapier WHERE FileName = 'Renouvellement' AND FKFicheClient = 10")))
@@ -270,6 +271,8 @@ Public Class SansPapierTests
             frm.Show()
             Application.DoEvents()
             Assert.Equal(1, CInt(Scalar("SELECT COUNT(*) FROM FilesSansPapier WHERE FileName = 'scan1.pdf'")))
+            Assert.EndsWith("( MODE AUTOIMPORT )", frm.Text)
+            Assert.False(Ctl(Of Button)(frm, "btGo").Enabled)
             File.WriteAllText(Path.Combine(Scan, "10_2_scan2.pdf"), "scan 2")
             Ctl(Of Button)(frm, "btFaireMaintenant").PerformClick()
         End Using
