@@ -1,8 +1,8 @@
 #!/usr/bin/env bash
 # Starts one program under Mono and Xvfb on this machine's MariaDB (bash .ci/db-start first):
-#   bash start.sh 002            IniVerifierUpdater
 #   bash start.sh 003 [ARGS]     UtilitaireSansPapier (ARGS: files to file, -email:from|to|subject|path,
 #                                -AutoParseFolder, -AutoInsertTache path)
+#   bash start.sh 002            IniVerifierUpdater
 # It builds the program, makes its database when missing (the 1.09 schema, brought to 1.19 by the
 # upgrade), and writes the
 # settings file (XDG_CONFIG_HOME=$PWD/.run) pointing at it.
@@ -26,13 +26,13 @@ prepare_db() {
   fi
 }
 case $part in
-  002) dotnet build 002_IniVerifierUpdater/src/IniVerifierUpdater.vbproj -v q -nologo >/dev/null
-       prepare_db
-       exec xvfb-run -a mono 002_IniVerifierUpdater/src/bin/Debug/net48/IniVerifierUpdater.exe "$@" ;;
   003) dotnet build 003_UtilitaireSansPapier/src/UtilitaireSansPapier.vbproj -v q -nologo >/dev/null
        prepare_db
        printf 'ClientUpdateDbName=%s\nScanStoragePath=%s\nNormalVelvovoIsLocal=False\n' $db "$PWD/.run/scan" >> .run/Evroren/Settings.ini
        mkdir -p .run/scan
        exec xvfb-run -a mono 003_UtilitaireSansPapier/src/bin/Debug/net48/UtilitaireSansPapier.exe "$@" ;;
+  002) dotnet build 002_IniVerifierUpdater/src/IniVerifierUpdater.vbproj -v q -nologo >/dev/null
+       prepare_db
+       exec xvfb-run -a mono 002_IniVerifierUpdater/src/bin/Debug/net48/IniVerifierUpdater.exe "$@" ;;
   *) echo "unknown part $part" >&2; exit 2 ;;
 esac
