@@ -14,7 +14,7 @@ Imports SevenZip
 ''' opens and drags stored documents, runs the scan-folder auto-import, and exports the archive.
 ''' </summary>
 Public Class frmTransfertSansPapier
-    Inherits DeltekForm
+    Inherits EvrorenForm
 
     Private Structure AjoutEmail
         Dim emailDe As String
@@ -24,10 +24,10 @@ Public Class frmTransfertSansPapier
     End Structure
 #Region "Variables"
     Private FilePath As List(Of String)
-    Private PathTable As cDeltekDataTable
+    Private PathTable As cEvrorenDataTable
     Private FolderList As New List(Of String)
-    Private m_FicheClient As cDeltekDataTable
-    Private m_Police As cDeltekDataTable ''Table contenant les noms policies pour la fiche client selectione
+    Private m_FicheClient As cEvrorenDataTable
+    Private m_Police As cEvrorenDataTable ''Table contenant les noms policies pour la fiche client selectione
     ''' <summary>
     ''' Temporary copies from GetFileBD, deleted when the form closes.
     ''' </summary>
@@ -206,7 +206,7 @@ Public Class frmTransfertSansPapier
     Private Sub CreateTable()
 
         'ne se met pas a jour si ajoute par le code
-        PathTable = New cDeltekDataTable
+        PathTable = New cEvrorenDataTable
 
 
         Dim col As New DataColumn()
@@ -282,11 +282,10 @@ Public Class frmTransfertSansPapier
                                 Case -2 'Le Fichier est cassé ou décompresion du fichier dans le fichier ne peux se faire
                                 Case Else 'Tout est beau au monde
                                     ' MovingFile grows DocumentNonBouge only when File.Move fails.
-                                    ' The message therefore appears only when the upload happened
-                                    ' but the original could not be moved.
+                                    ' The message therefore appears only when the original was moved.
                                     Dim DocNonPossible As Integer = DocumentNonBouge.Count
                                     MovingFile(mySfile.Name, mySfile.FullName.Replace("\", "\\"), mySfile.Extension)
-                                    If DocNonPossible < DocumentNonBouge.Count Then
+                                    If DocNonPossible = DocumentNonBouge.Count Then
                                         If m_user.CodeUtil <> "USR01" Then
                                             MsgBox("Document " & mySfile.Name & " transféré dans le client/police.")
                                         End If
@@ -418,7 +417,7 @@ Public Class frmTransfertSansPapier
                 If IsNumeric(NoPoliceSujet.Item(0)) And IsNumeric(NoPoliceSujet.Item(1)) Then
                     If G_DBConnection.GetDataScalarNumeric("SELECT COUNT(*) FROM Polices WHERE FKFicheClient = " & NoPoliceSujet.Item(0) &
                         " AND PoliceNum=" & NoPoliceSujet.Item(1) & ";", 0) > 0 Then
-                        cbFiche.SelectedValue = NoPoliceSujet.Item(0)
+                        cbFiche.SelectedValue = CInt(NoPoliceSujet.Item(0))
                         ' Lets the combobox finish handling the new selection before
                         ' refreshListPolice reads cbFiche.
                         Application.DoEvents()
@@ -517,7 +516,7 @@ Public Class frmTransfertSansPapier
     ''' <summary>
     ''' Columns copied when one document is attached to several policies.
     ''' </summary>
-    Private Function GetSansPapierTemplate(ByRef PKSansPapier As Integer) As cDeltekDataTable
+    Private Function GetSansPapierTemplate(ByRef PKSansPapier As Integer) As cEvrorenDataTable
         Dim SqlStr As String = "SELECT FSP.`FKCabinet`," & vbCrLf &
                            "FSP.`FKSuccursale`," & vbCrLf &
                            "FSP.`FKFicheClient`," & vbCrLf &
@@ -528,7 +527,8 @@ Public Class frmTransfertSansPapier
                            "FSP.FileSize," & vbCrLf &
                            "FSP.`Folders`," & vbCrLf &
                            "FSP.`Created`," & vbCrLf &
-                           "FSP.`FilesDate`" & vbCrLf &
+                           "FSP.`FilesDate`," & vbCrLf &
+                           "FSP.`Desc`" & vbCrLf &
                            "FROM FilesSansPapier AS FSP" & vbCrLf &
                            "WHERE FSP.PKFile = {0};"
 
@@ -540,7 +540,7 @@ Public Class frmTransfertSansPapier
     ''' template row and updates that copy instead. FirstOneUpdated is ByRef so this state carries
     ''' across both loops in CopyImageAndPlace.
     ''' </summary>
-    Private Sub UpdateSansPapier(ByRef PKPolice As Integer, ByVal Assigned As String, ByRef TableTemplate As cDeltekDataTable, ByRef FirstOneUpdated As Boolean, ByVal PkToUpdate As Integer)
+    Private Sub UpdateSansPapier(ByRef PKPolice As Integer, ByVal Assigned As String, ByRef TableTemplate As cEvrorenDataTable, ByRef FirstOneUpdated As Boolean, ByVal PkToUpdate As Integer)
         Dim Dico As New Dictionary(Of String, String)
         Dico.Add("Assigned", Assigned)
         Dico.Add(Assigned, PKPolice.ToString)
@@ -578,7 +578,7 @@ Public Class frmTransfertSansPapier
         FeedListVie_Police(ListPK, Listvie)
         Dim FirstOneUpdated As Boolean = False
 
-        Dim TableTemplate As cDeltekDataTable = GetSansPapierTemplate(PKSansPapier)
+        Dim TableTemplate As cEvrorenDataTable = GetSansPapierTemplate(PKSansPapier)
 
         'Update les Police
         For Each IDPolice As String In ListPK
@@ -604,8 +604,8 @@ Public Class frmTransfertSansPapier
     ''' The template is read before any update, so every copy carries the original column values.
     ''' FileID is among them, so copies point to the same stored file and nothing is uploaded again.
     ''' </summary>
-    Private Function CopyNewRow(ByRef RowTemplate As cDeltekDataTable) As Integer
-        Dim Dico As New Dictionary(Of String, String)
+    Private Function CopyNewRow(ByRef RowTemplate As cEvrorenDataTable) As Integer
+        Dim Dico As New Dictionary(Of String, Object)
         For Each col As DataColumn In RowTemplate.Columns
             Dico.Add(col.ColumnName, RowTemplate(0)(col.ColumnName))
         Next
@@ -626,6 +626,9 @@ Public Class frmTransfertSansPapier
                 Dim PkFile As Integer = InsertFile("", SuccursaleForClient, NoFicheClient, row("PathToTransfer"), row("FileName"), row("Extention"))
                 If PkFile > 0 Then 'Tout est beau au monde
                     ListOfUploadPK.Add(PkFile)
+                    If row("DescInfo").ToString <> "" Then
+                        G_DBConnection.Update("FilesSansPapier", New Dictionary(Of String, String) From {{"Desc", row("DescInfo").ToString}}, "PKFile = " & PkFile, False)
+                    End If
                     CopyImageAndPlace(PkFile)
                 End If
             Next
@@ -725,7 +728,7 @@ Public Class frmTransfertSansPapier
             ' Besides existing, the client record must belong to one of the user's modules and
             ' branches.
             Dim AutoFilter As String = "(" & m_user.UserAvailableModule("FKModule") & ") AND (" & m_user.UserAvailableSuccursales("FKSucc") & ") "
-            Dim TestTable As cDeltekDataTable = G_DBConnection.GetDataTable("Select * FROM FicheClient WHERE PKFicheClient = " & i & " AND " & AutoFilter, False)
+            Dim TestTable As cEvrorenDataTable = G_DBConnection.GetDataTable("Select * FROM FicheClient WHERE PKFicheClient = " & i & " AND " & AutoFilter, False)
             If Not TestTable Is Nothing Then
                 If TestTable.Rows.Count <= 0 Then
                     MsgBox("Veuilliez choisir une fiche de client existant")
@@ -969,7 +972,7 @@ Public Class frmTransfertSansPapier
         For Each row As DataRow In PathTable.Rows
             ' WAV files are never moved.
             If "wav".Equals(row("Extention").ToString.Replace(".", "").ToLower) = False Then 'Dans OC on supprime le wav
-                MovingFile(row("FileName"), row("PathToTransfer"), row("Extention"))
+                MovingFile(row("FileName") & row("Extention"), row("PathToTransfer"), row("Extention"))
             Else
                 ContientLEmailWavConnu = True
             End If
@@ -1191,7 +1194,7 @@ Public Class frmTransfertSansPapier
                                     "  AND FKFicheClient = {0} " & vbCrLf &
                                     "  {1};"
 
-            Dim SinTable As cDeltekDataTable = G_DBConnection.GetDataTable(String.Format(sqlStr, Ficheclient, LoadWhereSinistre()), False)
+            Dim SinTable As cEvrorenDataTable = G_DBConnection.GetDataTable(String.Format(sqlStr, Ficheclient, LoadWhereSinistre()), False)
 
             cbSin.DataSource = SinTable
             cbSin.DisplayMember = "Desc" & m_user.CodeLangueCourrante
@@ -1400,7 +1403,7 @@ Public Class frmTransfertSansPapier
                 SQLString = ""
                 Extractype = ""
         End Select
-        Dim OtherTable As cDeltekDataTable = G_DBConnection.GetDataTable(SQLString, False)
+        Dim OtherTable As cEvrorenDataTable = G_DBConnection.GetDataTable(SQLString, False)
 
         Dim LeFileType As String, UnFilename As String
         Dim LeFileStream As FileStream
@@ -1531,8 +1534,8 @@ Public Class frmTransfertSansPapier
         Next
     End Sub
 
-    Private Function getFileType() As cDeltekDataTable
-        Dim lstType As New cDeltekDataTable
+    Private Function getFileType() As cEvrorenDataTable
+        Dim lstType As New cEvrorenDataTable
         lstType.Columns.Add("PKType")
         lstType.Columns.Add("Display")
         Dim row As DataRow
@@ -1661,7 +1664,7 @@ Public Class frmTransfertSansPapier
             "WHERE IFNULL(Folders,'') <> ''" & vbCrLf &
             "  AND FKFicheClient = {0};"
 
-        Dim dt As cDeltekDataTable = G_DBConnection.GetDataTable(String.Format(sqlStr, FKFicheClient.ToString()), False)
+        Dim dt As cEvrorenDataTable = G_DBConnection.GetDataTable(String.Format(sqlStr, FKFicheClient.ToString()), False)
         Dim dr As DataRow = dt.NewRow()
         dr(0) = ""
         dt.Rows.InsertAt(dr, 0)
@@ -1746,7 +1749,7 @@ Public Class frmTransfertSansPapier
             ' Choice 1 starts SupportDeltek.exe from the startup folder. Any other choice calls
             ' SupportContact.
             If frm.SelectedValue = 1 Then
-                Process.Start(Application.StartupPath() & "\SupportDeltek.exe")
+                Process.Start(IO.Path.Combine(Application.StartupPath(), "SupportDeltek.exe"))
             Else
                 SupportContact(m_user)
             End If
@@ -1784,7 +1787,6 @@ Public Class frmTransfertSansPapier
 
             ' The handlers are detached while the data source is rebound, so binding doesn't
             ' trigger a policy reload. Removing before adding keeps exactly one handler per event.
-            RemoveHandler cbFiche.SelectedValueChanged, AddressOf cbFiche_SelectedValueChanged
             RemoveHandler cbFiche.TextChanged, AddressOf cbFiche_SelectedValueChanged
 
             cbFiche.DataSource = m_FicheClient
@@ -1792,7 +1794,6 @@ Public Class frmTransfertSansPapier
             cbFiche.DisplayMember = "ClientFullName"
             cbFiche.ValueMember = "PKFicheClient"
 
-            AddHandler cbFiche.SelectedValueChanged, AddressOf cbFiche_SelectedValueChanged
             AddHandler cbFiche.TextChanged, AddressOf cbFiche_SelectedValueChanged
 
             ' No client is preselected after a refresh.
