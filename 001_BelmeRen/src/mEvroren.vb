@@ -151,6 +151,16 @@ Public Module mEvroren
         If CustomString IsNot Nothing AndAlso CustomString.ContainsKey(Key) Then Return CustomString(Key)
         Return GetTraduction(Key, FormName, Langue)
     End Function
+
+    ''' <summary>A control's texts on FormName (Textes rows "ControlName.Child") set on its children, in French; children named in Skip keep theirs.</summary>
+    Public Sub GetTraduction(ByVal Ctl As Control, ByVal ControlName As String, ByVal FormName As String, ByVal Skip As List(Of String))
+        If G_DBConnection Is Nothing Then Exit Sub
+        For Each Texte As cLangue In G_DBConnection.LoadingLangue(StripName(FormName), ControlName)
+            Dim Child As String = Texte.Code.Substring(ControlName.Length + 1)
+            Dim Found As Control() = Ctl.Controls.Find(Child, True)
+            If Not Skip.Contains(Child) AndAlso Found.Length > 0 Then Found(0).Text = Texte.TextLng(e_Langue.Français)
+        Next
+    End Sub
 #End Region
 
 #Region "Forms"

@@ -172,6 +172,27 @@ Partial Public Class ucCompagnie
         End If
     End Sub
 
+    ''' <summary>
+    ''' Fills the lists the card reads: categories, greetings, contact means, professions and the
+    ''' control texts of the parent form, then shows them in the user's language.
+    ''' </summary>
+    Private Sub ucCompagnie_Load(sender As Object, e As EventArgs) Handles Me.Load
+        If mEvroren.G_DBConnection Is Nothing OrElse m_CodeLangueCourrante Is Nothing Then Exit Sub
+        m_Categories = G_DBConnection.GetDataTable("SELECT CAST(PKCategorie AS CHAR) AS PKCategorie, DescFR, DescEN FROM Categories WHERE Active ORDER BY CustomOrder", False)
+        m_Salutations = G_DBConnection.GetDataTable("SELECT Code, DescFR, DescEN FROM LstSalutation WHERE Active", False)
+        cbCategorie.DataSource = m_Categories.DefaultView
+        cbCategorie.ValueMember = "PKCategorie"
+        cbSalutation.DataSource = m_Salutations.DefaultView
+        cbSalutation.ValueMember = "Code"
+        cbCommPar.DataSource = G_DBConnection.GetDataTable("SELECT CAST(PKClientCommunicationList AS CHAR) AS PKClientCommunicationList, DescCommFR, DescCommEN FROM ClientCommunicationList", False).DefaultView
+        cbCommPar.DisplayMember = "DescComm" & m_CodeLangueCourrante
+        cbCommPar.ValueMember = "PKClientCommunicationList"
+        cbOccupation.LoadProfession(G_DBConnection, m_CodeLangueCourrante, True)
+        m_ProfessionList = CType(cbOccupation.DataSource, DataView).Table
+        m_lstLangueControl = G_DBConnection.LoadingLangue(m_ParentFormName, StripName(Me.Name))
+        ChangeLanguage = m_CodeLangueCourrante
+    End Sub
+
     Private Sub btnMaximize_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Call ExtendMe()
     End Sub

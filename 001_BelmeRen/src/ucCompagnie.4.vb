@@ -251,7 +251,7 @@ Partial Public Class ucCompagnie
         If updateDictionary.Count > 0 Then
             ' The row is chosen by m_PKPersonne; FicheClient is passed only to Log.
             G_DBConnection.Update("Clients", updateDictionary, "PKClient = " & m_PKPersonne, False)
-            Log(m_user.ID, e_LogType.Updated, FicheClient, 0, logdict)
+            Log(m_user.ID, LogNameSpace.cLogType.EditClient, FicheClient, 0, logdict)
         End If
 
         ' Runs after the client row, whether or not any column changed.

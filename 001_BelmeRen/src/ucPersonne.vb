@@ -156,14 +156,13 @@ Partial Public Class ucPersonne
 
 #Region "Évènements de control"
     ''' <summary>
-    ''' Private events can be raised and handled only inside this class, so outside code cannot
-    ''' subscribe to them. Minimize, C2CClick and SMSClick are the events a host can subscribe to.
+    ''' A host can subscribe to every one of these events.
     ''' </summary>
-    Private Event DeleteMe As DeleteMeEventHandler
-    Private Event Extend As ExtendEventHandler
+    Public Event DeleteMe As DeleteMeEventHandler
+    Public Event Extend As ExtendEventHandler
     Public Event Minimize As MinimizeEventHandler
-    Private Event ChangeToAddPrinc As ChangeToAddPrincEventHandler
-    Private Event DisplaySizeChange As DisplaySizeChangeEventHandler
+    Public Event ChangeToAddPrinc As ChangeToAddPrincEventHandler
+    Public Event DisplaySizeChange As DisplaySizeChangeEventHandler
     Public Event C2CClick As C2CClickEventHandler
     Public Event SMSClick As SMSClickEventHandler
 

@@ -312,7 +312,7 @@ Partial Public Class ucPersonne
             ' sent, and no update runs when nothing differs.
             G_DBConnection.Update("Clients", dicParams, "PKClient = " & CStr(m_PKPersonne), False)
             ' Logged only after a write, with the old/new pairs collected in dic.
-            Log(m_user.ID, LogType.Modification_Personne, FicheClient, Nothing, dic)
+            Log(m_user.ID, LogNameSpace.cLogType.EditClient, FicheClient, Nothing, dic)
         End If
         ' E-mails are handled whether or not any client column changed. A normal save stores them
         ' for this person; a merge adds them all to FKClient.

@@ -55,7 +55,7 @@ Partial Class ucPhoneCB
         Me.btEdit.Image = My.Resources.Resources.Edit_16
         Me.btEdit.Location = New System.Drawing.Point(208, 3)
         Me.btEdit.MyDefaultColors = System.Drawing.SystemColors.Control
-        Me.btEdit.MyStatus = BelmeRen.Windows.e_ControlStatus.Normal
+        Me.btEdit.MyStatus = BelmeRen.e_ControlStatus.Normal
         Me.btEdit.Name = "btEdit"
         Me.btEdit.RelativeControlName = ""
         Me.btEdit.Size = New System.Drawing.Size(25, 22)
@@ -70,7 +70,7 @@ Partial Class ucPhoneCB
         Me.btClick2CallTel.Image = My.Resources.Resources.telephoneRouge
         Me.btClick2CallTel.Location = New System.Drawing.Point(276, 3)
         Me.btClick2CallTel.MyDefaultColors = System.Drawing.SystemColors.Control
-        Me.btClick2CallTel.MyStatus = BelmeRen.Windows.e_ControlStatus.Normal
+        Me.btClick2CallTel.MyStatus = BelmeRen.e_ControlStatus.Normal
         Me.btClick2CallTel.Name = "btClick2CallTel"
         Me.btClick2CallTel.RelativeControlName = ""
         Me.btClick2CallTel.Size = New System.Drawing.Size(29, 22)
@@ -84,7 +84,7 @@ Partial Class ucPhoneCB
         Me.btSMSTel.Image = My.Resources.Resources.sms
         Me.btSMSTel.Location = New System.Drawing.Point(239, 3)
         Me.btSMSTel.MyDefaultColors = System.Drawing.SystemColors.Control
-        Me.btSMSTel.MyStatus = BelmeRen.Windows.e_ControlStatus.Normal
+        Me.btSMSTel.MyStatus = BelmeRen.e_ControlStatus.Normal
         Me.btSMSTel.Name = "btSMSTel"
         Me.btSMSTel.RelativeControlName = ""
         Me.btSMSTel.Size = New System.Drawing.Size(30, 22)
@@ -104,7 +104,7 @@ Partial Class ucPhoneCB
         Me.txtPhoneNumber.ForeColorString = "255,0,0,0,0"
         Me.txtPhoneNumber.Location = New System.Drawing.Point(3, 3)
         Me.txtPhoneNumber.MyDefaultColors = System.Drawing.SystemColors.Control
-        Me.txtPhoneNumber.MyStatus = BelmeRen.Windows.e_ControlStatus.Normal
+        Me.txtPhoneNumber.MyStatus = BelmeRen.e_ControlStatus.Normal
         Me.txtPhoneNumber.Name = "txtPhoneNumber"
         Me.txtPhoneNumber.ReadOnly = True
         Me.txtPhoneNumber.SelectAllOnFocus = False
