@@ -224,6 +224,11 @@ Public Module mEvroren
         End Select
     End Function
 
+    ''' <summary>The same, with the language as its code ("FR", "EN"), as the date controls keep it.</summary>
+    Public Function FormatDateToString(ByVal Format As EvrorenDateFormat, ByVal Value As Date, ByVal Separator As String, ByVal LangCode As String) As String
+        Return FormatDateToString(Format, Value, Separator, If(LangCode = "EN", e_LangueCode.EN, e_LangueCode.FR))
+    End Function
+
     ''' <summary>Base + Ext in Folder, with a counter added until the name is free (or the old file removed when KeepOld is False).</summary>
     Public Function GetFileNameUnsed(ByVal Base As String, ByVal Folder As String, ByVal Ext As String, ByVal KeepOld As Boolean) As String
         Directory.CreateDirectory(Folder)

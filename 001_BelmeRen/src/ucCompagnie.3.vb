@@ -179,7 +179,7 @@ Partial Public Class ucCompagnie
     Private Sub ucCompagnie_Load(sender As Object, e As EventArgs) Handles Me.Load
         If mEvroren.G_DBConnection Is Nothing OrElse m_CodeLangueCourrante Is Nothing Then Exit Sub
         m_Categories = G_DBConnection.GetDataTable("SELECT CAST(PKCategorie AS CHAR) AS PKCategorie, DescFR, DescEN FROM Categories WHERE Active ORDER BY CustomOrder", False)
-        m_Salutations = G_DBConnection.GetDataTable("SELECT Code, DescFR, DescEN FROM LstSalutation WHERE Active", False)
+        m_Salutations = G_DBConnection.GetDataTable("SELECT Code, DescFR, DescEN FROM LstSalutation", False)
         cbCategorie.DataSource = m_Categories.DefaultView
         cbCategorie.ValueMember = "PKCategorie"
         cbSalutation.DataSource = m_Salutations.DefaultView

@@ -131,8 +131,8 @@ Partial Public Class ucPersonne
         If G_DBConnection Is Nothing OrElse m_user Is Nothing Then Exit Sub
         Dim sDesc As String = "Desc" & m_CodeLangueCourrante
         m_Categories = G_DBConnection.GetDataTable("SELECT CAST(PKCategorie AS CHAR) AS PKCategorie, DescFR, DescEN FROM Categories WHERE Active ORDER BY CustomOrder", False)
-        m_Salutations = G_DBConnection.GetDataTable("SELECT Code, DescFR, DescEN FROM LstSalutation WHERE Active", False)
-        m_Statuts = G_DBConnection.GetDataTable("SELECT Code, DescFR, DescEN FROM LstStatut WHERE Active ORDER BY CustomOrdre", False)
+        m_Salutations = G_DBConnection.GetDataTable("SELECT Code, DescFR, DescEN FROM LstSalutation", False)
+        m_Statuts = G_DBConnection.GetDataTable("SELECT Code, DescFR, DescEN FROM LstStatut ORDER BY CustomOrdre", False)
         m_SexeList = G_DBConnection.GetDataTable("SELECT Code, DescFR, DescEN FROM EvrorenPublic.CodeNonCSIO WHERE Groupe = 'Sexe'", False)
         For Each Item In {New Object() {cbCategorie, m_Categories, "PKCategorie"}, New Object() {cbSalutation, m_Salutations, "Code"}, New Object() {cbStatus, m_Statuts, "Code"}, New Object() {cbSexe, m_SexeList, "Code"},
                           New Object() {cbCommPar, G_DBConnection.GetDataTable("SELECT CAST(PKClientCommunicationList AS CHAR) AS PKClientCommunicationList, DescFR, DescEN FROM ClientCommunicationList", False), "PKClientCommunicationList"}}
