@@ -1,3 +1,5 @@
+Imports System.Net.Sockets
+Imports System.Reflection
 Imports System.Windows.Forms
 
 ''' <summary>The 1.09 schema brought up by the upgrade once for the card tests, with the lists the card reads.</summary>
@@ -17,6 +19,7 @@ Public Class CardDb
             "ALTER TABLE LstVille CHANGE PKLstVille PKVille INT NOT NULL AUTO_INCREMENT;" &
             "INSERT INTO eMailType (PKeMailType, DescFR, DescEN) VALUES (1, 'Maison', 'Home');" &
             "DELETE FROM EvrorenPublic.CodeNonCSIO WHERE Groupe = 'Sexe'; INSERT INTO EvrorenPublic.CodeNonCSIO (Groupe, Code, DescFR, DescEN) VALUES ('Sexe', 'M', 'Homme', 'Male'), ('Sexe', 'F', 'Femme', 'Female');")
+        cn.ExecuteNonQueryDistant("UPDATE Employers SET EmailFusion = 'agent@cabinet.test' WHERE CodeUtil = 'TEST'")
         User.LoadEmploye(2)
     End Sub
 
@@ -48,6 +51,8 @@ Public Class CardTests
     End Function
 
     Private Shared Function Host(Card As Control) As EvrorenForm
+        Answered.ForEach(Sub(f) f.Dispose())
+        Answered.Clear()
         Dim frm As New EvrorenForm
         frm.Controls.Add(Card)
         frm.Show()
@@ -72,5 +77,187 @@ Public Class CardTests
         End Using
         Assert.Equal("Gagnon", G_DBConnection.GetDataScalar("SELECT Nom FROM Clients WHERE PKClient = " & Pk))
         Assert.Contains("Nom", G_DBConnection.GetDataScalar("SELECT Description FROM LogUsers WHERE FKType = 3 AND FKFiche = " & Fiche).ToString)
+    End Sub
+
+    ''' <summary>Runs Act on the first open form of type T, as the user answers it while the caller waits in ShowDialog.</summary>
+    Private Shared Function Answer(Of T As Form)(Act As Action(Of T)) As Timer
+        Dim tm As New Timer With {.Interval = 100}
+        AddHandler tm.Tick, Sub()
+                                For Each f In Application.OpenForms.OfType(Of T).Where(Function(x) x.Visible).ToList
+                                    tm.Stop()
+                                    Act(f)
+                                    Answered.Add(f)
+                                Next
+                            End Sub
+        tm.Start()
+        Return tm
+    End Function
+
+    ''' <summary>Raises a control's own event the way Windows does (mouse click, focus, drop).</summary>
+    Private Shared Sub Raise(c As Control, OnEvent As String, e As EventArgs)
+        GetType(Control).GetMethod(OnEvent, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {e})
+    End Sub
+
+    ''' <summary>The dialogs the code opened and left undisposed; disposed with the test's host.</summary>
+    Private Shared ReadOnly Answered As New List(Of Form)
+
+    ''' <summary>A click on an image button (ucImageButton), which comes from its picture.</summary>
+    Private Shared Sub Press(Btn As Control)
+        Raise(Btn.Controls("pb"), "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B8_B9_CompanyCardRelationChangeAndSecondAddress()
+        Dim Fiche As Integer
+        Dim Pk = Db.Client("Commercial", Fiche)
+        G_DBConnection.ExecuteNonQueryDistant("UPDATE Clients SET FKRelIndividu = 2 WHERE PKClient = " & Pk)
+        Dim Card As New ucCompagnie(Db.User, "frmClientCommercial", "ucCompagnie1") With {.User = Db.User}
+        Dim Offered As New List(Of String)
+        Using frm = Host(Card)
+            Card.PKRelIndividus = 2
+            Card.LoadPersonne(Pk, e_Mode.Edition)
+            Assert.Equal("Conjoint", Card.Title)
+            ' Relation change: only the other active relations are offered (not 1, not the current one).
+            Using tm = Answer(Of frmPopupDropDown)(Sub(f)
+                                                       Dim cbo = Find(Of ComboBox)(f, "cboList")
+                                                       Offered.AddRange(cbo.Items.Cast(Of DataRowView).Select(Function(r) r("DescFR").ToString))
+                                                       cbo.SelectedValue = 3
+                                                       Find(Of Button)(f, "btnOK").PerformClick()
+                                                   End Sub)
+                ' The button shows only with the admin right, which the test licence does not grant: its click is raised as is.
+                Raise(Find(Of Button)(Card, "btChangRel"), "OnClick", EventArgs.Empty)
+            End Using
+            Assert.Equal({"Enfant"}, Offered)
+            Assert.Equal("Enfant", Card.Title)
+            ' B9: a second address added and used for invoices.
+            Dim Sec = Find(Of ucAddresse)(Card, "txtAdressSec")
+            Sec.Rue = "12 rue du Port" : Sec.Ville = "Lévis" : Sec.Province = "QC" : Sec.CPPostal = "G6V 1A1"
+            Find(Of TextBox)(Card, "txtPrenom").Text = "Acme inc."
+            Card.SaveClient(Fiche)
+            Using tm = Answer(Of frmGestionAddresse)(Sub(f)
+                                                         Find(Of RadioButton)(f, "factureSecondaire").Checked = True
+                                                         Find(Of Button)(f, "btSave").PerformClick()
+                                                     End Sub)
+                Find(Of Button)(Card, "btGestionAddresse").PerformClick()
+            End Using
+            frm.Close()
+        End Using
+        Dim Row = G_DBConnection.GetDataTable("SELECT FKRelIndividu, Prenom, RueSec FROM Clients WHERE PKClient = " & Pk).Rows(0)
+        Assert.Equal({"3", "Acme inc.", "12 rue du Port"}, {Row(0).ToString, Row(1).ToString, Row(2).ToString})
+        Assert.Contains("FKRelIndividu", G_DBConnection.GetDataScalar("SELECT Description FROM LogUsers WHERE FKType = 3 AND FKFiche = " & Fiche).ToString)
+        Assert.True(CBool(G_DBConnection.GetDataScalar("SELECT FactureSec FROM ClientAddressToUse WHERE FKClient = " & Pk)))
+    End Sub
+
+    <Fact>
+    Public Sub B10_B11_EmailsAndPhonesAddedMadeMainRemoved()
+        Dim Fiche As Integer
+        Dim Pk = Db.Client("Personnel", Fiche)
+        Dim Card As New ucPersonne(Db.User, "frmClientPersonnel", "ucPersonne1")
+        Using frm = Host(Card)
+            Card.PKRelIndividus = 1
+            Card.LoadPersonne(Pk, e_Mode.Edition)
+            Find(Of Button)(Card, "btEdit").PerformClick()
+            Raise(Find(Of Control)(Find(Of ucEmailCB)(Card, "ucEmailClient"), "lblPopupCalendar"), "OnClick", EventArgs.Empty)
+            Dim Phones = frm.OwnedForms.OfType(Of frmPhoneClient).Single
+            Dim Mails = frm.OwnedForms.OfType(Of frmEMail).Single
+            Dim PhoneLines = Function() Phones.Controls.Find("pnlPhoneDisplay", True)(0).Controls.OfType(Of ucPhoneDisplay).ToList
+            Dim MailLines = Function() Mails.Controls.Find("pnlEmailDisplay", True)(0).Controls.OfType(Of ucEmailDisplay).ToList
+            ' Two of each: the first added is the main one until another is chosen.
+            For Each n In {"4185550101", "4185550102"}
+                Press(Find(Of Control)(Phones, "btnAdd"))
+                Find(Of TextBox)(PhoneLines().Last, "txtPhone").Text = n
+            Next
+            For Each m In {"luc@exemple.test", "luc.travail@exemple.test"}
+                Press(Find(Of Control)(Mails, "btnAdd"))
+                Find(Of TextBox)(MailLines().Last, "txtEMail").Text = m
+            Next
+            Card.SaveClient(Fiche)
+            Assert.Equal("4185550101", G_DBConnection.GetDataScalar("SELECT Number FROM PhoneNumber WHERE Main AND Actif AND FKClient = " & Pk))
+            Assert.Equal("luc@exemple.test", G_DBConnection.GetDataScalar("SELECT E.eMail FROM Clients C JOIN eMail E ON E.PKeMail = C.Courriel WHERE C.PKClient = " & Pk))
+            ' The second becomes main, the first is removed.
+            Find(Of RadioButton)(PhoneLines().Last, "rbMain").Checked = True
+            Raise(Find(Of TextBox)(PhoneLines().First, "txtPhone"), "OnGotFocus", EventArgs.Empty)
+            Press(Find(Of Control)(Phones, "btnRemove"))
+            Find(Of RadioButton)(MailLines().Last, "rbMain").Checked = True
+            Raise(Find(Of TextBox)(MailLines().First, "txtEMail"), "OnGotFocus", EventArgs.Empty)
+            Press(Find(Of Control)(Mails, "btnRemove"))
+            Card.SaveClient(Fiche)
+            frm.Close()
+        End Using
+        Assert.Equal("4185550102", G_DBConnection.GetDataScalar("SELECT GROUP_CONCAT(Number) FROM PhoneNumber WHERE Actif AND FKClient = " & Pk))
+        Assert.True(CBool(G_DBConnection.GetDataScalar("SELECT Main FROM PhoneNumber WHERE Actif AND FKClient = " & Pk)))
+        Assert.Equal("luc.travail@exemple.test", G_DBConnection.GetDataScalar("SELECT GROUP_CONCAT(eMail) FROM eMail WHERE Actif AND FKClient = " & Pk))
+        Assert.Equal("luc.travail@exemple.test", G_DBConnection.GetDataScalar("SELECT E.eMail FROM Clients C JOIN eMail E ON E.PKeMail = C.Courriel WHERE C.PKClient = " & Pk))
+    End Sub
+
+    <Fact>
+    Public Sub B8_CompanyNeedsAnEmailWhenTheCabinetRequiresOne()
+        Dim Fiche As Integer
+        Dim Pk = Db.Client("Commercial", Fiche)
+        Dim Card As New ucCompagnie(Db.User, "frmClientCommercial", "ucCompagnie1") With {.User = Db.User}
+        G_DBConnection.ExecuteNonQueryDistant("UPDATE Cabinets SET EMailRequired = 1")
+        Try
+            Using frm = Host(Card)
+                Card.PKRelIndividus = 1
+                Card.LoadPersonne(Pk, e_Mode.Edition)
+                Assert.False(Card.Valid)
+                G_DBConnection.ExecuteNonQueryDistant("INSERT INTO eMail (eMail, FKClient, FKeMailType, Main, Actif, FaceType, FKProp) VALUES ('acme@exemple.test', " & Pk & ", 1, 1, 1, 0, 0)")
+                G_DBConnection.ExecuteNonQueryDistant("UPDATE Clients SET Courriel = LAST_INSERT_ID() WHERE PKClient = " & Pk)
+                Card.LoadPersonne(Pk, e_Mode.Edition)
+                Assert.True(Card.Valid)
+                frm.Close()
+            End Using
+        Finally
+            G_DBConnection.ExecuteNonQueryDistant("UPDATE Cabinets SET EMailRequired = 0")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub B12_EmailWithPaperlessAttachmentReachesSmtpServer()
+        Dim Fiche As Integer
+        Db.Client("Personnel", Fiche)
+        Dim Maildir = Path.Combine(Path.GetTempPath(), "t_card_smtp_" & Guid.NewGuid.ToString("N"))
+        Dim Port = 2500 + New Random().Next(400)
+        G_DBConnection.ExecuteNonQueryDistant("UPDATE Cabinets SET SmtpEmail = '127.0.0.1;" & Port & "'")
+        ' A paperless document of the client, converted to PDF when dropped on the attachments.
+        Dim Doc = Path.Combine(Path.GetTempPath(), "Offre_" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".txt")
+        File.WriteAllText(Doc, "Offre de renouvellement")
+        Dim PKFile = G_DBConnection.SaveFileToBD(Doc, "FilesSansPapier", "1", "1", Fiche.ToString, "0", Sub(o) Return, "txt", 2)
+        Using Smtp = Process.Start(New ProcessStartInfo("/usr/bin/python3", "-m aiosmtpd -n -l 127.0.0.1:" & Port & " -c aiosmtpd.handlers.Mailbox " & Maildir) With {.UseShellExecute = False})
+            Try
+                Dim Up = Stopwatch.StartNew
+                Do
+                    Try
+                        Using c As New TcpClient("127.0.0.1", Port)
+                        End Using
+                        Exit Do
+                    Catch ex As SocketException
+                        Threading.Thread.Sleep(100)
+                    End Try
+                Loop While Up.Elapsed.TotalSeconds < 20
+                Dim frm As New frmCourriel(Db.User, Fiche, 0, "Votre offre", "Bonjour," & vbCrLf & "voici l'offre.", Nothing, "luc@exemple.test")
+                frm.Show()
+                Application.DoEvents()
+                Dim lst = Find(Of ListBox)(frm, "lstAttachement")
+                Raise(lst, "OnDragDrop", New DragEventArgs(New DataObject(New SansPapierDragDrop(PKFile.ToString, frm, Nothing)), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+                Dim Attached = CType(lst.Items(0), DataRowView)("PathFile").ToString
+                Assert.True(File.Exists(Path.ChangeExtension(Attached, ".pdf")))
+                Find(Of TextBox)(frm, "txtNomSansPapier").Text = "Courriel offre"
+                Find(Of CheckBox)(frm, "cbSaveSansPapier").Checked = True
+                Find(Of Button)(frm, "btnEnvoyer").PerformClick()
+                Assert.True(frm.IsDisposed)
+            Finally
+                Smtp.Kill()
+            End Try
+        End Using
+        Dim Received = Directory.GetFiles(Path.Combine(Maildir, "new"))
+        Assert.Single(Received)
+        Dim Mail = File.ReadAllText(Received(0))
+        Assert.Contains("Subject: Votre offre", Mail)
+        Assert.Contains(".txt", Mail)
+        Assert.Equal(1L, CLng(G_DBConnection.GetDataScalar("SELECT COUNT(*) FROM FilesSansPapier WHERE FileName = 'Courriel offre' AND FKFicheClient = " & Fiche)))
+        Dim Log = G_DBConnection.GetDataTable("SELECT StatusEnvoyer, IsInError, FKFilesSansPapier FROM LogEmail ORDER BY PKLogEmail DESC LIMIT 1").Rows(0)
+        Assert.Equal({"True", "False"}, {CBool(Log(0)).ToString, CBool(Log(1)).ToString})
+        Assert.NotEqual(DBNull.Value, Log(2))
     End Sub
 End Class

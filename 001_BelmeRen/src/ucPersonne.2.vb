@@ -229,6 +229,7 @@ Partial Public Class ucPersonne
         ucEmailClient.Client = m_PKPersonne
         ucEmailClient.LoadEmailMain()
         ucpcNumber.SetClient = m_PKPersonne
+        ucpcNumber.IsInEditMode = (Mode <> e_Mode.Consultation)
         ucpcNumber.LoadPhoneForm()
         If Not (Mode = e_Mode.Ajout Or Mode = e_Mode.Duplicata) AndAlso m_user.DoesHeHasThisAdminRights("D_Gestion--ChangeRelIndividu", -1, -1) Then
             btChangRel.Visible = (PKRelIndividus <> 1)

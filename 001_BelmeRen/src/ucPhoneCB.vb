@@ -51,6 +51,11 @@ Public Class ucPhoneCB
 
     Private WithEvents m_TopParent As Form
 
+    ''' <summary>The hosting form, whose closing closes the numbers' drop-down (as ucEmailCB does).</summary>
+    Private Sub ucPhoneCB_Load(sender As Object, e As EventArgs) Handles Me.Load
+        m_parent = Me.ParentForm
+    End Sub
+
     Private Sub m_TopParent_Move(sender As Object, e As EventArgs) Handles m_TopParent.Move
         AlignDropDown()
     End Sub
