@@ -50,9 +50,14 @@ Public Class CardTests
         Return CType(Parent.Controls.Find(Name, True)(0), T)
     End Function
 
-    Private Shared Function Host(Card As Control) As EvrorenForm
+    ''' <summary>Closes the host (its drop-downs with it) and the dialogs the code left open.</summary>
+    Private Shared Sub Done(frm As Form)
+        frm.Close()
         Answered.ForEach(Sub(f) f.Dispose())
         Answered.Clear()
+    End Sub
+
+    Private Shared Function Host(Card As Control) As EvrorenForm
         Dim frm As New EvrorenForm
         frm.Controls.Add(Card)
         frm.Show()
@@ -73,7 +78,7 @@ Public Class CardTests
             Assert.Equal("Principal", Card.Title)
             txtNom.Text = "Gagnon"
             Assert.Equal(Pk, Card.SaveClient(Fiche))
-            frm.Close()
+            Done(frm)
         End Using
         Assert.Equal("Gagnon", G_DBConnection.GetDataScalar("SELECT Nom FROM Clients WHERE PKClient = " & Pk))
         Assert.Contains("Nom", G_DBConnection.GetDataScalar("SELECT Description FROM LogUsers WHERE FKType = 3 AND FKFiche = " & Fiche).ToString)
@@ -140,7 +145,7 @@ Public Class CardTests
                                                      End Sub)
                 Find(Of Button)(Card, "btGestionAddresse").PerformClick()
             End Using
-            frm.Close()
+            Done(frm)
         End Using
         Dim Row = G_DBConnection.GetDataTable("SELECT FKRelIndividu, Prenom, RueSec FROM Clients WHERE PKClient = " & Pk).Rows(0)
         Assert.Equal({"3", "Acme inc.", "12 rue du Port"}, {Row(0).ToString, Row(1).ToString, Row(2).ToString})
@@ -182,7 +187,7 @@ Public Class CardTests
             Raise(Find(Of TextBox)(MailLines().First, "txtEMail"), "OnGotFocus", EventArgs.Empty)
             Press(Find(Of Control)(Mails, "btnRemove"))
             Card.SaveClient(Fiche)
-            frm.Close()
+            Done(frm)
         End Using
         Assert.Equal("4185550102", G_DBConnection.GetDataScalar("SELECT GROUP_CONCAT(Number) FROM PhoneNumber WHERE Actif AND FKClient = " & Pk))
         Assert.True(CBool(G_DBConnection.GetDataScalar("SELECT Main FROM PhoneNumber WHERE Actif AND FKClient = " & Pk)))
@@ -205,7 +210,7 @@ Public Class CardTests
                 G_DBConnection.ExecuteNonQueryDistant("UPDATE Clients SET Courriel = LAST_INSERT_ID() WHERE PKClient = " & Pk)
                 Card.LoadPersonne(Pk, e_Mode.Edition)
                 Assert.True(Card.Valid)
-                frm.Close()
+                Done(frm)
             End Using
         Finally
             G_DBConnection.ExecuteNonQueryDistant("UPDATE Cabinets SET EMailRequired = 0")
