@@ -1067,7 +1067,7 @@ WHERE CA.FKClient = {1}
 
 		Dim m_CommandText As String
 
-		Using fsSource As IO.FileStream = New IO.FileStream(pathSource.Replace("''", "'").Replace("/", ""), IO.FileMode.Open, IO.FileAccess.Read)
+		Using fsSource As IO.FileStream = New IO.FileStream(pathSource.Replace("''", "'").Replace("/", If(IO.Path.DirectorySeparatorChar = "/"c, "/", "")), IO.FileMode.Open, IO.FileAccess.Read)
 
 			Using m_MyOpenConnection As New MySqlConnection(MyConnectionString & WithVariableString)
 				Dim MyOpenCmd As New MySqlCommand()
@@ -1101,7 +1101,7 @@ WHERE CA.FKClient = {1}
 	Public Function SaveFileToBD(ByVal pathSource As String, ByVal Table As String, ByVal FKCabinet As String, ByVal FKSuccursale As String, ByVal FKFicheClient As String, ByVal FileIDOriginal As String, ByVal FuntionToCall As g_FunctionStocker, ByVal FileType As String, ByVal Uploader As Integer, Optional Life As Integer = -1, Optional ByVal ChunkSize As Integer = 1048576, Optional Wait As Integer = 0, Optional VersionNum As String = "0", Optional ByVal DateFile As Date = Nothing) As Integer
 		Dim FileName As String = IO.Path.GetFileName(pathSource)
 		Try
-			Using fsSource As IO.FileStream = New IO.FileStream(pathSource.Replace("''", "'").Replace("/", ""), IO.FileMode.Open, IO.FileAccess.Read)
+			Using fsSource As IO.FileStream = New IO.FileStream(pathSource.Replace("''", "'").Replace("/", If(IO.Path.DirectorySeparatorChar = "/"c, "/", "")), IO.FileMode.Open, IO.FileAccess.Read)
 				Using ms = New IO.MemoryStream()
 					fsSource.CopyTo(ms)
 					ms.Position = 0
