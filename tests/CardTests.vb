@@ -52,7 +52,7 @@ Public Class CardTests
 
     ''' <summary>Closes the host (its drop-downs with it) and the dialogs the code left open.</summary>
     Private Shared Sub Done(frm As Form)
-        frm.Close()
+        If Not frm.IsDisposed Then frm.Close()
         Answered.ForEach(Sub(f) f.Dispose())
         Answered.Clear()
     End Sub
@@ -243,6 +243,15 @@ Public Class CardTests
                 Dim frm As New frmCourriel(Db.User, Fiche, 0, "Votre offre", "Bonjour," & vbCrLf & "voici l'offre.", Nothing, "luc@exemple.test")
                 frm.Show()
                 Application.DoEvents()
+                ' A saved message appended to the body (frmMessageSelector).
+                G_DBConnection.ExecuteNonQueryDistant("INSERT INTO QuickMessage (Type, TexteSujet, MessageFR, MessageEN) VALUES ('Courriel', 'Renouvellement', 'Texte du modele', 'Template text')")
+                Using tm = Answer(Of frmMessageSelector)(Sub(f)
+                                                             Find(Of ListBox)(f, "lstMessage").SelectedIndex = 0
+                                                             Find(Of Button)(f, "btnOk").PerformClick()
+                                                         End Sub)
+                    Find(Of Button)(frm, "btImportText").PerformClick()
+                End Using
+                Assert.EndsWith(vbCrLf & "Texte du modele", Find(Of TextBox)(frm, "txtBody").Text)
                 Dim lst = Find(Of ListBox)(frm, "lstAttachement")
                 Raise(lst, "OnDragDrop", New DragEventArgs(New DataObject(New SansPapierDragDrop(PKFile.ToString, frm, Nothing)), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
                 Dim Attached = CType(lst.Items(0), DataRowView)("PathFile").ToString
@@ -251,6 +260,7 @@ Public Class CardTests
                 Find(Of CheckBox)(frm, "cbSaveSansPapier").Checked = True
                 Find(Of Button)(frm, "btnEnvoyer").PerformClick()
                 Assert.True(frm.IsDisposed)
+                Done(frm)
             Finally
                 Smtp.Kill()
             End Try

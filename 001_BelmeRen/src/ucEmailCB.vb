@@ -486,7 +486,7 @@ WHERE e.FKCLient = {0} AND e.Actif AND FKProp = 0;"
         End If
     End Sub
 
-    Private Sub cbEmails_Click(sender As Object, e As EventArgs)
+    Private Sub cbEmails_Click(sender As Object, e As EventArgs) Handles cbEmails.Click
         cbEmails.DroppedDown = True
     End Sub
 
