@@ -16,7 +16,6 @@ Public Class CardDb
         Dim cn = mEvroren.G_DBConnection
         cn.ExecuteNonQueryDistant("INSERT INTO Categories (PKCategorie, Active, DescFR, DescEN, CustomOrder) VALUES (1, 1, 'Client', 'Client', 1);" &
             "INSERT INTO LstRelationIndividu (PKRelIndividu, Active, DescFR, DescEN) VALUES (1, 1, 'Principal', 'Main'), (2, 1, 'Conjoint', 'Spouse'), (3, 1, 'Enfant', 'Child');" &
-            "ALTER TABLE LstVille CHANGE PKLstVille PKVille INT NOT NULL AUTO_INCREMENT;" & ' frmAddresse's name for the key (the schema file says PKLstVille)
             "INSERT INTO eMailType (PKeMailType, DescFR, DescEN) VALUES (1, 'Maison', 'Home');" &
             "DELETE FROM EvrorenPublic.CodeNonCSIO WHERE Groupe = 'Sexe'; INSERT INTO EvrorenPublic.CodeNonCSIO (Groupe, Code, DescFR, DescEN) VALUES ('Sexe', 'M', 'Homme', 'Male'), ('Sexe', 'F', 'Femme', 'Female');")
         cn.ExecuteNonQueryDistant("UPDATE Employers SET EmailFusion = 'agent@cabinet.test' WHERE CodeUtil = 'TEST'")

@@ -192,8 +192,6 @@ Public Class ControlsTests
         cn.ExecuteNonQueryDistant(UpdateSql("Changement_1_19.6.vb", "CreateTableWhitSql(""PhoneNumber"","))
         Exec(cn, "CREATE PROCEDURE SP_V_SimpleSearch" & UpdateSql("Changement_1_19.10.vb", "Sub UpdateSimpleSearch", "RoutineVariables =") & " " & UpdateSql("Changement_1_19.10.vb", "Sub UpdateSimpleSearch", "RoutineDefinition ="))
 
-        ' The user's consultation right that cEmployee.LoadDroits reads; Schema_1_09.sql lacks the column.
-        cn.ExecuteNonQueryDistant("ALTER TABLE `DroitUtilisateurs` ADD COLUMN `D_Client_Consultation` TINYINT(1) DEFAULT 0")
         InsertRow(cn, "DroitUtilisateurs", New Dictionary(Of String, Object) From {{"FKEmployer", 2}, {"FKModule", 1}, {"FkSuccursale", 1}, {"D_Client_Consultation", 1}})
         InsertRow(cn, "EmployesPreference", New Dictionary(Of String, Object) From {{"FKEmploye", 2}, {"SearchShowCancelPolicies", 1}})
         Dim Rel = InsertRow(cn, "LstRelationIndividu", New Dictionary(Of String, Object) From {{"DescFR", "Principal"}, {"DescEN", "Main"}, {"Active", 1}})

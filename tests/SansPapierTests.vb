@@ -21,10 +21,6 @@ Public Class SansPapierDb
         mEvroren.g_Licence.LoadLicence(1)
         ChangementBD.ChangementBDAll()
         Dim cn = mEvroren.G_DBConnection
-        ' The columns as the code uses them, absent from Schema_1_09.sql: the right D_Client_Consultation,
-        ' FilesSansPapier.Assigned holding a column name, Deleted/FKPolice 0 and Created set on insert.
-        cn.ExecuteNonQueryDistant("ALTER TABLE FilesSansPapier MODIFY `Assigned` VARCHAR(50), ALTER `Deleted` SET DEFAULT 0, ALTER `FKPolice` SET DEFAULT 0, MODIFY `Created` DATETIME DEFAULT CURRENT_TIMESTAMP")
-        cn.ExecuteNonQueryDistant("ALTER TABLE DroitUtilisateurs ADD COLUMN IF NOT EXISTS D_Client_Consultation TINYINT(1) DEFAULT 0")
         cn.ExecuteNonQueryDistant("INSERT INTO DroitUtilisateurs (FKCabinet, FKEmployer, FKModule, FKSuccursale, D_Client_Consultation) VALUES (1, 2, 1, 1, 1)")
         cn.ExecuteNonQueryDistant("INSERT INTO Clients (PKClient, FKFicheClient, Prenom, Nom) VALUES (1, 10, 'Marie', 'Roy')")
         cn.ExecuteNonQueryDistant("INSERT INTO FicheClient (PKFicheClient, FKClient, FKCabinet, FKModule, FKSucc) VALUES (10, 1, 1, 1, 1)")

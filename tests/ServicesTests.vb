@@ -46,10 +46,6 @@ Public Class ServicesTests
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_fin")
         Dim db = mEvroren.G_DBConnection
         mEvroren.g_Settings("PublicKey") = "pk"
-        ' Schema 1.09 gives both transfer tables every column, so the code's joins meet ambiguous names; the
-        ' header keeps its own columns, the detail its own plus Honoraire (read by Police.ApplyFinancementOperation).
-        db.ExecuteNonQueryDistant("ALTER TABLE FinancementTransfert DROP CreatedOn, DROP DateEffective, DROP DateOperation, DROP FKCies, DROP FKCreatedOnByUserID, DROP FKFinancementTransfert, DROP FKFinancementTransfertDetailsStatus, DROP Frais, DROP NoContractFinancement, DROP NomClient, DROP NonTaxable, DROP NoPoliceAssureur, DROP NoTransaction, DROP PrenomClient, DROP Prime, DROP Reference, DROP Taxe, DROP TypePolice")
-        db.ExecuteNonQueryDistant("ALTER TABLE FinancementTransfertDetails DROP FKFinancier, DROP FKUserRequestedBy, DROP RequestedOn, ADD Honoraire DECIMAL(15,2) DEFAULT 0")
         db.ExecuteNonQueryDistant("INSERT INTO Financiers (Integration, ShortCode) VALUES ('Vellatix', 'VLX')")
         db.ExecuteNonQueryDistant("INSERT INTO LstMode (PKMode, CodeEN) VALUES (1, 'M'); INSERT INTO LstCodeSousCodes (Code, SousCode) VALUES ('E', 'F'); INSERT INTO FraisDivers (FKCabinet, FKSuccursale) VALUES (0, 0)")
         db.ExecuteNonQueryDistant("INSERT INTO Genres (PKGenre, CodeCSIO) VALUES (1, 'AU;AUTO'); INSERT INTO Clients (PKClient, Nom, Prenom, CodePostal) VALUES (1, 'Roy', 'Marie', 'H7A 1A1');" &
@@ -135,10 +131,8 @@ Public Class ServicesTests
     Public Sub L15_Excel_ImportedAsClientFileAndExported_RequiredCellRefused()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_xls")
         Dim db = mEvroren.G_DBConnection
-        ' Schema 1.09's type table lacks columns the code reads and repeats FKExcelModelColumnType (ambiguous in
-        ' the model join); EvrorenPublic lacks the column letters export looks up.
-        db.ExecuteNonQueryDistant("ALTER TABLE ExcelModelColumnType DROP FKExcelModelColumnType, ADD Required INT DEFAULT 0, ADD DescFR VARCHAR(255), ADD ValidationColumnFR VARCHAR(255), ADD ValidationColumnEN VARCHAR(255);" &
-            "INSERT INTO EvrorenPublic.CodeNonCSIO (Groupe, Code, DescFR) SELECT 'GroupColumnExcel', n, CHAR(65 + n) FROM (SELECT 0 AS n UNION SELECT 1 UNION SELECT 2) c WHERE NOT EXISTS (SELECT 1 FROM EvrorenPublic.CodeNonCSIO WHERE Groupe = 'GroupColumnExcel');" &
+        ' The column letters export looks up in EvrorenPublic.
+        db.ExecuteNonQueryDistant("INSERT INTO EvrorenPublic.CodeNonCSIO (Groupe, Code, DescFR) SELECT 'GroupColumnExcel', n, CHAR(65 + n) FROM (SELECT 0 AS n UNION SELECT 1 UNION SELECT 2) c WHERE NOT EXISTS (SELECT 1 FROM EvrorenPublic.CodeNonCSIO WHERE Groupe = 'GroupColumnExcel');" &
             "INSERT INTO lstStatusPolice (Code, Active) VALUES ('Q', 1); INSERT INTO ExcelModel VALUES (1);" &
             "INSERT INTO ExcelModelColumnType (TableName, TableColumn, ExcelSheet, ExcelRow, ExcelColumn, Type, Required) VALUES ('Clients', 'Nom', 'Client', 2, 1, 'Texte', 1), ('Clients', 'Ville', 'Client', 3, 1, 'Texte', 0), ('Polices', 'NoPolice', 'Client', 4, 1, 'Texte', 0), ('Polices', 'Montant', 'Client', 5, 1, 'Nombre', 0);" &
             "INSERT INTO ExcelModelColumn (FKExcelModel, FKExcelModelColumnType) VALUES (1, 1), (1, 2), (1, 3), (1, 4)")
@@ -173,10 +167,7 @@ Public Class ServicesTests
     Public Sub L16_EtiquettePDF_LabelsWithTheClientsAddresses()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_pdf")
         Dim db = mEvroren.G_DBConnection
-        ' Sheet geometry and field columns that schema 1.09 leaves out.
-        db.ExecuteNonQueryDistant("ALTER TABLE EtiquetteEvroren ADD NbrEtiquette INT, ADD LeftBorder DECIMAL(6,3), ADD RightBorder DECIMAL(6,3), ADD TopBorder DECIMAL(6,3), ADD SizeHeight DECIMAL(6,3), ADD SizeWidth DECIMAL(6,3);" &
-            "ALTER TABLE EtiquetteModel ADD NomChamp VARCHAR(50), ADD FontName VARCHAR(50), ADD FontSize DECIMAL(5,2), ADD FontColor VARCHAR(30), ADD FontUnderline INT, ADD FontStrikeout INT, ADD FontItalic INT, ADD TextAlign INT, ADD `Left` DOUBLE, ADD `Top` DOUBLE, ADD Width DOUBLE, ADD Height DOUBLE;" &
-            "INSERT INTO EtiquetteEvroren VALUES (1, 2, 0.2, 0.2, 0.5, 1, 4);" &
+        db.ExecuteNonQueryDistant("INSERT INTO EtiquetteEvroren VALUES (1, 2, 0.2, 0.2, 0.5, 1, 4);" &
             "INSERT INTO EtiquetteModel (Model, NomChamp, FontName, FontSize, FontColor, FontBold, FontUnderline, FontStrikeout, FontItalic, TextAlign, `Left`, `Top`, Width, Height) VALUES " &
             "(1, 'Nom', 'Arial', 10, '', 1, 0, 0, 0, 0, 5, 5, 250, 14), (1, 'Adresse', 'Arial', 9, '', 0, 0, 0, 0, 0, 5, 20, 250, 14), (1, 'Ville', 'Arial', 9, '', 0, 0, 0, 0, 0, 5, 35, 250, 14);" &
             "INSERT INTO Clients (Nom, Adresse, Ville) VALUES ('Tremblay', '12 rue Principale', 'Laval'), ('Roy', '5 avenue du Parc', 'Gatineau'), ('Gagnon', '8 chemin du Lac', 'Sherbrooke')")
@@ -219,7 +210,7 @@ Public Class ServicesTests
             Call New MySql.Data.MySqlClient.MySqlCommand("CREATE PROCEDURE SP_V_FicheClientDetail(pWhere TEXT, pOrder TEXT, pChamps TEXT, pGroup TEXT) BEGIN " &
                 "SET @q = CONCAT('SELECT FC.FKModule AS FC_FKModule, C.Nom AS Cli_Nom, C.Prenom AS Cli_Prenom, C.Ville AS Cli_Ville FROM FicheClient FC JOIN Clients C ON C.PKClient = FC.FKClient ', pWhere); PREPARE s FROM @q; EXECUTE s; END", cn).ExecuteNonQuery()
         End Using
-        db.ExecuteNonQueryDistant("ALTER TABLE HabiFlottantes ADD GarantieTotale DECIMAL(15,2), ADD Franchise DECIMAL(15,2), ADD Prime DECIMAL(15,2); ALTER TABLE SuccursaleLogo ADD UpdateDate DATE; INSERT INTO Clients (PKClient, Nom) VALUES (1, 'Roy'); INSERT INTO FicheClient (PKFicheClient, FKClient, FKModule, FKSucc, FKLangue) VALUES (1, 1, 1, 1, 0)")
+        db.ExecuteNonQueryDistant("ALTER TABLE HabiFlottantes ADD GarantieTotale DECIMAL(15,2), ADD Franchise DECIMAL(15,2), ADD Prime DECIMAL(15,2); INSERT INTO Clients (PKClient, Nom) VALUES (1, 'Roy'); INSERT INTO FicheClient (PKFicheClient, FKClient, FKModule, FKSucc, FKLangue) VALUES (1, 1, 1, 1, 0)")
         Dim Logo = Path.GetTempFileName()
         File.WriteAllBytes(Logo, {137, 80, 78, 71, 1, 2, 3})
         Succursale.SaveLogo(db, e_LogoType.Facture, 1, Logo)
