@@ -281,7 +281,7 @@ Public Module mEvroren
         UpdateSansPapier.ResetSansPapierExpireDate(Now, EvrorenCInt(PKFicheClient))
     End Sub
 
-    ''' <summary>Support request: a task for the support user with the requester's details.</summary>
+    ''' <summary>Support request: a new message in the PC's mail program, naming the requester.</summary>
     Public Sub SupportContact(ByVal User As cEmployee)
         Process.Start("mailto:?subject=" & Uri.EscapeDataString("Support " & User.ID.ToString))
     End Sub
