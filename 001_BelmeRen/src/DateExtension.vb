@@ -29,6 +29,10 @@ Public Module DateExtension
     Public Function Max(ByVal First As Date, ByVal Second As Date) As Date
         Return If(First > Second, First, Second)
     End Function
+
+    Public Function Min(ByVal First As Date, ByVal Second As Date) As Date
+        Return If(First < Second, First, Second)
+    End Function
 End Module
 
 ''' <summary>

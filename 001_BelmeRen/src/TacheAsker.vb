@@ -54,6 +54,7 @@ Public Class TacheAsker
     ''' <remarks></remarks>
     Private Sub GetTache()
         Dim selection = New ucVirageStart
+        selection.SetUser = user
         selection.LoadTextValues(My.Resources.NavigHead, My.Resources.Activity, My.Resources.GiveBack, My.Resources.Delay, My.Resources.Nouveaux, My.Resources.Completer, My.Resources.LoadActivity)
         selection.Dock = DockStyle.Fill
         Me.scTacheShower.Panel1.Controls.Add(selection)

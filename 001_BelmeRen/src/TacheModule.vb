@@ -86,4 +86,32 @@ Public Module TacheModule
         Return Result
     End Function
 
+    ''' <summary>
+    ''' Takes the earliest open task due today or before that nobody holds; 0 when there is none.
+    ''' </summary>
+    Public Function PrendreTache(ByVal FKEmployer As Integer) As Integer
+        Dim PKTache As Integer = EvrorenCInt(G_DBConnection.GetDataScalar("SELECT PkTache FROM Taches WHERE ArchiveTache = 0 AND FKEmployerOpenBy IS NULL AND DATE(DatePour) <= DATE(NOW()) ORDER BY DatePour LIMIT 1", 0), 0)
+        If PKTache <> 0 Then G_DBConnection.ExecuteNonQueryDistant("UPDATE Taches SET FKEmployerOpenBy = " & FKEmployer.ToString & " WHERE PkTache = " & PKTache.ToString)
+        Return PKTache
+    End Function
+
+    ''' <summary>
+    ''' Archives the task with the completing employee's key, as ucLigneTache does.
+    ''' </summary>
+    Public Sub CompleteTache(ByVal PKTache As Integer, ByVal FKEmployer As Integer)
+        G_DBConnection.ExecuteNonQueryDistant("UPDATE Taches SET ArchiveTache = " & FKEmployer.ToString & ", FkEmployerModifi = " & FKEmployer.ToString & ", FKEmployerOpenBy = NULL, DateModifier = '" & DateExtension.ToMysqlDateTimeString(G_DBConnection.GetCurrentDateTime) & "' WHERE PkTache = " & PKTache.ToString)
+    End Sub
+
+    ''' <summary>
+    ''' Moves the task to the next day.
+    ''' </summary>
+    Public Sub RepousserTache(ByVal PKTache As Integer, ByVal FKEmployer As Integer)
+        Dim Now As Date = G_DBConnection.GetCurrentDateTime
+        G_DBConnection.ExecuteNonQueryDistant("UPDATE Taches SET DatePour = '" & DateExtension.ToMysqlDateTimeString(Now.AddDays(1)) & "', FkEmployerModifi = " & FKEmployer.ToString & ", DateModifier = '" & DateExtension.ToMysqlDateTimeString(Now) & "' WHERE PkTache = " & PKTache.ToString)
+    End Sub
+
+    Public Sub LibereTache(ByVal PKTache As Integer)
+        G_DBConnection.ExecuteNonQueryDistant("UPDATE Taches SET FKEmployerOpenBy = NULL WHERE PkTache = " & PKTache.ToString)
+    End Sub
+
 End Module

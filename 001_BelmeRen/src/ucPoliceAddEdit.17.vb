@@ -320,7 +320,7 @@ Partial Public Class ucPoliceAddEdit
 
         If lsChanged.Count > 0 Then
             mEvroren.G_DBConnection.Update("Polices", lsChanged, "PoliceNum = " & m_PoliceNum.ToString() & " AND FKFicheClient = " & m_RowFicheClient("PKFicheClient").ToString(), False)
-            mEvroren.Log(m_user.ID, e_TypeLog.Modif_police_affaire, mEvroren.EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), m_PoliceNum, lsValues)
+            mEvroren.Log(m_user.ID, LogNameSpace.cLogType.EditPolice, mEvroren.EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), m_PoliceNum, lsValues)
 
         End If
 

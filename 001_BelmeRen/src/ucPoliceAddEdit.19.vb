@@ -70,9 +70,9 @@ Partial Public Class ucPoliceAddEdit
             ' With no producer selected, no lookup runs and the rate shown is 0.
             If Not IsNothing(cbProducteur.SelectedValue) Then
                 If m_Mode = e_Mode.Annulation Or m_Mode = e_Mode.Avenant Then
-                    TauxCom = GetLastAsDecimal("TauxComiProd", EvrorenCInt(RowUtil("PKFicheClient"), 0), PoliceNum, ucddcDateDebut.Value, False)
+                    TauxCom = cFunctions.GetLastAsDecimal("TauxComiProd", EvrorenCInt(RowUtil("PKFicheClient"), 0), PoliceNum, ucddcDateDebut.Value, False)
                 Else
-                    TauxCom = GetTauxProd(RowUtil, TauxComiCalculationTypeValue, ucddcDateDebut.Value, cbProducteur.SelectedValue.ToString, cbGEnre.SelectedValue.ToString, cbAssureur.SelectedValue.ToString)
+                    TauxCom = cFunctions.GetTauxProd(RowUtil, TauxComiCalculationTypeValue, ucddcDateDebut.Value, cbProducteur.SelectedValue.ToString, cbGEnre.SelectedValue.ToString, cbAssureur.SelectedValue.ToString)
                 End If
                 ' For a cancellation or amendment, the rate from the latest new, renewal or DEP
                 ' operation effective on or before the start date replaces the value just read.

@@ -148,45 +148,16 @@ Partial Public Class ucPoliceAddEdit
 
     End Sub
 
-    Dim listeMultiAnnee As New List(Of ucPoliceMultiAnnee)
     Dim m_AssureurList As New cEvrorenDataSet
-    Dim m_Commission As Decimal = 0
-    Dim m_Credit As Decimal = 0
-
-    ''' <summary>
-    ''' Both original dates start as g_DateNull until real values are stored.
-    ''' </summary>
-    Dim m_dateDebutOri As Date = mEvroren.g_DateNull
-    Dim m_dateFinOri As Date = mEvroren.g_DateNull
-    Dim m_Debit As Decimal = 0
 
     Dim m_GenresList As New cEvrorenDataSet
-    Dim m_GroupeMode As Boolean = False
-    Dim m_InternalDateChange As Boolean = False
-    Public CommisionLocked As Boolean = False
-    Public CanMultiAnnee As Boolean = True
-    Public PopupForTaxe As Boolean = False
-    Dim m_PartitionHon As Decimal = 0
-    Dim m_HonAutomatique As Boolean = False
     Dim m_isLocalLoading As Boolean
     ''' <summary>
-    ''' True from construction.
+    ''' While True, calculTerme leaves the term and the year split as they are.
     ''' </summary>
-    Dim m_Loading As Boolean = True
-    Dim m_PKAssure As Integer = -1
+    Dim IsSetup As Boolean = False
     Dim m_RenewDateChange As Boolean = False
 
-    Dim m_Solde As Decimal = 0
-    Dim m_SoldeCumul As Decimal = 0
-    Dim m_SoldeFD As Decimal = 0
-    Dim m_SoldeHon As Decimal = 0
-    Dim m_SoldeNonTax As Decimal = 0
-    Dim m_SoldePrime As Decimal = 0
-    Dim m_SoldeTax As Decimal = 0
-    Dim m_TauxTaxeHon As Decimal = 0
-    Dim m_Taxe As Decimal = 0
-    Dim m_terme As Integer = 0
-    Dim m_TypeCommission As e_TypeCommission = e_TypeCommission.Pourcent
     Public MultiAnneeLoaded As Boolean = False
     Dim m_fkSucc As Integer = 0
     Public GenAutomatique As Boolean = False
@@ -197,6 +168,5 @@ Partial Public Class ucPoliceAddEdit
     ''' </summary>
     Public Property updateDateValue As Boolean = True
 
-    Public Property Comment As String = String.Empty
 
 End Class

@@ -162,7 +162,7 @@ Partial Public Class ucPoliceAddEdit
 
 
         ' This only applies if m_data already holds the policy row before the mode blocks load it.
-        If Not IsNothing(m_data) AndAlso mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKStatusPolice"), 0) = mEvroren.g_Config.PoliceStatus.NewQuote Then
+        If Not IsNothing(m_data) AndAlso mEvroren.EvrorenCInt(m_data(0).Item("FKStatusPolice"), 0) = mEvroren.g_Config.PoliceStatus.NewQuote Then
             cbAssureur.Enabled = True
             cbMode.Enabled = True
         End If
@@ -174,9 +174,9 @@ Partial Public Class ucPoliceAddEdit
 
         'REN
         If Not IsNothing(m_data) AndAlso m_data.Rows.Count > 0 Then
-            ucHonoraireCharger1.PoliceStatus = mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKStatusPolice"), 0)
-            uchcCommission.PoliceStatus = mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKStatusPolice"), 0)
-            UcFraisDiversCharger1.PoliceStatus = mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKStatusPolice"), 0)
+            ucHonoraireCharger1.PoliceStatus = mEvroren.EvrorenCInt(m_data(0).Item("FKStatusPolice"), 0)
+            uchcCommission.PoliceStatus = mEvroren.EvrorenCInt(m_data(0).Item("FKStatusPolice"), 0)
+            UcFraisDiversCharger1.PoliceStatus = mEvroren.EvrorenCInt(m_data(0).Item("FKStatusPolice"), 0)
         End If
 
 
@@ -220,11 +220,11 @@ Partial Public Class ucPoliceAddEdit
                 cbRaisonAnnulation.DataSource = G_DBConnection.GetDataTable("SELECT * FROM OperRaisons WHERE Actif AND `Code` = '" & g_Config.Codes.Raison_Annul(0) & "' ORDER BY CustomOrder;", False).DefaultView
                 cbRaisonAnnulation.ValueMember = "PKOperRaison"
                 cbRaisonAnnulation.DisplayMember = "Desc" & m_user.CodeLangueCourrante
-                ucddcDateFin.Value = mEvroren.EvrorenCDate(m_data.ElementAtOrDefault(0).Item("DateEcheance"))
+                ucddcDateFin.Value = mEvroren.EvrorenCDate(m_data(0).Item("DateEcheance"))
 
                 ' A Periode above 12 makes the premium read-only. CInt throws if Periode is null
                 ' or empty.
-                If CInt(m_data.ElementAtOrDefault(0).Item("Periode").ToString) > 12 Then
+                If CInt(m_data(0).Item("Periode").ToString) > 12 Then
                     SetTxtPrimeEnabled(False)
                 End If
             ' Amendment reads the policy row directly. The start date is cleared so the amendment
@@ -249,44 +249,44 @@ Partial Public Class ucPoliceAddEdit
                 ' the Item calls below would throw.
                 m_data = G_DBConnection.GetDataTable("SELECT * FROM Polices WHERE PoliceNum = " & m_PoliceNum.ToString() & " AND FKFicheClient = " & m_RowFicheClient.Item("PKFicheClient").ToString(), False)
 
-                m_PKAssure = mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKAssure"), 0)
-                txtPolNum.Text = m_data.ElementAtOrDefault(0).Item("PoliceNum").ToString()
-                txtNoPol.Text = m_data.ElementAtOrDefault(0).Item("NoPolice").ToString()
+                m_PKAssure = mEvroren.EvrorenCInt(m_data(0).Item("FKAssure"), 0)
+                txtPolNum.Text = m_data(0).Item("PoliceNum").ToString()
+                txtNoPol.Text = m_data(0).Item("NoPolice").ToString()
                 ucddcDateDebut.Value = g_DateNull
-                ucddcDateFin.Value = mEvroren.EvrorenCDate(m_data.ElementAtOrDefault(0).Item("DateEcheance"))
+                ucddcDateFin.Value = mEvroren.EvrorenCDate(m_data(0).Item("DateEcheance"))
 
-                lblSoldeResult.Text = mEvroren.EvrorenCDec(m_data.ElementAtOrDefault(0).Item("Solde")).ToString("0.00 $")
+                lblSoldeResult.Text = mEvroren.EvrorenCDec(m_data(0).Item("Solde")).ToString("0.00 $")
 
-                Comment = m_data.ElementAtOrDefault(0).Item("Notes").ToString
+                Comment = m_data(0).Item("Notes").ToString
 
                 'MODE
-                cbMode.SelectedValue = mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKMode"), 0)
+                cbMode.SelectedValue = mEvroren.EvrorenCInt(m_data(0).Item("FKMode"), 0)
 
                 'LIGNE
-                cbLigne.SelectedValue = mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKClasse"), 0)
+                cbLigne.SelectedValue = mEvroren.EvrorenCInt(m_data(0).Item("FKClasse"), 0)
 
                 'ASSURER
-                cbAssureur.SelectedValue = mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKCie"), 0)
+                cbAssureur.SelectedValue = mEvroren.EvrorenCInt(m_data(0).Item("FKCie"), 0)
 
                 'TAUX DE COMMISSION
-                If CBool(m_data.ElementAtOrDefault(0).Item("CommissionIsFixe")) Then
-                    txtCommission.Value = Math.Round(mEvroren.EvrorenCDec(m_data.ElementAtOrDefault(0).Item("CommissionMontant")), 2)
+                If CBool(m_data(0).Item("CommissionIsFixe")) Then
+                    txtCommission.Value = Math.Round(mEvroren.EvrorenCDec(m_data(0).Item("CommissionMontant")), 2)
                 Else
-                    txtCommission.Value = Math.Round(mEvroren.EvrorenCDec(m_data.ElementAtOrDefault(0).Item("CommissionPourcent")), txtCommission.DecimalPrecision)
+                    txtCommission.Value = Math.Round(mEvroren.EvrorenCDec(m_data(0).Item("CommissionPourcent")), txtCommission.DecimalPrecision)
                 End If
                 txtCommission.SymbolAfter = " %"
 
                 'GENRE
-                cbGEnre.SelectedValue = mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKGenre"), 0)
+                cbGEnre.SelectedValue = mEvroren.EvrorenCInt(m_data(0).Item("FKGenre"), 0)
 
                 'PRODUCTEUR
-                cbProducteur.SelectedValue = mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKEmployer"), 0)
+                cbProducteur.SelectedValue = mEvroren.EvrorenCInt(m_data(0).Item("FKEmployer"), 0)
 
                 'TAXE
-                txtTaxTPA.Value = mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("TaxeTaux"), 0)
+                txtTaxTPA.Value = mEvroren.EvrorenCInt(m_data(0).Item("TaxeTaux"), 0)
 
 
-                If CInt(m_data.ElementAtOrDefault(0).Item("Periode").ToString) > 12 Then
+                If CInt(m_data(0).Item("Periode").ToString) > 12 Then
                     SetTxtPrimeEnabled(False)
                 End If
             ' Pre-billing loads the policy like amendment but keeps the start date and saves the
@@ -304,44 +304,44 @@ Partial Public Class ucPoliceAddEdit
 
                 m_data = G_DBConnection.GetDataTable("SELECT * FROM Polices WHERE PoliceNum = " & m_PoliceNum.ToString() & " AND FKFicheClient = " & m_RowFicheClient.Item("PKFicheClient").ToString(), False)
 
-                m_PKAssure = mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKAssure"), 0)
-                txtPolNum.Text = m_data.ElementAtOrDefault(0).Item("PoliceNum").ToString()
-                txtNoPol.Text = m_data.ElementAtOrDefault(0).Item("NoPolice").ToString()
-                ucddcDateDebut.Value = mEvroren.EvrorenCDate(m_data.ElementAtOrDefault(0).Item("DateEffective"))
-                ucddcDateFin.Value = mEvroren.EvrorenCDate(m_data.ElementAtOrDefault(0).Item("DateEcheance"))
+                m_PKAssure = mEvroren.EvrorenCInt(m_data(0).Item("FKAssure"), 0)
+                txtPolNum.Text = m_data(0).Item("PoliceNum").ToString()
+                txtNoPol.Text = m_data(0).Item("NoPolice").ToString()
+                ucddcDateDebut.Value = mEvroren.EvrorenCDate(m_data(0).Item("DateEffective"))
+                ucddcDateFin.Value = mEvroren.EvrorenCDate(m_data(0).Item("DateEcheance"))
 
-                lblSoldeResult.Text = mEvroren.EvrorenCDec(m_data.ElementAtOrDefault(0).Item("Solde")).ToString("0.00 $")
+                lblSoldeResult.Text = mEvroren.EvrorenCDec(m_data(0).Item("Solde")).ToString("0.00 $")
 
-                m_SoldeCumul = mEvroren.EvrorenCDec(m_data.ElementAtOrDefault(0).Item("Solde"))
+                m_SoldeCumul = mEvroren.EvrorenCDec(m_data(0).Item("Solde"))
 
-                Comment = m_data.ElementAtOrDefault(0).Item("Notes").ToString
+                Comment = m_data(0).Item("Notes").ToString
 
                 'MODE
-                cbMode.SelectedValue = mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKMode"), 0)
+                cbMode.SelectedValue = mEvroren.EvrorenCInt(m_data(0).Item("FKMode"), 0)
 
                 'LIGNE
-                cbLigne.SelectedValue = mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKClasse"), 0)
+                cbLigne.SelectedValue = mEvroren.EvrorenCInt(m_data(0).Item("FKClasse"), 0)
 
                 'ASSURER
-                cbAssureur.SelectedValue = mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKCie"), 0)
+                cbAssureur.SelectedValue = mEvroren.EvrorenCInt(m_data(0).Item("FKCie"), 0)
 
                 'TAUX DE COMMISSION
-                If CBool(m_data.ElementAtOrDefault(0).Item("CommissionIsFixe")) Then
-                    txtCommission.Value = Math.Round(mEvroren.EvrorenCDec(m_data.ElementAtOrDefault(0).Item("CommissionMontant")), 2)
+                If CBool(m_data(0).Item("CommissionIsFixe")) Then
+                    txtCommission.Value = Math.Round(mEvroren.EvrorenCDec(m_data(0).Item("CommissionMontant")), 2)
                 Else
-                    txtCommission.Value = Math.Round(mEvroren.EvrorenCDec(m_data.ElementAtOrDefault(0).Item("CommissionPourcent")), txtCommission.DecimalPrecision)
+                    txtCommission.Value = Math.Round(mEvroren.EvrorenCDec(m_data(0).Item("CommissionPourcent")), txtCommission.DecimalPrecision)
                 End If
                 txtCommission.SymbolAfter = " %"
 
                 'GENRE
-                cbGEnre.SelectedValue = mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKGenre"), 0)
+                cbGEnre.SelectedValue = mEvroren.EvrorenCInt(m_data(0).Item("FKGenre"), 0)
                 'PRODUCTEUR
-                cbProducteur.SelectedValue = mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKEmployer"), 0)
+                cbProducteur.SelectedValue = mEvroren.EvrorenCInt(m_data(0).Item("FKEmployer"), 0)
 
                 'TAXE
-                txtTaxTPA.Value = mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("TaxeTaux"), 0)
+                txtTaxTPA.Value = mEvroren.EvrorenCInt(m_data(0).Item("TaxeTaux"), 0)
 
-                If CInt(m_data.ElementAtOrDefault(0).Item("Periode").ToString) > 12 Then
+                If CInt(m_data(0).Item("Periode").ToString) > 12 Then
                     SetTxtPrimeEnabled(False)
                 End If
 
@@ -364,9 +364,9 @@ Partial Public Class ucPoliceAddEdit
                 IsHonAllowed()
 
 
-                Dim PoliceStatut As Integer = Integer.Parse(m_data.ElementAtOrDefault(0).Item("FKStatusPolice").ToString())
+                Dim PoliceStatut As Integer = Integer.Parse(m_data(0).Item("FKStatusPolice").ToString())
 
-                Dim OpExist As Integer = Integer.Parse(G_DBConnection.GetDataScalar("SELECT COUNT(*) FROM Operation WHERE FKPolice = " & PKPolices.ToString() & " AND FKClient = " & m_data.ElementAtOrDefault(0).Item("FKFicheClient").ToString()).ToString())
+                Dim OpExist As Integer = Integer.Parse(G_DBConnection.GetDataScalar("SELECT COUNT(*) FROM Operation WHERE FKPolice = " & PKPolices.ToString() & " AND FKClient = " & m_data(0).Item("FKFicheClient").ToString()).ToString())
 
                 If (PoliceStatut = g_Config.PoliceStatus.NewQuote Or PoliceStatut = g_Config.PoliceStatus.NewProp) AndAlso OpExist = 0 Then
                     cbAssureur.Enabled = True
@@ -378,14 +378,14 @@ Partial Public Class ucPoliceAddEdit
                 cbMode.Enabled = False
 
                 'ajout modification du taxe TPA pour le proposition >>>debut
-                If (mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKStatusPolice"), 0) = mEvroren.g_Config.PoliceStatus.NewQuote Or _
-                        mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKStatusPolice"), 0) = mEvroren.g_Config.PoliceStatus.NewProp) _
-                        AndAlso (m_user.DoesHeHasThisUserRights("D_AllowChangeModeIfPropo", SuccursaleID, -1) Or mEvroren.EvrorenCDec(m_data.ElementAtOrDefault(0).Item("Solde")) = 0) Then
+                If (mEvroren.EvrorenCInt(m_data(0).Item("FKStatusPolice"), 0) = mEvroren.g_Config.PoliceStatus.NewQuote Or _
+                        mEvroren.EvrorenCInt(m_data(0).Item("FKStatusPolice"), 0) = mEvroren.g_Config.PoliceStatus.NewProp) _
+                        AndAlso (m_user.DoesHeHasThisUserRights("D_AllowChangeModeIfPropo", SuccursaleID, -1) Or mEvroren.EvrorenCDec(m_data(0).Item("Solde")) = 0) Then
                     cbMode.Enabled = True
                     cbGEnre.Enabled = True
                     cbAssureur.Enabled = True
                     ' A zero balance turns the tax popup off. Any other balance turns it on.
-                    If mEvroren.EvrorenCDec(m_data.ElementAtOrDefault(0).Item("Solde")) = 0 Then
+                    If mEvroren.EvrorenCDec(m_data(0).Item("Solde")) = 0 Then
                         PopupForTaxe = False
                     Else
                         PopupForTaxe = True
@@ -394,7 +394,7 @@ Partial Public Class ucPoliceAddEdit
                 End If
                 'ajout modification du taxe TPA pour le proposition<<<fin
 
-                cbProducteur.Enabled = m_user.DoesHeHasThisUserRights("D_Client_Changer-Producteur", SuccursaleID, ModuleID) Or m_user.DoesHeHasThisUserRights("D_Client_Changer-Producteur-Si-Prospect", SuccursaleID, ModuleID) And mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKStatusPolice"), 0).In(1, 5)
+                cbProducteur.Enabled = m_user.DoesHeHasThisUserRights("D_Client_Changer-Producteur", SuccursaleID, ModuleID) Or m_user.DoesHeHasThisUserRights("D_Client_Changer-Producteur-Si-Prospect", SuccursaleID, ModuleID) And mEvroren.EvrorenCInt(m_data(0).Item("FKStatusPolice"), 0).In(1, 5)
                 txtPrimeTerme.Enabled = False
                 nbMontantNonCommision.Enabled = False
                 ucHonoraireCharger1.Enabled = False
@@ -404,15 +404,15 @@ Partial Public Class ucPoliceAddEdit
                 ' Multi-year policies show fee totals from the stored SoldeHon and
                 ' SoldeFraisDivers balances.
                 If listeMultiAnnee.Count > 0 Then
-                    m_HonMultiLigneMontantTotal = mEvroren.EvrorenCDec(m_data.ElementAtOrDefault(0).Item("SoldeHon"))
-                    m_FDMultiLigneMontantTotal = mEvroren.EvrorenCDec(m_data.ElementAtOrDefault(0).Item("SoldeFraisDivers"))
+                    m_HonMultiLigneMontantTotal = mEvroren.EvrorenCDec(m_data(0).Item("SoldeHon"))
+                    m_FDMultiLigneMontantTotal = mEvroren.EvrorenCDec(m_data(0).Item("SoldeFraisDivers"))
                     lblHonTotal.Text = m_HonMultiLigneMontantTotal.ToString("0.00$")
                     lblFDTotal.Text = m_FDMultiLigneMontantTotal.ToString("0.00$")
                 End If
                 'ajout modification du taxe TPA pour le proposition >>>debut
                 If m_Mode = e_Mode.Consultation AndAlso (PoliceStatut = g_Config.PoliceStatus.NewQuote Or PoliceStatut = g_Config.PoliceStatus.NewProp) Then
                     txtTaxTPA.Enabled = True
-                    txtTaxTPA.Value = CDec(m_data.ElementAtOrDefault(0).Item("TaxeTaux").ToString)
+                    txtTaxTPA.Value = CDec(m_data(0).Item("TaxeTaux").ToString)
                 End If
             ' A moved policy starts with an empty policy number.
             Case e_Mode.Deplace
@@ -603,7 +603,7 @@ Partial Public Class ucPoliceAddEdit
         End If
 
         ''En renouvellement client ou pro remet le producteur par defaut
-        If (m_Mode = e_Mode.Renouvellement OrElse m_Mode = e_Mode.Deplace OrElse m_Mode = e_Mode.Duplicata) AndAlso mEvroren.EvrorenCInt(m_data.ElementAtOrDefault(0).Item("FKClasse"), 0) <> 2 Then
+        If (m_Mode = e_Mode.Renouvellement OrElse m_Mode = e_Mode.Deplace OrElse m_Mode = e_Mode.Duplicata) AndAlso mEvroren.EvrorenCInt(m_data(0).Item("FKClasse"), 0) <> 2 Then
             If CInt(G_DBConnection.GetDataScalar("select RenouProdCliVersPol From Succursales where ID = " & m_RowFicheClient.Item("FKSucc").ToString(), 0)) <> 0 Then
                 If m_Mode = e_Mode.Renouvellement OrElse m_Mode = e_Mode.Deplace Then
                     cbProducteur.SelectedValue = m_RowFicheClient.Item("FKEmploye")
@@ -649,7 +649,6 @@ Partial Public Class ucPoliceAddEdit
 
 
     '#9747 - Ajout champ commentaire
-    Public Property Comment As String = String.Empty
 
 
 #Region "--- Honoraire ---"
@@ -725,7 +724,6 @@ Partial Public Class ucPoliceAddEdit
 #Region "GARDE QUAND ON ANNULE L'AJOUT DANS ASSURE RESTE ENTER"
 #End Region
 
-    Public updateDateValue As Boolean = True
 
 #Region "Groupe"
     Public Property m_GroupeMode As Boolean = False

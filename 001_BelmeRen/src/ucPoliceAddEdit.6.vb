@@ -56,7 +56,7 @@ ORDER BY LstFKGenre DESC", PKEmetteur.ToString, cbGEnre.SelectedValue), False).R
         If m_Mode = e_Mode.Ajout Or m_Mode = e_Mode.AjoutPW Then ' Ajout d'une police
             result.Add("PoliceNum", EvrorenCInt(SavePolice(Notes, PKAssure, g_Config.PoliceStatus.NewPolice, Groupe), 0))
             m_PoliceNum = CInt(result.Item("PoliceNum")) 'mettre à jour le num de police associé à la transactionsFraisDivers
-            Log(m_user.ID, e_Log.AjoutPolice, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
+            Log(m_user.ID, LogNameSpace.cLogType.AddNewPolice, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
             If HasToMakeFacture() Then
                 ' When GetIgnorerHonPolice is true the invoice fee is 0, whatever HonTotal holds.
                 ' IIf evaluates both values and returns Object, hence EvrorenCDec.
@@ -159,7 +159,7 @@ ORDER BY LstFKGenre DESC", PKEmetteur.ToString, cbGEnre.SelectedValue), False).R
 
             result.Add("PoliceNum", EvrorenCInt(UpdateRenewPolice(Notes, PKAssure, g_Config.PoliceStatus.Renew), 0)) ' Modifier le num de la police avec la transaction
             m_PoliceNum = CInt(result.Item("PoliceNum")) 'mettre à jour le num de police associé à la transactions
-            Log(m_user.ID, e_Log.RenouvellementPolice, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
+            Log(m_user.ID, LogNameSpace.cLogType.RenewPolice, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
             If HasToMakeFacture() Then
                 result.Add("PKFacture", SaveFacture(EvrorenCInt(result.Item("PoliceNum"), 0), NomAssure, Genre, CodeImpression, SoldeTotal, PrimeTermTotal, txtNonTax.Value, MontantTaxeTotal, EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, HonTotal)), NoFacture, TypeOperation, Notes))
             Else
@@ -208,7 +208,7 @@ ORDER BY LstFKGenre DESC", PKEmetteur.ToString, cbGEnre.SelectedValue), False).R
 
             result.Add("PoliceNum", EvrorenCInt(SavePoliceQuoteProp(Notes, PKAssure, statusReelProp, Groupe), 0))
             m_PoliceNum = CInt(result.Item("PoliceNum")) 'mettre à jour le num de police associé à la transactionsFraisDivers
-            Log(m_user.ID, e_Log.AjoutSoumission, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
+            Log(m_user.ID, LogNameSpace.cLogType.NewQuote, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
             ' Propositions and integrations create no invoice. The operation gets an empty invoice
             ' number and NoFacture is returned as 0.
             result.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(result.Item("PoliceNum"), 0), CodeOperation, g_Config.CommisionTauxType.NewPolice, NumOperation, String.Empty, True, ""), 0)) 'mettre à jour le num de police associé à la transactionsFraisDivers
@@ -230,7 +230,7 @@ ORDER BY LstFKGenre DESC", PKEmetteur.ToString, cbGEnre.SelectedValue), False).R
             ' passed in.
             result.Add("PoliceNum", EvrorenCInt(UpdatePoliceQuoteProp(Notes, PKAssure, g_Config.PoliceStatus.NewProp, Groupe), 0))
             m_PoliceNum = CInt(result.Item("PoliceNum")) 'mettre à jour le num de police associé à la transaction
-            Log(m_user.ID, e_Log.UpdateSoumission, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
+            Log(m_user.ID, LogNameSpace.cLogType.Quote2Prop, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
             result.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(result.Item("PoliceNum"), 0), g_Config.Codes.Quote2Prop, g_Config.CommisionTauxType.NewPolice, NumOperation, String.Empty, True, ""), 0)) 'mettre à jour le num de police associé à la transaction
             If NumOperation = 0 Then NumOperation = EvrorenCInt(result.Item("PkOperation"), 0)
             result.Add("Groupe", String.Empty) ' Je retourne la valeur du groupe parce qu'il a étè créer au niveau de la db vu qu'il a le num de police
@@ -252,7 +252,7 @@ ORDER BY LstFKGenre DESC", PKEmetteur.ToString, cbGEnre.SelectedValue), False).R
             If m_data Is Nothing Then
                 'le formulaire de proposition passe vers nouvelle affaire
                 m_PoliceNum = EvrorenCInt(SavePoliceQuoteProp(Notes, PKAssure, g_Config.PoliceStatus.NewProp, Groupe), 0)
-                Log(m_user.ID, e_Log.UpdateSoumission, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), m_PoliceNum, New Dictionary(Of String, Object))
+                Log(m_user.ID, LogNameSpace.cLogType.Quote2Prop, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), m_PoliceNum, New Dictionary(Of String, Object))
                 Dim PkOperation As Integer = EvrorenCInt(SaveOperation(m_PoliceNum, g_Config.Codes.Quote2Prop, g_Config.CommisionTauxType.NewPolice, NumOperation, String.Empty, True, ""), 0)  'mettre à jour le num de police associé à la transaction
                 If NumOperation = 0 Then NumOperation = PkOperation
                 SaveFraisDivers(EvrorenCInt(m_RowFicheClient("FKCabinet"), 0), EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), m_PoliceNum, 0, 0, ucddcDateDebut.Value, False)
@@ -278,11 +278,11 @@ ORDER BY LstFKGenre DESC", PKEmetteur.ToString, cbGEnre.SelectedValue), False).R
                 If ope("Code").ToString = "DUP" Then 'si le formulaire de proposition était une demande de duplicata
                     CodeOperation = g_Config.Codes.Prop2New
                     result.Add("PoliceNum", EvrorenCInt(UpdatePoliceFactProp(Notes, PKAssure, g_Config.PoliceStatus.NewPolice, Groupe), 0)) 'Enregistré une nouvelle affaire fait à partir de la facturation du formulaire de proposition
-                    Log(m_user.ID, e_Log.FacturationSoumission, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
+                    Log(m_user.ID, LogNameSpace.cLogType.Prop2New, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
                 ElseIf ope("Code").ToString = "DEP" Then 'si le formulaire de proposition était une deplacement de terme
                     CodeOperation = g_Config.Codes.RenewDeplace
                     result.Add("PoliceNum", EvrorenCInt(UpdatePoliceFactProp(Notes, PKAssure, g_Config.PoliceStatus.Renew, Groupe), 0)) 'Enregistre un renouvellement fait à partir de la facturation du formulaire de proposition
-                    Log(m_user.ID, e_Log.FacturationRenouvellementProp, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
+                    Log(m_user.ID, LogNameSpace.cLogType.RenewPolice, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
                 End If
             Else
                 ' A billed quote gets Quote2New. A proposition or any other status gets Prop2New.
@@ -294,7 +294,7 @@ ORDER BY LstFKGenre DESC", PKEmetteur.ToString, cbGEnre.SelectedValue), False).R
                     CodeOperation = g_Config.Codes.Prop2New
                 End If
                 result.Add("PoliceNum", EvrorenCInt(UpdatePoliceFactProp(Notes, PKAssure, g_Config.PoliceStatus.NewPolice, Groupe), 0)) 'Enregistré une nouvelle affaire fait à partir de la facturation du formulaire de proposition
-                Log(m_user.ID, e_Log.AjoutPolice, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
+                Log(m_user.ID, LogNameSpace.cLogType.AddNewPolice, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
             End If
             If HasToMakeFacture() Then
                 result.Add("PKFacture", SaveFacture(EvrorenCInt(result.Item("PoliceNum"), 0), NomAssure, Genre, CodeImpression, SoldeTotal, PrimeTermTotal, txtNonTax.Value, MontantTaxeTotal, EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, HonTotal)), NoFacture, CodeOperation, Notes))
@@ -364,7 +364,7 @@ ORDER BY LstFKGenre DESC", PKEmetteur.ToString, cbGEnre.SelectedValue), False).R
 
             result.Add("PoliceNum", EvrorenCInt(UpdatePolice(Notes, PKAssure, g_Config.PoliceStatus.Annul, Groupe), 0))
             m_PoliceNum = CInt(result.Item("PoliceNum")) 'mettre à jour le num de police associé à la transaction
-            Log(m_user.ID, e_Log.AnnulationPolice, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
+            Log(m_user.ID, LogNameSpace.cLogType.PoliceCancel, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
             If HasToMakeFacture() Then
                 result.Add("PKFacture", SaveFacture(EvrorenCInt(result.Item("PoliceNum"), 0), NomAssure, Genre, CodeImpression, SoldeTotal, PrimeTermTotal, txtNonTax.Value, MontantTaxeTotal, EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, HonTotal)), NoFacture, CodeOperation, Notes))
             Else
@@ -414,7 +414,7 @@ ORDER BY LstFKGenre DESC", PKEmetteur.ToString, cbGEnre.SelectedValue), False).R
             eCODEOPERATION = g_Config.Codes.Avenant
             result.Add("PoliceNum", EvrorenCInt(UpdatePoliceAvenant(Notes, PKAssure, -1, Groupe), 0))
             m_PoliceNum = CInt(result.Item("PoliceNum")) 'mettre à jour le num de police associé à la transaction
-            Log(m_user.ID, e_Log.AnnulationPolice, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
+            Log(m_user.ID, LogNameSpace.cLogType.PoliceCancel, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
             If HasToMakeFacture() Then
                 result.Add("PKFacture", SaveFacture(EvrorenCInt(result.Item("PoliceNum"), 0), NomAssure, Genre, CodeImpression, SoldeTotal, PrimeTermTotal, txtNonTax.Value, MontantTaxeTotal, EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, HonTotal)), NoFacture, g_Config.Codes.Avenant, Notes))
             Else
@@ -444,7 +444,7 @@ ORDER BY LstFKGenre DESC", PKEmetteur.ToString, cbGEnre.SelectedValue), False).R
             UpdatePolicePreFacture()
             CODEOPERATION = g_Config.Codes.PrefacturationHon
             result.Add("PoliceNum", m_PoliceNum)
-            Log(m_user.ID, e_Log.AnnulationPolice, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
+            Log(m_user.ID, LogNameSpace.cLogType.PoliceCancel, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(result.Item("PoliceNum"), 0), New Dictionary(Of String, Object))
             result.Add("PKFacture", 0)
             If NoFacture = 0 Then NoFacture = EvrorenCInt(result.Item("PKFacture"), 0)
             Dim CustomNoFacture As String = String.Empty
@@ -490,5 +490,13 @@ ORDER BY LstFKGenre DESC", PKEmetteur.ToString, cbGEnre.SelectedValue), False).R
         UpdatePoliceStatus()
         Return result
     End Function
+
+    ''' <summary>
+    ''' Reads back the status the save wrote, so m_data holds the policy as it now stands.
+    ''' </summary>
+    Private Sub UpdatePoliceStatus()
+        If m_data Is Nothing OrElse m_data.Rows.Count = 0 OrElse m_PoliceNum = 0 Then Exit Sub
+        m_data(0)("FKStatusPolice") = G_DBConnection.GetDataScalar("SELECT FKStatusPolice FROM Polices WHERE PoliceNum = " & m_PoliceNum.ToString & " AND FKFicheClient = " & m_RowFicheClient("PKFicheClient").ToString, m_data(0)("FKStatusPolice"))
+    End Sub
 
 End Class

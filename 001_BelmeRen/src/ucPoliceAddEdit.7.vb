@@ -39,11 +39,11 @@ Partial Public Class ucPoliceAddEdit
             ' The mode argument picks the branch, but the control's own m_Mode picks the operation
             ' code and log action inside it.
             If m_Mode = e_Mode.Duplicata Then
-                dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), CInt(G_Config.Codes.PropDuplicata), CInt(G_Config.CommisionTauxType.NewPolice), NumOperation, "", True, ""), 0))
-                Log(m_user.ID, CInt(e_LogAction.PoliceDuplicata), PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
+                dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), G_Config.Codes.PropDuplicata, G_Config.CommisionTauxType.NewPolice, NumOperation, "", True, ""), 0))
+                Log(m_user.ID, LogNameSpace.cLogType.duplicata, PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
             Else
-                dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), CInt(G_Config.Codes.PropDeplace), CInt(G_Config.CommisionTauxType.NewPolice), NumOperation, "", True, ""), 0))
-                Log(m_user.ID, CInt(e_LogAction.PoliceDeplace), PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
+                dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), G_Config.Codes.PropDeplace, G_Config.CommisionTauxType.NewPolice, NumOperation, "", True, ""), 0))
+                Log(m_user.ID, LogNameSpace.cLogType.deplace, PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
             End If
 
             ' A caller passing 0 starts a new operation group numbered by the operation just
@@ -61,11 +61,11 @@ Partial Public Class ucPoliceAddEdit
 
             ' Both sides record the NewQuote code; only the log action differs.
             If m_Mode = e_Mode.Duplicata Then
-                dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), CInt(G_Config.Codes.NewQuote), CInt(G_Config.CommisionTauxType.NewPolice), NumOperation, "", True, ""), 0))
-                Log(m_user.ID, CInt(e_LogAction.PoliceDuplicata), PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
+                dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), G_Config.Codes.NewQuote, G_Config.CommisionTauxType.NewPolice, NumOperation, "", True, ""), 0))
+                Log(m_user.ID, LogNameSpace.cLogType.duplicata, PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
             Else
-                dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), CInt(G_Config.Codes.NewQuote), CInt(G_Config.CommisionTauxType.NewPolice), NumOperation, "", True, ""), 0))
-                Log(m_user.ID, CInt(e_LogAction.PoliceDeplace), PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
+                dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), G_Config.Codes.NewQuote, G_Config.CommisionTauxType.NewPolice, NumOperation, "", True, ""), 0))
+                Log(m_user.ID, LogNameSpace.cLogType.deplace, PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
             End If
 
             If NumOperation = 0 Then
@@ -100,13 +100,13 @@ Partial Public Class ucPoliceAddEdit
             If m_Mode = e_Mode.Duplicata Then
                 ' m_Mode is switched to the cancellation mode only around SaveOperation and Log.
                 m_Mode = mode
-                dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), CInt(G_Config.Codes.AnnulDuplicata), CInt(G_Config.CommisionTauxType.CancelPolice), NumOperation, NoFacture.ToString, True, NumPolice), 0))
-                Log(m_user.ID, CInt(e_LogAction.PoliceDuplicata), EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
+                dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), G_Config.Codes.AnnulDuplicata, G_Config.CommisionTauxType.CancelPolice, NumOperation, NoFacture.ToString, True, NumPolice), 0))
+                Log(m_user.ID, LogNameSpace.cLogType.duplicata, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
                 m_Mode = e_Mode.Duplicata
             Else
                 m_Mode = mode
-                dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), CInt(G_Config.Codes.AnnulDeplace), CInt(G_Config.CommisionTauxType.CancelPolice), NumOperation, NoFacture.ToString, True, NumPolice), 0))
-                Log(m_user.ID, CInt(e_LogAction.PoliceDeplace), EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
+                dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), G_Config.Codes.AnnulDeplace, G_Config.CommisionTauxType.CancelPolice, NumOperation, NoFacture.ToString, True, NumPolice), 0))
+                Log(m_user.ID, LogNameSpace.cLogType.deplace, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
                 ' This leaves m_Mode as Deplace rather than its earlier value, so the profile
                 ' upgrade below is skipped after a cancellation; OldMode restores it later.
                 m_Mode = e_Mode.Deplace
@@ -144,13 +144,13 @@ Partial Public Class ucPoliceAddEdit
             ' This branch is chosen by m_Mode, not the mode argument: it runs when mode is not
             ' Proposition, Quotation or Annulation and the control is in Deplace mode, so the
             ' Ajout branch never runs while m_Mode is Deplace.
-            Log(m_user.ID, CInt(e_LogAction.PoliceDeplace), EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
+            Log(m_user.ID, LogNameSpace.cLogType.deplace, EvrorenCInt(m_RowFicheClient("PKFicheClient"), 0), EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
 
             'INSERT FACTURE.
             If HasToMakeFacture() Then
                 ' Fees are zeroed when GetIgnorerHonPolice is set. IIf evaluates both arguments
                 ' before choosing.
-                dicRet.Add("PKFacture", SaveFacture(EvrorenCInt(dicRet("PoliceNum"), 0), NomAssure, SalutAssure, CodeImpression, SoldeTotal, PrimeTermTotal, txtNonTax.Value, MontantTaxeTotal, EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, HonTotal)), NoFacture, CInt(G_Config.Codes.RenewDeplace), Notes))
+                dicRet.Add("PKFacture", SaveFacture(EvrorenCInt(dicRet("PoliceNum"), 0), NomAssure, SalutAssure, CodeImpression, SoldeTotal, PrimeTermTotal, txtNonTax.Value, MontantTaxeTotal, EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, HonTotal)), NoFacture, G_Config.Codes.RenewDeplace, Notes))
             Else
                 dicRet.Add("PKFacture", 0)
             End If
@@ -160,7 +160,7 @@ Partial Public Class ucPoliceAddEdit
             End If
 
             'INSERT OPERATION.
-            dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), CInt(G_Config.Codes.RenewDeplace), CInt(G_Config.CommisionTauxType.RenewPolice), NumOperation, NoFacture.ToString, False, ""), 0))
+            dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), G_Config.Codes.RenewDeplace, G_Config.CommisionTauxType.RenewPolice, NumOperation, NoFacture.ToString, False, ""), 0))
             If NumOperation = 0 Then
                 NumOperation = EvrorenCInt(dicRet("PkOperation"), 0)
             End If
@@ -209,15 +209,15 @@ Partial Public Class ucPoliceAddEdit
             'INSERT POLICE.
             dicRet.Add("PoliceNum", EvrorenCInt(SavePolice(Notes, PKAssure, CInt(G_Config.PoliceStatus.NewPolice), Groupe), 0))
 
-            Log(m_user.ID, CInt(e_LogAction.PoliceAjout), PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
+            Log(m_user.ID, LogNameSpace.cLogType.AddNewPolice, PKFicheClient, EvrorenCInt(dicRet("PoliceNum"), 0), New Dictionary(Of String, Object))
 
             'INSERT OPERATION.
             If m_Mode = e_Mode.Duplicata Then
                 ' The two calls differ only in the Boolean argument, which is True when the
                 ' control is in duplicate mode.
-                dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), CInt(G_Config.Codes.NewDuplicata), CInt(G_Config.CommisionTauxType.NewPolice), NumOperation, NoFacture.ToString, True, ""), 0))
+                dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), G_Config.Codes.NewDuplicata, G_Config.CommisionTauxType.NewPolice, NumOperation, NoFacture.ToString, True, ""), 0))
             Else
-                dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), CInt(G_Config.Codes.NewDuplicata), CInt(G_Config.CommisionTauxType.NewPolice), NumOperation, NoFacture.ToString, False, ""), 0))
+                dicRet.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(dicRet("PoliceNum"), 0), G_Config.Codes.NewDuplicata, G_Config.CommisionTauxType.NewPolice, NumOperation, NoFacture.ToString, False, ""), 0))
             End If
 
             ' Forcing Ajout makes the client profile upgrade below run even when the control was

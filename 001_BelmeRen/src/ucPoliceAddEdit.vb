@@ -64,17 +64,10 @@ Partial Public Class ucPoliceAddEdit
 
     Private m_CustomString As Dictionary(Of String, String)
     Private m_data As cEvrorenDataTable
-    Private m_FDMontants As List(Of Decimal)
     Public m_FDMontantTotal As Decimal
     Public m_FDMultiLigneMontantTotal As Decimal
-    Private m_FDPourcents As List(Of Decimal)
-    Private m_FDTaxes As List(Of Decimal)
-    Private m_FDTypes As List(Of Decimal)
     Public m_HonMontantTotal As Decimal
     Public m_HonMultiLigneMontantTotal As Decimal
-    Private m_HonMontants As List(Of Decimal)
-    Private m_HonPourcents As List(Of Decimal)
-    Private m_HonTaxes As List(Of Decimal)
     Private m_parent As System.Windows.Forms.Form
     Private m_CommissionMontant As List(Of Decimal)
     Private AssuFacturableColumn As String
@@ -97,7 +90,6 @@ Partial Public Class ucPoliceAddEdit
 
 #End Region
 
-    Private HisVELVOVOLite As Boolean
     Private PKEmetteur As Integer
     Private _Comment As String
 

@@ -31,5 +31,12 @@ Namespace My.Resources
         Friend ReadOnly Property Up As Global.System.Drawing.Bitmap = New Global.System.Drawing.Bitmap(16, 16)
         Friend ReadOnly Property Aide As Global.System.Drawing.Icon = Global.System.Drawing.Icon.FromHandle(New Global.System.Drawing.Bitmap(16, 16).GetHicon())
         Friend ReadOnly Property icon As Global.System.Drawing.Icon = Global.System.Drawing.Icon.FromHandle(New Global.System.Drawing.Bitmap(16, 16).GetHicon())
+        ''' <summary>Texts of the shared task queue (ucVirageStart.LoadTextValues).</summary>
+        Friend ReadOnly Property NavigHead As String = "Tâches à traiter"
+        Friend ReadOnly Property GiveBack As String = "Remettre"
+        Friend ReadOnly Property Delay As String = "Reporter"
+        Friend ReadOnly Property Nouveaux As String = "Nouveau client"
+        Friend ReadOnly Property Completer As String = "Compléter"
+        Friend ReadOnly Property LoadActivity As String = "Prendre une tâche"
     End Module
 End Namespace
