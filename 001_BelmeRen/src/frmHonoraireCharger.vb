@@ -399,7 +399,7 @@ Public Class frmHonoraireCharger
         ' paired box, so a ValueChange that reaches SetHonMontant for the same index does nothing
         ' and the percentage is not reset to 0. Without Force, nothing happens when the percentage
         ' equals the one already processed.
-        If m_ControlsData.Count > 0 AndAlso m_ControlsData(Data).HonCanChangeType And (m_ControlsData(Data).Pourcent <> m_ControlsData(Data).PourcentControl.Value Or Force) Then
+        If m_ControlsData.Count > 0 AndAlso m_ControlsData(Data).HonCanChangeType AndAlso (m_ControlsData(Data).Pourcent <> m_ControlsData(Data).PourcentControl.Value Or Force) Then
             m_ControlsData(Data).HonCanChangeType = False
             ' The amount follows the term premium. For example, a premium of 1200 at 5 % gives
             ' 1200 * (5 / 100) = 60.
@@ -419,7 +419,7 @@ Public Class frmHonoraireCharger
     Private Sub SetHonMontant(ByRef Data As Integer, Optional Force As Boolean = False)
         ' This uses the same guard as SetHonPourcent. It runs only when the box amount differs
         ' from the stored Montant, or when Force is set.
-        If m_ControlsData.Count > 0 AndAlso m_ControlsData(Data).HonCanChangeType And (m_ControlsData(Data).Montant <> m_ControlsData(Data).MontantControl.Value Or Force) Then
+        If m_ControlsData.Count > 0 AndAlso m_ControlsData(Data).HonCanChangeType AndAlso (m_ControlsData(Data).Montant <> m_ControlsData(Data).MontantControl.Value Or Force) Then
             m_ControlsData(Data).HonCanChangeType = False
             ' Entering an amount switches the fee to amount mode, so the percentage is cleared.
             ' Pourcent is copied afterwards so that a later non-zero percentage counts as a

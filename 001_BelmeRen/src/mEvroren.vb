@@ -200,6 +200,11 @@ Public Module mEvroren
 #End Region
 
 #Region "Dates and files"
+    ''' <summary>The same with the language code as text (FR, EN), as the date controls keep it.</summary>
+    Public Function FormatDateToString(ByVal Format As EvrorenDateFormat, ByVal Value As Date, ByVal Separator As String, ByVal LangCode As String) As String
+        Return FormatDateToString(Format, Value, Separator, If(LangCode = "EN", e_LangueCode.EN, e_LangueCode.FR))
+    End Function
+
     Public Function FormatDateToString(ByVal Format As EvrorenDateFormat, ByVal Value As Date, ByVal Separator As String, ByVal LangCode As e_LangueCode) As String
         Dim Culture As New Globalization.CultureInfo(If(LangCode = e_LangueCode.EN, "en-CA", "fr-CA"))
         Select Case Format
