@@ -147,10 +147,10 @@ Partial Public Class ucPoliceAddEdit
 
                     If m_Mode = e_Mode.Avenant Or m_Mode = e_Mode.Annulation Then
                         If m_TypeCommission = e_TypeCommission.Fixe Then
-                            Me.txtCommission.Value = Decimal.Parse(Me.m_data.Rows(0)("CommissionMontant").ToString)
+                            Me.txtCommission.Value = Decimal.Parse(Me.m_data(0)("CommissionMontant").ToString)
 
                         Else
-                            Me.txtCommission.Value = Decimal.Parse(Me.m_data.Rows(0)("CommissionPourcent").ToString)
+                            Me.txtCommission.Value = Decimal.Parse(Me.m_data(0)("CommissionPourcent").ToString)
 
                         End If
                         Dim statusPolice As Integer = Integer.Parse(Me.m_data(0)("FKStatusPolice").ToString)
@@ -215,7 +215,7 @@ Partial Public Class ucPoliceAddEdit
             If m_data Is Nothing Then
                 effectDate = ucddcDateDebut.Value.ToMysqlDateTimeString()
             Else
-                effectDate = m_data.Rows(0)("DateEffective").ToString
+                effectDate = m_data(0)("DateEffective").ToString
             End If
 
             sQuery = String.Format(sQuery, effectDate)

@@ -92,19 +92,19 @@ Partial Public Class ucPoliceAddEdit
                 newFields.Add("Solde", mEvroren.EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, m_HonMontantTotal)) + m_FDMontantTotal)
             Else
                 '08-02-2011 ajout de la preservation de ces champ lors du traitement 
-                newFields.Add("SoldeNonTax", CDbl(m_data.Rows(0).Item("SoldeNonTax")))
-                newFields.Add("SoldePrime", CDbl(m_data.Rows(0).Item("SoldePrime")))
-                newFields.Add("SoldeTax", CDbl(m_data.Rows(0).Item("SoldeTax")))
-                newFields.Add("Solde", CDbl(m_data.Rows(0).Item("Solde")) + Convert.ToDouble(mEvroren.EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, m_HonMontantTotal))) + Convert.ToDouble(m_FDMontantTotal))
+                newFields.Add("SoldeNonTax", CDbl(m_data(0).Item("SoldeNonTax")))
+                newFields.Add("SoldePrime", CDbl(m_data(0).Item("SoldePrime")))
+                newFields.Add("SoldeTax", CDbl(m_data(0).Item("SoldeTax")))
+                newFields.Add("Solde", CDbl(m_data(0).Item("Solde")) + Convert.ToDouble(mEvroren.EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, m_HonMontantTotal))) + Convert.ToDouble(m_FDMontantTotal))
             End If
         
         Else
             ' In every other mode each premium balance grows by this term's amount, for example
             ' SoldePrime 500 plus a 1200 term premium gives 1700. Solde takes the precomputed
             ' m_Solde.
-            newFields.Add("SoldeNonTax", CDbl(m_data.Rows(0).Item("SoldeNonTax")) + Convert.ToDouble(txtNonTax.Value))
-            newFields.Add("SoldePrime", CDbl(m_data.Rows(0).Item("SoldePrime")) + Convert.ToDouble(txtPrimeTerme.Value))
-            newFields.Add("SoldeTax", CDbl(m_data.Rows(0).Item("SoldeTax")) + Convert.ToDouble(m_Taxe))
+            newFields.Add("SoldeNonTax", CDbl(m_data(0).Item("SoldeNonTax")) + Convert.ToDouble(txtNonTax.Value))
+            newFields.Add("SoldePrime", CDbl(m_data(0).Item("SoldePrime")) + Convert.ToDouble(txtPrimeTerme.Value))
+            newFields.Add("SoldeTax", CDbl(m_data(0).Item("SoldeTax")) + Convert.ToDouble(m_Taxe))
             newFields.Add("Solde", m_Solde)
         End If
         ' Previous fee balance plus this invoice's fees unless ignored, for example 40 + 100 =
@@ -233,10 +233,10 @@ Partial Public Class ucPoliceAddEdit
         ' Agency mode rewrites the stored balances unchanged. Other modes leave the balance
         ' columns out, so the stored values stay.
         If mEvroren.EvrorenCInt(DirectCast(cbMode.SelectedItem, DataRowView)("PKMode"), 0) = mEvroren.g_PKAgence Then
-            newFields.Add("SoldeNonTax", mEvroren.EvrorenCDec(m_data.Rows(0).Item("SoldeNonTax")))
-            newFields.Add("SoldePrime", mEvroren.EvrorenCDec(m_data.Rows(0).Item("SoldePrime")))
-            newFields.Add("SoldeTax", mEvroren.EvrorenCDec(m_data.Rows(0).Item("SoldeTax")))
-            newFields.Add("Solde", mEvroren.EvrorenCDec(m_data.Rows(0).Item("Solde")))
+            newFields.Add("SoldeNonTax", mEvroren.EvrorenCDec(m_data(0).Item("SoldeNonTax")))
+            newFields.Add("SoldePrime", mEvroren.EvrorenCDec(m_data(0).Item("SoldePrime")))
+            newFields.Add("SoldeTax", mEvroren.EvrorenCDec(m_data(0).Item("SoldeTax")))
+            newFields.Add("Solde", mEvroren.EvrorenCDec(m_data(0).Item("Solde")))
         End If
 
         newFields.Add("Honoraire", m_HonMontantTotal)
@@ -289,7 +289,7 @@ Partial Public Class ucPoliceAddEdit
             newFields.Add("SoldeTax", mEvroren.EvrorenCDec(m_data(0)("SoldeTax")) + m_Taxe)
             newFields.Add("Solde", m_Solde)
         Else
-            newFields.Add("Solde", CDbl(m_data.Rows(0).Item("Solde")) + Convert.ToDouble(mEvroren.EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, m_HonMontants(0) + m_HonMontants(1)))) + Convert.ToDouble(m_FDMontantTotal))
+            newFields.Add("Solde", CDbl(m_data(0).Item("Solde")) + Convert.ToDouble(mEvroren.EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, m_HonMontants(0) + m_HonMontants(1)))) + Convert.ToDouble(m_FDMontantTotal))
         End If
 
         newFields.Add("Honoraire", m_HonMontantTotal)

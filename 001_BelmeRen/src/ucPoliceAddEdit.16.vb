@@ -15,12 +15,12 @@ Partial Public Class ucPoliceAddEdit
         If m_data IsNot Nothing Then
             'On doit vérifier avant d'enlever le control le mode de financement que l'utilisateur à choisi.
             If cbMode.SelectedValue.ToString() = "1" Then
-                vPkframcier = m_data.AsEnumerable().ElementAtOrDefault(0)("FKFinancier").ToString()
+                vPkframcier = m_data(0)("FKFinancier").ToString()
             Else
-                vPkframcier = m_data.AsEnumerable().ElementAtOrDefault(0)("PaymentMethod").ToString()
+                vPkframcier = m_data(0)("PaymentMethod").ToString()
             End If
 
-            vNoContractFra = m_data.AsEnumerable().ElementAtOrDefault(0)("NoContractFinancement").ToString()
+            vNoContractFra = m_data(0)("NoContractFinancement").ToString()
 
         End If
 
@@ -60,7 +60,7 @@ Partial Public Class ucPoliceAddEdit
         SetListFinancement()
 
         If vPkframcier <> "-2" Then
-            dlkcbFinancier.SelectedValue = vPkframcier
+            dlkcbFinancier.SelectedValue = vPkFiltre
         End If
 
         txtNoFinancement.Text = vNoContractFra
