@@ -55,6 +55,7 @@ Public Class ucMineTeamActivite
         curH = 0
         For Each dRow In dtDATA.Rows
             ucAct = New ucMyActivity
+            ucAct.SetUser = MyUser
             ucAct.LoadActivite(dRow("PkTache"))
             ucAct.Width = pnlActivite.Width - pnlActivite.AutoScrollMargin.Width
             ucAct.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right

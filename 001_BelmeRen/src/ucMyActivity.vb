@@ -5,8 +5,18 @@ Public Class ucMyActivity
         InitializeComponent()
         ' Ajoutez une initialisation quelconque après l'appel InitializeComponent().
     End Sub
+    Private m_User As cEmployee
+    Private m_PKTache As Integer
+
+    Public WriteOnly Property SetUser() As cEmployee
+        Set(ByVal value As cEmployee)
+            m_User = value
+        End Set
+    End Property
+
     Public Sub LoadActivite(ByVal FKTache As Integer)
 
+        m_PKTache = FKTache
         Dim tk As New TaskInterpreter(FKTache)
         tk.Dock = DockStyle.Fill
         Me.Controls.Add(tk)
@@ -18,6 +28,19 @@ Public Class ucMyActivity
     Public Event ActiviteSelected(ByRef sender As TaskInterpreter)
     Private Sub TaskInterpreter_GotFocus(ByRef sender As TaskInterpreter)
         RaiseEvent ActiviteSelected(sender)
+    End Sub
+
+    ''' <summary>
+    ''' Completes or postpones the task; like a completed ucLigneTache, the row then stays visible but disabled.
+    ''' </summary>
+    Private Sub btCompleter_Click(sender As Object, e As EventArgs) Handles btCompleter.Click
+        TacheModule.CompleteTache(m_PKTache, m_User.ID)
+        Me.Enabled = False
+    End Sub
+
+    Private Sub btRepousser_Click(sender As Object, e As EventArgs) Handles btRepousser.Click
+        TacheModule.RepousserTache(m_PKTache, m_User.ID)
+        Me.Enabled = False
     End Sub
 
 End Class

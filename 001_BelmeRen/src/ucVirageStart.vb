@@ -6,14 +6,14 @@
 Public Class ucVirageStart
     Inherits System.Windows.Forms.UserControl
 
-    Friend WithEvents lblHead As New EvrorenLabel
-    Friend WithEvents picActivity As New PictureBox
-    Friend WithEvents pnlTache As New Panel
-    Friend WithEvents btLoad As New EvrorenButton
-    Friend WithEvents btGiveBack As New EvrorenButton
-    Friend WithEvents btDelay As New EvrorenButton
-    Friend WithEvents btNouveau As New EvrorenButton
-    Friend WithEvents btCompleter As New EvrorenButton
+    Friend WithEvents lblHead As New EvrorenLabel With {.Name = "lblHead"}
+    Friend WithEvents picActivity As New PictureBox With {.Name = "picActivity"}
+    Friend WithEvents pnlTache As New Panel With {.Name = "pnlTache"}
+    Friend WithEvents btLoad As New EvrorenButton With {.Name = "btLoad"}
+    Friend WithEvents btGiveBack As New EvrorenButton With {.Name = "btGiveBack"}
+    Friend WithEvents btDelay As New EvrorenButton With {.Name = "btDelay"}
+    Friend WithEvents btNouveau As New EvrorenButton With {.Name = "btNouveau"}
+    Friend WithEvents btCompleter As New EvrorenButton With {.Name = "btCompleter"}
 
     Private m_User As cEmployee
     Private m_PKTache As Integer = 0
