@@ -1576,7 +1576,12 @@ fin:
 
     Private Declare Function SetProcessWorkingSetSize Lib "kernel32.dll" (ByVal hProcess As IntPtr, ByVal dwMinimumWorkingSetSize As Int32, ByVal dwMaximumWorkingSetSize As Int32) As Integer
     Public Function SaveMemory() As Integer
-        Return SetProcessWorkingSetSize(System.Diagnostics.Process.GetCurrentProcess.Handle, -1, -1)
+        Try
+            Return SetProcessWorkingSetSize(System.Diagnostics.Process.GetCurrentProcess.Handle, -1, -1)
+        Catch ex As EntryPointNotFoundException
+            ' Outside Windows (Mono) kernel32 has no working set to trim.
+            Return 0
+        End Try
     End Function
 
     Private Sub tssSaveFormPreference_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tssSaveFormPreference.Click
