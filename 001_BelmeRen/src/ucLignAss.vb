@@ -431,7 +431,7 @@ Public Class ucLignAss
         ' of 0 makes the operation its own first operation.
         SaveOperation(ficheClient, Cabinet, Sucusale, LeModule, Client, IDProducteur, PkPoliceCree, g_Config.Codes.NewQuote, 0, HisVELVOVOLite)
 
-        Log(m_PkUtilisateur, 41, ficheClient, PkPoliceCree, New Generic.Dictionary(Of String, Object))
+        Log(m_PkUtilisateur, LogNameSpace.cLogType.NewQuote, ficheClient, PkPoliceCree, New Generic.Dictionary(Of String, Object))
 
         Return PkPoliceCree
     End Function
