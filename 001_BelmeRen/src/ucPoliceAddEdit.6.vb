@@ -491,4 +491,12 @@ ORDER BY LstFKGenre DESC", PKEmetteur.ToString, cbGEnre.SelectedValue), False).R
         Return result
     End Function
 
+    ''' <summary>
+    ''' Reads back the status the save wrote, so m_data holds the policy as it now stands.
+    ''' </summary>
+    Private Sub UpdatePoliceStatus()
+        If m_data Is Nothing OrElse m_data.Rows.Count = 0 OrElse m_PoliceNum = 0 Then Exit Sub
+        m_data(0)("FKStatusPolice") = G_DBConnection.GetDataScalar("SELECT FKStatusPolice FROM Polices WHERE PoliceNum = " & m_PoliceNum.ToString & " AND FKFicheClient = " & m_RowFicheClient("PKFicheClient").ToString, m_data(0)("FKStatusPolice"))
+    End Sub
+
 End Class
