@@ -48,4 +48,68 @@ Public Class LibsTests
         Assert.Empty(Directory.GetFiles(Cie, "*.dat"))
         Assert.Equal(2, Directory.GetFiles(Path.Combine(Cie, "BACK"), "*.bak").Length)
     End Sub
+
+    Private Shared Function Habitation(ByVal Cbpur As String, ByVal EffDt As String, ByVal Pleine As String, ByVal Courante As String) As String
+        Return Record("1MHG161", 11, "IBM519ECMU01", 29, "BROKER1").Substring(0, 161) &
+               Record("2TRG240", 26, "HABL", 161, EffDt, 168, Cbpur) &
+               Record("5BIS240", 31, "I", 40, "Tremblay", 67, "Jean") & Record("9BIS240", 31, "123 rue Principale", 121, "Montreal", 151, "QC") &
+               Record("5BPI240", 31, "H-100", 66, "ECMU", 81, "C60101", 87, "C70101", 112, Pleine, 124, Courante, 139, "A", 142, "F") &
+               Record("3MTG240")
+    End Function
+
+    ''' <summary>An insurer (code ECMU, agency billing) with its download settings, a home genre and the client profile.</summary>
+    Private Shared Sub Assureur()
+        ' Columns the upgrade adds after 1.09 (Changement 1.10 and later) that the download code writes.
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("ALTER TABLE Polices ADD COLUMN DateFinTauxNouvelle DATETIME NULL, ADD COLUMN FKPromoteurPolice1 INT NULL, ADD COLUMN FKPromoteurPolice2 INT NULL;" &
+            "ALTER TABLE Operation ADD COLUMN FKStatusPolicePrevious INT NULL, ADD COLUMN Tax VARCHAR(50) NULL, ADD COLUMN HonPayedByCie TINYINT(1) DEFAULT 0, ADD COLUMN GLTransfered TINYINT(1) DEFAULT 0, " &
+            "ADD COLUMN ConcilErreur TINYINT(1) DEFAULT 0, ADD COLUMN Concilier TINYINT(1) DEFAULT 0, ADD COLUMN FKPromoteurPolice1 INT NULL, ADD COLUMN FKPromoteurPolice2 INT NULL;")
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO Cies (PKCie, Code, NomLongFR) VALUES (1, 'ECMU', 'Assureur');" &
+            "INSERT INTO CieDetails (PKCieDetail, FKCie, FKCabinet, FKSuccursale, FKMode, Active, TauxAuto, TauxHabit, TauxCom, Tax, EstTaxable, NomLongFR) VALUES (1, 1, 1, 1, 1, 1, 10, 15, 12, 'QC', 1, 'Assureur');" &
+            "INSERT INTO DownloadConfig (FKCieDetail, RIIRenvers, FKProdDefaut) VALUES (1, 0, 2);" &
+            "INSERT INTO Genres (PKGenre, FKCabinet, Classe, CodeCSIO, TauxTaxe, CustomOrder, Active) VALUES (1, 1, 'P', '', 9, 1, 1);" &
+            "INSERT INTO Profils (FKCabinet, DescFR, CustomOrder) VALUES (1, 'Client', 1);" &
+            "INSERT INTO OperRaisons (Code, SousCode, DescFR, DescEN) VALUES ('D', '-', 'Téléchargement', 'Download');")
+    End Sub
+
+    <Fact>
+    Public Sub L1_L3_MessageFromMailboxIsImportedAndApplied()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_libs_csio")
+        Assureur()
+        Dim Url = "http://127.0.0.1:18731/v1/MessageServices.aspx"
+        mEvroren.g_Settings("CSIOMessageServiceURL") = Url
+        Dim Entrepot = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName
+        Dim Journal = Path.Combine(Entrepot, "csio.log")
+        Dim Courtier As New cEmployee With {.ID = 2}
+        Using Boite As New CsioMailbox(Url)
+            Boite.AddAccount("ce0003b@broker.edi.csio.com", "cie")
+            Boite.AddAccount("BROKER1", "courtier")
+            For Each Texte In {Habitation("NBS", "C60101", "00000120000+", "00000120000+"), Habitation("PCH", "C60601", "00000130000+", "00000010000+")}
+                Dim Fichier = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".txt")
+                File.WriteAllText(Fichier, Texte)
+                Using Cie As New Libs.CSIOConnection("ce0003b@broker.edi.csio.com", "cie", Entrepot, Journal, Nothing, Nothing)
+                    Assert.True(Cie.Connect())
+                    Assert.True(Cie.SendTestEmail("BROKER1", New List(Of FileInfo) From {New FileInfo(Fichier)}))
+                End Using
+                Using Boreal As New Libs.CSIOConnection("BROKER1", "courtier", Entrepot, Journal, Nothing, Nothing)
+                    Assert.True(Boreal.Connect())
+                    Assert.Single(Boreal.GetListEmail(True))
+                    Assert.Empty(Boreal.GetListEmail(True))
+                End Using
+                Assert.True(Libs.DownloadImportFichier.ImporterDossier(Entrepot))
+                Assert.Equal(1, Libs.Download.ModuleDownload.TraiterDownloads(Courtier, True))
+            Next
+        End Using
+
+        Dim Db = mEvroren.G_DBConnection
+        Assert.Equal(2, CInt(Db.GetDataScalar("SELECT COUNT(*) FROM Downloads WHERE Statut=2")))
+        Assert.Equal("Tremblay", Db.GetDataScalar("SELECT C.Nom FROM FicheClient F JOIN Clients C ON C.PKClient = F.FKClient"))
+        Dim Pol = Db.GetDataTable("SELECT * FROM Polices")
+        Assert.Equal(1, Pol.Rows.Count)
+        Assert.Equal("H-100", Pol(0)("NoPolice"))
+        Assert.Equal(1300D, CDec(Pol(0)("Montant")))
+        Assert.Equal(2, CInt(Db.GetDataScalar("SELECT COUNT(*) FROM HabiProp WHERE NoPolice=" & Pol(0)("PoliceNum"))))
+        Dim Oper = Db.GetDataTable("SELECT Code, MontantBrut FROM Operation WHERE MontantBrut<>0 ORDER BY PkOperation")
+        Assert.Equal({"N", "A"}, Oper.Rows.Cast(Of DataRow).Select(Function(r) r("Code").ToString))
+        Assert.Equal({1200D, 100D}, Oper.Rows.Cast(Of DataRow).Select(Function(r) CDec(r("MontantBrut"))))
+    End Sub
 End Class

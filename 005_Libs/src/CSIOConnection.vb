@@ -19,7 +19,7 @@ Public Class CSIOConnection
   Private m_Progress As ProgressBar
   Private m_txtLog As TextBox
 
-  Private _MessageWebServiceURL As String = "https://web.csionet.com/v1/MessageServices.aspx"
+  Private _MessageWebServiceURL As String = If(mEvroren.g_Settings.ContainsKey("CSIOMessageServiceURL"), mEvroren.g_Settings("CSIOMessageServiceURL"), "https://web.csionet.com/v1/MessageServices.aspx")
   Private m_LogFles As String
 
 #Region "Constructor"
@@ -289,8 +289,8 @@ Public Class CSIOConnection
 
     ' Any SUCCESS counts as deleted, whatever MessageGUID the reply carries.
     If doc.GetElementsByTagName("Status").Count > 0 AndAlso doc.GetElementsByTagName("Status").Item(0).InnerText.ToString.ToUpper = "SUCCESS" Then
-      If doc.GetElementsByTagName("MessageGUID").Count > 0 AndAlso doc.GetElementsByTagName("MessageGUID").Item(0).Value <> String.Empty Then
-        Addlog("Delete Email " & msgID & ": " & doc.GetElementsByTagName("Status").Item(0).InnerText.ToString() & " (" & doc.GetElementsByTagName("MessageGUID").Item(0).Value & ")")
+      If doc.GetElementsByTagName("MessageGUID").Count > 0 AndAlso doc.GetElementsByTagName("MessageGUID").Item(0).InnerText <> String.Empty Then
+        Addlog("Delete Email " & msgID & ": " & doc.GetElementsByTagName("Status").Item(0).InnerText.ToString() & " (" & doc.GetElementsByTagName("MessageGUID").Item(0).InnerText & ")")
       Else
         Addlog("Delete Email " & msgID & ": " & doc.GetElementsByTagName("Status").Item(0).InnerText.ToString() & " (sans msgID)")
       End If
@@ -426,6 +426,7 @@ Public Class CSIOConnection
 
       Dim responseReader As New StreamReader(response.GetResponseStream())
       Dim sReponse As String = responseReader.ReadToEnd()
+      response.Close()
       oMachineItem = Xml.Linq.XElement.Parse(sReponse)
 
       ServicePointManager.SecurityProtocol = tmpSecurityProtocol
