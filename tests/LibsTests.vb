@@ -112,4 +112,41 @@ Public Class LibsTests
         Assert.Equal({"N", "A"}, Oper.Rows.Cast(Of DataRow).Select(Function(r) r("Code").ToString))
         Assert.Equal({1200D, 100D}, Oper.Rows.Cast(Of DataRow).Select(Function(r) CDec(r("MontantBrut"))))
     End Sub
+
+    ''' <summary>The accounting tables the GL test needs, as Changement_1_10.7 (and 1.10.16, 1.12) create them.</summary>
+    Private Shared Function Comptabilite(ByVal Name As String) As Libs.cConnectDatabaseForComptabilite
+        mEvroren.G_DBConnection = SchemaDb.Create(Name)
+        Dim Cn As New Libs.cConnectDatabaseForComptabilite(TestDb.Host, TestDb.User, TestDb.Password, Name)
+        Cn.ExecuteNonQueryDistant("CREATE TABLE GLCode (PKGLCode INT NOT NULL AUTO_INCREMENT PRIMARY KEY, FKGLGestion INT, Code INT, Name VARCHAR(45), IsDebit TINYINT(1) NOT NULL DEFAULT 0, IsBankAccount TINYINT(1) NOT NULL DEFAULT 0, DeepLevel INT DEFAULT 0, DeepPrequel VARCHAR(1000) DEFAULT '', FKTypeCode INT NOT NULL DEFAULT 1, Active TINYINT(1) NOT NULL DEFAULT 1);" &
+            "CREATE TABLE GLCodeGroupTotal (FKCode INT NOT NULL DEFAULT 0, FKCodeTotal INT NOT NULL DEFAULT 0, PRIMARY KEY (FKCode, FKCodeTotal));" &
+            "CREATE TABLE GLOperation (PKGLOperation INT NOT NULL AUTO_INCREMENT PRIMARY KEY, FKGLTransaction INT NOT NULL DEFAULT 0, FKCodeSource INT DEFAULT 0, FKCodeDestination INT DEFAULT 0, FKGLConfigurationPayeTypeCompte INT NULL, FKEmployerFait INT NOT NULL, HisContreEcriture TINYINT(1) DEFAULT 0, FKPourEntity INT NOT NULL, " &
+            "FKPourEntityType ENUM('Fournisseur','Employer','Client'), PourEntityName VARCHAR(150), FKGLPaiementMethod INT DEFAULT 1, Amount DECIMAL(12,2) DEFAULT 0, Tps TINYINT(1) NOT NULL DEFAULT 0, Tvq TINYINT(1) NOT NULL DEFAULT 0, TauxTaxeUsed DECIMAL(7,5) DEFAULT 0, Description TEXT, " &
+            "DateOperation DATETIME NOT NULL DEFAULT '1901-01-01', DateEffective DATETIME NOT NULL, DatePeriode DATETIME NOT NULL DEFAULT '1901-01-01', NoReference VARCHAR(45), EntreeJournal VARCHAR(12), NoCheque INT, RenverseBy INT, FKGLInvoicePay INT);" &
+            "CREATE TABLE GLTransaction (PKGLTransaction INT NOT NULL AUTO_INCREMENT PRIMARY KEY, Source VARCHAR(50), Remarque VARCHAR(200), FKGLGestion INT, FKGLInvoice INT, FKGLTransactionRenverseBy INT, FKGLTransactionAncestor INT NOT NULL, FKGLTransactionType INT NOT NULL, Montant DECIMAL(12,2) DEFAULT 0, TPS DECIMAL(12,2) DEFAULT 0, TVQ DECIMAL(12,2) DEFAULT 0);")
+        Return Cn
+    End Function
+
+    <Fact>
+    Public Sub L9_EntrySavedReversedAndInBalanceSheet()
+        Dim Cn = Comptabilite("t_libs_gl")
+        Cn.ExecuteNonQueryDistant("INSERT INTO GLCode (PKGLCode, Code, Name, FKTypeCode) VALUES (1, 1010, 'Banque', 4), (2, 2010, 'Fournisseurs', 4);" &
+                                  "INSERT INTO GLCodeGroupTotal VALUES (1, 1), (2, 2);")
+        Dim User As New cEmployee With {.ID = 2}
+        Dim Achat As New Libs.GLTransaction With {.Source = "Test", .Remarque = "Achat", .FKGLTransactionType = 1, .Montant = 500}
+        Cn.Insert(Achat)
+        Dim Entree As New Libs.GLOperation(Achat.PKGLTransaction.Value, User.ID) With {.FKCodeSource = 2, .FKCodeDestination = 1, .Amount = 500, .Description = "Papeterie", .DateEffective = Today}
+        Dim Id = Cn.Save(Entree)
+        Dim TotalActif = Function() Libs.GLBilan.Generate(Today.AddDays(-1), Today.AddDays(2), User.ID, 1, Cn).Select("Name = 'Total actif'")(0)("Total")
+        Assert.Equal(500D, CDec(TotalActif()))
+        Assert.Equal(Achat.PKGLTransaction, CInt(Cn.GetDataScalar("SELECT FKGLTransactionAncestor FROM GLTransaction")))
+
+        Dim Renv As New Libs.GLTransaction With {.Source = "Test", .Remarque = "Renversement", .FKGLTransactionType = 1}
+        Cn.Insert(Renv)
+        Dim Contre = Libs.GLOperation.Reverse(Id, Renv.PKGLTransaction.Value, Cn, User)
+        Assert.Equal(-500D, CDec(Cn.GetDataScalar("SELECT Amount FROM GLOperation WHERE PKGLOperation=" & Contre)))
+        Assert.Equal(Contre, CInt(Cn.GetDataScalar("SELECT RenverseBy FROM GLOperation WHERE PKGLOperation=" & Id)))
+        Assert.Equal(0D, CDec(TotalActif()))
+        ' An entry already reversed is not reversed again.
+        Assert.Null(Libs.GLOperation.Reverse(Id, Renv.PKGLTransaction.Value, Cn, User))
+    End Sub
 End Class

@@ -316,7 +316,9 @@ Public Class GLBilan
 		Dim item As New cEvrorenDataTable
 
 		For Each table In ds.Tables
-			item.Add(table)
+			' MariaDB types CAST(0 AS SIGNED) as INT where MySQL gives BIGINT, so later tables' rows are imported
+			' into the first table's columns rather than merged.
+			If CType(item, DataTable).Columns.Count = 0 Then item.Add(table) Else For Each r As DataRow In table.Rows : CType(item, DataTable).ImportRow(r) : Next
 		Next
 
 		' These display columns are added after the tables are merged, so every row has them.

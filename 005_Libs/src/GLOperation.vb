@@ -266,8 +266,8 @@ Public Class GLOperation
     ''' </summary>
     Public Sub New(ByVal fKGLTransaction As Integer, ByVal fKEmployerFait As Integer)
 
-        FKGLTransaction = fKGLTransaction
-        FKEmployerFait = fKEmployerFait
+        Me.FKGLTransaction = fKGLTransaction
+        Me.FKEmployerFait = fKEmployerFait
 
     End Sub
 
@@ -347,13 +347,13 @@ Public Class GLOperation
     ''' <summary>
     ''' Inserts a counter-entry into transactionID, made by user, then writes the new entry's
     ''' key into RenverseBy of the original row. It returns the new key, or Nothing without
-    ''' writing anything when the original's RenverseBy is Nothing. The insert and the update
+    ''' writing anything when the original is already reversed (RenverseBy set). The insert and the update
     ''' are separate calls, so a failing update leaves the counter-entry saved without the link
     ''' back to it.
     ''' </summary>
     Public Shared Function Reverse(ByVal operation As GLOperation, ByVal transactionID As Integer, ByRef connexion As cConnectDatabaseForComptabilite, ByRef user As cEmployee) As Nullable(Of Integer)
 
-        If operation.RenverseBy Is Nothing Then Return Nothing
+        If operation.RenverseBy.GetValueOrDefault(0) <> 0 Then Return Nothing
         Dim oper As New GLOperation(transactionID, user.ID)
         If operation.FKPourEntity <> 0 Then
             oper.FKPourEntity = operation.FKPourEntity
@@ -417,7 +417,7 @@ Public Class GLOperation
         If (dt.Rows.Count > 0) Then
 
             Return New GLOperation(Integer.Parse(dt.Rows(0)("FKGLTransaction").ToString), Integer.Parse(dt.Rows(0)("FKEmployerFait").ToString)) With {
-                .FKGLTransaction = Integer.Parse(dt.Rows(0)(_PrimaryKey).ToString),
+                ._ID = Integer.Parse(dt.Rows(0)(_PrimaryKey).ToString),
                 .FKCodeSource = If(IsDBNull(dt.Rows(0)("FKCodeSource")), 0, Integer.Parse(dt.Rows(0)("FKCodeSource").ToString)),
                 .FKCodeDestination = If(IsDBNull(dt.Rows(0)("FKCodeDestination")), 0, Integer.Parse(dt.Rows(0)("FKCodeDestination").ToString)),
                 .FKPourEntity = Integer.Parse(dt.Rows(0)("FKPourEntity").ToString),
