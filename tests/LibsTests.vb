@@ -68,7 +68,8 @@ Public Class LibsTests
             "INSERT INTO DownloadConfig (FKCieDetail, RIIRenvers, FKProdDefaut) VALUES (1, 0, 2);" &
             "INSERT INTO Genres (PKGenre, FKCabinet, Classe, CodeCSIO, TauxTaxe, CustomOrder, Active) VALUES (1, 1, 'P', '', 9, 1, 1);" &
             "INSERT INTO Profils (FKCabinet, DescFR, CustomOrder) VALUES (1, 'Client', 1);" &
-            "INSERT INTO OperRaisons (Code, SousCode, DescFR, DescEN) VALUES ('D', '-', 'Téléchargement', 'Download');")
+            "INSERT INTO OperRaisons (Code, SousCode, DescFR, DescEN) VALUES ('D', '-', 'Téléchargement', 'Download');" &
+            "INSERT INTO LstCodeSousCodes (Code, SousCode) VALUES ('D', '-'), ('N', 'N'), ('A', '-'), ('X', '-');")
     End Sub
 
     <Fact>
@@ -148,5 +149,46 @@ Public Class LibsTests
         Assert.Equal(0D, CDec(TotalActif()))
         ' An entry already reversed is not reversed again.
         Assert.Null(Libs.GLOperation.Reverse(Id, Renv.PKGLTransaction.Value, Cn, User))
+    End Sub
+
+    ''' <summary>A home policy H-100 (premium 1200, tax 9 %) of client file 1, applied from a download; the invoice columns and table the upgrade adds (1.13, 1.15).</summary>
+    Private Shared Function PoliceTelechargee(ByVal Name As String) As cEmployee
+        mEvroren.G_DBConnection = SchemaDb.Create(Name)
+        Assureur()
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO LstMode (PKMode, CodeFR) VALUES (1, 'Agence'), (2, 'Direct');" &
+            "ALTER TABLE Succursales ADD COLUMN FactureCliAssu ENUM('Client','Assurer') DEFAULT 'Client', ADD COLUMN MemoFR TEXT, ADD COLUMN MemoEN TEXT;" &
+            "ALTER TABLE Clients ADD COLUMN ShowRemarqueInFacture TINYINT(1) DEFAULT 0;" &
+            "ALTER TABLE Factures ADD COLUMN ClientNom VARCHAR(100), ADD COLUMN ClientRue VARCHAR(100), ADD COLUMN ClientVille VARCHAR(100), ADD COLUMN ClientProvince VARCHAR(100), ADD COLUMN ClientCodePostal VARCHAR(100), " &
+            "ADD COLUMN AssurerNom VARCHAR(100), ADD COLUMN AssurerRue VARCHAR(100), ADD COLUMN AssurerVille VARCHAR(100), ADD COLUMN AssurerProvince VARCHAR(100), ADD COLUMN AssurerCodePostal VARCHAR(100), " &
+            "ADD COLUMN ClientRemarque TEXT, ADD COLUMN RemarqueFact TEXT, ADD COLUMN AssurerRemarque TEXT;" &
+            "ALTER TABLE Recu ADD COLUMN DateDemande DATETIME NULL;" &
+            "CREATE TABLE OperFactureMontantParJour (PKOperFactureMontantParJour INT NOT NULL AUTO_INCREMENT PRIMARY KEY, FKOperation INT, FKFicheClient INT, FKPolice INT, FKEmployerProd INT, MontantJournalier DECIMAL(13,6), MontantFD DECIMAL(12,2), DateEff DATE, DateEcheance DATE, DatePeriode DATE);")
+        Dim Fichier = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"), "ECMU")).FullName
+        File.WriteAllText(Path.Combine(Fichier, "a.dat"), Habitation("NBS", "C60101", "00000120000+", "00000120000+"))
+        Libs.DownloadImportFichier.ImporterDossier(Path.GetDirectoryName(Fichier))
+        Dim User As New cEmployee With {.ID = 2}
+        Assert.Equal(1, Libs.Download.ModuleDownload.TraiterDownloads(User, True))
+        Return User
+    End Function
+
+    <Fact>
+    Public Sub L10_CancellationInvoiceAndReceipt()
+        Dim User = PoliceTelechargee("t_libs_pol")
+        Dim Db = mEvroren.G_DBConnection
+        Dim NumOper = Libs.Police.AnnulationEnPlein("X", "Annulation", 1, 1, #2026-01-01#, #2027-01-01#, User, New List(Of Integer))
+
+        Dim Annul = Db.GetDataTable("SELECT MontantBrut, MontantTaxe, NoFacture FROM Operation WHERE PkOperation=" & NumOper).Rows(0)
+        Assert.Equal(-1200D, CDec(Annul("MontantBrut")))
+        Assert.Equal(-108D, CDec(Annul("MontantTaxe")))
+        Dim Pol = Db.GetDataTable("SELECT FKStatusPolice, Solde FROM Polices").Rows(0)
+        Assert.Equal(2, CInt(Pol("FKStatusPolice")))
+        Assert.Equal(0D, CDec(Pol("Solde")))
+        Dim Facture = Db.GetDataTable("SELECT NoFacture FROM Factures").Rows(0)
+        Assert.Equal(Annul("NoFacture").ToString, Facture("NoFacture").ToString)
+
+        Libs.Recu.GenerateRecu(NumOper, User, "123", 50D, Path.GetTempPath(), "recu", ".docx")
+        Dim Recu = Db.GetDataTable("SELECT FKNumOperation, Montant FROM Recu").Rows(0)
+        Assert.Equal(NumOper, CInt(Recu("FKNumOperation")))
+        Assert.Equal(50D, CDec(Recu("Montant")))
     End Sub
 End Class
