@@ -191,4 +191,14 @@ Public Class LibsTests
         Assert.Equal(NumOper, CInt(Recu("FKNumOperation")))
         Assert.Equal(50D, CDec(Recu("Montant")))
     End Sub
+
+    <Fact>
+    Public Sub L5_HomeUploadFromPolicyParsesBack()
+        PoliceTelechargee("t_libs_up")
+        Dim Texte = Libs.ModuleUpload.GenererUploadHabi(1, 1, 0, Libs.TypeTransaction.C, True)
+        Dim Relu As New Libs.cDownload(Texte)
+        Assert.Equal("H-100", Relu.Get_5BPI.POLNO.Value.Trim)
+        Assert.Equal("P", Relu.Get_2TRG.LOBRC.ValueAPC)
+        Assert.Equal(#2026-01-01#, Relu.Get_2TRG.EFFDT.Value)
+    End Sub
 End Class
