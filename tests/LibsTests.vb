@@ -201,4 +201,27 @@ Public Class LibsTests
         Assert.Equal("P", Relu.Get_2TRG.LOBRC.ValueAPC)
         Assert.Equal(#2026-01-01#, Relu.Get_2TRG.EFFDT.Value)
     End Sub
+
+    <Fact>
+    Public Sub L4_DownloadsSentBySmtpThroughVpn()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_libs_envoi")
+        Dim Db = mEvroren.G_DBConnection
+        Db.ExecuteNonQueryDistant("INSERT INTO Downloads (Contenue, NoPolice, Statut, EnvoyerStatus, EnvoyerNbrFois) VALUES ('CSIO-1', 'P-1', 2, 'A_Envoyer', 0);")
+        Dim Vpn = Path.GetFullPath(Path.Combine(SchemaDb.SchemaFile, "..", "..", "..", "stubs", "vpnclient.sh"))
+        Dim Journal = Path.GetTempFileName()
+        Environment.SetEnvironmentVariable("VPN_LOG", Journal)
+        Dim AEnvoyer = Db.GetDataTable("SELECT D.*, 'S1' AS Acronyme, 'Download' AS InfoEnvoie, 1 AS VPNNeedConnect, '" & Vpn & "' AS VPNExe, '127.0.0.1' AS VPNip, 'u' AS VPNUsername, 'p' AS VPNPassword, " &
+                                       "'bureau@example.invalid' AS EmailDe, 'assureur@example.invalid' AS EmailA, '127.0.0.1' AS MailServerIP, '18725' AS MailServerPort FROM Downloads D")
+        Using Serveur As New SmtpSink(18725)
+            Libs.DownloadEnvoieTraite.EnvoieDownloads(New cEmployee With {.ID = 2}, AEnvoyer)
+            Dim Recu = Assert.Single(Serveur.Messages)
+            Assert.Equal({"assureur@example.invalid"}, Recu.To)
+            Assert.Contains("Redirection de download", Recu.Data)
+        End Using
+        Dim Ligne = Db.GetDataTable("SELECT EnvoyerStatus, EnvoyerNbrFois, EnvoyePar FROM Downloads").Rows(0)
+        Assert.Equal("Envoye", Ligne("EnvoyerStatus"))
+        Assert.Equal("1", Ligne("EnvoyerNbrFois").ToString)
+        Assert.Equal("2", Ligne("EnvoyePar").ToString)
+        Assert.Equal({"-url 127.0.0.1 -r Users -u u -p p", "-url 127.0.0.1 -signout"}, File.ReadAllLines(Journal).Select(Function(l) l.Trim))
+    End Sub
 End Class
