@@ -224,4 +224,20 @@ Public Class LibsTests
         Assert.Equal("2", Ligne("EnvoyePar").ToString)
         Assert.Equal({"-url 127.0.0.1 -r Users -u u -p p", "-url 127.0.0.1 -signout"}, File.ReadAllLines(Journal).Select(Function(l) l.Trim))
     End Sub
+
+    <Fact>
+    Public Sub L6_QuoteSentToCompuQuoteAndReturnApplied()
+        Dim User = PoliceTelechargee("t_libs_cq")
+        mEvroren.g_Settings("CQIntegration") = Path.GetFullPath(Path.Combine(SchemaDb.SchemaFile, "..", "..", "..", "stubs", "compuquote", "INTCALL.EXE"))
+        mEvroren.g_Settings("CQIntegrationEnt") = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName
+        Environment.SetEnvironmentVariable("CQ_COMPAGNIE", "ECMU")
+        Environment.SetEnvironmentVariable("CQ_PRIME", "950.00")
+        Dim Envoi = Libs.CompuQuote.TransfertTo(1, 1, 0, "H", Libs.TypePoliceCQ.Habit)
+        Assert.StartsWith("C1P1_Habi", Path.GetFileName(Envoi.Replace("\", "/")))
+        Dim Retour = Path.Combine(Path.GetDirectoryName(Envoi.Replace("\", "/")), "Retour_" & Path.GetFileName(Envoi.Replace("\", "/")))
+        Assert.True(Libs.CompuQuote.GereRetour(Retour, 1, User, 1, Drawing.Color.White, e_Classes.Habitation))
+        Dim Db = mEvroren.G_DBConnection
+        Assert.Equal("Cotation", Db.GetDataScalar("SELECT NoPolice FROM Downloads WHERE Statut=6"))
+        Assert.Equal(950D, CDec(Db.GetDataScalar("SELECT TotPrm FROM HabiProp WHERE FKFicheClient=1 AND NoPolice=1 AND DlSequence=1")))
+    End Sub
 End Class
