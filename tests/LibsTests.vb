@@ -240,4 +240,24 @@ Public Class LibsTests
         Assert.Equal("Cotation", Db.GetDataScalar("SELECT NoPolice FROM Downloads WHERE Statut=6"))
         Assert.Equal(950D, CDec(Db.GetDataScalar("SELECT TotPrm FROM HabiProp WHERE FKFicheClient=1 AND NoPolice=1 AND DlSequence=1")))
     End Sub
+
+    <Fact>
+    Public Sub L7_BrovadaDocumentsFiledFromManifest()
+        PoliceTelechargee("t_libs_bro")
+        Dim Db = mEvroren.G_DBConnection
+        Db.ExecuteNonQueryDistant("INSERT INTO Classes (PKClasse, Classe) VALUES (3, 'P');")
+        mEvroren.g_FolderIntermediaireLocalApp = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName & "/"
+        Dim Programme = Path.GetFullPath(Path.Combine(SchemaDb.SchemaFile, "..", "..", "..", "stubs", "brovada", "AppStart.exe"))
+        Microsoft.Win32.Registry.SetValue("HKEY_CURRENT_USER\Software\VB and VBA Program Settings\Deltek\TOOLS", "PATH_NEXISYS", Programme)
+
+        Dim Params = Libs.Brovada.Prepare(1, 1, "TEST", Db)
+        Assert.Contains("-POLICYNUM=H-100 -CARRIER=ECMU", Params(1))
+        Process.Start(New ProcessStartInfo(Programme, Params(1)) With {.UseShellExecute = False}).WaitForExit()
+        Dim Manifeste = mEvroren.g_FolderIntermediaireLocalApp & "Nexisys\F1P1ETEST.MFST"
+        Call New Libs.Brovada().ReadMSFTFile(Manifeste, Db)
+
+        Dim Fichier = Db.GetDataTable("SELECT FileName, FKFicheClient, FKPolice FROM FilesSansPapier").Rows(0)
+        Assert.Equal("1", Fichier("FKPolice").ToString)
+        Assert.Equal(0, CInt(Db.GetDataScalar("SELECT COUNT(*) FROM FileToUpload")))
+    End Sub
 End Class

@@ -176,6 +176,7 @@ Public Class Brovada
                 p("Note") = "Cant upload file whit 0K size"
             Else
                 p("Status") = "Uploaded"
+                mDeltek.G_DBConnection.ExecuteNonQueryDistant("UPDATE FileToUpload SET Status = 'Uploaded' WHERE PKFileToUpload = " & p("PKFileToUpload").ToString())
 
                 mDeltek.G_DBConnection.ExecuteNonQueryDistant("UPDATE " & p("TableDestinataire").ToString() & " SET FilesDate = NOW() WHERE PKFile = " & result)
 

@@ -158,7 +158,7 @@ LIMIT 1;", ld_6HRU.HACFC.Value)
         Dim ld_2TRG As cDownload.ld_2TRG
         Dim ld_2TCG As cDownload.ld_2TCG
 
-        Dim dt2 As DataTable = G_DBConnection.GetDataTable("SELECT DateMAJ, DateEff, DateEch, AssNom, Rue, App, Ville, Province, CPostal, TelR, TelT, FAX, Polid," _
+        Dim dt2 As DataTable = G_DBConnection.GetDataTable("SELECT DateMAJ, DateEff, DateEch, AssNom, Rue, App, Ville, Province, CPostal, TelR, TelT, FAX, Reel, Polid," _
                                                                & " FKCieDetail, FA, FD, le, FKLangue, FKCieDetail, Naissance1, OldDteEch, OldAssCie, oldPolid, OldDteEch,CodeProfess1" _
                                                                & " FROM HabiProp" _
                                                                & " WHERE FKFicheClient=" & noFicheClient & " AND NoPolice=" & noPolice & " AND DlSequence=" & noSeq & ";", False)
