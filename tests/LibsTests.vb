@@ -49,11 +49,11 @@ Public Class LibsTests
         Assert.Equal(2, Directory.GetFiles(Path.Combine(Cie, "BACK"), "*.bak").Length)
     End Sub
 
-    Private Shared Function Habitation(ByVal Cbpur As String, ByVal EffDt As String, ByVal Pleine As String, ByVal Courante As String) As String
+    Private Shared Function Habitation(ByVal Cbpur As String, ByVal EffDt As String, ByVal Pleine As String, ByVal Courante As String, Optional ByVal Police As String = "H-100", Optional ByVal Cie As String = "ECMU") As String
         Return Record("1MHG161", 11, "IBM519ECMU01", 29, "BROKER1").Substring(0, 161) &
                Record("2TRG240", 26, "HABL", 161, EffDt, 168, Cbpur) &
                Record("5BIS240", 31, "I", 40, "Tremblay", 67, "Jean") & Record("9BIS240", 31, "123 rue Principale", 121, "Montreal", 151, "QC") &
-               Record("5BPI240", 31, "H-100", 66, "ECMU", 81, "C60101", 87, "C70101", 112, Pleine, 124, Courante, 139, "A", 142, "F") &
+               Record("5BPI240", 31, Police, 66, Cie, 81, "C60101", 87, "C70101", 112, Pleine, 124, Courante, 139, "A", 142, "F") &
                Record("3MTG240")
     End Function
 
@@ -259,5 +259,59 @@ Public Class LibsTests
         Dim Fichier = Db.GetDataTable("SELECT FileName, FKFicheClient, FKPolice FROM FilesSansPapier").Rows(0)
         Assert.Equal("1", Fichier("FKPolice").ToString)
         Assert.Equal(0, CInt(Db.GetDataScalar("SELECT COUNT(*) FROM FileToUpload")))
+    End Sub
+
+    <Fact>
+    Public Sub Parsing_RecordTypesFieldFormatsAndBadLines()
+        ' Records on their own lines, an unknown record type skipped over, both year forms, signed amounts.
+        Dim t As New Libs.cDownload(Record("1MHG161", 11, "IBM905TEST01").Substring(0, 161) & vbCrLf &
+                                    Record("2TRG240", 26, "AUTO", 161, "980315", 168, "XLN") & vbLf & Record("9ZZZ240") &
+                                    Record("5BPI240", 31, "P-9", 81, "C60101", 112, "00000001234-", 124, "00000120000+") & Record("3MTG240"))
+        Assert.Equal("A", t.Get_2TRG.LOBRC.ValueAPC)
+        Assert.Equal(#3/15/1998#, t.Get_2TRG.EFFDT.Value)
+        Assert.Equal(#1/1/2026#, t.Get_5BPI.EFFDT.Value)
+        Assert.Equal(-12.34, t.Get_5BPI.FPREM.Value, 2)
+        Assert.Equal(1200.0, t.Get_5BPI.CPREM.Value, 2)
+        Assert.Equal("P-9", t.Get_5BPI.POLNO.Value.Trim)
+        ' A record length that is not a number stops the parse.
+        Assert.ThrowsAny(Of Exception)(Function() New Libs.cDownload(Record("1MHG161").Substring(0, 161) & "2TRGxyz" & New String(" "c, 233)))
+    End Sub
+
+    <Fact>
+    Public Sub L3_DownloadsNotAppliedOrBilledTwice()
+        Dim User = PoliceTelechargee("t_libs_regles")
+        Dim Db = mEvroren.G_DBConnection
+        ' The same new business again, a policy of an unknown insurer, and agency billing refused by the insurer's settings.
+        Dim Dossier = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"), "ECMU")).FullName
+        File.WriteAllText(Path.Combine(Dossier, "a.dat"), Habitation("NBS", "C60101", "00000120000+", "00000120000+"))
+        File.WriteAllText(Path.Combine(Dossier, "b.dat"), Habitation("NBS", "C60101", "00000120000+", "00000120000+", "H-200", "AVIV"))
+        Libs.DownloadImportFichier.ImporterDossier(Path.GetDirectoryName(Dossier))
+        Assert.Equal(1, Libs.Download.ModuleDownload.TraiterDownloads(User, True))
+        Dim Rows = Db.GetDataTable("SELECT NoPolice, Statut, Avertissement FROM Downloads WHERE PKDownload > 1 ORDER BY NoPolice").Rows
+        Assert.Equal(2, CInt(Rows(0)("Statut")))
+        Assert.Contains("Transaction déjà facturée", Rows(0)("Avertissement").ToString)
+        Assert.Equal(4, CInt(Rows(1)("Statut")))
+        Assert.Contains("Assureur non configuré: AVIV", Rows(1)("Avertissement").ToString)
+        Assert.Equal(1, CInt(Db.GetDataScalar("SELECT COUNT(*) FROM Operation WHERE Code='N'")))
+
+        Db.ExecuteNonQueryDistant("UPDATE DownloadConfig SET FactureAgence = 0;")
+        File.WriteAllText(Path.Combine(Dossier, "c.dat"), Habitation("NBS", "C60101", "00000120000+", "00000120000+", "H-300"))
+        Libs.DownloadImportFichier.ImporterDossier(Path.GetDirectoryName(Dossier))
+        Assert.Equal(0, Libs.Download.ModuleDownload.TraiterDownloads(User, True))
+        Assert.Contains("Facturation Agence non autorisée", Db.GetDataScalar("SELECT Avertissement FROM Downloads WHERE NoPolice='H-300' AND Statut=4").ToString)
+    End Sub
+
+    <Fact>
+    Public Sub L9_AccountingErrorPaths()
+        Dim Cn = Comptabilite("t_libs_glerr")
+        Dim User As New cEmployee With {.ID = 2}
+        ' An entry needs its transaction and its employee; an entity without a key cannot be updated.
+        Assert.Throws(Of InvalidOperationException)(Function() Cn.Save(New Libs.GLOperation(0, User.ID) With {.Description = "x"}))
+        Assert.Throws(Of InvalidOperationException)(Function() Cn.Save(New Libs.GLOperation(1, 0) With {.Description = "x"}))
+        Assert.Throws(Of InvalidOperationException)(Sub() Cn.Update(New Libs.GLTransaction With {.FKGLTransactionType = 1}))
+        ' An unknown entry is neither reversed nor found, and nothing is written.
+        Assert.Throws(Of InvalidOperationException)(Function() Libs.GLOperation.Reverse(99, 1, Cn, User))
+        Assert.Throws(Of InvalidOperationException)(Function() Cn.GetItem("GLOperation", "PKGLOperation", 99))
+        Assert.Equal(0, CInt(Cn.GetDataScalar("SELECT COUNT(*) FROM GLOperation")))
     End Sub
 End Class
