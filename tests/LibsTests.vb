@@ -314,4 +314,17 @@ Public Class LibsTests
         Assert.Throws(Of InvalidOperationException)(Function() Cn.GetItem("GLOperation", "PKGLOperation", 99))
         Assert.Equal(0, CInt(Cn.GetDataScalar("SELECT COUNT(*) FROM GLOperation")))
     End Sub
+
+    <Fact>
+    Public Sub L10_DepositDistributedOverThePolicy()
+        Dim User = PoliceTelechargee("t_libs_acp")
+        Dim Db = mEvroren.G_DBConnection
+        ' A deposit of 500 received on the policy (code ACP, sub-code CS).
+        Db.ExecuteNonQueryDistant("INSERT INTO Operation (NumOperation, Code, SousCode, FKCodeSousCode, FKClient, FkPolice, FKSuccursale, MontantBrut, Renverse, DateEff) VALUES (9, 'ACP', 'CS', 228, 1, 1, 1, -500, 0, '2026-01-01');")
+        Libs.Police.DistributeAllAcompt(User, 1, 1)
+        ' The deposit moves out of ACP and pays the premium and its 9 % tax; the balance drops by 500.
+        Dim dt = Db.GetDataTable("SELECT Code, SousCode, MontantBrut, IFNULL(MontantTaxe, 0) FROM Operation WHERE PkOperation > 3 ORDER BY PkOperation")
+        Assert.Equal("ACP,Tr,500.00,0.00;E,Acp,-458.72,-41.28", String.Join(";", dt.Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray))))
+        Assert.Equal(808D, CDec(Db.GetDataScalar("SELECT Solde FROM Polices")))
+    End Sub
 End Class

@@ -754,7 +754,7 @@ Public Class Police
         ' Rates and identifiers for the new operations come from the policy's last operation;
         ' Rows(0) throws when the policy has none.
         DistinctFK = cFunctions.GetLastAsString("PkOperation", FKFicheClient, FKPolice, Date.MinValue)
-        rowOper = G_DBConnection.GetDataTable("SELECT `TauxComiComp`,`TauxTaxe`,`TauxComiProd`,`TauxComiUser`,`DateComHistCreer`,`FKClient`,`FkPolice`,`FKSuccursale` FROM Operation WHERE PkOperation = " & DistinctFK, False).Rows(0)
+        rowOper = G_DBConnection.GetDataTable("SELECT * FROM Operation WHERE PkOperation = " & DistinctFK, False).Rows(0)
 
         For Each rowAcompte As DataRow In TableOper.Rows
 
