@@ -118,7 +118,7 @@ Public Class LibsTests
     Private Shared Function Comptabilite(ByVal Name As String) As Libs.cConnectDatabaseForComptabilite
         mEvroren.G_DBConnection = SchemaDb.Create(Name)
         Dim Cn As New Libs.cConnectDatabaseForComptabilite(TestDb.Host, TestDb.User, TestDb.Password, Name)
-        Cn.ExecuteNonQueryDistant("CREATE TABLE GLCode (PKGLCode INT NOT NULL AUTO_INCREMENT PRIMARY KEY, FKGLGestion INT, Code INT, Name VARCHAR(45), IsDebit TINYINT(1) NOT NULL DEFAULT 0, IsBankAccount TINYINT(1) NOT NULL DEFAULT 0, DeepLevel INT DEFAULT 0, DeepPrequel VARCHAR(1000) DEFAULT '', FKTypeCode INT NOT NULL DEFAULT 1, Active TINYINT(1) NOT NULL DEFAULT 1);" &
+        Cn.ExecuteNonQueryDistant("CREATE TABLE GLCode (PKGLCode INT NOT NULL AUTO_INCREMENT PRIMARY KEY, FKGLGestion INT, FKCode INT, Code INT, Name VARCHAR(45), IsDebit TINYINT(1) NOT NULL DEFAULT 0, IsBankAccount TINYINT(1) NOT NULL DEFAULT 0, DeepLevel INT DEFAULT 0, DeepPrequel VARCHAR(1000) DEFAULT '', FKTypeCode INT NOT NULL DEFAULT 1, Active TINYINT(1) NOT NULL DEFAULT 1);" &
             "CREATE TABLE GLCodeGroupTotal (FKCode INT NOT NULL DEFAULT 0, FKCodeTotal INT NOT NULL DEFAULT 0, PRIMARY KEY (FKCode, FKCodeTotal));" &
             "CREATE TABLE GLOperation (PKGLOperation INT NOT NULL AUTO_INCREMENT PRIMARY KEY, FKGLTransaction INT NOT NULL DEFAULT 0, FKCodeSource INT DEFAULT 0, FKCodeDestination INT DEFAULT 0, FKGLConfigurationPayeTypeCompte INT NULL, FKEmployerFait INT NOT NULL, HisContreEcriture TINYINT(1) DEFAULT 0, FKPourEntity INT NOT NULL, " &
             "FKPourEntityType ENUM('Fournisseur','Employer','Client'), PourEntityName VARCHAR(150), FKGLPaiementMethod INT DEFAULT 1, Amount DECIMAL(12,2) DEFAULT 0, Tps TINYINT(1) NOT NULL DEFAULT 0, Tvq TINYINT(1) NOT NULL DEFAULT 0, TauxTaxeUsed DECIMAL(7,5) DEFAULT 0, Description TEXT, " &
@@ -130,7 +130,7 @@ Public Class LibsTests
     <Fact>
     Public Sub L9_EntrySavedReversedAndInBalanceSheet()
         Dim Cn = Comptabilite("t_libs_gl")
-        Cn.ExecuteNonQueryDistant("INSERT INTO GLCode (PKGLCode, Code, Name, FKTypeCode) VALUES (1, 1010, 'Banque', 4), (2, 2010, 'Fournisseurs', 4);" &
+        Cn.ExecuteNonQueryDistant("INSERT INTO GLCode (PKGLCode, FKGLGestion, Code, Name, FKTypeCode, IsBankAccount) VALUES (1, 1, 1010, 'Fournitures', 4, 0), (2, 1, 2010, 'Fournisseurs', 4, 0), (3, 1, 1020, 'Banque', 4, 1);" &
                                   "INSERT INTO GLCodeGroupTotal VALUES (1, 1), (2, 2);")
         Dim User As New cEmployee With {.ID = 2}
         Dim Achat As New Libs.GLTransaction With {.Source = "Test", .Remarque = "Achat", .FKGLTransactionType = 1, .Montant = 500}
