@@ -101,7 +101,8 @@ Partial Public Module ModuleDownload
         Dim Prime As Decimal = BPI.CPREM.ValueSinon(0)
         Oper("Code") = Codes(0)
         Oper("SousCode") = Codes(1)
-        Oper("FKCodeSousCode") = G_DBConnection.GetDataScalar("SELECT PKCodeSousCode FROM LstCodeSousCodes WHERE `Code`='" & Codes(0) & "' AND SousCode='" & Codes(1) & "';", -1)
+        Oper("FKCodeSousCode") = If(MySqlHelper.ExecuteScalar(G_DBConnection.GetCOnnString, "SELECT PKCodeSousCode FROM LstCodeSousCodes WHERE `Code` = @Code AND SousCode = @SousCode;",
+                                                              New MySqlParameter("@Code", Codes(0)), New MySqlParameter("@SousCode", Codes(1))), -1)
         Oper("FkDownload") = trans.PkDownload
         Oper("MontantBrut") = Prime
         Oper("NonTaxable") = BPI.NTAMT.ValueSinon(0)
