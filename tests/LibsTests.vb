@@ -114,12 +114,13 @@ Public Class LibsTests
         Assert.Equal({1200D, 100D}, Oper.Rows.Cast(Of DataRow).Select(Function(r) CDec(r("MontantBrut"))))
     End Sub
 
-    ''' <summary>The accounting tables the GL test needs, as Changement_1_10.7 (and 1.10.16, 1.12) create them.</summary>
+    ''' <summary>The accounting tables the GL tests need, with the columns they use, as Changement_1_10.7 (and 1.10.16, 1.12) create them.</summary>
     Private Shared Function Comptabilite(ByVal Name As String) As Libs.cConnectDatabaseForComptabilite
         mEvroren.G_DBConnection = SchemaDb.Create(Name)
         Dim Cn As New Libs.cConnectDatabaseForComptabilite(TestDb.Host, TestDb.User, TestDb.Password, Name)
         Cn.ExecuteNonQueryDistant("CREATE TABLE GLCode (PKGLCode INT NOT NULL AUTO_INCREMENT PRIMARY KEY, FKGLGestion INT, FKCode INT, Code INT, Name VARCHAR(45), IsDebit TINYINT(1) NOT NULL DEFAULT 0, IsBankAccount TINYINT(1) NOT NULL DEFAULT 0, DeepLevel INT DEFAULT 0, DeepPrequel VARCHAR(1000) DEFAULT '', FKTypeCode INT NOT NULL DEFAULT 1, Active TINYINT(1) NOT NULL DEFAULT 1);" &
             "CREATE TABLE GLCodeGroupTotal (FKCode INT NOT NULL DEFAULT 0, FKCodeTotal INT NOT NULL DEFAULT 0, PRIMARY KEY (FKCode, FKCodeTotal));" &
+            "CREATE TABLE GLInvoice (PKGLInvoice INT NOT NULL AUTO_INCREMENT PRIMARY KEY, InHouse TINYINT(1) NOT NULL DEFAULT 0);" &
             "CREATE TABLE GLOperation (PKGLOperation INT NOT NULL AUTO_INCREMENT PRIMARY KEY, FKGLTransaction INT NOT NULL DEFAULT 0, FKCodeSource INT DEFAULT 0, FKCodeDestination INT DEFAULT 0, FKGLConfigurationPayeTypeCompte INT NULL, FKEmployerFait INT NOT NULL, HisContreEcriture TINYINT(1) DEFAULT 0, FKPourEntity INT NOT NULL, " &
             "FKPourEntityType ENUM('Fournisseur','Employer','Client'), PourEntityName VARCHAR(150), FKGLPaiementMethod INT DEFAULT 1, Amount DECIMAL(12,2) DEFAULT 0, Tps TINYINT(1) NOT NULL DEFAULT 0, Tvq TINYINT(1) NOT NULL DEFAULT 0, TauxTaxeUsed DECIMAL(7,5) DEFAULT 0, Description TEXT, " &
             "DateOperation DATETIME NOT NULL DEFAULT '1901-01-01', DateEffective DATETIME NOT NULL, DatePeriode DATETIME NOT NULL DEFAULT '1901-01-01', NoReference VARCHAR(45), EntreeJournal VARCHAR(12), NoCheque INT, RenverseBy INT, FKGLInvoicePay INT);" &
@@ -128,18 +129,21 @@ Public Class LibsTests
     End Function
 
     <Fact>
-    Public Sub L9_EntrySavedReversedAndInBalanceSheet()
+    Public Sub L9_EntrySavedInJournalAndBalanceSheetThenReversed()
         Dim Cn = Comptabilite("t_libs_gl")
         Cn.ExecuteNonQueryDistant("INSERT INTO GLCode (PKGLCode, FKGLGestion, Code, Name, FKTypeCode, IsBankAccount) VALUES (1, 1, 1010, 'Fournitures', 4, 0), (2, 1, 2010, 'Fournisseurs', 4, 0), (3, 1, 1020, 'Banque', 4, 1);" &
-                                  "INSERT INTO GLCodeGroupTotal VALUES (1, 1), (2, 2);")
+                                  "INSERT INTO GLCodeGroupTotal VALUES (1, 1), (2, 2); INSERT INTO GLInvoice (PKGLInvoice) VALUES (1);")
         Dim User As New cEmployee With {.ID = 2}
-        Dim Achat As New Libs.GLTransaction With {.Source = "Test", .Remarque = "Achat", .FKGLTransactionType = 1, .Montant = 500}
+        Dim Achat As New Libs.GLTransaction With {.Source = "Test", .Remarque = "Achat", .FKGLGestion = 1, .FKGLInvoice = 1, .FKGLTransactionType = 1, .Montant = 500}
         Cn.Insert(Achat)
         Dim Entree As New Libs.GLOperation(Achat.PKGLTransaction.Value, User.ID) With {.FKCodeSource = 2, .FKCodeDestination = 1, .Amount = 500, .Description = "Papeterie", .DateEffective = Today}
         Dim Id = Cn.Save(Entree)
         Dim TotalActif = Function() Libs.GLBilan.Generate(Today.AddDays(-1), Today.AddDays(2), User.ID, 1, Cn).Select("Name = 'Total actif'")(0)("Total")
         Assert.Equal(500D, CDec(TotalActif()))
         Assert.Equal(Achat.PKGLTransaction, CInt(Cn.GetDataScalar("SELECT FKGLTransactionAncestor FROM GLTransaction")))
+        Dim Journal = Libs.GLJournalDesAchats.Generate(Today.AddDays(-1), Today.AddDays(2), 1, Cn)
+        Assert.Equal({"Achat", "Fournisseurs", "Fournitures"}, Journal.Rows.Cast(Of DataRow).Select(Function(r) r("Nom").ToString))
+        Assert.Equal({0D, 500D, 0D}, Journal.Rows.Cast(Of DataRow).Select(Function(r) CDec(r("Debit"))))
 
         Dim Renv As New Libs.GLTransaction With {.Source = "Test", .Remarque = "Renversement", .FKGLTransactionType = 1}
         Cn.Insert(Renv)
