@@ -48,4 +48,287 @@ Public Class LibsTests
         Assert.Empty(Directory.GetFiles(Cie, "*.dat"))
         Assert.Equal(2, Directory.GetFiles(Path.Combine(Cie, "BACK"), "*.bak").Length)
     End Sub
+
+    Private Shared Function Habitation(ByVal Cbpur As String, ByVal EffDt As String, ByVal Pleine As String, ByVal Courante As String, Optional ByVal Police As String = "H-100", Optional ByVal Cie As String = "ECMU") As String
+        Return Record("1MHG161", 11, "IBM519ECMU01", 29, "BROKER1").Substring(0, 161) &
+               Record("2TRG240", 26, "HABL", 161, EffDt, 168, Cbpur) &
+               Record("5BIS240", 31, "I", 40, "Tremblay", 67, "Jean") & Record("9BIS240", 31, "123 rue Principale", 121, "Montreal", 151, "QC") &
+               Record("5BPI240", 31, Police, 66, Cie, 81, "C60101", 87, "C70101", 112, Pleine, 124, Courante, 139, "A", 142, "F") &
+               Record("3MTG240")
+    End Function
+
+    ''' <summary>An insurer (code ECMU, agency billing) with its download settings, a home genre and the client profile.</summary>
+    Private Shared Sub Assureur()
+        ' Columns the upgrade adds after 1.09 (Changement 1.10 and later) that the download code writes.
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("ALTER TABLE Polices ADD COLUMN DateFinTauxNouvelle DATETIME NULL, ADD COLUMN FKPromoteurPolice1 INT NULL, ADD COLUMN FKPromoteurPolice2 INT NULL;" &
+            "ALTER TABLE Operation ADD COLUMN FKStatusPolicePrevious INT NULL, ADD COLUMN Tax VARCHAR(50) NULL, ADD COLUMN HonPayedByCie TINYINT(1) DEFAULT 0, ADD COLUMN GLTransfered TINYINT(1) DEFAULT 0, " &
+            "ADD COLUMN ConcilErreur TINYINT(1) DEFAULT 0, ADD COLUMN Concilier TINYINT(1) DEFAULT 0, ADD COLUMN FKPromoteurPolice1 INT NULL, ADD COLUMN FKPromoteurPolice2 INT NULL;")
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO Cies (PKCie, Code, NomLongFR) VALUES (1, 'ECMU', 'Assureur');" &
+            "INSERT INTO CieDetails (PKCieDetail, FKCie, FKCabinet, FKSuccursale, FKMode, Active, TauxAuto, TauxHabit, TauxCom, Tax, EstTaxable, NomLongFR) VALUES (1, 1, 1, 1, 1, 1, 10, 15, 12, 'QC', 1, 'Assureur');" &
+            "INSERT INTO DownloadConfig (FKCieDetail, RIIRenvers, FKProdDefaut) VALUES (1, 0, 2);" &
+            "INSERT INTO Genres (PKGenre, FKCabinet, Classe, CodeCSIO, TauxTaxe, CustomOrder, Active) VALUES (1, 1, 'P', '', 9, 1, 1);" &
+            "INSERT INTO Profils (FKCabinet, DescFR, CustomOrder) VALUES (1, 'Client', 1);" &
+            "INSERT INTO OperRaisons (Code, SousCode, DescFR, DescEN) VALUES ('D', '-', 'Téléchargement', 'Download');" &
+            "INSERT INTO LstCodeSousCodes (Code, SousCode) VALUES ('D', '-'), ('N', 'N'), ('A', '-'), ('X', '-');")
+    End Sub
+
+    <Fact>
+    Public Sub L1_L3_MessageFromMailboxIsImportedAndApplied()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_libs_csio")
+        Assureur()
+        Dim Url = "http://127.0.0.1:18731/v1/MessageServices.aspx"
+        mEvroren.g_Settings("CSIOMessageServiceURL") = Url
+        Dim Entrepot = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName
+        Dim Journal = Path.Combine(Entrepot, "csio.log")
+        Dim Courtier As New cEmployee With {.ID = 2}
+        Using Boite As New CsioMailbox(Url)
+            Boite.AddAccount("ce0003b@broker.edi.csio.com", "cie")
+            Boite.AddAccount("BROKER1", "courtier")
+            For Each Texte In {Habitation("NBS", "C60101", "00000120000+", "00000120000+"), Habitation("PCH", "C60601", "00000130000+", "00000010000+")}
+                Dim Fichier = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".txt")
+                File.WriteAllText(Fichier, Texte)
+                Using Cie As New Libs.CSIOConnection("ce0003b@broker.edi.csio.com", "cie", Entrepot, Journal, Nothing, Nothing)
+                    Assert.True(Cie.Connect())
+                    Assert.True(Cie.SendTestEmail("BROKER1", New List(Of FileInfo) From {New FileInfo(Fichier)}))
+                End Using
+                Using Boreal As New Libs.CSIOConnection("BROKER1", "courtier", Entrepot, Journal, Nothing, Nothing)
+                    Assert.True(Boreal.Connect())
+                    Assert.Single(Boreal.GetListEmail(True))
+                    Assert.Empty(Boreal.GetListEmail(True))
+                End Using
+                Assert.True(Libs.DownloadImportFichier.ImporterDossier(Entrepot))
+                Assert.Equal(1, Libs.Download.ModuleDownload.TraiterDownloads(Courtier, True))
+            Next
+        End Using
+
+        Dim Db = mEvroren.G_DBConnection
+        Assert.Equal(2, CInt(Db.GetDataScalar("SELECT COUNT(*) FROM Downloads WHERE Statut=2")))
+        Assert.Equal("Tremblay", Db.GetDataScalar("SELECT C.Nom FROM FicheClient F JOIN Clients C ON C.PKClient = F.FKClient"))
+        Dim Pol = Db.GetDataTable("SELECT * FROM Polices")
+        Assert.Equal(1, Pol.Rows.Count)
+        Assert.Equal("H-100", Pol(0)("NoPolice"))
+        Assert.Equal(1300D, CDec(Pol(0)("Montant")))
+        Assert.Equal(2, CInt(Db.GetDataScalar("SELECT COUNT(*) FROM HabiProp WHERE NoPolice=" & Pol(0)("PoliceNum"))))
+        Dim Oper = Db.GetDataTable("SELECT Code, MontantBrut FROM Operation WHERE MontantBrut<>0 ORDER BY PkOperation")
+        Assert.Equal({"N", "A"}, Oper.Rows.Cast(Of DataRow).Select(Function(r) r("Code").ToString))
+        Assert.Equal({1200D, 100D}, Oper.Rows.Cast(Of DataRow).Select(Function(r) CDec(r("MontantBrut"))))
+    End Sub
+
+    ''' <summary>The accounting tables the GL tests need, with the columns they use, as Changement_1_10.7 (and 1.10.16, 1.12) create them.</summary>
+    Private Shared Function Comptabilite(ByVal Name As String) As Libs.cConnectDatabaseForComptabilite
+        mEvroren.G_DBConnection = SchemaDb.Create(Name)
+        Dim Cn As New Libs.cConnectDatabaseForComptabilite(TestDb.Host, TestDb.User, TestDb.Password, Name)
+        Cn.ExecuteNonQueryDistant("CREATE TABLE GLCode (PKGLCode INT NOT NULL AUTO_INCREMENT PRIMARY KEY, FKGLGestion INT, FKCode INT, Code INT, Name VARCHAR(45), IsDebit TINYINT(1) NOT NULL DEFAULT 0, IsBankAccount TINYINT(1) NOT NULL DEFAULT 0, DeepLevel INT DEFAULT 0, DeepPrequel VARCHAR(1000) DEFAULT '', FKTypeCode INT NOT NULL DEFAULT 1, Active TINYINT(1) NOT NULL DEFAULT 1);" &
+            "CREATE TABLE GLCodeGroupTotal (FKCode INT NOT NULL DEFAULT 0, FKCodeTotal INT NOT NULL DEFAULT 0, PRIMARY KEY (FKCode, FKCodeTotal));" &
+            "CREATE TABLE GLInvoice (PKGLInvoice INT NOT NULL AUTO_INCREMENT PRIMARY KEY, InHouse TINYINT(1) NOT NULL DEFAULT 0);" &
+            "CREATE TABLE GLOperation (PKGLOperation INT NOT NULL AUTO_INCREMENT PRIMARY KEY, FKGLTransaction INT NOT NULL DEFAULT 0, FKCodeSource INT DEFAULT 0, FKCodeDestination INT DEFAULT 0, FKGLConfigurationPayeTypeCompte INT NULL, FKEmployerFait INT NOT NULL, HisContreEcriture TINYINT(1) DEFAULT 0, FKPourEntity INT NOT NULL, " &
+            "FKPourEntityType ENUM('Fournisseur','Employer','Client'), PourEntityName VARCHAR(150), FKGLPaiementMethod INT DEFAULT 1, Amount DECIMAL(12,2) DEFAULT 0, Tps TINYINT(1) NOT NULL DEFAULT 0, Tvq TINYINT(1) NOT NULL DEFAULT 0, TauxTaxeUsed DECIMAL(7,5) DEFAULT 0, Description TEXT, " &
+            "DateOperation DATETIME NOT NULL DEFAULT '1901-01-01', DateEffective DATETIME NOT NULL, DatePeriode DATETIME NOT NULL DEFAULT '1901-01-01', NoReference VARCHAR(45), EntreeJournal VARCHAR(12), NoCheque INT, RenverseBy INT, FKGLInvoicePay INT);" &
+            "CREATE TABLE GLTransaction (PKGLTransaction INT NOT NULL AUTO_INCREMENT PRIMARY KEY, Source VARCHAR(50), Remarque VARCHAR(200), FKGLGestion INT, FKGLInvoice INT, FKGLTransactionRenverseBy INT, FKGLTransactionAncestor INT NOT NULL, FKGLTransactionType INT NOT NULL, Montant DECIMAL(12,2) DEFAULT 0, TPS DECIMAL(12,2) DEFAULT 0, TVQ DECIMAL(12,2) DEFAULT 0);")
+        Return Cn
+    End Function
+
+    <Fact>
+    Public Sub L9_EntrySavedInJournalAndBalanceSheetThenReversed()
+        Dim Cn = Comptabilite("t_libs_gl")
+        Cn.ExecuteNonQueryDistant("INSERT INTO GLCode (PKGLCode, FKGLGestion, Code, Name, FKTypeCode, IsBankAccount) VALUES (1, 1, 1010, 'Fournitures', 4, 0), (2, 1, 2010, 'Fournisseurs', 4, 0), (3, 1, 1020, 'Banque', 4, 1);" &
+                                  "INSERT INTO GLCodeGroupTotal VALUES (1, 1), (2, 2); INSERT INTO GLInvoice (PKGLInvoice) VALUES (1);")
+        Dim User As New cEmployee With {.ID = 2}
+        Dim Achat As New Libs.GLTransaction With {.Source = "Test", .Remarque = "Achat", .FKGLGestion = 1, .FKGLInvoice = 1, .FKGLTransactionType = 1, .Montant = 500}
+        Cn.Insert(Achat)
+        Dim Entree As New Libs.GLOperation(Achat.PKGLTransaction.Value, User.ID) With {.FKCodeSource = 2, .FKCodeDestination = 1, .Amount = 500, .Description = "Papeterie", .DateEffective = Today}
+        Dim Id = Cn.Save(Entree)
+        Dim TotalActif = Function() Libs.GLBilan.Generate(Today.AddDays(-1), Today.AddDays(2), User.ID, 1, Cn).Select("Name = 'Total actif'")(0)("Total")
+        Assert.Equal(500D, CDec(TotalActif()))
+        Assert.Equal(Achat.PKGLTransaction, CInt(Cn.GetDataScalar("SELECT FKGLTransactionAncestor FROM GLTransaction")))
+        Dim Journal = Libs.GLJournalDesAchats.Generate(Today.AddDays(-1), Today.AddDays(2), 1, Cn)
+        Assert.Equal({"Achat", "Fournisseurs", "Fournitures"}, Journal.Rows.Cast(Of DataRow).Select(Function(r) r("Nom").ToString))
+        Assert.Equal({0D, 500D, 0D}, Journal.Rows.Cast(Of DataRow).Select(Function(r) CDec(r("Debit"))))
+
+        Dim Renv As New Libs.GLTransaction With {.Source = "Test", .Remarque = "Renversement", .FKGLTransactionType = 1}
+        Cn.Insert(Renv)
+        Dim Contre = Libs.GLOperation.Reverse(Id, Renv.PKGLTransaction.Value, Cn, User)
+        Assert.Equal(-500D, CDec(Cn.GetDataScalar("SELECT Amount FROM GLOperation WHERE PKGLOperation=" & Contre)))
+        Assert.Equal(Contre, CInt(Cn.GetDataScalar("SELECT RenverseBy FROM GLOperation WHERE PKGLOperation=" & Id)))
+        Assert.Equal(0D, CDec(TotalActif()))
+        ' An entry already reversed is not reversed again.
+        Assert.Null(Libs.GLOperation.Reverse(Id, Renv.PKGLTransaction.Value, Cn, User))
+    End Sub
+
+    ''' <summary>A home policy H-100 (premium 1200, tax 9 %) of client file 1, applied from a download; the invoice columns and table the upgrade adds (1.13, 1.15).</summary>
+    Private Shared Function PoliceTelechargee(ByVal Name As String) As cEmployee
+        mEvroren.G_DBConnection = SchemaDb.Create(Name)
+        Assureur()
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO LstMode (PKMode, CodeFR) VALUES (1, 'Agence'), (2, 'Direct');" &
+            "ALTER TABLE Succursales ADD COLUMN FactureCliAssu ENUM('Client','Assurer') DEFAULT 'Client', ADD COLUMN MemoFR TEXT, ADD COLUMN MemoEN TEXT;" &
+            "ALTER TABLE Clients ADD COLUMN ShowRemarqueInFacture TINYINT(1) DEFAULT 0;" &
+            "ALTER TABLE Factures ADD COLUMN ClientNom VARCHAR(100), ADD COLUMN ClientRue VARCHAR(100), ADD COLUMN ClientVille VARCHAR(100), ADD COLUMN ClientProvince VARCHAR(100), ADD COLUMN ClientCodePostal VARCHAR(100), " &
+            "ADD COLUMN AssurerNom VARCHAR(100), ADD COLUMN AssurerRue VARCHAR(100), ADD COLUMN AssurerVille VARCHAR(100), ADD COLUMN AssurerProvince VARCHAR(100), ADD COLUMN AssurerCodePostal VARCHAR(100), " &
+            "ADD COLUMN ClientRemarque TEXT, ADD COLUMN RemarqueFact TEXT, ADD COLUMN AssurerRemarque TEXT;" &
+            "ALTER TABLE Recu ADD COLUMN DateDemande DATETIME NULL;" &
+            "CREATE TABLE OperFactureMontantParJour (PKOperFactureMontantParJour INT NOT NULL AUTO_INCREMENT PRIMARY KEY, FKOperation INT, FKFicheClient INT, FKPolice INT, FKEmployerProd INT, MontantJournalier DECIMAL(13,6), MontantFD DECIMAL(12,2), DateEff DATE, DateEcheance DATE, DatePeriode DATE);")
+        Dim Fichier = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"), "ECMU")).FullName
+        File.WriteAllText(Path.Combine(Fichier, "a.dat"), Habitation("NBS", "C60101", "00000120000+", "00000120000+"))
+        Libs.DownloadImportFichier.ImporterDossier(Path.GetDirectoryName(Fichier))
+        Dim User As New cEmployee With {.ID = 2}
+        Assert.Equal(1, Libs.Download.ModuleDownload.TraiterDownloads(User, True))
+        Return User
+    End Function
+
+    <Fact>
+    Public Sub L10_CancellationInvoiceAndReceipt()
+        Dim User = PoliceTelechargee("t_libs_pol")
+        Dim Db = mEvroren.G_DBConnection
+        Dim NumOper = Libs.Police.AnnulationEnPlein("X", "Annulation", 1, 1, #2026-01-01#, #2027-01-01#, User, New List(Of Integer))
+
+        Dim Annul = Db.GetDataTable("SELECT MontantBrut, MontantTaxe, NoFacture FROM Operation WHERE PkOperation=" & NumOper).Rows(0)
+        Assert.Equal(-1200D, CDec(Annul("MontantBrut")))
+        Assert.Equal(-108D, CDec(Annul("MontantTaxe")))
+        Dim Pol = Db.GetDataTable("SELECT FKStatusPolice, Solde FROM Polices").Rows(0)
+        Assert.Equal(2, CInt(Pol("FKStatusPolice")))
+        Assert.Equal(0D, CDec(Pol("Solde")))
+        Dim Facture = Db.GetDataTable("SELECT NoFacture FROM Factures").Rows(0)
+        Assert.Equal(Annul("NoFacture").ToString, Facture("NoFacture").ToString)
+
+        Libs.Recu.GenerateRecu(NumOper, User, "123", 50D, Path.GetTempPath(), "recu", ".docx")
+        Dim Recu = Db.GetDataTable("SELECT FKNumOperation, Montant FROM Recu").Rows(0)
+        Assert.Equal(NumOper, CInt(Recu("FKNumOperation")))
+        Assert.Equal(50D, CDec(Recu("Montant")))
+    End Sub
+
+    <Fact>
+    Public Sub L5_HomeUploadFromPolicyParsesBack()
+        PoliceTelechargee("t_libs_up")
+        Dim Texte = Libs.ModuleUpload.GenererUploadHabi(1, 1, 0, Libs.TypeTransaction.C, True)
+        Dim Relu As New Libs.cDownload(Texte)
+        Assert.Equal("H-100", Relu.Get_5BPI.POLNO.Value.Trim)
+        Assert.Equal("P", Relu.Get_2TRG.LOBRC.ValueAPC)
+        Assert.Equal(#2026-01-01#, Relu.Get_2TRG.EFFDT.Value)
+    End Sub
+
+    <Fact>
+    Public Sub L4_DownloadsSentBySmtpThroughVpn()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_libs_envoi")
+        Dim Db = mEvroren.G_DBConnection
+        Db.ExecuteNonQueryDistant("INSERT INTO Downloads (Contenue, NoPolice, Statut, EnvoyerStatus, EnvoyerNbrFois) VALUES ('CSIO-1', 'P-1', 2, 'A_Envoyer', 0);")
+        Dim Vpn = Path.GetFullPath(Path.Combine(SchemaDb.SchemaFile, "..", "..", "..", "stubs", "vpnclient.sh"))
+        Dim Journal = Path.GetTempFileName()
+        Environment.SetEnvironmentVariable("VPN_LOG", Journal)
+        Dim AEnvoyer = Db.GetDataTable("SELECT D.*, 'S1' AS Acronyme, 'Download' AS InfoEnvoie, 1 AS VPNNeedConnect, '" & Vpn & "' AS VPNExe, '127.0.0.1' AS VPNip, 'u' AS VPNUsername, 'p' AS VPNPassword, " &
+                                       "'bureau@example.invalid' AS EmailDe, 'assureur@example.invalid' AS EmailA, '127.0.0.1' AS MailServerIP, '18725' AS MailServerPort FROM Downloads D")
+        Using Serveur As New SmtpSink(18725)
+            Libs.DownloadEnvoieTraite.EnvoieDownloads(New cEmployee With {.ID = 2}, AEnvoyer)
+            Dim Recu = Assert.Single(Serveur.Messages)
+            Assert.Equal({"assureur@example.invalid"}, Recu.To)
+            Assert.Contains("Redirection de download", Recu.Data)
+        End Using
+        Dim Ligne = Db.GetDataTable("SELECT EnvoyerStatus, EnvoyerNbrFois, EnvoyePar FROM Downloads").Rows(0)
+        Assert.Equal("Envoye", Ligne("EnvoyerStatus"))
+        Assert.Equal("1", Ligne("EnvoyerNbrFois").ToString)
+        Assert.Equal("2", Ligne("EnvoyePar").ToString)
+        Assert.Equal({"-url 127.0.0.1 -r Users -u u -p p", "-url 127.0.0.1 -signout"}, File.ReadAllLines(Journal).Select(Function(l) l.Trim))
+    End Sub
+
+    <Fact>
+    Public Sub L6_QuoteSentToCompuQuoteAndReturnApplied()
+        Dim User = PoliceTelechargee("t_libs_cq")
+        mEvroren.g_Settings("CQIntegration") = Path.GetFullPath(Path.Combine(SchemaDb.SchemaFile, "..", "..", "..", "stubs", "compuquote", "INTCALL.EXE"))
+        mEvroren.g_Settings("CQIntegrationEnt") = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName
+        Environment.SetEnvironmentVariable("CQ_COMPAGNIE", "ECMU")
+        Environment.SetEnvironmentVariable("CQ_PRIME", "950.00")
+        Dim Envoi = Libs.CompuQuote.TransfertTo(1, 1, 0, "H", Libs.TypePoliceCQ.Habit)
+        Assert.StartsWith("C1P1_Habi", Path.GetFileName(Envoi.Replace("\", "/")))
+        Dim Retour = Path.Combine(Path.GetDirectoryName(Envoi.Replace("\", "/")), "Retour_" & Path.GetFileName(Envoi.Replace("\", "/")))
+        Assert.True(Libs.CompuQuote.GereRetour(Retour, 1, User, 1, Drawing.Color.White, e_Classes.Habitation))
+        Dim Db = mEvroren.G_DBConnection
+        Assert.Equal("Cotation", Db.GetDataScalar("SELECT NoPolice FROM Downloads WHERE Statut=6"))
+        Assert.Equal(950D, CDec(Db.GetDataScalar("SELECT TotPrm FROM HabiProp WHERE FKFicheClient=1 AND NoPolice=1 AND DlSequence=1")))
+    End Sub
+
+    <Fact>
+    Public Sub L7_BrovadaDocumentsFiledFromManifest()
+        PoliceTelechargee("t_libs_bro")
+        Dim Db = mEvroren.G_DBConnection
+        Db.ExecuteNonQueryDistant("INSERT INTO Classes (PKClasse, Classe) VALUES (3, 'P');")
+        mEvroren.g_FolderIntermediaireLocalApp = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName & "/"
+        Dim Programme = Path.GetFullPath(Path.Combine(SchemaDb.SchemaFile, "..", "..", "..", "stubs", "brovada", "AppStart.exe"))
+        Microsoft.Win32.Registry.SetValue("HKEY_CURRENT_USER\Software\VB and VBA Program Settings\Deltek\TOOLS", "PATH_NEXISYS", Programme)
+
+        Dim Params = Libs.Brovada.Prepare(1, 1, "TEST", Db)
+        Assert.Contains("-POLICYNUM=H-100 -CARRIER=ECMU", Params(1))
+        Process.Start(New ProcessStartInfo(Programme, Params(1)) With {.UseShellExecute = False}).WaitForExit()
+        Dim Manifeste = mEvroren.g_FolderIntermediaireLocalApp & "Nexisys\F1P1ETEST.MFST"
+        Call New Libs.Brovada().ReadMSFTFile(Manifeste, Db)
+
+        Dim Fichier = Db.GetDataTable("SELECT FileName, FKFicheClient, FKPolice FROM FilesSansPapier").Rows(0)
+        Assert.Equal("1", Fichier("FKPolice").ToString)
+        Assert.Equal(0, CInt(Db.GetDataScalar("SELECT COUNT(*) FROM FileToUpload")))
+    End Sub
+
+    <Fact>
+    Public Sub Parsing_RecordTypesFieldFormatsAndBadLines()
+        ' Records on their own lines, an unknown record type skipped over, both year forms, signed amounts.
+        Dim t As New Libs.cDownload(Record("1MHG161", 11, "IBM905TEST01").Substring(0, 161) & vbCrLf &
+                                    Record("2TRG240", 26, "AUTO", 161, "980315", 168, "XLN") & vbLf & Record("9ZZZ240") &
+                                    Record("5BPI240", 31, "P-9", 81, "C60101", 112, "00000001234-", 124, "00000120000+") & Record("3MTG240"))
+        Assert.Equal("A", t.Get_2TRG.LOBRC.ValueAPC)
+        Assert.Equal(#3/15/1998#, t.Get_2TRG.EFFDT.Value)
+        Assert.Equal(#1/1/2026#, t.Get_5BPI.EFFDT.Value)
+        Assert.Equal(-12.34, t.Get_5BPI.FPREM.Value, 2)
+        Assert.Equal(1200.0, t.Get_5BPI.CPREM.Value, 2)
+        Assert.Equal("P-9", t.Get_5BPI.POLNO.Value.Trim)
+        ' A record length that is not a number stops the parse.
+        Assert.ThrowsAny(Of Exception)(Function() New Libs.cDownload(Record("1MHG161").Substring(0, 161) & "2TRGxyz" & New String(" "c, 233)))
+    End Sub
+
+    <Fact>
+    Public Sub L3_DownloadsNotAppliedOrBilledTwice()
+        Dim User = PoliceTelechargee("t_libs_regles")
+        Dim Db = mEvroren.G_DBConnection
+        ' The same new business again, a policy of an unknown insurer, and agency billing refused by the insurer's settings.
+        Dim Dossier = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"), "ECMU")).FullName
+        File.WriteAllText(Path.Combine(Dossier, "a.dat"), Habitation("NBS", "C60101", "00000120000+", "00000120000+"))
+        File.WriteAllText(Path.Combine(Dossier, "b.dat"), Habitation("NBS", "C60101", "00000120000+", "00000120000+", "H-200", "AVIV"))
+        Libs.DownloadImportFichier.ImporterDossier(Path.GetDirectoryName(Dossier))
+        Assert.Equal(1, Libs.Download.ModuleDownload.TraiterDownloads(User, True))
+        Dim Rows = Db.GetDataTable("SELECT NoPolice, Statut, Avertissement FROM Downloads WHERE PKDownload > 1 ORDER BY NoPolice").Rows
+        Assert.Equal(2, CInt(Rows(0)("Statut")))
+        Assert.Contains("Transaction déjà facturée", Rows(0)("Avertissement").ToString)
+        Assert.Equal(4, CInt(Rows(1)("Statut")))
+        Assert.Contains("Assureur non configuré: AVIV", Rows(1)("Avertissement").ToString)
+        Assert.Equal(1, CInt(Db.GetDataScalar("SELECT COUNT(*) FROM Operation WHERE Code='N'")))
+
+        Db.ExecuteNonQueryDistant("UPDATE DownloadConfig SET FactureAgence = 0;")
+        File.WriteAllText(Path.Combine(Dossier, "c.dat"), Habitation("NBS", "C60101", "00000120000+", "00000120000+", "H-300"))
+        Libs.DownloadImportFichier.ImporterDossier(Path.GetDirectoryName(Dossier))
+        Assert.Equal(0, Libs.Download.ModuleDownload.TraiterDownloads(User, True))
+        Assert.Contains("Facturation Agence non autorisée", Db.GetDataScalar("SELECT Avertissement FROM Downloads WHERE NoPolice='H-300' AND Statut=4").ToString)
+    End Sub
+
+    <Fact>
+    Public Sub L9_AccountingErrorPaths()
+        Dim Cn = Comptabilite("t_libs_glerr")
+        Dim User As New cEmployee With {.ID = 2}
+        ' An entry needs its transaction and its employee; an entity without a key cannot be updated.
+        Assert.Throws(Of InvalidOperationException)(Function() Cn.Save(New Libs.GLOperation(0, User.ID) With {.Description = "x"}))
+        Assert.Throws(Of InvalidOperationException)(Function() Cn.Save(New Libs.GLOperation(1, 0) With {.Description = "x"}))
+        Assert.Throws(Of InvalidOperationException)(Sub() Cn.Update(New Libs.GLTransaction With {.FKGLTransactionType = 1}))
+        ' An unknown entry is neither reversed nor found, and nothing is written.
+        Assert.Throws(Of InvalidOperationException)(Function() Libs.GLOperation.Reverse(99, 1, Cn, User))
+        Assert.Throws(Of InvalidOperationException)(Function() Cn.GetItem("GLOperation", "PKGLOperation", 99))
+        Assert.Equal(0, CInt(Cn.GetDataScalar("SELECT COUNT(*) FROM GLOperation")))
+    End Sub
+
+    <Fact>
+    Public Sub L10_DepositDistributedOverThePolicy()
+        Dim User = PoliceTelechargee("t_libs_acp")
+        Dim Db = mEvroren.G_DBConnection
+        ' A deposit of 500 received on the policy (code ACP, sub-code CS).
+        Db.ExecuteNonQueryDistant("INSERT INTO Operation (NumOperation, Code, SousCode, FKCodeSousCode, FKClient, FkPolice, FKSuccursale, MontantBrut, Renverse, DateEff) VALUES (9, 'ACP', 'CS', 228, 1, 1, 1, -500, 0, '2026-01-01');")
+        Libs.Police.DistributeAllAcompt(User, 1, 1)
+        ' The deposit moves out of ACP and pays the premium and its 9 % tax; the balance drops by 500.
+        Dim dt = Db.GetDataTable("SELECT Code, SousCode, MontantBrut, IFNULL(MontantTaxe, 0) FROM Operation WHERE PkOperation > 3 ORDER BY PkOperation")
+        Assert.Equal("ACP,Tr,500.00,0.00;E,Acp,-458.72,-41.28", String.Join(";", dt.Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray))))
+        Assert.Equal(808D, CDec(Db.GetDataScalar("SELECT Solde FROM Polices")))
+    End Sub
 End Class
