@@ -1,4 +1,3 @@
-Imports System.Net.Sockets
 Imports System.Reflection
 Imports System.Windows.Forms
 
@@ -220,53 +219,36 @@ Public Class CardTests
     Public Sub B12_EmailWithPaperlessAttachmentReachesSmtpServer()
         Dim Fiche As Integer
         Db.Client("Personnel", Fiche)
-        Dim Maildir = Path.Combine(Path.GetTempPath(), "t_card_smtp_" & Guid.NewGuid.ToString("N"))
-        Dim Port = 2500 + New Random().Next(400)
-        G_DBConnection.ExecuteNonQueryDistant("UPDATE Cabinets SET SmtpEmail = '127.0.0.1;" & Port & "'")
+        Dim Smtp As New SmtpServer
+        G_DBConnection.ExecuteNonQueryDistant("UPDATE Cabinets SET SmtpEmail = '127.0.0.1;" & Smtp.Port & "'")
         ' A paperless document of the client, converted to PDF when dropped on the attachments.
         Dim Doc = Path.Combine(Path.GetTempPath(), "Offre_" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".txt")
         File.WriteAllText(Doc, "Offre de renouvellement")
         Dim PKFile = G_DBConnection.SaveFileToBD(Doc, "FilesSansPapier", "1", "1", Fiche.ToString, "0", Sub(o) Return, "txt", 2)
-        Using Smtp = Process.Start(New ProcessStartInfo("/usr/bin/python3", "-m aiosmtpd -n -l 127.0.0.1:" & Port & " -c aiosmtpd.handlers.Mailbox " & Maildir) With {.UseShellExecute = False})
-            Try
-                Dim Up = Stopwatch.StartNew
-                Do
-                    Try
-                        Using c As New TcpClient("127.0.0.1", Port)
-                        End Using
-                        Exit Do
-                    Catch ex As SocketException
-                        Threading.Thread.Sleep(100)
-                    End Try
-                Loop While Up.Elapsed.TotalSeconds < 20
-                Dim frm As New frmCourriel(Db.User, Fiche, 0, "Votre offre", "Bonjour," & vbCrLf & "voici l'offre.", Nothing, "luc@exemple.test")
-                frm.Show()
-                Application.DoEvents()
-                ' A saved message appended to the body (frmMessageSelector).
-                G_DBConnection.ExecuteNonQueryDistant("INSERT INTO QuickMessage (Type, TexteSujet, MessageFR, MessageEN) VALUES ('Courriel', 'Renouvellement', 'Texte du modele', 'Template text')")
-                Using tm = Answer(Of frmMessageSelector)(Sub(f)
-                                                             Find(Of ListBox)(f, "lstMessage").SelectedIndex = 0
-                                                             Find(Of Button)(f, "btnOk").PerformClick()
-                                                         End Sub)
-                    Find(Of Button)(frm, "btImportText").PerformClick()
-                End Using
-                Assert.EndsWith(vbCrLf & "Texte du modele", Find(Of TextBox)(frm, "txtBody").Text)
-                Dim lst = Find(Of ListBox)(frm, "lstAttachement")
-                Raise(lst, "OnDragDrop", New DragEventArgs(New DataObject(New SansPapierDragDrop(PKFile.ToString, frm, Nothing)), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
-                Dim Attached = CType(lst.Items(0), DataRowView)("PathFile").ToString
-                Assert.True(File.Exists(Path.ChangeExtension(Attached, ".pdf")))
-                Find(Of TextBox)(frm, "txtNomSansPapier").Text = "Courriel offre"
-                Find(Of CheckBox)(frm, "cbSaveSansPapier").Checked = True
-                Find(Of Button)(frm, "btnEnvoyer").PerformClick()
-                Assert.True(frm.IsDisposed)
-                Done(frm)
-            Finally
-                Smtp.Kill()
-            End Try
+        Using Smtp
+            Dim frm As New frmCourriel(Db.User, Fiche, 0, "Votre offre", "Bonjour," & vbCrLf & "voici l'offre.", Nothing, "luc@exemple.test")
+            frm.Show()
+            Application.DoEvents()
+            ' A saved message appended to the body (frmMessageSelector).
+            G_DBConnection.ExecuteNonQueryDistant("INSERT INTO QuickMessage (Type, TexteSujet, MessageFR, MessageEN) VALUES ('Courriel', 'Renouvellement', 'Texte du modele', 'Template text')")
+            Using tm = Answer(Of frmMessageSelector)(Sub(f)
+                                                         Find(Of ListBox)(f, "lstMessage").SelectedIndex = 0
+                                                         Find(Of Button)(f, "btnOk").PerformClick()
+                                                     End Sub)
+                Find(Of Button)(frm, "btImportText").PerformClick()
+            End Using
+            Assert.EndsWith(vbCrLf & "Texte du modele", Find(Of TextBox)(frm, "txtBody").Text)
+            Dim lst = Find(Of ListBox)(frm, "lstAttachement")
+            Raise(lst, "OnDragDrop", New DragEventArgs(New DataObject(New SansPapierDragDrop(PKFile.ToString, frm, Nothing)), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+            Dim Attached = CType(lst.Items(0), DataRowView)("PathFile").ToString
+            Assert.True(File.Exists(Path.ChangeExtension(Attached, ".pdf")))
+            Find(Of TextBox)(frm, "txtNomSansPapier").Text = "Courriel offre"
+            Find(Of CheckBox)(frm, "cbSaveSansPapier").Checked = True
+            Find(Of Button)(frm, "btnEnvoyer").PerformClick()
+            Assert.True(frm.IsDisposed)
+            Done(frm)
         End Using
-        Dim Received = Directory.GetFiles(Path.Combine(Maildir, "new"))
-        Assert.Single(Received)
-        Dim Mail = File.ReadAllText(Received(0))
+        Dim Mail = Assert.Single(Smtp.Messages)
         Assert.Contains("Subject: Votre offre", Mail)
         Assert.Contains(".txt", Mail)
         Assert.Equal(1L, CLng(G_DBConnection.GetDataScalar("SELECT COUNT(*) FROM FilesSansPapier WHERE FileName = 'Courriel offre' AND FKFicheClient = " & Fiche)))

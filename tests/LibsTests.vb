@@ -215,12 +215,13 @@ Public Class LibsTests
         Dim Journal = Path.GetTempFileName()
         Environment.SetEnvironmentVariable("VPN_LOG", Journal)
         Dim AEnvoyer = Db.GetDataTable("SELECT D.*, 'S1' AS Acronyme, 'Download' AS InfoEnvoie, 1 AS VPNNeedConnect, '" & Vpn & "' AS VPNExe, '127.0.0.1' AS VPNip, 'u' AS VPNUsername, 'p' AS VPNPassword, " &
-                                       "'bureau@example.invalid' AS EmailDe, 'assureur@example.invalid' AS EmailA, '127.0.0.1' AS MailServerIP, '18725' AS MailServerPort FROM Downloads D")
-        Using Serveur As New SmtpSink(18725)
+                                       "'bureau@example.invalid' AS EmailDe, 'assureur@example.invalid' AS EmailA, '127.0.0.1' AS MailServerIP, '0' AS MailServerPort FROM Downloads D")
+        Using Serveur As New SmtpServer
+            AEnvoyer.Rows(0)("MailServerPort") = Serveur.Port.ToString
             Libs.DownloadEnvoieTraite.EnvoieDownloads(New cEmployee With {.ID = 2}, AEnvoyer)
             Dim Recu = Assert.Single(Serveur.Messages)
-            Assert.Equal({"assureur@example.invalid"}, Recu.To)
-            Assert.Contains("Redirection de download", Recu.Data)
+            Assert.Contains("To: assureur@example.invalid", Recu)
+            Assert.Contains("Redirection de download", Recu)
         End Using
         Dim Ligne = Db.GetDataTable("SELECT EnvoyerStatus, EnvoyerNbrFois, EnvoyePar FROM Downloads").Rows(0)
         Assert.Equal("Envoye", Ligne("EnvoyerStatus"))

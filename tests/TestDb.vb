@@ -48,3 +48,37 @@ Public Module SchemaDb
         Return TestDb.Connect(Name)
     End Function
 End Module
+
+''' <summary>
+''' A real SMTP server on loopback, Debian's python3-aiosmtpd, keeping what it receives in a maildir.
+''' </summary>
+Public Class SmtpServer
+    Implements IDisposable
+    Public ReadOnly Port As Integer = BelmeRen.Port.GetAvailablePort()
+    Private ReadOnly Maildir As String = Path.Combine(Path.GetTempPath(), "t_smtp_" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly Server As Process
+
+    Public Sub New()
+        Server = Process.Start(New ProcessStartInfo("/usr/bin/python3", "-m aiosmtpd -n -l 127.0.0.1:" & Port & " -c aiosmtpd.handlers.Mailbox " & Maildir) With {.UseShellExecute = False})
+        Dim Up = Stopwatch.StartNew
+        Do
+            Try
+                Using c As New Net.Sockets.TcpClient("127.0.0.1", Port)
+                End Using
+                Return
+            Catch ex As Net.Sockets.SocketException
+                Threading.Thread.Sleep(100)
+            End Try
+        Loop While Up.Elapsed.TotalSeconds < 20
+    End Sub
+
+    ''' <summary>The messages received, as their raw text.</summary>
+    Public Function Messages() As String()
+        Dim Folder = Path.Combine(Maildir, "new")
+        Return If(Directory.Exists(Folder), Directory.GetFiles(Folder).Select(Function(f) File.ReadAllText(f)).ToArray, New String() {})
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not Server.HasExited Then Server.Kill()
+    End Sub
+End Class
