@@ -410,7 +410,7 @@ Public Class ucPolicesInfos
 
         'Ajout des polices de groupes à la liste quoi ne sont pas filtrés
         For Each Police As Object In dtPolice.Rows
-            m_Data.Rows.Add(Police)
+            m_Data.ImportRow(Police)
         Next
 
     End Sub
@@ -468,7 +468,7 @@ Public Class ucPolicesInfos
 
         'Ajout des polices de groupes à la liste quoi ne sont pas filtrés
         For Each Police As Object In dtPolice.Rows
-            m_Data.Rows.Add(Police)
+            m_Data.ImportRow(Police)
         Next
 
     End Sub
