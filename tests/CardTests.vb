@@ -256,4 +256,25 @@ Public Class CardTests
         Assert.Equal({"True", "False"}, {CBool(Log(0)).ToString, CBool(Log(1)).ToString})
         Assert.NotEqual(DBNull.Value, Log(2))
     End Sub
+
+    <Fact>
+    Public Sub B10_OldEmailListAddedRemovedMadeMain()
+        G_DBConnection.ExecuteNonQueryDistant("DELETE FROM EvrorenPublic.CodeNonCSIO WHERE Groupe = 'TypeEmail'; INSERT INTO EvrorenPublic.CodeNonCSIO (Groupe, Code, DescFR, DescEN) VALUES ('TypeEmail', 'M', 'Maison', 'Home'), ('TypeEmail', 'T', 'Travail', 'Work')")
+        Dim List As New ucEmails
+        Using frm = Host(List)
+            List.SetData("M\\\\\luc@exemple.test|||||T\\\\\luc.bureau@exemple.test|||||")
+            Raise(Find(Of Control)(List, "lblPopupCalendar"), "OnClick", EventArgs.Empty)
+            Dim Popup = Application.OpenForms.OfType(Of frmEmails).Single
+            Dim Grid = Find(Of DataGridView)(Popup, "dgvEmails")
+            ' Added: a third row of the first type, its address filled in; the second removed; the new one made main (moved up).
+            Press(Find(Of Control)(Popup, "btnAdd"))
+            Grid.Rows(2).Cells("Email").Value = "luc.travail@exemple.test"
+            Grid.ClearSelection() : Grid.Rows(1).Cells("Email").Selected = True
+            Press(Find(Of Control)(Popup, "btnRemove"))
+            Grid.ClearSelection() : Grid.Rows(1).Cells("Email").Selected = True
+            Press(Find(Of Control)(Popup, "btnUp"))
+            Assert.Equal("M\\\\\luc.travail@exemple.test|||||M\\\\\luc@exemple.test|||||", List.GetData())
+            Done(frm)
+        End Using
+    End Sub
 End Class

@@ -15,7 +15,7 @@ Public Class frmEmails
     Dim m_CodeCourant As String = "-"
     Dim m_SousCodeCourant As String = "-"
     Dim m_parent As ucEmails
-    Dim m_DT As New cEvrorenDataTable
+    Dim WithEvents m_DT As New cEvrorenDataTable
     Dim m_DTOriginal As New cEvrorenDataTable
     Dim m_ReadOnly As Boolean = False
     Dim m_TypeEmail As New cEvrorenDataTable
@@ -160,6 +160,14 @@ Public Class frmEmails
 
     End Sub
 
+    ' Mono's combo cell gives back the type's description, not its code: the code is kept.
+    Private Sub m_DT_ColumnChanging(sender As Object, e As DataColumnChangeEventArgs) Handles m_DT.ColumnChanging
+        If e.Column.ColumnName = "Type" Then
+            Dim Code = m_TypeEmail.Select("Desc" & m_CodeCourant & " = '" & (e.ProposedValue & "").Replace("'", "''") & "'")
+            If Code.Length > 0 Then e.ProposedValue = Code(0)("Code")
+        End If
+    End Sub
+
     Private Sub dgvEmails_CellClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvEmails.CellClick
         If dgvEmails.ReadOnly AndAlso dgvEmails.Columns(e.ColumnIndex).Name = "Email" And e.RowIndex > -1 Then
             Process.Start("mailto:" & m_DT(e.RowIndex)(e.ColumnIndex).ToString())
@@ -298,7 +306,7 @@ Public Class frmEmails
                 Colwidth = 1
             End If
 
-            dgvEmails.Columns(dgvEmails.Columns.Count - 1).Width = Colwidth
+            dgvEmails.Columns(dgvEmails.Columns.Count - 1).Width = Math.Max(Colwidth, dgvEmails.Columns(dgvEmails.Columns.Count - 1).MinimumWidth)
 
         End If
 
@@ -475,7 +483,9 @@ Public Class frmEmails
         ' The combo column is added only while the grid holds just the three bound columns, so a
         ' second refresh does not add another one. Afterwards the grid order is cmbType, Type,
         ' Email, Order.
-        If dgvEmails.ColumnCount = 3 Then
+        ' Mono binds again when the grid's handle is made and drops Type, which cmbType binds, so the
+        ' combo itself is looked for.
+        If dgvEmails.Columns("cmbType") Is Nothing Then
             'On ajoute la colonne du type d'email
             Dim cmbColumns As New DataGridViewComboBoxColumn
             cmbColumns.DataSource = m_TypeEmail
@@ -491,7 +501,7 @@ Public Class frmEmails
             dgvEmails.Columns("Type").Visible = False
             dgvEmails.Columns("Email").Width = 200
             dgvEmails.Columns("Order").Visible = False
-            dgvEmails.Columns("Order").Width = 0
+            dgvEmails.Columns("Order").Width = Math.Max(0, dgvEmails.Columns("Order").MinimumWidth) ' .NET raises a width below the minimum to it, Mono throws
         End If
 
         ' Entries are split on "|||||", and type and address on "\\\\\". VB does not escape

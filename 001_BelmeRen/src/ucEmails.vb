@@ -419,6 +419,7 @@ Public Class ucEmails
 
                 'Set Handler.
                 AddHandler lblEmail.Click, AddressOf Me.lblEmail_LinkClicked
+                AddHandler lblEmail.SizeChanged, AddressOf Me.lblEmail_SizeChanged
 
                 'Set front
                 lblEmail.BringToFront()
@@ -442,6 +443,7 @@ Public Class ucEmails
                 lblEmailValue.BringToFront()
                 ' Setting the handler
                 AddHandler lblEmailValue.LinkClicked, AddressOf Me.llblEmail_LinkClicked
+                AddHandler lblEmailValue.SizeChanged, AddressOf Me.lblEmail_SizeChanged
 
                 ' Keep track of the link
                 ListOfLabel.Add(lblEmailValue)
