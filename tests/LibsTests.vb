@@ -190,7 +190,13 @@ Public Class LibsTests
         Dim Facture = Db.GetDataTable("SELECT NoFacture FROM Factures").Rows(0)
         Assert.Equal(Annul("NoFacture").ToString, Facture("NoFacture").ToString)
 
-        Libs.Recu.GenerateRecu(NumOper, User, "123", 50D, Path.GetTempPath(), "recu", ".docx")
+        ' The receipt procedure comes with the upgrade (Changement 1.9.8); the merge reads the tag's column from ColumnDisplayName.
+        mEvroren.g_Licence.LoadLicence(1)
+        ChangementBD.ChangementBDAll()
+        Db.ExecuteNonQueryDistant("INSERT INTO LstCodeSousCodes (PKCodeSousCode, Code, SousCode) VALUES (21, 'X', 'N-T');")
+        Db.ExecuteNonQueryDistant("INSERT INTO EvrorenPublic.ColumnDisplayName (TableName, ChampName, Display_FR, Display_EN) SELECT 'Fusion-Recu', '@NOM@', 'Nom', 'Nom' FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM EvrorenPublic.ColumnDisplayName WHERE TableName = 'Fusion-Recu');")
+        Dim Document = Libs.Recu.GenerateRecu(NumOper, User, "123", 50D, Path.GetTempPath(), "Recu de @NOM@", ".txt")
+        Assert.Equal("Recu de Tremblay", File.ReadAllText(Document))
         Dim Recu = Db.GetDataTable("SELECT FKNumOperation, Montant FROM Recu").Rows(0)
         Assert.Equal(NumOper, CInt(Recu("FKNumOperation")))
         Assert.Equal(50D, CDec(Recu("Montant")))
@@ -304,6 +310,44 @@ Public Class LibsTests
         Libs.DownloadImportFichier.ImporterDossier(Path.GetDirectoryName(Dossier))
         Assert.Equal(0, Libs.Download.ModuleDownload.TraiterDownloads(User, True))
         Assert.Contains("Facturation Agence non autorisée", Db.GetDataScalar("SELECT Avertissement FROM Downloads WHERE NoPolice='H-300' AND Statut=4").ToString)
+    End Sub
+
+    <Fact>
+    Public Sub L9_AccountPickerReturnsThePickedBankAccount()
+        Dim Cn = Comptabilite("t_libs_glpick")
+        Cn.ExecuteNonQueryDistant("INSERT INTO GLCode (PKGLCode, FKGLGestion, Code, Name, IsBankAccount) VALUES (1, 1, 1010, 'Caisse', 0), (2, 1, 1020, 'Banque', 1), (3, 1, 1030, 'Epargne', 1), (4, 2, 1040, 'Autre', 1);")
+        Using frm As New Libs.frmSelectionCompte(1, New cEmployee With {.ID = 2}, True)
+            frm.Show()
+            Dim Liste = CType(frm.Controls.Find("cmbSource", True)(0), Windows.Forms.ComboBox)
+            Assert.Equal(2, Liste.Items.Count)
+            Liste.SelectedIndex = 1
+            CType(frm.Controls.Find("btnSauvegarde", True)(0), Windows.Forms.Button).PerformClick()
+            Assert.Equal(Windows.Forms.DialogResult.OK, frm.DialogResult)
+            Assert.Equal(3, frm.GetPKGLCode)
+            Assert.Equal("1030-Epargne", frm.GetCodeName)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub L3_AutoDownloadGivesTheAutoFace()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_libs_auto")
+        Assureur()
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO Genres (PKGenre, FKCabinet, Classe, CodeCSIO, TauxTaxe, CustomOrder, Active) VALUES (2, 1, 'A', '', 9, 1, 1);")
+        Dim Texte = Record("1MHG161", 11, "IBM519ECMU01", 29, "BROKER1").Substring(0, 161) &
+                    Record("2TRG240", 26, "AUTO", 161, "C60101", 168, "NBS") &
+                    Record("5BIS240", 31, "I", 40, "Tremblay", 67, "Jean") & Record("9BIS240", 31, "123 rue Principale", 121, "Montreal", 151, "QC") &
+                    Record("5BPI240", 31, "A-100", 66, "ECMU", 81, "C60101", 87, "C70101", 112, "00000080000+", 124, "00000080000+", 139, "A", 142, "F") &
+                    Record("6SAV240", 31, "001", 34, "0001", 42, "2020", 78, "2HGFC2F59LH000001") &
+                    Record("6SAD240", 31, "0001", 35, "001", 38, "Tremblay, Jean", 98, "T1234-567890-01") &
+                    Record("3MTG240")
+        Dim Dossier = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"), "ECMU")).FullName
+        File.WriteAllText(Path.Combine(Dossier, "a.dat"), Texte)
+        Libs.DownloadImportFichier.ImporterDossier(Path.GetDirectoryName(Dossier))
+        Assert.Equal(1, Libs.Download.ModuleDownload.TraiterDownloads(New cEmployee With {.ID = 2}, True))
+        Dim Db = mEvroren.G_DBConnection
+        Assert.Equal(1, CInt(Db.GetDataScalar("SELECT COUNT(*) FROM AutoProp WHERE NoPolice=1")))
+        Assert.Equal("2HGFC2F59LH000001", Db.GetDataScalar("SELECT Serie FROM AutoVehicules WHERE NoPolice=1"))
+        Assert.Equal("T1234-567890-01", Db.GetDataScalar("SELECT Permis FROM AutoConducteurs WHERE NoPolice=1"))
     End Sub
 
     <Fact>
