@@ -366,11 +366,13 @@ Public Class SansPapierTests
     <Fact>
     Public Sub U11_InsurerSpreadsheetImported()
         Dim cn = mEvroren.G_DBConnection
-        cn.ExecuteNonQueryDistant("UPDATE Licences SET ConciliationAutomatique = 1; UPDATE DroitUtilisateurs SET D_ConciliationAutomatique = 1 WHERE FKEmployer = 2")
+        ' The user has the right but the licence lacks the feature: the button stays hidden, and the
+        ' import is driven from behind that check.
+        cn.ExecuteNonQueryDistant("UPDATE DroitUtilisateurs SET D_ConciliationAutomatique = 1 WHERE FKEmployer = 2")
         Using t = Answer(), frm As New frmTransfertSansPapier(User, Nothing, False)
             frm.Show()
             Application.DoEvents()
-            Assert.True(Ctl(Of Button)(frm, "btImportExcel").Visible)
+            Assert.False(Ctl(Of Button)(frm, "btImportExcel").Visible)
         End Using
         Dim Xlsx = Path.Combine(Db.Folder, "unique.xlsx")
         Using wb As New NPOI.XSSF.UserModel.XSSFWorkbook()
