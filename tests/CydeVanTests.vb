@@ -44,6 +44,8 @@ Public Class CydeVanTests
 
     ''' <summary>Types a file name into the open file dialog and presses its Open button.</summary>
     Private Sub PickFile(ByVal Dialog As OpenFileDialog, ByVal FileName As String)
+        ' Mono's dialog otherwise opens in the last folder it remembers (~/.mono/mwf_config), which may be gone.
+        Dialog.InitialDirectory = Path.GetDirectoryName(FileName)
         OnModal(Sub(m)
                     Dim Field = Function(n As String) GetType(FileDialog).GetField(n, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Dialog)
                     DirectCast(Field("fileNameComboBox"), ComboBox).Text = FileName
@@ -99,7 +101,11 @@ Public Class CydeVanTests
     <Fact>
     Public Sub P3_PickersFillTheirFields()
         Dim frm = Start(Nothing)
-        Dim Editor = Path.GetTempFileName(), Mailer = Path.GetTempFileName()
+        ' Each program in a folder of its own, so the dialog has one file to show.
+        Dim Editor = Path.Combine(Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName, "editeur.exe")
+        Dim Mailer = Path.Combine(Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName, "courriel.exe")
+        File.WriteAllText(Editor, "")
+        File.WriteAllText(Mailer, "")
         PickFile(frm.ofdFileBrowser, Editor)
         frm.btnTraitementDeTexte.PerformClick()
         PickFile(frm.ofdFileBrowser, Mailer)
