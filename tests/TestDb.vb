@@ -29,23 +29,47 @@ Public Module TestDb
 End Module
 
 ''' <summary>
-''' A database at version 1.09, loaded from the schema file that ships with 001_BelmeRen.
+''' The databases the tests use. Create makes one the README's way: the 1.09 schema that ships with
+''' 001_BelmeRen, brought to 1.19 by the library's example (ChangementBDAll, UpdateSMS), made once
+''' per run and copied. Create109 loads the 1.09 schema alone (the upgrade's own tests).
 ''' </summary>
 Public Module SchemaDb
     Public ReadOnly SchemaFile As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "001_BelmeRen", "src", "Schema_1_09.sql"))
+    Private ReadOnly Example As String = Path.GetFullPath(Path.Combine(SchemaFile, "..", "..", "example", "bin", "Debug", "net48", "Example.exe"))
+    Private Upgraded As String
 
     Public Function Create(ByVal Name As String) As cConnectDatabase
+        If Upgraded Is Nothing Then
+            Create109("t_readme")
+            Dim Ini = Path.Combine(Path.GetTempPath(), "t_readme.ini")
+            File.WriteAllText(Ini, "CurrentIP=" & TestDb.Host & vbLf & "CurrentDBName=t_readme" & vbLf & "CurrentDBUserName=" & TestDb.User & vbLf & "CurrentDBUserPass=" & TestDb.Password & vbLf)
+            Run("mono", """" & Example & """ """ & Ini & """", Nothing)
+            Upgraded = Run("mysqldump", "-h127.0.0.1 -P3308 -u" & TestDb.User & " -p" & TestDb.Password & " --routines --triggers t_readme", Nothing)
+        End If
         TestDb.Create(Name)
-        Dim Loader As New ProcessStartInfo("mysql", "-h127.0.0.1 -P3308 -u" & TestDb.User & " -p" & TestDb.Password & " " & Name) With {
-            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardError = True}
-        Using p = Process.Start(Loader)
-            p.StandardInput.Write(File.ReadAllText(SchemaFile))
-            p.StandardInput.Close()
-            Dim Errors = p.StandardError.ReadToEnd()
-            p.WaitForExit()
-            If p.ExitCode <> 0 Then Throw New InvalidOperationException(Errors)
-        End Using
+        Run("mysql", "-h127.0.0.1 -P3308 -u" & TestDb.User & " -p" & TestDb.Password & " " & Name, Upgraded)
         Return TestDb.Connect(Name)
+    End Function
+
+    Public Function Create109(ByVal Name As String) As cConnectDatabase
+        TestDb.Create(Name)
+        Run("mysql", "-h127.0.0.1 -P3308 -u" & TestDb.User & " -p" & TestDb.Password & " " & Name, File.ReadAllText(SchemaFile))
+        Return TestDb.Connect(Name)
+    End Function
+
+    ''' <summary>Runs a command with the given input; returns what it printed, throws when it fails.</summary>
+    Private Function Run(ByVal Command As String, ByVal Args As String, ByVal Input As String) As String
+        Dim Info As New ProcessStartInfo(Command, Args) With {
+            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True, .RedirectStandardError = True}
+        Using p = Process.Start(Info)
+            Dim Errors = p.StandardError.ReadToEndAsync()
+            Dim Output = p.StandardOutput.ReadToEndAsync()
+            If Input IsNot Nothing Then p.StandardInput.Write(Input)
+            p.StandardInput.Close()
+            p.WaitForExit()
+            If p.ExitCode <> 0 Then Throw New InvalidOperationException(Errors.Result)
+            Return Output.Result
+        End Using
     End Function
 End Module
 

@@ -10,7 +10,7 @@ Public Class UpgradedDb
     Public ReadOnly FirstRun As String
 
     Public Sub New()
-        SchemaDb.Create(Name)
+        SchemaDb.Create109(Name)
         Use()
         mEvroren.g_Licence.LoadLicence(1)
         ChangementBD.ChangementBDAll()
@@ -98,7 +98,7 @@ Public Class UpgradeTests
 
     <Fact>
     Public Sub B2_AddColumnAndCreateTableRunOnlyOnce()
-        Dim cn = SchemaDb.Create("t_chg_helpers")
+        Dim cn = SchemaDb.Create109("t_chg_helpers")
         mEvroren.G_DBConnection = cn
         Assert.True(cn.CreateTableWhitSql("Essai", "CREATE TABLE Essai (PKEssai INT AUTO_INCREMENT PRIMARY KEY)"))
         Assert.False(cn.CreateTableWhitSql("Essai", "CREATE TABLE Autre (PKAutre INT)"))
@@ -113,7 +113,7 @@ Public Class UpgradeTests
 
     <Fact>
     Public Sub B2_GenerateRoutineDictioCreatesThenReplaces()
-        Dim cn = SchemaDb.Create("t_chg_routines")
+        Dim cn = SchemaDb.Create109("t_chg_routines")
         mEvroren.G_DBConnection = cn
         Dim r As mEvroren.Routine
         r.RoutineType = e_RoutineType.Fonction
