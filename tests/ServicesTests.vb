@@ -285,6 +285,7 @@ Public Class ServicesTests
             Dim Poste = f.Controls.Find("txtPoste", True)(0), Add = CType(f.Controls.Find("btAdd", True)(0), Windows.Forms.Button)
             Poste.Text = "101"
             Add.PerformClick()
+            Assert.Equal(1, CType(f.Controls.Find("dgvPhonePost", True)(0), Windows.Forms.DataGridView).Rows.Count)
             Poste.Text = "101"
             Assert.False(Add.Enabled)
         End Using

@@ -55,6 +55,8 @@ Public Class frmB2B2CGestionPoste
                                                                            })
 
         LoadTablePoste()
+        setDGV()
+        ApplyFilter()
         txtPoste.Text = ""
         txtPoste.Focus()
     End Sub
