@@ -216,24 +216,33 @@ Public Class LibsTests
     Public Sub L4_DownloadsSentBySmtpThroughVpn()
         mEvroren.G_DBConnection = SchemaDb.Create("t_libs_envoi")
         Dim Db = mEvroren.G_DBConnection
-        Db.ExecuteNonQueryDistant("INSERT INTO Downloads (Contenue, NoPolice, Statut, EnvoyerStatus, EnvoyerNbrFois) VALUES ('CSIO-1', 'P-1', 2, 'A_Envoyer', 0);")
+        Db.ExecuteNonQueryDistant("INSERT INTO Downloads (Contenue, NoPolice, Statut, EnvoyerStatus, EnvoyerNbrFois) VALUES ('CSIO-1', 'P-1', 2, 'A_Envoyer', 0), ('CSIO-2', 'P-2', 2, 'A_Envoyer', 0), ('CSIO-3', 'P-3', 2, 'A_Envoyer', 0), ('CSIO-4', 'P-4', 2, 'A_Envoyer', 0);")
         Dim Vpn = Path.GetFullPath(Path.Combine(SchemaDb.SchemaFile, "..", "..", "..", "stubs", "vpnclient.sh"))
         Dim Journal = Path.GetTempFileName()
         Environment.SetEnvironmentVariable("VPN_LOG", Journal)
         Dim AEnvoyer = Db.GetDataTable("SELECT D.*, 'S1' AS Acronyme, 'Download' AS InfoEnvoie, 1 AS VPNNeedConnect, '" & Vpn & "' AS VPNExe, '127.0.0.1' AS VPNip, 'u' AS VPNUsername, 'p' AS VPNPassword, " &
                                        "'bureau@example.invalid' AS EmailDe, 'assureur@example.invalid' AS EmailA, '127.0.0.1' AS MailServerIP, '0' AS MailServerPort FROM Downloads D")
-        Using Serveur As New SmtpServer
-            AEnvoyer.Rows(0)("MailServerPort") = Serveur.Port.ToString
+        Using Serveur As New SmtpServer, Fermer As New Windows.Forms.Timer With {.Interval = 200, .Enabled = True}
+            ' A file that cannot be written is told in a message box: closed, so the test goes on.
+            AddHandler Fermer.Tick, Sub() Windows.Forms.Application.OpenForms.OfType(Of Windows.Forms.Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToList.ForEach(Sub(f) f.Close())
+            For Each r As DataRow In AEnvoyer.Rows
+                r("MailServerPort") = Serveur.Port.ToString
+            Next
             Libs.DownloadEnvoieTraite.EnvoieDownloads(New cEmployee With {.ID = 2}, AEnvoyer)
-            Dim Recu = Assert.Single(Serveur.Messages)
-            Assert.Contains("To: assureur@example.invalid", Recu)
-            Assert.Contains("Redirection de download", Recu)
+            ' Four mails, each with its own row's file (CSIO-1 to CSIO-4 in base64).
+            Dim Recus = Serveur.Messages
+            Assert.Equal(4, Recus.Length)
+            For Each Contenu In {"Q1NJTy0x", "Q1NJTy0y", "Q1NJTy0z", "Q1NJTy00"}
+                Assert.Single(Recus, Function(m) m.Contains(Contenu))
+            Next
+            Assert.Contains("To: assureur@example.invalid", Recus(0))
+            Assert.Contains("Redirection de download", Recus(0))
         End Using
         Dim Ligne = Db.GetDataTable("SELECT EnvoyerStatus, EnvoyerNbrFois, EnvoyePar FROM Downloads").Rows(0)
         Assert.Equal("Envoye", Ligne("EnvoyerStatus"))
         Assert.Equal("1", Ligne("EnvoyerNbrFois").ToString)
         Assert.Equal("2", Ligne("EnvoyePar").ToString)
-        Assert.Equal({"-url 127.0.0.1 -r Users -u u -p p", "-url 127.0.0.1 -signout"}, File.ReadAllLines(Journal).Select(Function(l) l.Trim))
+        Assert.Equal({"-url 127.0.0.1 -r Users -u u -p p", "-url 127.0.0.1 -signout"}, File.ReadAllLines(Journal).Select(Function(l) l.Trim).Distinct)
     End Sub
 
     <Fact>

@@ -46,7 +46,7 @@ Public Module DownloadEnvoieTraite
 
             If Not Directory.Exists(InfoFolderName) Then Directory.CreateDirectory(InfoFolderName)
             If ligne("InfoEnvoie") = "Download" Then
-                GeneratedFileNameAddition = ligne("EnvoyerStatus").ToString & "_" & Now.ToString("yyyy_MM_dd_hh_mm_ss") & ".dat"
+                GeneratedFileNameAddition = ligne("EnvoyerStatus").ToString & "_" & ligne("PKDownload").ToString & "_" & Now.ToString("yyyy_MM_dd_hh_mm_ss") & ".dat"
             ElseIf ligne("InfoEnvoie") = "eDocs" Then
                 GeneratedFileNameAddition = ligne("XMLName").ToString
                 FilePath = StringExtension.ValideFileName(ligne("OriginalFileName").ToString, False)
