@@ -188,8 +188,7 @@ Public Class SansPapierTests
             cn.ExecuteNonQueryDistant("INSERT INTO ApplicationVersionFileSansPapier (FKApplicationVersionID) VALUES (900)")
             Assert.False(CBool(Update.Invoke(Nothing, Nothing)))
             cn.ExecuteNonQueryDistant("INSERT INTO ApplicationVersion (PKVersion, Number) VALUES (901, '1.20.0.0')")
-            cn.ExecuteNonQueryDistant("INSERT INTO ApplicationVersionFileSansPapier (FKApplicationVersionID) VALUES (901)")
-            cn.Insert("ApplicationVersionFile", New Dictionary(Of String, Object) From {{"FKApplicationVersionID", 901}, {"File", Zip.ToArray}})
+            cn.Insert("ApplicationVersionFileSansPapier", New Dictionary(Of String, Object) From {{"FKApplicationVersionID", 901}, {"File", Zip.ToArray}})
             Assert.True(CBool(Update.Invoke(Nothing, Nothing)))
             Assert.Equal("echo fini", File.ReadAllText(Path.Combine(Db.Folder, "update", "unzip", "finishupdate.bat")))
         Finally

@@ -243,7 +243,7 @@ Module Main
 
         Using bw As New BinaryWriter(fs)
 
-            For Each dr As DataRow In connexion.GetDataTable("SELECT * FROM ApplicationVersionFile WHERE FKApplicationVersionID = " & applicationVersionID.ToString() & " ORDER BY PKApplicationVersionFileID", False).Rows
+            For Each dr As DataRow In connexion.GetDataTable("SELECT * FROM ApplicationVersionFileSansPapier WHERE FKApplicationVersionID = " & applicationVersionID.ToString() & " ORDER BY PKApplicationVersionFileSansPapier", False).Rows
                 bw.Write(CType(dr("File"), Byte()))
             Next
 
