@@ -1,5 +1,4 @@
 Imports Libs
-Imports Libs.ServiceFinancierVellatix
 
 ''' <summary>005_Libs services (L8, L11-L20), each against its loopback stand-in in stubs/Servers.</summary>
 Public Class ServicesTests
@@ -8,15 +7,25 @@ Public Class ServicesTests
         Return New cEmployee With {.ID = CInt(mEvroren.G_DBConnection.GetDataScalar("SELECT PKEmployer FROM Employers WHERE CodeUtil = '" & Code & "'"))}
     End Function
 
+    ''' <summary>Servers.exe started as the README says (a free first port, then Args); the settings it prints are taken.</summary>
+    Private Shared Function Serveurs(ParamArray Args() As String) As Process
+        Dim Exe = Path.GetFullPath(Path.Combine(SchemaDb.SchemaFile, "..", "..", "..", "stubs", "Servers", "bin", "Debug", "net48", "Servers.exe"))
+        Dim p = Process.Start(New ProcessStartInfo("mono", """" & Exe & """ " & BelmeRen.Port.GetAvailablePort & " " & String.Join(" ", Args)) With {
+            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8})
+        For i = 1 To 5
+            Dim Setting = p.StandardOutput.ReadLine.Split({"="c}, 2)
+            mEvroren.g_Settings(Setting(0)) = Setting(1)
+        Next
+        Return p
+    End Function
+
     <Fact>
     Public Sub L13_TextSender_SmsAcceptedByTheGateway_RefusedToken()
-        Using Gateway As New Servers.SmsGateway
-            Gateway.Accounts("AC1") = "tok"
-            mEvroren.g_Settings("SmsGatewayUrl") = Gateway.Url & "/caution/sms/test.php"
+        Using Serveur = Serveurs("AC1:tok")
             Assert.True(TextSender.Send("AC1", "tok", "5145550000", "5145551234", "Votre police est prête"))
             Assert.False(TextSender.Send("AC1", "bad", "5145550000", "5145551234", "x"))
-            Assert.Equal("5145551234", Gateway.Queue.Single()("numTo"))
-            Assert.Equal("Votre police est prête", Gateway.Queue.Single()("body"))
+            Serveur.StandardInput.WriteLine()
+            Assert.Equal("SMS 5145550000 -> 5145551234: Votre police est prête", Serveur.StandardOutput.ReadToEnd.Trim)
         End Using
     End Sub
 
@@ -53,15 +62,12 @@ Public Class ServicesTests
         Using c As New Cryptographie
             db.ExecuteNonQueryDistant("UPDATE Employers SET VellatixUserName = 'broker', VellatixPassword = '" & c.Cipher("secret", EncryptionType.Synchronous) & "' WHERE CodeUtil = 'TEST'")
         End Using
-        Using Service As New Servers.VellatixService
-            Service.Accounts("broker") = "secret"
-            mEvroren.g_Settings("VellatixService") = Service.Url
-            For Each NoVellatix In {"VX-1", "VX-404"}
-                Service.Transactions.Add(New Transaction With {.PKTransaction = Service.Transactions.Count + 1, .DateOperation = Today.AddDays(-1), .NoVellatix = NoVellatix, .NomClient = "Roy", .PrenomClient = "Marie",
-                                         .PoliceDetails = New List(Of PoliceDetail) From {New PoliceDetail With {.PoliceID = "POL-1", .TypePolice = "Auto", .Prime = 1000, .Taxe = 90, .Frais = 10}}})
-            Next
+        Dim Paiements = Path.GetTempFileName()
+        File.WriteAllLines(Paiements, {"1;2024-06-03;VX-1;;Roy;Marie;1100;POL-1;Auto;1000;90;10", "2;2024-06-03;VX-404;;Roy;Marie;1100;POL-1;Auto;1000;90;10"})
+        Using Serveur = Serveurs("broker:secret", Paiements)
             Financement.TreatDownload(db, User("TEST"), True)
             Assert.Throws(Of ServiceModel.FaultException)(Sub() Call New Vellatix().GetAllEncaissements(db, 1, "broker", "wrong", Today.AddDays(-9), Today))
+            Serveur.StandardInput.WriteLine()
         End Using
         Assert.Equal(0D, CDec(db.GetDataScalar("SELECT Solde FROM Polices WHERE PoliceNum = 1")))
         Dim Details = db.GetDataTable("SELECT NoContractFinancement, FKFinancementTransfertDetailsStatus FROM FinancementTransfertDetails ORDER BY NoContractFinancement", False)

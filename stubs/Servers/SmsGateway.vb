@@ -1,6 +1,6 @@
 ' Stands in for the SMS gateway (http://sms-gateway.example/caution/sms/test.php, setting
 ' SmsGatewayUrl): checks the account's sid and token and the destination number, then queues the
-' message; a refused post answers an HTTP error.
+' message and prints it; a refused post answers an HTTP error.
 Public Class SmsGateway
     Inherits LoopbackHttp
 
@@ -24,6 +24,7 @@ Public Class SmsGateway
         End If
         SyncLock Queue
             Queue.Add(Fields)
+            Console.WriteLine("SMS " & Fields("numFrom") & " -> " & Fields("numTo") & ": " & Fields("body"))
             Return Text("queued " & Queue.Count)
         End SyncLock
     End Function
