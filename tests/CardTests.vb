@@ -1,7 +1,7 @@
 Imports System.Reflection
 Imports System.Windows.Forms
 
-''' <summary>The 1.09 schema brought up by the upgrade once for the card tests, with the lists the card reads.</summary>
+''' <summary>The 1.09 schema brought up by the upgrade once for the card tests, with the cabinet's client category.</summary>
 Public Class CardDb
     Public Const Name As String = "t_card"
     Public ReadOnly User As New cEmployee
@@ -13,10 +13,7 @@ Public Class CardDb
         ChangementBD.ChangementBDAll()
         ChangementBD.UpdateSMS()
         Dim cn = mEvroren.G_DBConnection
-        cn.ExecuteNonQueryDistant("INSERT INTO Categories (PKCategorie, Active, DescFR, DescEN, CustomOrder) VALUES (1, 1, 'Client', 'Client', 1);" &
-            "INSERT INTO LstRelationIndividu (PKRelIndividu, Active, DescFR, DescEN) VALUES (1, 1, 'Principal', 'Main'), (2, 1, 'Conjoint', 'Spouse'), (3, 1, 'Enfant', 'Child');" &
-            "INSERT INTO eMailType (PKeMailType, DescFR, DescEN) VALUES (1, 'Maison', 'Home');" &
-            "DELETE FROM EvrorenPublic.CodeNonCSIO WHERE Groupe = 'Sexe'; INSERT INTO EvrorenPublic.CodeNonCSIO (Groupe, Code, DescFR, DescEN) VALUES ('Sexe', 'M', 'Homme', 'Male'), ('Sexe', 'F', 'Femme', 'Female');")
+        cn.ExecuteNonQueryDistant("INSERT INTO Categories (PKCategorie, Active, DescFR, DescEN, CustomOrder) VALUES (1, 1, 'Client', 'Client', 1)")
         cn.ExecuteNonQueryDistant("UPDATE Employers SET EmailFusion = 'agent@cabinet.test' WHERE CodeUtil = 'TEST'")
         User.LoadEmploye(2)
     End Sub
@@ -259,7 +256,6 @@ Public Class CardTests
 
     <Fact>
     Public Sub B10_OldEmailListAddedRemovedMadeMain()
-        G_DBConnection.ExecuteNonQueryDistant("DELETE FROM EvrorenPublic.CodeNonCSIO WHERE Groupe = 'TypeEmail'; INSERT INTO EvrorenPublic.CodeNonCSIO (Groupe, Code, DescFR, DescEN) VALUES ('TypeEmail', 'M', 'Maison', 'Home'), ('TypeEmail', 'T', 'Travail', 'Work')")
         Dim List As New ucEmails
         Using frm = Host(List)
             List.SetData("M\\\\\luc@exemple.test|||||T\\\\\luc.bureau@exemple.test|||||")

@@ -5,7 +5,7 @@ Imports System.Windows.Forms
 ''' <summary>B4 log in, B5 base window, B6 translate, B7 search, B17 pickers: the real forms on a 1.09 database.</summary>
 Public Class ControlsTests
 
-    ''' <summary>A 1.09 database as the global connection, with the local cache in a file of its own.</summary>
+    ''' <summary>A database made the README's way as the global connection, with the local cache in a file of its own.</summary>
     Private Shared Function Open(ByVal Name As String) As cConnectDatabase
         Dim Folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString)
         Directory.CreateDirectory(Folder)
@@ -62,16 +62,6 @@ Public Class ControlsTests
         Return frm
     End Function
 
-    ''' <summary>The SQL text an update file of 001 holds as the string literal after the given markers.</summary>
-    Private Shared Function UpdateSql(ByVal FileName As String, ParamArray Markers() As String) As String
-        Dim Src = File.ReadAllText(Path.Combine(Path.GetDirectoryName(SchemaDb.SchemaFile), FileName))
-        Dim At = 0
-        For Each Marker In Markers
-            At = Src.IndexOf(Marker, At) + Marker.Length
-        Next
-        Return System.Text.RegularExpressions.Regex.Match(Src.Substring(At), "^\s*""((?:[^""]|"""")*)""").Groups(1).Value.Replace("""""", """")
-    End Function
-
     ''' <summary>Runs one statement on the test database, its values as parameters; returns the new key.</summary>
     Private Shared Function Exec(ByVal cn As cConnectDatabase, ByVal Sql As String, Optional ByVal Values As Dictionary(Of String, Object) = Nothing) As Integer
         Using db As New MySql.Data.MySqlClient.MySqlConnection("Server=" & TestDb.Host & ";Database=" & cn.GetDBNameUsed & ";Uid=" & TestDb.User & ";Pwd=" & TestDb.Password & ";SSL Mode=none;Allow User Variables=true")
@@ -91,25 +81,9 @@ Public Class ControlsTests
         Return Exec(cn, "INSERT INTO `" & Table & "` (`" & String.Join("`, `", Values.Keys) & "`) VALUES (@" & String.Join(", @", Values.Keys) & ")", Values)
     End Function
 
-    ''' <summary>
-    ''' The 1.09 EvrorenPublic.ColumnDisplayName has no column defaults, so the row a grid adds for a new
-    ''' column fails its own reading (Width, DropDownWidth, ReadOnly, PermetNegatif): give the grid's columns their rows first.
-    ''' </summary>
-    Private Shared Sub GridDisplayRows(ByVal cn As cConnectDatabase, ByVal Grid As String, ByVal Shape As DataTable)
-        For Each Champ As DataColumn In Shape.Columns
-            Dim Values As New Dictionary(Of String, Object) From {{"TableName", Grid}, {"ChampName", Champ.ColumnName}}
-            Exec(cn, "INSERT INTO EvrorenPublic.ColumnDisplayName (TableName, ChampName) SELECT @TableName, @ChampName FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM EvrorenPublic.ColumnDisplayName WHERE TableName = @TableName AND ChampName = @ChampName)", Values)
-        Next
-        Exec(cn, "UPDATE EvrorenPublic.ColumnDisplayName SET Width = IFNULL(Width, -10), DropDownWidth = IFNULL(DropDownWidth, 0), `ReadOnly` = IFNULL(`ReadOnly`, 0), PermetNegatif = IFNULL(PermetNegatif, 1) WHERE TableName = @TableName", New Dictionary(Of String, Object) From {{"TableName", Grid}})
-    End Sub
-
     <Fact>
     Public Sub B4_WrongPasswordRefusedThenUserLogsIn()
         Dim cn = Open("t_ctl_login")
-        ' The columns the later updates add for the login (1.10.5, 1.11.17, 1.17), with their own statements.
-        cn.ExecuteNonQueryDistant("ALTER TABLE `Employers` ADD COLUMN `PwdIsCiphered` TINYINT(1) DEFAULT 0 NULL AFTER `Password`; UPDATE Employers SET PwdIsCiphered = TRUE WHERE LENGTH(`PassWord`) = 88;")
-        cn.ExecuteNonQueryDistant("ALTER TABLE `EmployerLog` ADD COLUMN `B2B2CPoste` VARCHAR(11) CHARSET utf8 COLLATE utf8_unicode_ci NULL AFTER `Actif`;")
-        cn.ExecuteNonQueryDistant("ALTER TABLE `Employers` ADD COLUMN `pwd2` VARCHAR (150) CHARSET utf8 COLLATE utf8_unicode_ci NULL AFTER `Password`;")
         Dim Cabinets As cEvrorenDataTable = cn.GetDataTable("SELECT DISTINCT(Cabinets.ID), Cabinets.NomCourtFR FROM Licences, Cabinets WHERE Licences.FKCabinet = Cabinets.ID", False)
         Dim Seen As New List(Of String)
         Using frm As New frmLogin(Cabinets, "Normal", True, True)
@@ -167,7 +141,6 @@ Public Class ControlsTests
     <Fact>
     Public Sub B6_LabelsTranslatedAndSaved()
         Dim cn = Open("t_ctl_trad")
-        GridDisplayRows(cn, "dgvData", cn.GetDataTable("SELECT '' AS Master, '' AS NomDuControl, T.* FROM EvrorenPublic.Textes T LIMIT 0", False))
         Using frm = BaseWindow(cn), trad As New frmTraduction(frm)
             trad.Show()
             Application.DoEvents()
@@ -185,22 +158,13 @@ Public Class ControlsTests
     <Fact>
     Public Sub B7_SearchFindsClientByNameAndByPhone()
         Dim cn = Open("t_ctl_search")
-        ' What the later updates add for the search (1.12.3, 1.12.4, 1.19.6, 1.19.10), with their own statements (ShowInSearch without its AFTER, a column 1.09 lacks).
-        cn.ExecuteNonQueryDistant("ALTER TABLE `Clients` ADD COLUMN `Active` TINYINT(1) DEFAULT 1  NULL AFTER `AttDe`;")
-        cn.ExecuteNonQueryDistant("ALTER TABLE `Clients` ADD COLUMN `ShowInSearch` TINYINT(1) DEFAULT 1  NULL;")
-        cn.ExecuteNonQueryDistant(UpdateSql("Changement_1_19.6.vb", "CreateTableWhitSql(""PhoneNumberType"","))
-        cn.ExecuteNonQueryDistant(UpdateSql("Changement_1_19.6.vb", "CreateTableWhitSql(""PhoneNumber"","))
-        Exec(cn, "CREATE PROCEDURE SP_V_SimpleSearch" & UpdateSql("Changement_1_19.10.vb", "Sub UpdateSimpleSearch", "RoutineVariables =") & " " & UpdateSql("Changement_1_19.10.vb", "Sub UpdateSimpleSearch", "RoutineDefinition ="))
-
         InsertRow(cn, "DroitUtilisateurs", New Dictionary(Of String, Object) From {{"FKEmployer", 2}, {"FKModule", 1}, {"FkSuccursale", 1}, {"D_Client_Consultation", 1}})
         InsertRow(cn, "EmployesPreference", New Dictionary(Of String, Object) From {{"FKEmploye", 2}, {"SearchShowCancelPolicies", 1}})
-        Dim Rel = InsertRow(cn, "LstRelationIndividu", New Dictionary(Of String, Object) From {{"DescFR", "Principal"}, {"DescEN", "Main"}, {"Active", 1}})
         Dim Fiche = InsertRow(cn, "FicheClient", New Dictionary(Of String, Object) From {{"FKCabinet", 1}, {"FKModule", 1}, {"FKSucc", 1}, {"FKEmploye", 2}})
-        Dim Client = InsertRow(cn, "Clients", New Dictionary(Of String, Object) From {{"FKFicheClient", Fiche}, {"FKRelIndividu", Rel}, {"Prenom", "Julie"}, {"Nom", "Tremblay"}})
+        Dim Client = InsertRow(cn, "Clients", New Dictionary(Of String, Object) From {{"FKFicheClient", Fiche}, {"FKRelIndividu", 1}, {"Prenom", "Julie"}, {"Nom", "Tremblay"}})
         InsertRow(cn, "PhoneNumber", New Dictionary(Of String, Object) From {{"FKClient", Client}, {"FKPhoneNumberType", 1}, {"Number", "5145551234"}, {"Main", 1}})
-        InsertRow(cn, "Clients", New Dictionary(Of String, Object) From {{"FKFicheClient", Fiche + 1}, {"FKRelIndividu", Rel}, {"Prenom", "Marc"}, {"Nom", "Gagnon"}})
+        InsertRow(cn, "Clients", New Dictionary(Of String, Object) From {{"FKFicheClient", Fiche + 1}, {"FKRelIndividu", 1}, {"Prenom", "Marc"}, {"Nom", "Gagnon"}})
 
-        GridDisplayRows(cn, "dgvResult", cn.GetDataTableFromStoredProcedure("SP_V_SimpleSearch", New Dictionary(Of String, Object) From {{"pWhere", " WHERE 1 = 0"}, {"pOrder", ""}, {"pChamps", ""}, {"pGroup", ""}}))
         For Each Critere In {"txtNom:julie trem", "txtNoTel:(514) 555-1234"}
             Using frm As New frmRecherche(TestUser(), True)
                 Dim Returned As Integer

@@ -24,7 +24,6 @@ Public Class SansPapierDb
         cn.ExecuteNonQueryDistant("INSERT INTO DroitUtilisateurs (FKCabinet, FKEmployer, FKModule, FKSuccursale, D_Client_Consultation) VALUES (1, 2, 1, 1, 1)")
         cn.ExecuteNonQueryDistant("INSERT INTO Clients (PKClient, FKFicheClient, Prenom, Nom) VALUES (1, 10, 'Marie', 'Roy')")
         cn.ExecuteNonQueryDistant("INSERT INTO FicheClient (PKFicheClient, FKClient, FKCabinet, FKModule, FKSucc) VALUES (10, 1, 1, 1, 1)")
-        cn.ExecuteNonQueryDistant("INSERT INTO Classes (PKClasse, Classe) VALUES (1, 'A')")
         cn.ExecuteNonQueryDistant("INSERT INTO Polices (FKFicheClient, FKCabinet, FKModule, FKClasse, FKStatusPolice, PoliceNum, NoPolice) VALUES (10, 1, 1, 1, 1, 1, 'AU-1'), (10, 1, 1, 1, 1, 2, 'AU-2')")
         cn.ExecuteNonQueryDistant("INSERT INTO EmployesPreference (FKEmploye, SuppressionImportationAutomatiqueScan, SearchShowCancelPolicies) VALUES (2, 1, 0)")
         cn.ExecuteNonQueryDistant("INSERT INTO TachesType (PkType, NomTypeFR, NomTypeEN) VALUES (1, 'Suivi', 'Follow-up')")
