@@ -412,19 +412,32 @@ Public Class SansPapierTests
     End Sub
 
     <Fact>
-    Public Sub U12_ExportWritesDocumentsToFolder()
+    Public Sub U12_ExportWritesDocumentsAndOpenTasksToFolder()
         Dim Export = Path.Combine(Db.Folder, "export")
         Directory.CreateDirectory(Export)
-        Using t = Answer("0"), frm As New frmTransfertSansPapier(User, New List(Of String) From {NewFile("10_1_police.txt"), NewFile("10_0_fiche.txt")}, False)
-            frm.Show()
-            Application.DoEvents()
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO Clients (PKClient, FKFicheClient, Prenom, Nom) VALUES (4, 15, 'Luc', 'Suivi'); INSERT INTO FicheClient (PKFicheClient, FKClient, FKCabinet, FKModule, FKSucc) VALUES (15, 4, 1, 1, 1)")
+        Using frm As New frmTransfertSansPapier(User, New List(Of String) From {NewFile("10_1_police.txt"), NewFile("10_0_fiche.txt"), NewFile("suivi.txt")}, False)
+            ' The last file filed to client 15 with a task left open.
+            Using t = Answer()
+                frm.Show()
+                Application.DoEvents()
+                PickClient(frm, 15)
+                Ctl(Of ComboBox)(frm, "cmbTaches").SelectedValue = 50
+                Ctl(Of Button)(frm, "btGo").PerformClick()
+            End Using
             CType(frm.GetType.GetProperty("fdbBrowser", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm), FolderBrowserDialog).SelectedPath = Export
-            ' The button is hidden in the designer: shown here as a developer would.
+            ' The button is hidden in the designer: shown here as a developer would. Documents, then tasks.
             Ctl(Of Button)(frm, "btTrfInv").Visible = True
-            Ctl(Of Button)(frm, "btTrfInv").PerformClick()
+            For Each Kind In {"0", "5"}
+                Using t = Answer(Kind)
+                    Ctl(Of Button)(frm, "btTrfInv").PerformClick()
+                End Using
+            Next
         End Using
         Assert.Equal("contenu de 10_1_police.txt", File.ReadAllText(Path.Combine(Export, "_10_1_police.txt")))
         Assert.Equal("contenu de 10_0_fiche.txt", File.ReadAllText(Path.Combine(Export, "_10_0_fiche.txt")))
+        ' The open task, as a text file in its client's folder.
+        Assert.Contains("Nouveau document sanspapier", File.ReadAllText(Directory.GetFiles(Path.Combine(Export, "15"), "Tache-Suivi-*.txt").Single))
     End Sub
 
 End Class
