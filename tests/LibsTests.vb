@@ -59,17 +59,12 @@ Public Class LibsTests
 
     ''' <summary>An insurer (code ECMU, agency billing) with its download settings, a home genre and the client profile.</summary>
     Private Shared Sub Assureur()
-        ' Columns the upgrade adds after 1.09 (Changement 1.10 and later) that the download code writes.
-        mEvroren.G_DBConnection.ExecuteNonQueryDistant("ALTER TABLE Polices ADD COLUMN DateFinTauxNouvelle DATETIME NULL, ADD COLUMN FKPromoteurPolice1 INT NULL, ADD COLUMN FKPromoteurPolice2 INT NULL;" &
-            "ALTER TABLE Operation ADD COLUMN FKStatusPolicePrevious INT NULL, ADD COLUMN Tax VARCHAR(50) NULL, ADD COLUMN HonPayedByCie TINYINT(1) DEFAULT 0, ADD COLUMN GLTransfered TINYINT(1) DEFAULT 0, " &
-            "ADD COLUMN ConcilErreur TINYINT(1) DEFAULT 0, ADD COLUMN Concilier TINYINT(1) DEFAULT 0, ADD COLUMN FKPromoteurPolice1 INT NULL, ADD COLUMN FKPromoteurPolice2 INT NULL;")
         mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO Cies (PKCie, Code, NomLongFR) VALUES (1, 'ECMU', 'Assureur');" &
             "INSERT INTO CieDetails (PKCieDetail, FKCie, FKCabinet, FKSuccursale, FKMode, Active, TauxAuto, TauxHabit, TauxCom, Tax, EstTaxable, NomLongFR) VALUES (1, 1, 1, 1, 1, 1, 10, 15, 12, 'QC', 1, 'Assureur');" &
             "INSERT INTO DownloadConfig (FKCieDetail, RIIRenvers, FKProdDefaut) VALUES (1, 0, 2);" &
             "INSERT INTO Genres (PKGenre, FKCabinet, Classe, CodeCSIO, TauxTaxe, CustomOrder, Active) VALUES (1, 1, 'P', '', 9, 1, 1);" &
             "INSERT INTO Profils (FKCabinet, DescFR, CustomOrder) VALUES (1, 'Client', 1);" &
-            "INSERT INTO OperRaisons (Code, SousCode, DescFR, DescEN) VALUES ('D', '-', 'Téléchargement', 'Download');" &
-            "INSERT INTO LstCodeSousCodes (Code, SousCode) VALUES ('D', '-'), ('N', 'N'), ('A', '-'), ('X', '-');")
+            "INSERT INTO OperRaisons (Code, SousCode, DescFR, DescEN) VALUES ('D', '-', 'Téléchargement', 'Download');")
     End Sub
 
     <Fact>
@@ -114,17 +109,10 @@ Public Class LibsTests
         Assert.Equal({1200D, 100D}, Oper.Rows.Cast(Of DataRow).Select(Function(r) CDec(r("MontantBrut"))))
     End Sub
 
-    ''' <summary>The accounting tables the GL tests need, with the columns they use, as Changement_1_10.7 (and 1.10.16, 1.12) create them.</summary>
+    ''' <summary>A new database and the accounting connection to it.</summary>
     Private Shared Function Comptabilite(ByVal Name As String) As Libs.cConnectDatabaseForComptabilite
         mEvroren.G_DBConnection = SchemaDb.Create(Name)
         Dim Cn As New Libs.cConnectDatabaseForComptabilite(TestDb.Host, TestDb.User, TestDb.Password, Name)
-        Cn.ExecuteNonQueryDistant("CREATE TABLE GLCode (PKGLCode INT NOT NULL AUTO_INCREMENT PRIMARY KEY, FKGLGestion INT, FKCode INT, Code INT, Name VARCHAR(45), IsDebit TINYINT(1) NOT NULL DEFAULT 0, IsBankAccount TINYINT(1) NOT NULL DEFAULT 0, DeepLevel INT DEFAULT 0, DeepPrequel VARCHAR(1000) DEFAULT '', FKTypeCode INT NOT NULL DEFAULT 1, Active TINYINT(1) NOT NULL DEFAULT 1);" &
-            "CREATE TABLE GLCodeGroupTotal (FKCode INT NOT NULL DEFAULT 0, FKCodeTotal INT NOT NULL DEFAULT 0, PRIMARY KEY (FKCode, FKCodeTotal));" &
-            "CREATE TABLE GLInvoice (PKGLInvoice INT NOT NULL AUTO_INCREMENT PRIMARY KEY, InHouse TINYINT(1) NOT NULL DEFAULT 0);" &
-            "CREATE TABLE GLOperation (PKGLOperation INT NOT NULL AUTO_INCREMENT PRIMARY KEY, FKGLTransaction INT NOT NULL DEFAULT 0, FKCodeSource INT DEFAULT 0, FKCodeDestination INT DEFAULT 0, FKGLConfigurationPayeTypeCompte INT NULL, FKEmployerFait INT NOT NULL, HisContreEcriture TINYINT(1) DEFAULT 0, FKPourEntity INT NOT NULL, " &
-            "FKPourEntityType ENUM('Fournisseur','Employer','Client'), PourEntityName VARCHAR(150), FKGLPaiementMethod INT DEFAULT 1, Amount DECIMAL(12,2) DEFAULT 0, Tps TINYINT(1) NOT NULL DEFAULT 0, Tvq TINYINT(1) NOT NULL DEFAULT 0, TauxTaxeUsed DECIMAL(7,5) DEFAULT 0, Description TEXT, " &
-            "DateOperation DATETIME NOT NULL DEFAULT '1901-01-01', DateEffective DATETIME NOT NULL, DatePeriode DATETIME NOT NULL DEFAULT '1901-01-01', NoReference VARCHAR(45), EntreeJournal VARCHAR(12), NoCheque INT, RenverseBy INT, FKGLInvoicePay INT);" &
-            "CREATE TABLE GLTransaction (PKGLTransaction INT NOT NULL AUTO_INCREMENT PRIMARY KEY, Source VARCHAR(50), Remarque VARCHAR(200), FKGLGestion INT, FKGLInvoice INT, FKGLTransactionRenverseBy INT, FKGLTransactionAncestor INT NOT NULL, FKGLTransactionType INT NOT NULL, Montant DECIMAL(12,2) DEFAULT 0, TPS DECIMAL(12,2) DEFAULT 0, TVQ DECIMAL(12,2) DEFAULT 0);")
         Return Cn
     End Function
 
@@ -155,18 +143,10 @@ Public Class LibsTests
         Assert.Null(Libs.GLOperation.Reverse(Id, Renv.PKGLTransaction.Value, Cn, User))
     End Sub
 
-    ''' <summary>A home policy H-100 (premium 1200, tax 9 %) of client file 1, applied from a download; the invoice columns and table the upgrade adds (1.13, 1.15).</summary>
+    ''' <summary>A home policy H-100 (premium 1200, tax 9 %) of client file 1, applied from a download.</summary>
     Private Shared Function PoliceTelechargee(ByVal Name As String) As cEmployee
         mEvroren.G_DBConnection = SchemaDb.Create(Name)
         Assureur()
-        mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO LstMode (PKMode, CodeFR) VALUES (1, 'Agence'), (2, 'Direct');" &
-            "ALTER TABLE Succursales ADD COLUMN FactureCliAssu ENUM('Client','Assurer') DEFAULT 'Client', ADD COLUMN MemoFR TEXT, ADD COLUMN MemoEN TEXT;" &
-            "ALTER TABLE Clients ADD COLUMN ShowRemarqueInFacture TINYINT(1) DEFAULT 0;" &
-            "ALTER TABLE Factures ADD COLUMN ClientNom VARCHAR(100), ADD COLUMN ClientRue VARCHAR(100), ADD COLUMN ClientVille VARCHAR(100), ADD COLUMN ClientProvince VARCHAR(100), ADD COLUMN ClientCodePostal VARCHAR(100), " &
-            "ADD COLUMN AssurerNom VARCHAR(100), ADD COLUMN AssurerRue VARCHAR(100), ADD COLUMN AssurerVille VARCHAR(100), ADD COLUMN AssurerProvince VARCHAR(100), ADD COLUMN AssurerCodePostal VARCHAR(100), " &
-            "ADD COLUMN ClientRemarque TEXT, ADD COLUMN RemarqueFact TEXT, ADD COLUMN AssurerRemarque TEXT;" &
-            "ALTER TABLE Recu ADD COLUMN DateDemande DATETIME NULL;" &
-            "CREATE TABLE OperFactureMontantParJour (PKOperFactureMontantParJour INT NOT NULL AUTO_INCREMENT PRIMARY KEY, FKOperation INT, FKFicheClient INT, FKPolice INT, FKEmployerProd INT, MontantJournalier DECIMAL(13,6), MontantFD DECIMAL(12,2), DateEff DATE, DateEcheance DATE, DatePeriode DATE);")
         Dim Fichier = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"), "ECMU")).FullName
         File.WriteAllText(Path.Combine(Fichier, "a.dat"), Habitation("NBS", "C60101", "00000120000+", "00000120000+"))
         Libs.DownloadImportFichier.ImporterDossier(Path.GetDirectoryName(Fichier))
@@ -176,7 +156,7 @@ Public Class LibsTests
     End Function
 
     <Fact>
-    Public Sub L10_CancellationInvoiceAndReceipt()
+    Public Sub L10_CancellationInvoiceReceiptAndReversal()
         Dim User = PoliceTelechargee("t_libs_pol")
         Dim Db = mEvroren.G_DBConnection
         Dim NumOper = Libs.Police.AnnulationEnPlein("X", "Annulation", 1, 1, #2026-01-01#, #2027-01-01#, User, New List(Of Integer))
@@ -187,19 +167,24 @@ Public Class LibsTests
         Dim Pol = Db.GetDataTable("SELECT FKStatusPolice, Solde FROM Polices").Rows(0)
         Assert.Equal(2, CInt(Pol("FKStatusPolice")))
         Assert.Equal(0D, CDec(Pol("Solde")))
-        Dim Facture = Db.GetDataTable("SELECT NoFacture FROM Factures").Rows(0)
+        Dim Facture = Db.GetDataTable("SELECT NoFacture, TypePol, Total FROM Factures").Rows(0)
         Assert.Equal(Annul("NoFacture").ToString, Facture("NoFacture").ToString)
+        Assert.Equal("Agence", Facture("TypePol"))
+        Assert.Equal(-1308D, CDec(Facture("Total")))
 
-        ' The receipt procedure comes with the upgrade (Changement 1.9.8); the merge reads the tag's column from ColumnDisplayName.
-        mEvroren.g_Licence.LoadLicence(1)
-        ChangementBD.ChangementBDAll()
-        Db.ExecuteNonQueryDistant("INSERT INTO LstCodeSousCodes (PKCodeSousCode, Code, SousCode) VALUES (21, 'X', 'N-T');")
-        Db.ExecuteNonQueryDistant("INSERT INTO EvrorenPublic.ColumnDisplayName (TableName, ChampName, Display_FR, Display_EN) SELECT 'Fusion-Recu', '@NOM@', 'Nom', 'Nom' FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM EvrorenPublic.ColumnDisplayName WHERE TableName = 'Fusion-Recu');")
         Dim Document = Libs.Recu.GenerateRecu(NumOper, User, "123", 50D, Path.GetTempPath(), "Recu de @NOM@", ".txt")
         Assert.Equal("Recu de Tremblay", File.ReadAllText(Document))
-        Dim Recu = Db.GetDataTable("SELECT FKNumOperation, Montant FROM Recu").Rows(0)
+        Dim Recu = Db.GetDataTable("SELECT FKNumOperation, Montant, DateEffective FROM Recu").Rows(0)
         Assert.Equal(NumOper, CInt(Recu("FKNumOperation")))
         Assert.Equal(50D, CDec(Recu("Montant")))
+        Assert.Equal(#2026-01-01#, CDate(Recu("DateEffective")))
+
+        ' Reversed: the cancellation (the balance comes back), then the new business the download wrote (it clears).
+        Assert.True(Libs.Renversement.bp(User, NumOper, "Erreur"))
+        Assert.Equal(1308D, CDec(Db.GetDataScalar("SELECT Solde FROM Polices")))
+        Assert.True(Libs.Renversement.bp(User, CInt(Db.GetDataScalar("SELECT NumOperation FROM Operation WHERE Code = 'N'")), "Erreur"))
+        Assert.Equal(0D, CDec(Db.GetDataScalar("SELECT Solde FROM Polices")))
+        Assert.Equal("X,N", Db.GetDataScalar("SELECT GROUP_CONCAT(Code ORDER BY PkOperation) FROM Operation WHERE SousCode = 'Y'"))
     End Sub
 
     <Fact>
@@ -256,7 +241,6 @@ Public Class LibsTests
     Public Sub L7_BrovadaDocumentsFiledFromManifest()
         PoliceTelechargee("t_libs_bro")
         Dim Db = mEvroren.G_DBConnection
-        Db.ExecuteNonQueryDistant("INSERT INTO Classes (PKClasse, Classe) VALUES (3, 'P');")
         mEvroren.g_FolderIntermediaireLocalApp = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName & "/"
         Dim Programme = Path.GetFullPath(Path.Combine(SchemaDb.SchemaFile, "..", "..", "..", "stubs", "brovada", "AppStart.exe"))
         Microsoft.Win32.Registry.SetValue("HKEY_CURRENT_USER\Software\VB and VBA Program Settings\Deltek\TOOLS", "PATH_NEXISYS", Programme)

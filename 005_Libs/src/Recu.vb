@@ -25,7 +25,7 @@ Public Class Recu
       RecuQueries.Add("FKClient", dt(0)("FKClient").ToString)
       RecuQueries.Add("FKCodeSousCode", dt(0)("FKCodeSousCode").ToString)
       RecuQueries.Add("FKEmployer", User.ID.ToString)
-      RecuQueries.Add("DateEffective", dt(0)("DateEff").ToString) 'le format dans DB est YMD or c'est le format utilisé dans ws.sendV3
+      RecuQueries.Add("DateEffective", DateExtension.ToMysqlDateString(CDate(dt(0)("DateEff")))) 'le format dans DB est YMD or c'est le format utilisé dans ws.sendV3
       RecuQueries.Add("DateDemande", DateExtension.ToMysqlDateTimeString(mDeltek.G_DBConnection.GetCurrentDateTime))
       RecuQueries.Add("NoCheque", NoCheque)
       RecuQueries.Add("Montant", Montant.ToString)

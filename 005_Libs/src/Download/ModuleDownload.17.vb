@@ -104,6 +104,7 @@ Partial Public Module ModuleDownload
         Oper("FKCodeSousCode") = If(MySqlHelper.ExecuteScalar(G_DBConnection.GetCOnnString, "SELECT PKCodeSousCode FROM LstCodeSousCodes WHERE `Code` = @Code AND SousCode = @SousCode;",
                                                               New MySqlParameter("@Code", Codes(0)), New MySqlParameter("@SousCode", Codes(1))), -1)
         Oper("FkDownload") = trans.PkDownload
+        Oper("Periode") = Math.Abs(DateDiff(DateInterval.Month, BPI.EFFDT.ValueSinon("2001-01-01"), BPI.EXPDT.ValueSinon("2000-01-01")))
         Oper("MontantBrut") = Prime
         Oper("NonTaxable") = BPI.NTAMT.ValueSinon(0)
         Oper("TauxTaxe") = dtPolice.Rows(0)("TaxeTaux")
