@@ -9,23 +9,9 @@ Public Class DocumentsTests
     Private Shared Sub Rien(Args As Object)
     End Sub
 
-    ''' <summary>
-    ''' A schema database holding client "Côté & {Fils}", Émilie, of Montréal; returns its FicheClient key.
-    ''' The base schema lacks the 1.09 procedure SP_V_FicheClientDetail (Changement_1_09.2), so a
-    ''' reduced one with the same parameters and column names is created here.
-    ''' </summary>
+    ''' <summary>A schema database holding client "Côté & {Fils}", Émilie, of Montréal; returns its FicheClient key.</summary>
     Private Shared Function ClientDb(Name As String) As Integer
         mEvroren.G_DBConnection = SchemaDb.Create(Name)
-        Using cn As New MySqlConnection("Server=" & TestDb.Host & ";Database=" & Name & ";Uid=evroren;Pwd=evroren;SSL Mode=none;Allow User Variables=true")
-            cn.Open()
-            Call New MySqlCommand("CREATE PROCEDURE SP_V_FicheClientDetail(pWhere TEXT, pOrder TEXT, pChamps TEXT, pGroup TEXT) BEGIN " &
-                "SET @q = CONCAT('SELECT FC.FKModule AS FC_FKModule, C.Nom AS Cli_Nom, C.Prenom AS Cli_Prenom, C.Ville AS Cli_Ville " &
-                "FROM FicheClient FC JOIN Clients C ON C.PKClient = FC.FKClient ', pWhere); PREPARE s FROM @q; EXECUTE s; END;" &
-                "ALTER TABLE HabiFlottantes ADD GarantieTotale DECIMAL(15,2), ADD Franchise DECIMAL(15,2), ADD Prime DECIMAL(15,2);" &
-                "DELETE FROM EvrorenPublic.ColumnDisplayName WHERE TableName = 'Fusion-FC' AND ChampName IN ('@NOMCLIENT@','@PRENOMCLIENT@','@VILLECLIENT@');" &
-                "INSERT INTO EvrorenPublic.ColumnDisplayName (TableName, ChampName, Display_FR, Display_EN) VALUES " &
-                "('Fusion-FC','@NOMCLIENT@','Cli_Nom','Cli_Nom'),('Fusion-FC','@PRENOMCLIENT@','Cli_Prenom','Cli_Prenom'),('Fusion-FC','@VILLECLIENT@','Cli_Ville','Cli_Ville')", cn).ExecuteNonQuery()
-        End Using
         Dim Fiche = G_DBConnection.Insert("FicheClient", New Dictionary(Of String, String) From {{"FKModule", "1"}, {"FKEmploye", "2"}, {"FKSucc", "1"}, {"FKCabinet", "1"}})
         Dim Client = G_DBConnection.Insert("Clients", New Dictionary(Of String, String) From {{"Nom", "Côté & {Fils}"}, {"Prenom", "Émilie"}, {"Ville", "Montréal"}, {"Province", "QC"}, {"FKFicheClient", Fiche.ToString}})
         G_DBConnection.Update("FicheClient", New Dictionary(Of String, String) From {{"FKClient", Client.ToString}}, "PKFicheClient = " & Fiche)

@@ -204,26 +204,20 @@ Public Class ServicesTests
     Public Sub L18_FodtTemplateMergedToPdf_LogoStoredAndRead()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_fus")
         Dim db = mEvroren.G_DBConnection
-        ' The reduced 1.09 client-detail procedure the merge calls (Changement_1_09.2), and SuccursaleLogo's UpdateDate.
-        Using cn As New MySql.Data.MySqlClient.MySqlConnection("Server=" & TestDb.Host & ";Database=t_svc_fus;Uid=evroren;Pwd=evroren;SSL Mode=none;Allow User Variables=true")
-            cn.Open()
-            Call New MySql.Data.MySqlClient.MySqlCommand("CREATE PROCEDURE SP_V_FicheClientDetail(pWhere TEXT, pOrder TEXT, pChamps TEXT, pGroup TEXT) BEGIN " &
-                "SET @q = CONCAT('SELECT FC.FKModule AS FC_FKModule, C.Nom AS Cli_Nom, C.Prenom AS Cli_Prenom, C.Ville AS Cli_Ville FROM FicheClient FC JOIN Clients C ON C.PKClient = FC.FKClient ', pWhere); PREPARE s FROM @q; EXECUTE s; END", cn).ExecuteNonQuery()
-        End Using
-        db.ExecuteNonQueryDistant("ALTER TABLE HabiFlottantes ADD GarantieTotale DECIMAL(15,2), ADD Franchise DECIMAL(15,2), ADD Prime DECIMAL(15,2); INSERT INTO Clients (PKClient, Nom) VALUES (1, 'Roy'); INSERT INTO FicheClient (PKFicheClient, FKClient, FKModule, FKSucc, FKLangue) VALUES (1, 1, 1, 1, 0)")
+        db.ExecuteNonQueryDistant("INSERT INTO Clients (PKClient, Nom) VALUES (1, 'Roy'); INSERT INTO FicheClient (PKFicheClient, FKClient, FKModule, FKSucc, FKLangue) VALUES (1, 1, 1, 1, 0)")
         Dim Logo = Path.GetTempFileName()
         File.WriteAllBytes(Logo, {137, 80, 78, 71, 1, 2, 3})
         Succursale.SaveLogo(db, e_LogoType.Facture, 1, Logo)
         Assert.Equal(File.ReadAllBytes(Logo), File.ReadAllBytes(Succursale.GetLogo(db, e_LogoType.Facture, 1, True, Path.GetTempPath())))
 
-        Dim Fodt As New MemoryStream(Text.Encoding.UTF8.GetBytes("<?xml version=""1.0""?><office:document xmlns:office=""urn:oasis:names:tc:opendocument:xmlns:office:1.0"" xmlns:text=""urn:oasis:names:tc:opendocument:xmlns:text:1.0"" office:version=""1.2"" office:mimetype=""application/vnd.oasis.opendocument.text""><office:body><office:text><text:p>Lettre du @DATEDUJOUR@</text:p></office:text></office:body></office:document>"))
+        Dim Fodt As New MemoryStream(Text.Encoding.UTF8.GetBytes("<?xml version=""1.0""?><office:document xmlns:office=""urn:oasis:names:tc:opendocument:xmlns:office:1.0"" xmlns:text=""urn:oasis:names:tc:opendocument:xmlns:text:1.0"" office:version=""1.2"" office:mimetype=""application/vnd.oasis.opendocument.text""><office:body><office:text><text:p>Lettre du @DATEDUJOUR@ pour @NOMCLIENT@</text:p></office:text></office:body></office:document>"))
         Dim FileID = db.SaveFileToBD(Fodt, "Files", "1", "1", "0", "0", "lettre.fodt", Nothing, "fodt", 1)
         db.ExecuteNonQueryDistant("INSERT INTO FileFusionList (FkFileFR, DescFR, FileExtFR, UpdateDate) SELECT FileID, 'Lettre', 'fodt', FilesDate FROM Files")
         Dim User As New cEmployee
         User.LoadEmploye(CInt(db.GetDataScalar("SELECT PKEmployer FROM Employers WHERE CodeUtil = 'TEST'")))
         Dim Folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N")) & "/"
         Dim Merged = FusionDocFunction.getFusionnedPath(mEvroren.g_Settings, False, e_FusionType.FicheClient, Folder, User, New List(Of Integer) From {0}, 1, db.GetDataTable("SELECT * FROM FileFusionList", False).Rows(0), False, False)
-        Assert.Contains("Lettre du " & Today.ToString("yyyy/MM/dd"), File.ReadAllText(Merged))
+        Assert.Contains("Lettre du " & Today.ToString("yyyy/MM/dd") & " pour Roy", File.ReadAllText(Merged))
         Assert.True(New FileInfo(Path.ChangeExtension(Merged, ".pdf")).Length > 0)
     End Sub
 
