@@ -150,18 +150,7 @@ Public Class DocumentsTests
         Dim Fiche = ClientDb("t_doc_simplepin")
         Dim Client = G_DBConnection.GetDataScalar("SELECT FKClient FROM FicheClient WHERE PKFicheClient = " & Fiche)
         Using Service As New SimplePinService(Port.GetAvailablePort(), "Basic ZXZyb3Jlbg==", "jeton")
-            ' The 1.14-1.19 upgrade pieces the SimplePIN calls read, with the invoice procedure
-            ' reduced to the columns they use (the base schema is at 1.09).
-            Sql("t_doc_simplepin", "ALTER TABLE Financiers ADD ConfigSimplePIN VARCHAR(500); ALTER TABLE Operation ADD SimplePinUrl VARCHAR(500), ADD SimplePinUuid VARCHAR(500);" &
-                "CREATE TABLE SimplePinDemande (PKSimplePinDemande INT AUTO_INCREMENT PRIMARY KEY, Demande TEXT, UrlToUse VARCHAR(500), Retour TEXT);" &
-                "CREATE TABLE PhoneNumber (PKPhoneNumber INT AUTO_INCREMENT PRIMARY KEY, FKClient INT, Number VARCHAR(15), Actif TINYINT(1) DEFAULT 1, Main TINYINT(1) DEFAULT 0);" &
-                "CREATE FUNCTION GetEmailsFormated(FKList VARCHAR(20)) RETURNS TEXT RETURN (SELECT GROUP_CONCAT(eMail SEPARATOR ';') FROM eMail WHERE PKeMail = FKList);" &
-                "CREATE PROCEDURE SP_V_FactureInfo(pWhere TEXT, pOrder TEXT, pChamps TEXT, pGroup TEXT) SELECT NoFacture AS FA_NoFacture, NoPolice AS FA_NoPolice, " &
-                "FORMAT(MontantTotal,2) AS FA_MontantTotal, '' AS FA_TaxableTotal, '' AS FA_HonTotal, '' AS FA_FDMontant, '' AS FA_ListSelectionVersement, DateEff AS FA_DateEff, " &
-                "DateEch AS FA_DateEch, DateFact AS FA_DateFact, Commentaire AS FA_Commentaire, Notes AS FA_Notes, Memo AS FA_Memo, FORMAT(TaxeMontan,2) AS FA_TaxeMontan, " &
-                "CONCAT(TaxeTaux,' %') AS FA_TaxeTaux, 'Police No:' AS str_PolNo_FR, 'TPA' AS str_TPA_FR, '' AS G_DescLong_FR, '' AS CO_Notes_FR, '' AS CIE_NomMoyen_FR " &
-                "FROM Factures WHERE NoFacture = pWhere AND FkFicheClient = pOrder;" &
-                "INSERT INTO Financiers (PKFinancier, Integration, ConfigSimplePIN) VALUES (1, 'SimplePIN', '" & Service.Url & ";Basic ZXZyb3Jlbg==;jeton');" &
+            Sql("t_doc_simplepin", "INSERT INTO Financiers (PKFinancier, Integration, ConfigSimplePIN) VALUES (1, 'SimplePIN', '" & Service.Url & ";Basic ZXZyb3Jlbg==;jeton');" &
                 "INSERT INTO Polices (FKFicheClient, PoliceNum, FKMode, FKFinancier) VALUES (" & Fiche & ", 1, 1, 1);" &
                 "INSERT INTO Factures (NoFacture, FkFicheClient, PKPolice, NoPolice, MontantTotal, TaxeMontan, TaxeTaux, DateEff, DateEch, DateFact) VALUES " &
                 "('F-100', " & Fiche & ", 1, 'P-1', 1000, 90, 9, '2024-01-01', '2025-01-01', '2023-12-15');" &
