@@ -22,14 +22,15 @@ Public Class ServicesTests
 
     <Fact>
     Public Sub L8_CSIOeDelivery_SlipSentAfterLogin_RefusedLogin()
+        Dim db = SchemaDb.Create("t_svc_eslip")
+        ' A pink card saved for a policy numbered with letters, read back as the slip reads it.
+        db.ExecuteNonQueryDistant("INSERT INTO Cies (PKCie, Code) VALUES (1, 'C01'); INSERT INTO CieDetails (PKCieDetail, FKCie, Rue, Ville, Province, CPPostal) VALUES (1, 1, '3 rue C', 'Québec', 'QC', 'G1A1A1');" &
+            "INSERT INTO CarteRose (FKFicheClient, FKPolice, FKSuccursale, FKCieDetail, NomCie, NomAssure1, NomAssure2, Rue, Ville, Province, CodePostal, NoPolice, DateDebut, DateFin, AutoSerie1, AutoMarque1, AutoAnnee1) VALUES " &
+            "(1, 1, 1, 1, 'Cie', 'Roy', 'Marie', '2 rue B', 'Montréal, QC', 'QC', 'H2X1X1', 'POL-9', '2026-01-01', '2027-01-01', 'VIN123', 'Honda/Civic', '2020')")
+        Dim Row = db.GetDataTableFromStoredProcedure("SP_V_CarteRoses", New Dictionary(Of String, Object) From {{"pWhere", "WHERE CR.FKPolice = 1"}, {"pOrder", ""}, {"pChamps", ""}, {"pGroup", ""}}).Rows(0)
         Using Service As New Servers.ESlipService
             Service.Accounts("broker") = "pw"
             mEvroren.g_Settings("eDeliveryUrl") = Service.Url
-            Dim dt As New DataTable
-            For Each c In "Flotte NomSucc_FR RueCourtier AppCourtier VilleCourtier ProvCourtier CPCourtier NomAssure1 NomAssure2 Rue App Ville Province CodePostal NoPolice DateDebutDate DateFinDate CodeCieCSIO NomCie RueCie AppCie VilleCie ProvCie CPCie AutoSerie1 AutoMarque1 AutoAnnee1 AutoSerie2 AutoSerie3 AutoSerie4".Split(" "c)
-                dt.Columns.Add(c)
-            Next
-            Dim Row = dt.Rows.Add("", "Cabinet", "1 rue A", "", "Laval", "QC", "H7A1A1", "Roy", "Marie", "2 rue B", "", "Montréal, QC", "QC", "H2X1X1", "POL-9", "2026-01-01", "2027-01-01", "C01", "Cie", "3 rue C", "", "Québec", "QC", "G1A1A1", "VIN123", "Honda/Civic", "2020", "", "", "")
             Using Refused As New CSIOeDelivery("broker", "wrong", "", Nothing, Nothing)
                 Assert.False(Refused.Connect())
             End Using
