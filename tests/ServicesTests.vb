@@ -48,7 +48,7 @@ Public Class ServicesTests
         Dim db = mEvroren.G_DBConnection
         mEvroren.g_Settings("PublicKey") = "pk"
         db.ExecuteNonQueryDistant("INSERT INTO Financiers (Integration, ShortCode) VALUES ('Vellatix', 'VLX')")
-        db.ExecuteNonQueryDistant("INSERT INTO LstMode (PKMode, CodeEN) VALUES (1, 'M'); INSERT INTO LstCodeSousCodes (Code, SousCode) VALUES ('E', 'F'); INSERT INTO FraisDivers (FKCabinet, FKSuccursale) VALUES (0, 0)")
+        db.ExecuteNonQueryDistant("INSERT INTO FraisDivers (FKCabinet, FKSuccursale) VALUES (0, 0)")
         db.ExecuteNonQueryDistant("INSERT INTO Genres (PKGenre, CodeCSIO) VALUES (1, 'AU;AUTO'); INSERT INTO Clients (PKClient, Nom, Prenom, CodePostal) VALUES (1, 'Roy', 'Marie', 'H7A 1A1');" &
             "INSERT INTO Polices (PoliceNum, FKFicheClient, FKClient, FKGenre, FKSuccursales, FKFinancier, NoContractFinancement, NoPolice, FKMode, DateEffective, PrimeTotal, Taxe, Solde, SoldePrime, SoldeTax, SoldeFraisDivers, SoldeHon, SoldeNonTax) VALUES (1, 5, 1, 1, 1, 1, 'VX-1', 'POL-1', 1, '2026-06-01', 1000, 90, 1100, 1000, 90, 10, 0, 0)")
         Using c As New Cryptographie
@@ -78,10 +78,7 @@ Public Class ServicesTests
     Public Sub L12_B2B2C_CallPlacedAndRecordingFiled_UnknownCallNotFiled()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_tel")
         Dim db = mEvroren.G_DBConnection
-        ' Columns and table the 1.1x changes add (Changement_1_1x).
-        db.ExecuteNonQueryDistant("ALTER TABLE Succursales ADD B2B2CUser VARCHAR(100), ADD B2B2CPwd VARCHAR(100), ADD B2B2CAddressIP VARCHAR(200); ALTER TABLE FilesSansPapier ADD B2B2CUniqueId VARCHAR(200);" &
-                                  "CREATE TABLE B2B2CActionDone (PKB2B2CActionDone INT AUTO_INCREMENT PRIMARY KEY, Poste VARCHAR(11), URL VARCHAR(250), Extra TEXT, MessageExtra TEXT);" &
-                                  "UPDATE Succursales SET B2B2CUser = 'succ1', B2B2CPwd = 'pw1', B2B2CAddressIP = 'branch1' WHERE ID = 1;" &
+        db.ExecuteNonQueryDistant("UPDATE Succursales SET B2B2CUser = 'succ1', B2B2CPwd = 'pw1', B2B2CAddressIP = 'branch1' WHERE ID = 1;" &
                                   "INSERT INTO FilesSansPapier (FileName, FKFicheClient, FKPolice, `Desc`, Assigned) VALUES ('appel', 5, 2, 'Appel client', 1)")
         ' cConnectDatabase.SaveFileToBD strips "/" from the path it reads: a backslashed folder (MONO_IOMAP) survives it.
         mEvroren.g_FolderIntermediaireTemp = Path.GetTempPath.Replace("/", "\") & "Evroren\"
@@ -132,9 +129,7 @@ Public Class ServicesTests
     Public Sub L15_Excel_ImportedAsClientFileAndExported_RequiredCellRefused()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_xls")
         Dim db = mEvroren.G_DBConnection
-        ' The column letters export looks up in EvrorenPublic.
-        db.ExecuteNonQueryDistant("INSERT INTO EvrorenPublic.CodeNonCSIO (Groupe, Code, DescFR) SELECT 'GroupColumnExcel', n, CHAR(65 + n) FROM (SELECT 0 AS n UNION SELECT 1 UNION SELECT 2) c WHERE NOT EXISTS (SELECT 1 FROM EvrorenPublic.CodeNonCSIO WHERE Groupe = 'GroupColumnExcel');" &
-            "INSERT INTO lstStatusPolice (Code, Active) VALUES ('Q', 1); INSERT INTO ExcelModel VALUES (1);" &
+        db.ExecuteNonQueryDistant("INSERT INTO ExcelModel VALUES (1);" &
             "INSERT INTO ExcelModelColumnType (TableName, TableColumn, ExcelSheet, ExcelRow, ExcelColumn, Type, Required) VALUES ('Clients', 'Nom', 'Client', 2, 1, 'Texte', 1), ('Clients', 'Ville', 'Client', 3, 1, 'Texte', 0), ('Polices', 'NoPolice', 'Client', 4, 1, 'Texte', 0), ('Polices', 'Montant', 'Client', 5, 1, 'Nombre', 0);" &
             "INSERT INTO ExcelModelColumn (FKExcelModel, FKExcelModelColumnType) VALUES (1, 1), (1, 2), (1, 3), (1, 4)")
         Dim Source = Path.GetTempFileName() & ".xls"
@@ -192,7 +187,6 @@ Public Class ServicesTests
         ExceptionLogger.Log("frmTest", New InvalidOperationException("boom"), Who, "Cab1", "extra")
         Assert.StartsWith("boom", db.GetDataScalar("SELECT Exception FROM EvrorenPublic.ExceptionLog WHERE UserName = '" & Who & "'").ToString)
 
-        db.ExecuteNonQueryDistant("CREATE TABLE AskedRapportLog (PKAskedRapportLog INT AUTO_INCREMENT PRIMARY KEY, FKEmployer INT, FKRapports INT, ChampsVisibleDefault TEXT, DateAsked DATETIME, DescFR TEXT, DescEN TEXT, Ident TEXT, Parametre TEXT, TableMain LONGBLOB, TableTotal LONGBLOB, TableResume LONGBLOB)")
         Dim Pk = LogRapport.PreSaveRapportLog(1, "R1", 4, "Rapport", "Report", "A;B")
         Dim Body As New cEvrorenDataTable
         Body.Columns.Add("Police")
@@ -274,7 +268,6 @@ Public Class ServicesTests
     <Fact>
     Public Sub L12_frmB2B2CGestionPoste_ExtensionAdded_DuplicateRefused()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_poste")
-        mEvroren.G_DBConnection.ExecuteNonQueryDistant("CREATE TABLE B2B2CPoste (PKB2B2CPoste INT AUTO_INCREMENT PRIMARY KEY, NoPoste VARCHAR(11), FKEmployer INT, Actif TINYINT(1) DEFAULT 1, TodayOnly TINYINT(1) DEFAULT 0, FollowMe VARCHAR(11))")
         Using f As New frmB2B2CGestionPoste(New cEmployee With {.ID = 1})
             f.Show()
             Dim Poste = f.Controls.Find("txtPoste", True)(0), Add = CType(f.Controls.Find("btAdd", True)(0), Windows.Forms.Button)
