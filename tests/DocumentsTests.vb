@@ -9,23 +9,9 @@ Public Class DocumentsTests
     Private Shared Sub Rien(Args As Object)
     End Sub
 
-    ''' <summary>
-    ''' A schema database holding client "Côté & {Fils}", Émilie, of Montréal; returns its FicheClient key.
-    ''' The base schema lacks the 1.09 procedure SP_V_FicheClientDetail (Changement_1_09.2), so a
-    ''' reduced one with the same parameters and column names is created here.
-    ''' </summary>
+    ''' <summary>A schema database holding client "Côté & {Fils}", Émilie, of Montréal; returns its FicheClient key.</summary>
     Private Shared Function ClientDb(Name As String) As Integer
         mEvroren.G_DBConnection = SchemaDb.Create(Name)
-        Using cn As New MySqlConnection("Server=" & TestDb.Host & ";Database=" & Name & ";Uid=evroren;Pwd=evroren;SSL Mode=none;Allow User Variables=true")
-            cn.Open()
-            Call New MySqlCommand("CREATE PROCEDURE SP_V_FicheClientDetail(pWhere TEXT, pOrder TEXT, pChamps TEXT, pGroup TEXT) BEGIN " &
-                "SET @q = CONCAT('SELECT FC.FKModule AS FC_FKModule, C.Nom AS Cli_Nom, C.Prenom AS Cli_Prenom, C.Ville AS Cli_Ville " &
-                "FROM FicheClient FC JOIN Clients C ON C.PKClient = FC.FKClient ', pWhere); PREPARE s FROM @q; EXECUTE s; END;" &
-                "ALTER TABLE HabiFlottantes ADD GarantieTotale DECIMAL(15,2), ADD Franchise DECIMAL(15,2), ADD Prime DECIMAL(15,2);" &
-                "DELETE FROM EvrorenPublic.ColumnDisplayName WHERE TableName = 'Fusion-FC' AND ChampName IN ('@NOMCLIENT@','@PRENOMCLIENT@','@VILLECLIENT@');" &
-                "INSERT INTO EvrorenPublic.ColumnDisplayName (TableName, ChampName, Display_FR, Display_EN) VALUES " &
-                "('Fusion-FC','@NOMCLIENT@','Cli_Nom','Cli_Nom'),('Fusion-FC','@PRENOMCLIENT@','Cli_Prenom','Cli_Prenom'),('Fusion-FC','@VILLECLIENT@','Cli_Ville','Cli_Ville')", cn).ExecuteNonQuery()
-        End Using
         Dim Fiche = G_DBConnection.Insert("FicheClient", New Dictionary(Of String, String) From {{"FKModule", "1"}, {"FKEmploye", "2"}, {"FKSucc", "1"}, {"FKCabinet", "1"}})
         Dim Client = G_DBConnection.Insert("Clients", New Dictionary(Of String, String) From {{"Nom", "Côté & {Fils}"}, {"Prenom", "Émilie"}, {"Ville", "Montréal"}, {"Province", "QC"}, {"FKFicheClient", Fiche.ToString}})
         G_DBConnection.Update("FicheClient", New Dictionary(Of String, String) From {{"FKClient", Client.ToString}}, "PKFicheClient = " & Fiche)
@@ -164,18 +150,7 @@ Public Class DocumentsTests
         Dim Fiche = ClientDb("t_doc_simplepin")
         Dim Client = G_DBConnection.GetDataScalar("SELECT FKClient FROM FicheClient WHERE PKFicheClient = " & Fiche)
         Using Service As New SimplePinService(Port.GetAvailablePort(), "Basic ZXZyb3Jlbg==", "jeton")
-            ' The 1.14-1.19 upgrade pieces the SimplePIN calls read, with the invoice procedure
-            ' reduced to the columns they use (the base schema is at 1.09).
-            Sql("t_doc_simplepin", "ALTER TABLE Financiers ADD ConfigSimplePIN VARCHAR(500); ALTER TABLE Operation ADD SimplePinUrl VARCHAR(500), ADD SimplePinUuid VARCHAR(500);" &
-                "CREATE TABLE SimplePinDemande (PKSimplePinDemande INT AUTO_INCREMENT PRIMARY KEY, Demande TEXT, UrlToUse VARCHAR(500), Retour TEXT);" &
-                "CREATE TABLE PhoneNumber (PKPhoneNumber INT AUTO_INCREMENT PRIMARY KEY, FKClient INT, Number VARCHAR(15), Actif TINYINT(1) DEFAULT 1, Main TINYINT(1) DEFAULT 0);" &
-                "CREATE FUNCTION GetEmailsFormated(FKList VARCHAR(20)) RETURNS TEXT RETURN (SELECT GROUP_CONCAT(eMail SEPARATOR ';') FROM eMail WHERE PKeMail = FKList);" &
-                "CREATE PROCEDURE SP_V_FactureInfo(pWhere TEXT, pOrder TEXT, pChamps TEXT, pGroup TEXT) SELECT NoFacture AS FA_NoFacture, NoPolice AS FA_NoPolice, " &
-                "FORMAT(MontantTotal,2) AS FA_MontantTotal, '' AS FA_TaxableTotal, '' AS FA_HonTotal, '' AS FA_FDMontant, '' AS FA_ListSelectionVersement, DateEff AS FA_DateEff, " &
-                "DateEch AS FA_DateEch, DateFact AS FA_DateFact, Commentaire AS FA_Commentaire, Notes AS FA_Notes, Memo AS FA_Memo, FORMAT(TaxeMontan,2) AS FA_TaxeMontan, " &
-                "CONCAT(TaxeTaux,' %') AS FA_TaxeTaux, 'Police No:' AS str_PolNo_FR, 'TPA' AS str_TPA_FR, '' AS G_DescLong_FR, '' AS CO_Notes_FR, '' AS CIE_NomMoyen_FR " &
-                "FROM Factures WHERE NoFacture = pWhere AND FkFicheClient = pOrder;" &
-                "INSERT INTO Financiers (PKFinancier, Integration, ConfigSimplePIN) VALUES (1, 'SimplePIN', '" & Service.Url & ";Basic ZXZyb3Jlbg==;jeton');" &
+            Sql("t_doc_simplepin", "INSERT INTO Financiers (PKFinancier, Integration, ConfigSimplePIN) VALUES (1, 'SimplePIN', '" & Service.Url & ";Basic ZXZyb3Jlbg==;jeton');" &
                 "INSERT INTO Polices (FKFicheClient, PoliceNum, FKMode, FKFinancier) VALUES (" & Fiche & ", 1, 1, 1);" &
                 "INSERT INTO Factures (NoFacture, FkFicheClient, PKPolice, NoPolice, MontantTotal, TaxeMontan, TaxeTaux, DateEff, DateEch, DateFact) VALUES " &
                 "('F-100', " & Fiche & ", 1, 'P-1', 1000, 90, 9, '2024-01-01', '2025-01-01', '2023-12-15');" &

@@ -31,14 +31,15 @@ Public Class ServicesTests
 
     <Fact>
     Public Sub L8_CSIOeDelivery_SlipSentAfterLogin_RefusedLogin()
+        Dim db = SchemaDb.Create("t_svc_eslip")
+        ' A pink card saved for a policy numbered with letters, read back as the slip reads it.
+        db.ExecuteNonQueryDistant("INSERT INTO Cies (PKCie, Code) VALUES (1, 'C01'); INSERT INTO CieDetails (PKCieDetail, FKCie, Rue, Ville, Province, CPPostal) VALUES (1, 1, '3 rue C', 'Québec', 'QC', 'G1A1A1');" &
+            "INSERT INTO CarteRose (FKFicheClient, FKPolice, FKSuccursale, FKCieDetail, NomCie, NomAssure1, NomAssure2, Rue, Ville, Province, CodePostal, NoPolice, DateDebut, DateFin, AutoSerie1, AutoMarque1, AutoAnnee1) VALUES " &
+            "(1, 1, 1, 1, 'Cie', 'Roy', 'Marie', '2 rue B', 'Montréal, QC', 'QC', 'H2X1X1', 'POL-9', '2026-01-01', '2027-01-01', 'VIN123', 'Honda/Civic', '2020')")
+        Dim Row = db.GetDataTableFromStoredProcedure("SP_V_CarteRoses", New Dictionary(Of String, Object) From {{"pWhere", "WHERE CR.FKPolice = 1"}, {"pOrder", ""}, {"pChamps", ""}, {"pGroup", ""}}).Rows(0)
         Using Service As New Servers.ESlipService
             Service.Accounts("broker") = "pw"
             mEvroren.g_Settings("eDeliveryUrl") = Service.Url
-            Dim dt As New DataTable
-            For Each c In "Flotte NomSucc_FR RueCourtier AppCourtier VilleCourtier ProvCourtier CPCourtier NomAssure1 NomAssure2 Rue App Ville Province CodePostal NoPolice DateDebutDate DateFinDate CodeCieCSIO NomCie RueCie AppCie VilleCie ProvCie CPCie AutoSerie1 AutoMarque1 AutoAnnee1 AutoSerie2 AutoSerie3 AutoSerie4".Split(" "c)
-                dt.Columns.Add(c)
-            Next
-            Dim Row = dt.Rows.Add("", "Cabinet", "1 rue A", "", "Laval", "QC", "H7A1A1", "Roy", "Marie", "2 rue B", "", "Montréal, QC", "QC", "H2X1X1", "POL-9", "2026-01-01", "2027-01-01", "C01", "Cie", "3 rue C", "", "Québec", "QC", "G1A1A1", "VIN123", "Honda/Civic", "2020", "", "", "")
             Using Refused As New CSIOeDelivery("broker", "wrong", "", Nothing, Nothing)
                 Assert.False(Refused.Connect())
             End Using
@@ -56,7 +57,7 @@ Public Class ServicesTests
         Dim db = mEvroren.G_DBConnection
         mEvroren.g_Settings("PublicKey") = "pk"
         db.ExecuteNonQueryDistant("INSERT INTO Financiers (Integration, ShortCode) VALUES ('Vellatix', 'VLX')")
-        db.ExecuteNonQueryDistant("INSERT INTO LstMode (PKMode, CodeEN) VALUES (1, 'M'); INSERT INTO LstCodeSousCodes (Code, SousCode) VALUES ('E', 'F'); INSERT INTO FraisDivers (FKCabinet, FKSuccursale) VALUES (0, 0)")
+        db.ExecuteNonQueryDistant("INSERT INTO FraisDivers (FKCabinet, FKSuccursale) VALUES (0, 0)")
         db.ExecuteNonQueryDistant("INSERT INTO Genres (PKGenre, CodeCSIO) VALUES (1, 'AU;AUTO'); INSERT INTO Clients (PKClient, Nom, Prenom, CodePostal) VALUES (1, 'Roy', 'Marie', 'H7A 1A1');" &
             "INSERT INTO Polices (PoliceNum, FKFicheClient, FKClient, FKGenre, FKSuccursales, FKFinancier, NoContractFinancement, NoPolice, FKMode, DateEffective, PrimeTotal, Taxe, Solde, SoldePrime, SoldeTax, SoldeFraisDivers, SoldeHon, SoldeNonTax) VALUES (1, 5, 1, 1, 1, 1, 'VX-1', 'POL-1', 1, '2026-06-01', 1000, 90, 1100, 1000, 90, 10, 0, 0)")
         Using c As New Cryptographie
@@ -83,10 +84,7 @@ Public Class ServicesTests
     Public Sub L12_B2B2C_CallPlacedAndRecordingFiled_UnknownCallNotFiled()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_tel")
         Dim db = mEvroren.G_DBConnection
-        ' Columns and table the 1.1x changes add (Changement_1_1x).
-        db.ExecuteNonQueryDistant("ALTER TABLE Succursales ADD B2B2CUser VARCHAR(100), ADD B2B2CPwd VARCHAR(100), ADD B2B2CAddressIP VARCHAR(200); ALTER TABLE FilesSansPapier ADD B2B2CUniqueId VARCHAR(200);" &
-                                  "CREATE TABLE B2B2CActionDone (PKB2B2CActionDone INT AUTO_INCREMENT PRIMARY KEY, Poste VARCHAR(11), URL VARCHAR(250), Extra TEXT, MessageExtra TEXT);" &
-                                  "UPDATE Succursales SET B2B2CUser = 'succ1', B2B2CPwd = 'pw1', B2B2CAddressIP = 'branch1' WHERE ID = 1;" &
+        db.ExecuteNonQueryDistant("UPDATE Succursales SET B2B2CUser = 'succ1', B2B2CPwd = 'pw1', B2B2CAddressIP = 'branch1' WHERE ID = 1;" &
                                   "INSERT INTO FilesSansPapier (FileName, FKFicheClient, FKPolice, `Desc`, Assigned) VALUES ('appel', 5, 2, 'Appel client', 1)")
         ' cConnectDatabase.SaveFileToBD strips "/" from the path it reads: a backslashed folder (MONO_IOMAP) survives it.
         mEvroren.g_FolderIntermediaireTemp = Path.GetTempPath.Replace("/", "\") & "Evroren\"
@@ -137,9 +135,7 @@ Public Class ServicesTests
     Public Sub L15_Excel_ImportedAsClientFileAndExported_RequiredCellRefused()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_xls")
         Dim db = mEvroren.G_DBConnection
-        ' The column letters export looks up in EvrorenPublic.
-        db.ExecuteNonQueryDistant("INSERT INTO EvrorenPublic.CodeNonCSIO (Groupe, Code, DescFR) SELECT 'GroupColumnExcel', n, CHAR(65 + n) FROM (SELECT 0 AS n UNION SELECT 1 UNION SELECT 2) c WHERE NOT EXISTS (SELECT 1 FROM EvrorenPublic.CodeNonCSIO WHERE Groupe = 'GroupColumnExcel');" &
-            "INSERT INTO lstStatusPolice (Code, Active) VALUES ('Q', 1); INSERT INTO ExcelModel VALUES (1);" &
+        db.ExecuteNonQueryDistant("INSERT INTO ExcelModel VALUES (1);" &
             "INSERT INTO ExcelModelColumnType (TableName, TableColumn, ExcelSheet, ExcelRow, ExcelColumn, Type, Required) VALUES ('Clients', 'Nom', 'Client', 2, 1, 'Texte', 1), ('Clients', 'Ville', 'Client', 3, 1, 'Texte', 0), ('Polices', 'NoPolice', 'Client', 4, 1, 'Texte', 0), ('Polices', 'Montant', 'Client', 5, 1, 'Nombre', 0);" &
             "INSERT INTO ExcelModelColumn (FKExcelModel, FKExcelModelColumnType) VALUES (1, 1), (1, 2), (1, 3), (1, 4)")
         Dim Source = Path.GetTempFileName() & ".xls"
@@ -197,7 +193,6 @@ Public Class ServicesTests
         ExceptionLogger.Log("frmTest", New InvalidOperationException("boom"), Who, "Cab1", "extra")
         Assert.StartsWith("boom", db.GetDataScalar("SELECT Exception FROM EvrorenPublic.ExceptionLog WHERE UserName = '" & Who & "'").ToString)
 
-        db.ExecuteNonQueryDistant("CREATE TABLE AskedRapportLog (PKAskedRapportLog INT AUTO_INCREMENT PRIMARY KEY, FKEmployer INT, FKRapports INT, ChampsVisibleDefault TEXT, DateAsked DATETIME, DescFR TEXT, DescEN TEXT, Ident TEXT, Parametre TEXT, TableMain LONGBLOB, TableTotal LONGBLOB, TableResume LONGBLOB)")
         Dim Pk = LogRapport.PreSaveRapportLog(1, "R1", 4, "Rapport", "Report", "A;B")
         Dim Body As New cEvrorenDataTable
         Body.Columns.Add("Police")
@@ -210,26 +205,20 @@ Public Class ServicesTests
     Public Sub L18_FodtTemplateMergedToPdf_LogoStoredAndRead()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_fus")
         Dim db = mEvroren.G_DBConnection
-        ' The reduced 1.09 client-detail procedure the merge calls (Changement_1_09.2), and SuccursaleLogo's UpdateDate.
-        Using cn As New MySql.Data.MySqlClient.MySqlConnection("Server=" & TestDb.Host & ";Database=t_svc_fus;Uid=evroren;Pwd=evroren;SSL Mode=none;Allow User Variables=true")
-            cn.Open()
-            Call New MySql.Data.MySqlClient.MySqlCommand("CREATE PROCEDURE SP_V_FicheClientDetail(pWhere TEXT, pOrder TEXT, pChamps TEXT, pGroup TEXT) BEGIN " &
-                "SET @q = CONCAT('SELECT FC.FKModule AS FC_FKModule, C.Nom AS Cli_Nom, C.Prenom AS Cli_Prenom, C.Ville AS Cli_Ville FROM FicheClient FC JOIN Clients C ON C.PKClient = FC.FKClient ', pWhere); PREPARE s FROM @q; EXECUTE s; END", cn).ExecuteNonQuery()
-        End Using
-        db.ExecuteNonQueryDistant("ALTER TABLE HabiFlottantes ADD GarantieTotale DECIMAL(15,2), ADD Franchise DECIMAL(15,2), ADD Prime DECIMAL(15,2); INSERT INTO Clients (PKClient, Nom) VALUES (1, 'Roy'); INSERT INTO FicheClient (PKFicheClient, FKClient, FKModule, FKSucc, FKLangue) VALUES (1, 1, 1, 1, 0)")
+        db.ExecuteNonQueryDistant("INSERT INTO Clients (PKClient, Nom) VALUES (1, 'Roy'); INSERT INTO FicheClient (PKFicheClient, FKClient, FKModule, FKSucc, FKLangue) VALUES (1, 1, 1, 1, 0)")
         Dim Logo = Path.GetTempFileName()
         File.WriteAllBytes(Logo, {137, 80, 78, 71, 1, 2, 3})
         Succursale.SaveLogo(db, e_LogoType.Facture, 1, Logo)
         Assert.Equal(File.ReadAllBytes(Logo), File.ReadAllBytes(Succursale.GetLogo(db, e_LogoType.Facture, 1, True, Path.GetTempPath())))
 
-        Dim Fodt As New MemoryStream(Text.Encoding.UTF8.GetBytes("<?xml version=""1.0""?><office:document xmlns:office=""urn:oasis:names:tc:opendocument:xmlns:office:1.0"" xmlns:text=""urn:oasis:names:tc:opendocument:xmlns:text:1.0"" office:version=""1.2"" office:mimetype=""application/vnd.oasis.opendocument.text""><office:body><office:text><text:p>Lettre du @DATEDUJOUR@</text:p></office:text></office:body></office:document>"))
+        Dim Fodt As New MemoryStream(Text.Encoding.UTF8.GetBytes("<?xml version=""1.0""?><office:document xmlns:office=""urn:oasis:names:tc:opendocument:xmlns:office:1.0"" xmlns:text=""urn:oasis:names:tc:opendocument:xmlns:text:1.0"" office:version=""1.2"" office:mimetype=""application/vnd.oasis.opendocument.text""><office:body><office:text><text:p>Lettre du @DATEDUJOUR@ pour @NOMCLIENT@</text:p></office:text></office:body></office:document>"))
         Dim FileID = db.SaveFileToBD(Fodt, "Files", "1", "1", "0", "0", "lettre.fodt", Nothing, "fodt", 1)
         db.ExecuteNonQueryDistant("INSERT INTO FileFusionList (FkFileFR, DescFR, FileExtFR, UpdateDate) SELECT FileID, 'Lettre', 'fodt', FilesDate FROM Files")
         Dim User As New cEmployee
         User.LoadEmploye(CInt(db.GetDataScalar("SELECT PKEmployer FROM Employers WHERE CodeUtil = 'TEST'")))
         Dim Folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N")) & "/"
         Dim Merged = FusionDocFunction.getFusionnedPath(mEvroren.g_Settings, False, e_FusionType.FicheClient, Folder, User, New List(Of Integer) From {0}, 1, db.GetDataTable("SELECT * FROM FileFusionList", False).Rows(0), False, False)
-        Assert.Contains("Lettre du " & Today.ToString("yyyy/MM/dd"), File.ReadAllText(Merged))
+        Assert.Contains("Lettre du " & Today.ToString("yyyy/MM/dd") & " pour Roy", File.ReadAllText(Merged))
         Assert.True(New FileInfo(Path.ChangeExtension(Merged, ".pdf")).Length > 0)
     End Sub
 
@@ -285,7 +274,6 @@ Public Class ServicesTests
     <Fact>
     Public Sub L12_frmB2B2CGestionPoste_ExtensionAdded_DuplicateRefused()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_poste")
-        mEvroren.G_DBConnection.ExecuteNonQueryDistant("CREATE TABLE B2B2CPoste (PKB2B2CPoste INT AUTO_INCREMENT PRIMARY KEY, NoPoste VARCHAR(11), FKEmployer INT, Actif TINYINT(1) DEFAULT 1, TodayOnly TINYINT(1) DEFAULT 0, FollowMe VARCHAR(11))")
         Using f As New frmB2B2CGestionPoste(New cEmployee With {.ID = 1})
             f.Show()
             Dim Poste = f.Controls.Find("txtPoste", True)(0), Add = CType(f.Controls.Find("btAdd", True)(0), Windows.Forms.Button)
