@@ -10,8 +10,6 @@ Public Class CardDb
         SchemaDb.Create(Name)
         mEvroren.G_DBConnection = TestDb.Connect(Name)
         mEvroren.g_Licence.LoadLicence(1)
-        ChangementBD.ChangementBDAll()
-        ChangementBD.UpdateSMS()
         Dim cn = mEvroren.G_DBConnection
         cn.ExecuteNonQueryDistant("INSERT INTO Categories (PKCategorie, Active, DescFR, DescEN, CustomOrder) VALUES (1, 1, 'Client', 'Client', 1)")
         cn.ExecuteNonQueryDistant("UPDATE Employers SET EmailFusion = 'agent@cabinet.test' WHERE CodeUtil = 'TEST'")

@@ -19,7 +19,6 @@ Public Class SansPapierDb
         SchemaDb.Create(Name)
         Use()
         mEvroren.g_Licence.LoadLicence(1)
-        ChangementBD.ChangementBDAll()
         Dim cn = mEvroren.G_DBConnection
         cn.ExecuteNonQueryDistant("INSERT INTO DroitUtilisateurs (FKCabinet, FKEmployer, FKModule, FKSuccursale, D_Client_Consultation) VALUES (1, 2, 1, 1, 1)")
         cn.ExecuteNonQueryDistant("INSERT INTO Clients (PKClient, FKFicheClient, Prenom, Nom) VALUES (1, 10, 'Marie', 'Roy')")
