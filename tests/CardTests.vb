@@ -79,7 +79,7 @@ Public Class CardTests
             Done(frm)
         End Using
         Assert.Equal("Gagnon", G_DBConnection.GetDataScalar("SELECT Nom FROM Clients WHERE PKClient = " & Pk))
-        Assert.Contains("Nom", G_DBConnection.GetDataScalar("SELECT Description FROM LogUsers WHERE FKType = 3 AND FKFiche = " & Fiche).ToString)
+        Assert.Contains("Nom: Tremblay -> Gagnon", G_DBConnection.GetDataScalar("SELECT Description FROM LogUsers WHERE FKType = 3 AND FKFiche = " & Fiche).ToString)
     End Sub
 
     ''' <summary>Runs Act on the first open form of type T, as the user answers it while the caller waits in ShowDialog.</summary>

@@ -250,9 +250,10 @@ Public Module mEvroren
 #End Region
 
 #Region "Database helpers"
-    ''' <summary>A line in LogUsers: who did what to which file and policy.</summary>
+    ''' <summary>A line in LogUsers: who did what to which file and policy; a field's old -> new pair is written as its two values.</summary>
     Public Sub Log(ByVal UserID As Integer, ByVal Type As Integer, ByVal FKFiche As Integer, ByVal PoliceNum As Integer, ByVal Values As Dictionary(Of String, Object))
-        Dim Description As String = String.Join(vbNewLine, Values.Select(Function(kv) kv.Key & ": " & Convert.ToString(kv.Value)))
+        Dim Description As String = String.Join(vbNewLine, Values.Select(Function(kv) kv.Key & ": " & If(TypeOf kv.Value Is Dictionary(Of String, String),
+            String.Join(", ", CType(kv.Value, Dictionary(Of String, String)).Select(Function(p) p.Key & " -> " & p.Value)), Convert.ToString(kv.Value))))
         Dim Row As New Dictionary(Of String, String) From {{"FKUser", UserID.ToString}, {"FKType", Type.ToString}, {"FKFiche", FKFiche.ToString},
             {"FKPolice", PoliceNum.ToString}, {"Description", Description}, {"TimeLog", Now.ToMysqlDateTimeString()}}
         G_DBConnection.Insert("LogUsers", Row)
