@@ -266,12 +266,17 @@ Public Class CardTests
             Raise(Find(Of Control)(List, "lblPopupCalendar"), "OnClick", EventArgs.Empty)
             Dim Popup = Application.OpenForms.OfType(Of frmEmails).Single
             Dim Grid = Find(Of DataGridView)(Popup, "dgvEmails")
-            ' Added: a third row of the first type, its address filled in; the second removed; the new one made main (moved up).
+            ' Added: a third row of the first type, its address typed in; the second removed; the new one made main (moved up).
+            ' A row is picked by a click on its address, which opens its editor.
+            Dim Click = Sub(Row As Integer)
+                            Dim At = Grid.GetCellDisplayRectangle(Grid.Columns("Email").Index, Row, False)
+                            Raise(Grid, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, At.X + 5, At.Y + 5, 0))
+                        End Sub
             Press(Find(Of Control)(Popup, "btnAdd"))
-            Grid.Rows(2).Cells("Email").Value = "luc.travail@exemple.test"
-            Grid.ClearSelection() : Grid.Rows(1).Cells("Email").Selected = True
+            Click(2) : Grid.EditingControl.Text = "luc.travail@exemple.test"
+            Click(1)
             Press(Find(Of Control)(Popup, "btnRemove"))
-            Grid.ClearSelection() : Grid.Rows(1).Cells("Email").Selected = True
+            Click(1)
             Press(Find(Of Control)(Popup, "btnUp"))
             Assert.Equal("M\\\\\luc.travail@exemple.test|||||M\\\\\luc@exemple.test|||||", List.GetData())
             Done(frm)

@@ -321,6 +321,9 @@ Public Class frmEmails
     End Sub
 
     Private Sub btnRemove_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles btnRemove.MouseClick
+        ' No cell stays current (its edit ends) and no editor opens while the rows change (here and in
+        ' Up, Down): Mono's grid would write an editor's text into the row that takes its place.
+        dgvEmails.EditMode = DataGridViewEditMode.EditProgrammatically
         Dim pos As Integer
         Dim index As Integer
 
@@ -328,7 +331,9 @@ Public Class frmEmails
         pos = Me.BindingContext(m_DT).Position
 
         If pos > -1 Then
-            m_DT.Rows(Me.dgvEmails.SelectedCells(0).RowIndex).Delete()
+            Dim Row As DataRow = m_DT.Rows(Me.dgvEmails.SelectedCells(0).RowIndex)
+            dgvEmails.CurrentCell = Nothing
+            Row.Delete()
             ' AcceptChanges removes the deleted row, so the loop renumbers Order from 0 to n-1
             ' over the remaining rows.
             m_DT.AcceptChanges()
@@ -345,6 +350,7 @@ Public Class frmEmails
 
         UpdateParentData()
         SetHeight()
+        dgvEmails.EditMode = DataGridViewEditMode.EditOnEnter
     End Sub
 
     Private Sub btnAdd_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles btnAdd.MouseClick
@@ -388,9 +394,11 @@ Public Class frmEmails
     End Sub
 
     Private Sub btnUp_MouseClick(sender As Object, e As System.EventArgs) Handles btnUp.MouseClick
+        dgvEmails.EditMode = DataGridViewEditMode.EditProgrammatically
         If dgvEmails.SelectedCells.Count > 0 And dgvEmails.RowCount > 1 AndAlso dgvEmails.SelectedCells(0).RowIndex > 0 Then
             Dim _currentRow As DataRow = m_DT.DefaultView.Table.Rows(dgvEmails.SelectedCells(0).RowIndex)
             Dim _replaceRow As DataRow = m_DT.DefaultView.Table.Rows(dgvEmails.SelectedCells(0).RowIndex - 1)
+            dgvEmails.CurrentCell = Nothing
 
             ' Swaps Order with the row above, assuming Order values are contiguous. For example, 2
             ' and 1 become 1 and 2.
@@ -399,14 +407,17 @@ Public Class frmEmails
 
             UpdateParentData()
         End If
+        dgvEmails.EditMode = DataGridViewEditMode.EditOnEnter
     End Sub
 
     Private Sub btnDown_MouseClick(sender As Object, e As System.EventArgs) Handles btnDown.MouseClick
+        dgvEmails.EditMode = DataGridViewEditMode.EditProgrammatically
 
         If dgvEmails.SelectedCells.Count > 0 AndAlso dgvEmails.RowCount > 1 AndAlso dgvEmails.SelectedCells(0).RowIndex < dgvEmails.RowCount - 1 Then
 
             Dim _currentRow As DataRow = m_DT.DefaultView.Table.Rows(dgvEmails.SelectedCells(0).RowIndex)
             Dim _replaceRow As DataRow = m_DT.DefaultView.Table.Rows(dgvEmails.SelectedCells(0).RowIndex + 1)
+            dgvEmails.CurrentCell = Nothing
 
             ' Swaps Order with the row below.
             _currentRow("Order") = Integer.Parse(_currentRow.Item(2).ToString) + 1
@@ -416,6 +427,7 @@ Public Class frmEmails
 
 
         End If
+        dgvEmails.EditMode = DataGridViewEditMode.EditOnEnter
     End Sub
 
     ''' <summary>
