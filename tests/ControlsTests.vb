@@ -234,6 +234,7 @@ Public Class ControlsTests
             Assert.True(cal.Visible)
             Raise(cal.mcPoPupCalendar, "OnDateSelected", New DateRangeEventArgs(#3/15/2026#, #3/15/2026#))
             Assert.Equal(#3/15/2026#, dateBox.Value.Date)
+            Assert.Equal("15-Mar-2026", Find(Of MaskedTextBox)(dateBox, "mskCalandarText").Text)
             Assert.False(cal.Visible)
 
             ' Filtered drop-down: a click in the list picks the row.

@@ -216,10 +216,10 @@ Public Module mEvroren
     End Function
 
     Public Function FormatDateToString(ByVal Format As EvrorenDateFormat, ByVal Value As Date, ByVal Separator As String, ByVal LangCode As e_LangueCode) As String
-        Dim Culture As New Globalization.CultureInfo(If(LangCode = e_LangueCode.EN, "en-CA", "fr-CA"))
         Select Case Format
             Case EvrorenDateFormat.JJ_MMM_AAAA
-                Return Value.ToString("dd", Culture) & " " & Value.ToString("MMM", Culture).Replace(".", "") & " " & Value.ToString("yyyy", Culture)
+                ' The month as its three letters in g_DateData, which the date box's mask shows and reads back.
+                Return Value.ToString("dd") & Separator & g_DateData.mData.Tables("Month").Rows(Value.Month - 1)("Desc" & LangCode.ToString).ToString & Separator & Value.ToString("yyyy")
             Case EvrorenDateFormat.JJ_mm_AAAA
                 Return Value.ToString("dd") & Separator & Value.ToString("MM") & Separator & Value.ToString("yyyy")
             Case EvrorenDateFormat.mm_JJ_AAAA
