@@ -237,6 +237,13 @@ Public Class ControlsTests
             Assert.Equal("15-Mar-2026", Find(Of MaskedTextBox)(dateBox, "mskCalandarText").Text)
             Assert.False(cal.Visible)
 
+            ' Number box: 1234.5 typed stays 1234.50 when the box shows it as "1,234.50" and reads that back.
+            Dim numBox As New EvrorenNumbox
+            host.Controls.Add(numBox)
+            numBox.Text = "1234.5"
+            Raise(numBox, "OnLostFocus", EventArgs.Empty)
+            Assert.Equal({"1,234.50", "1234.5"}, {numBox.Text, numBox.Value.ToString})
+
             ' Filtered drop-down: a click in the list picks the row.
             Dim Villes As New DataTable
             Villes.Columns.Add("ID")

@@ -251,11 +251,12 @@ Public Class EvrorenNumbox
         If SymbolBefore.Length > 0 Then
             TextToConvert = TextToConvert.Replace(SymbolBefore, "")
         End If
-        ' Any exception during conversion leaves Value at its previous amount.
+        ' Text that is not a number (the box's own "1,234.50", its comma made a point) and any
+        ' exception during conversion leave Value at its previous amount.
         Try
             ' Spaces are dropped and both comma and point become the culture's decimal separator,
             ' so "12,5" and "12.5" give the same amount.
-            DecValue = mEvroren.EvrorenCDec(TextToConvert.Replace(" ", "").Replace(",", System.Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator).Replace(".", System.Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator))
+            DecValue = mEvroren.EvrorenCDec(TextToConvert.Replace(" ", "").Replace(",", System.Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator).Replace(".", System.Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator), m_value)
 
 
             ' Math.Round defaults to banker's rounding. At precision 2, 2.345 becomes 2.34 and
