@@ -244,6 +244,13 @@ Public Class ControlsTests
             Raise(numBox, "OnLostFocus", EventArgs.Empty)
             Assert.Equal({"1,234.50", "1234.5"}, {numBox.Text, numBox.Value.ToString})
 
+            ' Tree view: opens (its image list read from its resources) and shows its nodes, each drawn with its image.
+            Dim tree As New EvrorenTreeview
+            host.Controls.Add(tree)
+            tree.CreateNode("Droits_Polices_Modifier", 1)
+            Application.DoEvents()
+            Assert.Equal({"Polices", "Modifier"}, tree.CheckedNodes.Where(Function(nd) nd.IsVisible).Select(Function(nd) nd.Text))
+
             ' Filtered drop-down: a click in the list picks the row.
             Dim Villes As New DataTable
             Villes.Columns.Add("ID")

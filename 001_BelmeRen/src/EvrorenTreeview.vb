@@ -121,10 +121,12 @@ Public Class EvrorenTreeview
         Else
             drawnode(node, "UnCheck")
         End If
-        ' Ancestors are invalidated so their partial state image is repainted.
+        ' Ancestors are invalidated so their partial state image is repainted; one pixel short of the
+        ' row, as Mono also repaints the row below a rectangle that reaches it, which would invalidate
+        ' its ancestors again without end.
         Dim pn As TreeNode = node.Parent
         While pn IsNot Nothing
-            MyTreeView.Invalidate(pn.Bounds)
+            MyTreeView.Invalidate(New Rectangle(pn.Bounds.Location, pn.Bounds.Size - New Size(0, 1)))
             pn = pn.Parent
         End While
     End Sub
