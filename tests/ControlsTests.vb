@@ -48,12 +48,6 @@ Public Class ControlsTests
 
     ''' <summary>A base window named frmCtlTest whose title has a French and an English text.</summary>
     Private Shared Function BaseWindow(ByVal cn As cConnectDatabase) As EvrorenForm
-        If mEvroren.g_Langue.Columns.Count = 0 Then
-            mEvroren.g_Langue.Columns.Add("Nom")
-            mEvroren.g_Langue.Columns.Add("PKLangue", GetType(Integer))
-            mEvroren.g_Langue.Rows.Add("Français", 0)
-            mEvroren.g_Langue.Rows.Add("English", 1)
-        End If
         cn.ExecuteNonQueryDistant("DELETE FROM EvrorenPublic.Textes WHERE NomForm = 'frmCtlTest'")
         cn.Insert("EvrorenPublic.Textes", New Dictionary(Of String, Object) From {{"NomForm", "frmCtlTest"}, {"NomControl", "MeText"}, {"Francais", "Fenêtre"}, {"Anglais", "Window"}})
         Dim frm As New EvrorenForm With {.Name = "frmCtlTest", .m_user = TestUser()}
@@ -151,6 +145,7 @@ Public Class ControlsTests
         Dim cn = Open("t_ctl_base")
         Using frm = BaseWindow(cn)
             Assert.Equal("Fenêtre", frm.Text)
+            Assert.Equal({"Français", "English"}, frm.tsdbLangues.ComboBox.Items.Cast(Of DataRowView).Select(Function(r) r("Nom").ToString))
             frm.tsdbLangues.ComboBox.SelectedValue = 1
             Assert.Equal("Window", frm.Text)
             Assert.Equal(e_Langue.English, frm.m_LangueCourrante)

@@ -67,7 +67,8 @@ Public Module mEvroren
     Public g_valFlotTitre(,) As String
     Public g_Messages As New DataTable("Messages")
     Public g_DisplayedMessage As New DataTable("Messages")
-    Public g_Langue As New DataTable("Langue")
+    ''' <summary>The languages the code knows (e_Langue), as the language list of EvrorenForm binds them: Nom, PKLangue.</summary>
+    Public g_Langue As DataTable = LangueTable()
     Public g_ShowMessages As New Dictionary(Of EvrorenForm, g_ShowMessage)
     Public g_OpenForms As New Dictionary(Of String, Form)
     Public g_frmErrorLogger As frmErrorLogguer
@@ -80,6 +81,16 @@ Public Module mEvroren
         Dim Folder As String = Path.Combine(Parent, Name) & Path.DirectorySeparatorChar
         Directory.CreateDirectory(Folder)
         Return Folder
+    End Function
+
+    Private Function LangueTable() As DataTable
+        Dim Table As New DataTable("Langue")
+        Table.Columns.Add("Nom")
+        Table.Columns.Add("PKLangue", GetType(Integer))
+        For Each Langue As e_Langue In [Enum].GetValues(GetType(e_Langue))
+            Table.Rows.Add(Langue.ToString, CInt(Langue))
+        Next
+        Return Table
     End Function
 #End Region
 
