@@ -48,12 +48,6 @@ Public Class ControlsTests
 
     ''' <summary>A base window named frmCtlTest whose title has a French and an English text.</summary>
     Private Shared Function BaseWindow(ByVal cn As cConnectDatabase) As EvrorenForm
-        If mEvroren.g_Langue.Columns.Count = 0 Then
-            mEvroren.g_Langue.Columns.Add("Nom")
-            mEvroren.g_Langue.Columns.Add("PKLangue", GetType(Integer))
-            mEvroren.g_Langue.Rows.Add("Français", 0)
-            mEvroren.g_Langue.Rows.Add("English", 1)
-        End If
         cn.ExecuteNonQueryDistant("DELETE FROM EvrorenPublic.Textes WHERE NomForm = 'frmCtlTest'")
         cn.Insert("EvrorenPublic.Textes", New Dictionary(Of String, Object) From {{"NomForm", "frmCtlTest"}, {"NomControl", "MeText"}, {"Francais", "Fenêtre"}, {"Anglais", "Window"}})
         Dim frm As New EvrorenForm With {.Name = "frmCtlTest", .m_user = TestUser()}
@@ -125,6 +119,7 @@ Public Class ControlsTests
         Dim cn = Open("t_ctl_base")
         Using frm = BaseWindow(cn)
             Assert.Equal("Fenêtre", frm.Text)
+            Assert.Equal({"Français", "English"}, frm.tsdbLangues.ComboBox.Items.Cast(Of DataRowView).Select(Function(r) r("Nom").ToString))
             frm.tsdbLangues.ComboBox.SelectedValue = 1
             Assert.Equal("Window", frm.Text)
             Assert.Equal(e_Langue.English, frm.m_LangueCourrante)
@@ -198,7 +193,22 @@ Public Class ControlsTests
             Assert.True(cal.Visible)
             Raise(cal.mcPoPupCalendar, "OnDateSelected", New DateRangeEventArgs(#3/15/2026#, #3/15/2026#))
             Assert.Equal(#3/15/2026#, dateBox.Value.Date)
+            Assert.Equal("15-Mar-2026", Find(Of MaskedTextBox)(dateBox, "mskCalandarText").Text)
             Assert.False(cal.Visible)
+
+            ' Number box: 1234.5 typed stays 1234.50 when the box shows it as "1,234.50" and reads that back.
+            Dim numBox As New EvrorenNumbox
+            host.Controls.Add(numBox)
+            numBox.Text = "1234.5"
+            Raise(numBox, "OnLostFocus", EventArgs.Empty)
+            Assert.Equal({"1,234.50", "1234.5"}, {numBox.Text, numBox.Value.ToString})
+
+            ' Tree view: opens (its image list read from its resources) and shows its nodes, each drawn with its image.
+            Dim tree As New EvrorenTreeview
+            host.Controls.Add(tree)
+            tree.CreateNode("Droits_Polices_Modifier", 1)
+            Application.DoEvents()
+            Assert.Equal({"Polices", "Modifier"}, tree.CheckedNodes.Where(Function(nd) nd.IsVisible).Select(Function(nd) nd.Text))
 
             ' Filtered drop-down: a click in the list picks the row.
             Dim Villes As New DataTable

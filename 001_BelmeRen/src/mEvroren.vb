@@ -67,7 +67,8 @@ Public Module mEvroren
     Public g_valFlotTitre(,) As String
     Public g_Messages As New DataTable("Messages")
     Public g_DisplayedMessage As New DataTable("Messages")
-    Public g_Langue As New DataTable("Langue")
+    ''' <summary>The languages the code knows (e_Langue), as the language list of EvrorenForm binds them: Nom, PKLangue.</summary>
+    Public g_Langue As DataTable = LangueTable()
     Public g_ShowMessages As New Dictionary(Of EvrorenForm, g_ShowMessage)
     Public g_OpenForms As New Dictionary(Of String, Form)
     Public g_frmErrorLogger As frmErrorLogguer
@@ -80,6 +81,16 @@ Public Module mEvroren
         Dim Folder As String = Path.Combine(Parent, Name) & Path.DirectorySeparatorChar
         Directory.CreateDirectory(Folder)
         Return Folder
+    End Function
+
+    Private Function LangueTable() As DataTable
+        Dim Table As New DataTable("Langue")
+        Table.Columns.Add("Nom")
+        Table.Columns.Add("PKLangue", GetType(Integer))
+        For Each Langue As e_Langue In [Enum].GetValues(GetType(e_Langue))
+            Table.Rows.Add(Langue.ToString, CInt(Langue))
+        Next
+        Return Table
     End Function
 #End Region
 
@@ -216,10 +227,10 @@ Public Module mEvroren
     End Function
 
     Public Function FormatDateToString(ByVal Format As EvrorenDateFormat, ByVal Value As Date, ByVal Separator As String, ByVal LangCode As e_LangueCode) As String
-        Dim Culture As New Globalization.CultureInfo(If(LangCode = e_LangueCode.EN, "en-CA", "fr-CA"))
         Select Case Format
             Case EvrorenDateFormat.JJ_MMM_AAAA
-                Return Value.ToString("dd", Culture) & " " & Value.ToString("MMM", Culture).Replace(".", "") & " " & Value.ToString("yyyy", Culture)
+                ' The month as its three letters in g_DateData, which the date box's mask shows and reads back.
+                Return Value.ToString("dd") & Separator & g_DateData.mData.Tables("Month").Rows(Value.Month - 1)("Desc" & LangCode.ToString).ToString & Separator & Value.ToString("yyyy")
             Case EvrorenDateFormat.JJ_mm_AAAA
                 Return Value.ToString("dd") & Separator & Value.ToString("MM") & Separator & Value.ToString("yyyy")
             Case EvrorenDateFormat.mm_JJ_AAAA
@@ -250,9 +261,10 @@ Public Module mEvroren
 #End Region
 
 #Region "Database helpers"
-    ''' <summary>A line in LogUsers: who did what to which file and policy.</summary>
+    ''' <summary>A line in LogUsers: who did what to which file and policy; a field's old -> new pair is written as its two values.</summary>
     Public Sub Log(ByVal UserID As Integer, ByVal Type As Integer, ByVal FKFiche As Integer, ByVal PoliceNum As Integer, ByVal Values As Dictionary(Of String, Object))
-        Dim Description As String = String.Join(vbNewLine, Values.Select(Function(kv) kv.Key & ": " & Convert.ToString(kv.Value)))
+        Dim Description As String = String.Join(vbNewLine, Values.Select(Function(kv) kv.Key & ": " & If(TypeOf kv.Value Is Dictionary(Of String, String),
+            String.Join(", ", CType(kv.Value, Dictionary(Of String, String)).Select(Function(p) p.Key & " -> " & p.Value)), Convert.ToString(kv.Value))))
         Dim Row As New Dictionary(Of String, String) From {{"FKUser", UserID.ToString}, {"FKType", Type.ToString}, {"FKFiche", FKFiche.ToString},
             {"FKPolice", PoliceNum.ToString}, {"Description", Description}, {"TimeLog", Now.ToMysqlDateTimeString()}}
         G_DBConnection.Insert("LogUsers", Row)
