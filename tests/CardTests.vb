@@ -273,6 +273,10 @@ Public Class CardTests
             Click(1)
             Press(Find(Of Control)(Popup, "btnUp"))
             Assert.Equal("M\\\\\luc.travail@exemple.test|||||M\\\\\luc@exemple.test|||||", List.GetData())
+            ' A second move takes the row as shown, now that the list's order is not the table's.
+            Click(1)
+            Press(Find(Of Control)(Popup, "btnUp"))
+            Assert.Equal("M\\\\\luc@exemple.test|||||M\\\\\luc.travail@exemple.test|||||", List.GetData())
             Done(frm)
         End Using
     End Sub

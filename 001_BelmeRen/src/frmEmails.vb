@@ -331,7 +331,7 @@ Public Class frmEmails
         pos = Me.BindingContext(m_DT).Position
 
         If pos > -1 Then
-            Dim Row As DataRow = m_DT.Rows(Me.dgvEmails.SelectedCells(0).RowIndex)
+            Dim Row As DataRow = m_DT.DefaultView(Me.dgvEmails.SelectedCells(0).RowIndex).Row
             dgvEmails.CurrentCell = Nothing
             Row.Delete()
             ' AcceptChanges removes the deleted row, so the loop renumbers Order from 0 to n-1
@@ -396,8 +396,8 @@ Public Class frmEmails
     Private Sub btnUp_MouseClick(sender As Object, e As System.EventArgs) Handles btnUp.MouseClick
         dgvEmails.EditMode = DataGridViewEditMode.EditProgrammatically
         If dgvEmails.SelectedCells.Count > 0 And dgvEmails.RowCount > 1 AndAlso dgvEmails.SelectedCells(0).RowIndex > 0 Then
-            Dim _currentRow As DataRow = m_DT.DefaultView.Table.Rows(dgvEmails.SelectedCells(0).RowIndex)
-            Dim _replaceRow As DataRow = m_DT.DefaultView.Table.Rows(dgvEmails.SelectedCells(0).RowIndex - 1)
+            Dim _currentRow As DataRow = m_DT.DefaultView(dgvEmails.SelectedCells(0).RowIndex).Row
+            Dim _replaceRow As DataRow = m_DT.DefaultView(dgvEmails.SelectedCells(0).RowIndex - 1).Row
             dgvEmails.CurrentCell = Nothing
 
             ' Swaps Order with the row above, assuming Order values are contiguous. For example, 2
@@ -415,8 +415,8 @@ Public Class frmEmails
 
         If dgvEmails.SelectedCells.Count > 0 AndAlso dgvEmails.RowCount > 1 AndAlso dgvEmails.SelectedCells(0).RowIndex < dgvEmails.RowCount - 1 Then
 
-            Dim _currentRow As DataRow = m_DT.DefaultView.Table.Rows(dgvEmails.SelectedCells(0).RowIndex)
-            Dim _replaceRow As DataRow = m_DT.DefaultView.Table.Rows(dgvEmails.SelectedCells(0).RowIndex + 1)
+            Dim _currentRow As DataRow = m_DT.DefaultView(dgvEmails.SelectedCells(0).RowIndex).Row
+            Dim _replaceRow As DataRow = m_DT.DefaultView(dgvEmails.SelectedCells(0).RowIndex + 1).Row
             dgvEmails.CurrentCell = Nothing
 
             ' Swaps Order with the row below.
