@@ -183,22 +183,31 @@ Public Class ControlsTests
     Public Sub B17_PickersReturnWhatWasPicked()
         Open("t_ctl_pick")
         Using host As New Form
-            ' Date box: the popup calendar's pick becomes the value.
             Dim dateBox As New ucDropDownCalandar
-            host.Controls.Add(dateBox)
+            Dim numBox As New EvrorenNumbox
+            host.Controls.AddRange({dateBox, numBox})
             host.Show()
             Application.DoEvents()
+            ' Date box typed in, then left: the whole date is completed and shown; 31 February is taken as the month's last day.
+            Dim msk = Find(Of MaskedTextBox)(dateBox, "mskCalandarText")
+            Dim TypeIn = Function(Keys As String)
+                             msk.Focus()
+                             For Each c In Keys : Raise(dateBox, "OnKeyPress", New KeyPressEventArgs(c)) : Next
+                             numBox.Focus()
+                             Return msk.Text & " " & dateBox.Value.ToString("yyyy-MM-dd")
+                         End Function
+            Assert.Equal("25-Déc-2026 2026-12-25", TypeIn("25122026"))
+            Assert.Equal("28-Fév-2026 2026-02-28", TypeIn("31022026"))
+            ' Date box: the popup calendar's pick becomes the value.
             Raise(Find(Of Label)(dateBox, "lblPopupCalendar"), "OnClick", EventArgs.Empty)
             Dim cal = Application.OpenForms.OfType(Of frmSmallCalendar).Single
             Assert.True(cal.Visible)
             Raise(cal.mcPoPupCalendar, "OnDateSelected", New DateRangeEventArgs(#3/15/2026#, #3/15/2026#))
             Assert.Equal(#3/15/2026#, dateBox.Value.Date)
-            Assert.Equal("15-Mar-2026", Find(Of MaskedTextBox)(dateBox, "mskCalandarText").Text)
+            Assert.Equal("15-Mar-2026", msk.Text)
             Assert.False(cal.Visible)
 
             ' Number box: 1234.5 typed stays 1234.50 when the box shows it as "1,234.50" and reads that back.
-            Dim numBox As New EvrorenNumbox
-            host.Controls.Add(numBox)
             numBox.Text = "1234.5"
             Raise(numBox, "OnLostFocus", EventArgs.Empty)
             Assert.Equal({"1,234.50", "1234.5"}, {numBox.Text, numBox.Value.ToString})

@@ -61,9 +61,9 @@ Public Module mEvroren
     Public g_RapportAlternateCOlor As Color = Color.AliceBlue
     Public g_DateDisplayFrormat As EvrorenDateFormat = EvrorenDateFormat.JJ_MMM_AAAA
     Public g_DateEditFormat As EvrorenDateFormat = EvrorenDateFormat.JJ_mm_AAAA
-    ''' <summary>Edit masks and field order, indexed by EvrorenDateFormat.</summary>
-    Public FormatsString() As String = {"00 LLL 0000", "00/00/0000", "00/00/0000", "0000-00-00"}
-    Public FormatsSplit() As String = {"JMA", "JMA", "MJA", "AMJ"}
+    ''' <summary>Field templates (J day, m month number, M month name, A year, "-" between fields) and field order, indexed by EvrorenDateFormat.</summary>
+    Public FormatsString() As String = {"JJ-MMM-AAAA", "JJ-mm-AAAA", "mm-JJ-AAAA", "AAAA-mm-JJ"}
+    Public FormatsSplit() As String = {"JMA", "JmA", "mJA", "AmJ"}
     Public g_valFlotTitre(,) As String
     Public g_Messages As New DataTable("Messages")
     Public g_DisplayedMessage As New DataTable("Messages")
