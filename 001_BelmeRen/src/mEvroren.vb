@@ -41,7 +41,7 @@ Public Module mEvroren
     Public g_SettingsFilePath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Evroren", "Settings.ini")
     Public g_Config As New c_Config
     Public g_Licence As New cLicences
-    Public g_DateNull As Date = New Date(1900, 1, 1)
+    Public g_DateNull As Date = New Date(1753, 1, 1)
     Public g_PKAgence As Integer = 1
     Public g_PKDirect As Integer = 2
     Public g_CodeAgence As String = "A"
