@@ -254,29 +254,39 @@ Public Class CardTests
 
     <Fact>
     Public Sub B10_OldEmailListAddedRemovedMadeMain()
+        ' A third type (a data row), so that each address has a type of its own.
+        G_DBConnection.ExecuteNonQueryDistant("DELETE FROM EvrorenPublic.CodeNonCSIO WHERE Groupe = 'TypeEmail' AND Code = 'A'; INSERT INTO EvrorenPublic.CodeNonCSIO (Groupe, Code, DescFR, DescEN) VALUES ('TypeEmail', 'A', 'Autre', 'Other')")
         Dim List As New ucEmails
         Using frm = Host(List)
-            List.SetData("M\\\\\luc@exemple.test|||||T\\\\\luc.bureau@exemple.test|||||")
+            List.SetData("M\\\\\luc@exemple.test|||||T\\\\\luc.bureau@exemple.test|||||A\\\\\luc.autre@exemple.test|||||")
             Raise(Find(Of Control)(List, "lblPopupCalendar"), "OnClick", EventArgs.Empty)
             Dim Popup = Application.OpenForms.OfType(Of frmEmails).Single
             Dim Grid = Find(Of DataGridView)(Popup, "dgvEmails")
-            ' Added: a third row of the first type, its address typed in; the second removed; the new one made main (moved up).
+            ' Added: a fourth row of the first type, its address typed in; the second removed; the new one made main (moved up).
             ' A row is picked by a click on its address, which opens its editor.
             Dim Click = Sub(Row As Integer)
                             Dim At = Grid.GetCellDisplayRectangle(Grid.Columns("Email").Index, Row, False)
                             Raise(Grid, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, At.X + 5, At.Y + 5, 0))
                         End Sub
             Press(Find(Of Control)(Popup, "btnAdd"))
-            Click(2) : Grid.EditingControl.Text = "luc.travail@exemple.test"
+            Click(3) : Grid.EditingControl.Text = "luc.travail@exemple.test"
             Click(1)
             Press(Find(Of Control)(Popup, "btnRemove"))
-            Click(1)
+            Click(2)
             Press(Find(Of Control)(Popup, "btnUp"))
-            Assert.Equal("M\\\\\luc.travail@exemple.test|||||M\\\\\luc@exemple.test|||||", List.GetData())
+            Assert.Equal("M\\\\\luc@exemple.test|||||M\\\\\luc.travail@exemple.test|||||A\\\\\luc.autre@exemple.test|||||", List.GetData())
             ' A second move takes the row as shown, now that the list's order is not the table's.
             Click(1)
             Press(Find(Of Control)(Popup, "btnUp"))
-            Assert.Equal("M\\\\\luc@exemple.test|||||M\\\\\luc.travail@exemple.test|||||", List.GetData())
+            Assert.Equal("M\\\\\luc.travail@exemple.test|||||M\\\\\luc@exemple.test|||||A\\\\\luc.autre@exemple.test|||||", List.GetData())
+            ' Moved down, the other address keeps its type; removed, the first leaves the list in the order shown.
+            Click(1)
+            Press(Find(Of Control)(Popup, "btnDown"))
+            Click(1)
+            Assert.Equal("M\\\\\luc.travail@exemple.test|||||A\\\\\luc.autre@exemple.test|||||M\\\\\luc@exemple.test|||||", List.GetData())
+            Click(0)
+            Press(Find(Of Control)(Popup, "btnRemove"))
+            Assert.Equal("A\\\\\luc.autre@exemple.test|||||M\\\\\luc@exemple.test|||||", List.GetData())
             Done(frm)
         End Using
     End Sub

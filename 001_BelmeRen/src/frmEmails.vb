@@ -168,6 +168,12 @@ Public Class frmEmails
         End If
     End Sub
 
+    ' Mono's combo editor opens on the list's current type, not on the row's, and would write it into the row
+    ' (after Up or Down, into the one that took the moved row's place): the row's own type is selected.
+    Private Sub dgvEmails_EditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs) Handles dgvEmails.EditingControlShowing
+        If TypeOf e.Control Is ComboBox Then CType(e.Control, ComboBox).SelectedValue = dgvEmails.CurrentCell.Value
+    End Sub
+
     Private Sub dgvEmails_CellClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvEmails.CellClick
         If dgvEmails.ReadOnly AndAlso dgvEmails.Columns(e.ColumnIndex).Name = "Email" And e.RowIndex > -1 Then
             Process.Start("mailto:" & m_DT(e.RowIndex)(e.ColumnIndex).ToString())
@@ -335,11 +341,11 @@ Public Class frmEmails
             dgvEmails.CurrentCell = Nothing
             Row.Delete()
             ' AcceptChanges removes the deleted row, so the loop renumbers Order from 0 to n-1
-            ' over the remaining rows.
+            ' over the remaining rows, in the order the list shows them.
             m_DT.AcceptChanges()
 
             index = 0
-            For Each _dt As DataRow In m_DT.Rows
+            For Each _dt As DataRow In m_DT.Select("", m_DT.DefaultView.Sort)
                 _dt.Item(2) = index.ToString
                 index += 1
 
