@@ -70,11 +70,17 @@ Public Class CardTests
             Assert.Equal("Tremblay", txtNom.Text)
             Assert.Equal("Principal", Card.Title)
             txtNom.Text = "Gagnon"
+            Find(Of RadioButton)(Card, "radYesAntecedents").Checked = True
             Assert.Equal(Pk, Card.SaveClient(Fiche))
+            ' "Oui" reloads as "Oui", and a save with no change logs nothing.
+            Card.LoadPersonne(Pk, e_Mode.Edition)
+            Assert.True(Find(Of RadioButton)(Card, "radYesAntecedents").Checked)
+            Card.SaveClient(Fiche)
             Done(frm)
         End Using
         Assert.Equal("Gagnon", G_DBConnection.GetDataScalar("SELECT Nom FROM Clients WHERE PKClient = " & Pk))
         Assert.Contains("Nom: Tremblay -> Gagnon", G_DBConnection.GetDataScalar("SELECT Description FROM LogUsers WHERE FKType = 3 AND FKFiche = " & Fiche).ToString)
+        Assert.Equal(1L, CLng(G_DBConnection.GetDataScalar("SELECT COUNT(*) FROM LogUsers WHERE FKType = 3 AND FKFiche = " & Fiche)))
     End Sub
 
     ''' <summary>Runs Act on the first open form of type T, as the user answers it while the caller waits in ShowDialog.</summary>
@@ -180,6 +186,9 @@ Public Class CardTests
             Raise(Find(Of TextBox)(MailLines().First, "txtEMail"), "OnGotFocus", EventArgs.Empty)
             Press(Find(Of Control)(Mails, "btnRemove"))
             Card.SaveClient(Fiche)
+            ' The reloaded card shows the main address.
+            Card.LoadPersonne(Pk, e_Mode.Edition)
+            Assert.Equal("luc.travail@exemple.test", Find(Of LinkLabel)(Find(Of ucEmailCB)(Card, "ucEmailClient"), "labelAutoLink0").Text)
             Done(frm)
         End Using
         Assert.Equal("4185550102", G_DBConnection.GetDataScalar("SELECT GROUP_CONCAT(Number) FROM PhoneNumber WHERE Actif AND FKClient = " & Pk))
@@ -199,7 +208,7 @@ Public Class CardTests
                 Card.PKRelIndividus = 1
                 Card.LoadPersonne(Pk, e_Mode.Edition)
                 Assert.False(Card.Valid)
-                G_DBConnection.ExecuteNonQueryDistant("INSERT INTO eMail (eMail, FKClient, FKeMailType, Main, Actif, FaceType, FKProp) VALUES ('acme@exemple.test', " & Pk & ", 1, 1, 1, 0, 0)")
+                G_DBConnection.ExecuteNonQueryDistant("INSERT INTO eMail (eMail, FKClient, FKeMailType, Main, Actif) VALUES ('acme@exemple.test', " & Pk & ", 1, 1, 1)")
                 G_DBConnection.ExecuteNonQueryDistant("UPDATE Clients SET Courriel = LAST_INSERT_ID() WHERE PKClient = " & Pk)
                 Card.LoadPersonne(Pk, e_Mode.Edition)
                 Assert.True(Card.Valid)

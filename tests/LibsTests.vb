@@ -185,6 +185,8 @@ Public Class LibsTests
         Assert.True(Libs.Renversement.bp(User, CInt(Db.GetDataScalar("SELECT NumOperation FROM Operation WHERE Code = 'N'")), "Erreur"))
         Assert.Equal(0D, CDec(Db.GetDataScalar("SELECT Solde FROM Polices")))
         Assert.Equal("X,N", Db.GetDataScalar("SELECT GROUP_CONCAT(Code ORDER BY PkOperation) FROM Operation WHERE SousCode = 'Y'"))
+        ' Every operation, the download's D/- line and the reversals too, is filed under its code's key.
+        Assert.Equal(0, CInt(Db.GetDataScalar("SELECT COUNT(*) FROM Operation O LEFT JOIN LstCodeSousCodes L ON L.PKCodeSousCode = O.FKCodeSousCode AND L.Code = O.Code AND L.SousCode = O.SousCode WHERE L.PKCodeSousCode IS NULL")))
     End Sub
 
     <Fact>
@@ -364,8 +366,8 @@ Public Class LibsTests
         ' A deposit of 500 received on the policy (code ACP, sub-code CS).
         Db.ExecuteNonQueryDistant("INSERT INTO Operation (NumOperation, Code, SousCode, FKCodeSousCode, FKClient, FkPolice, FKSuccursale, MontantBrut, Renverse, DateEff) VALUES (9, 'ACP', 'CS', 228, 1, 1, 1, -500, 0, '2026-01-01');")
         Libs.Police.DistributeAllAcompt(User, 1, 1)
-        ' The deposit moves out of ACP and pays the premium and its 9 % tax; the balance drops by 500.
-        Dim dt = Db.GetDataTable("SELECT Code, SousCode, MontantBrut, IFNULL(MontantTaxe, 0) FROM Operation WHERE PkOperation > 3 ORDER BY PkOperation")
+        ' The deposit moves out of ACP (filed as ACP/Tr) and pays the premium and its 9 % tax; the balance drops by 500.
+        Dim dt = Db.GetDataTable("SELECT L.Code, L.SousCode, MontantBrut, IFNULL(MontantTaxe, 0) FROM Operation O JOIN LstCodeSousCodes L ON L.PKCodeSousCode = O.FKCodeSousCode WHERE PkOperation > 3 ORDER BY PkOperation")
         Assert.Equal("ACP,Tr,500.00,0.00;E,Acp,-458.72,-41.28", String.Join(";", dt.Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray))))
         Assert.Equal(808D, CDec(Db.GetDataScalar("SELECT Solde FROM Polices")))
     End Sub

@@ -150,6 +150,8 @@ Public Class SansPapierTests
         Assert.Equal({"CustomStringFileTransferCompleted"}, Seen)
         Assert.Equal(Before + 4, CInt(Scalar("SELECT COUNT(*) FROM FilesSansPapier")))
         Assert.Equal(2, CInt(Scalar("SELECT COUNT(*) FROM FilesSansPapier WHERE FKFicheClient = 10 AND FileName = 'lettre' AND FKPolice IN (1, 2)")))
+        ' Each is kept five years from its filing.
+        Assert.Equal(2, CInt(Scalar("SELECT COUNT(*) FROM FilesSansPapier WHERE FileName = 'lettre' AND DATE(ToBeDeleted) = CURDATE() + INTERVAL 5 YEAR")))
         Dim Chunk = "FilesSansPapierChunk" & Date.Now.ToString("yyyy_MM")
         Assert.Equal("contenu de lettre.pdf", Text.Encoding.UTF8.GetString(CType(Scalar("SELECT FileData FROM " & Chunk & " WHERE FileID = (SELECT MAX(FileID) FROM FilesSansPapier WHERE FileName = 'lettre')"), Byte())))
         Assert.False(File.Exists(Files(0)))

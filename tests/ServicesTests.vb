@@ -71,6 +71,8 @@ Public Class ServicesTests
             Serveur.StandardInput.WriteLine()
         End Using
         Assert.Equal(0D, CDec(db.GetDataScalar("SELECT Solde FROM Polices WHERE PoliceNum = 1")))
+        ' The payment is filed under E/F, a payment code: a credit, counted as received.
+        Assert.Equal("E|F|-1|1", db.GetDataScalar("SELECT CONCAT_WS('|', L.Code, L.SousCode, L.DebitCredit, L.GroupEncaisser) FROM Operation O JOIN LstCodeSousCodes L ON L.PKCodeSousCode = O.FKCodeSousCode WHERE O.FkPolice = 1"))
         Dim Details = db.GetDataTable("SELECT NoContractFinancement, FKFinancementTransfertDetailsStatus FROM FinancementTransfertDetails ORDER BY NoContractFinancement", False)
         Assert.Equal(CInt(FinancementDetailsStatus.Process), CInt(Details(0)("FKFinancementTransfertDetailsStatus")))
         Assert.Equal(CInt(FinancementDetailsStatus.InError), CInt(Details(1)("FKFinancementTransfertDetailsStatus")))
