@@ -64,7 +64,7 @@ Partial Public Class cEmployee
     Private Function PreferenceObject(Of T)(ByVal ColumnName As String, ByVal DefaultVal As T) As T
         If m_Preference Is Nothing Then LoadPreference()
         Dim MyValuetoReturn As T = DefaultVal
-        If m_Preference.Table.Columns.Contains(ColumnName) AndAlso Not m_Preference.Item(ColumnName).ToString.IsNullOrEmpty Then MyValuetoReturn = CType([Enum].ToObject(GetType(T), CInt(m_Preference(ColumnName))), T)
+        If m_Preference.Table.Columns.Contains(ColumnName) AndAlso Not m_Preference.Item(ColumnName).ToString.IsNullOrEmpty Then MyValuetoReturn = CType([Enum].Parse(GetType(T), m_Preference(ColumnName).ToString), T)
         Return MyValuetoReturn
     End Function
 
