@@ -190,11 +190,14 @@ Public Class LibsTests
     <Fact>
     Public Sub L5_HomeUploadFromPolicyParsesBack()
         PoliceTelechargee("t_libs_up")
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("UPDATE HabiProp SET Naissance1 = '1970-05-12'")
         Dim Texte = Libs.ModuleUpload.GenererUploadHabi(1, 1, 0, Libs.TypeTransaction.C, True)
         Dim Relu As New Libs.cDownload(Texte)
         Assert.Equal("H-100", Relu.Get_5BPI.POLNO.Value.Trim)
         Assert.Equal("P", Relu.Get_2TRG.LOBRC.ValueAPC)
         Assert.Equal(#2026-01-01#, Relu.Get_2TRG.EFFDT.Value)
+        ' The insured's birth date is written in the 5VELVOVO record as yymmdd.
+        Assert.Contains("5VELVOVO240   B200015BISB10001    700512", Texte)
     End Sub
 
     <Fact>

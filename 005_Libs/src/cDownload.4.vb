@@ -382,7 +382,7 @@ Partial Public Class cDownload
                 ' Values that are not dates are ignored silently, and the field keeps its previous
                 ' value.
                 If IsDate(value) Then
-                    Value = CDate(value)
+                    Me.Value = CDate(value)
                 End If
             End Set
         End Property
