@@ -325,7 +325,7 @@ Public Class LibsTests
     End Sub
 
     <Fact>
-    Public Sub L3_AutoDownloadGivesTheAutoFace()
+    Public Sub L3_L6_AutoDownloadGivesTheAutoFaceAndCompuQuoteReturnKeepsTheDriver()
         mEvroren.G_DBConnection = SchemaDb.Create("t_libs_auto")
         Assureur()
         mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO Genres (PKGenre, FKCabinet, Classe, CodeCSIO, TauxTaxe, CustomOrder, Active) VALUES (2, 1, 'A', '', 9, 1, 1);")
@@ -334,7 +334,7 @@ Public Class LibsTests
                     Record("5BIS240", 31, "I", 40, "Tremblay", 67, "Jean") & Record("9BIS240", 31, "123 rue Principale", 121, "Montreal", 151, "QC") &
                     Record("5BPI240", 31, "A-100", 66, "ECMU", 81, "C60101", 87, "C70101", 112, "00000080000+", 124, "00000080000+", 139, "A", 142, "F") &
                     Record("6SAV240", 31, "001", 34, "0001", 42, "2020", 78, "2HGFC2F59LH000001") &
-                    Record("6SAD240", 31, "0001", 35, "001", 38, "Tremblay, Jean", 98, "T1234-567890-01") &
+                    Record("6SAD240", 31, "0001", 35, "001", 38, "Tremblay, Jean", 98, "T1234-567890-01", 125, "850312") &
                     Record("3MTG240")
         Dim Dossier = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"), "ECMU")).FullName
         File.WriteAllText(Path.Combine(Dossier, "a.dat"), Texte)
@@ -344,6 +344,15 @@ Public Class LibsTests
         Assert.Equal(1, CInt(Db.GetDataScalar("SELECT COUNT(*) FROM AutoProp WHERE NoPolice=1")))
         Assert.Equal("2HGFC2F59LH000001", Db.GetDataScalar("SELECT Serie FROM AutoVehicules WHERE NoPolice=1"))
         Assert.Equal("T1234-567890-01", Db.GetDataScalar("SELECT Permis FROM AutoConducteurs WHERE NoPolice=1"))
+        ' The auto policy sent to Compu-Quote comes back with its driver's birth date.
+        mEvroren.g_Settings("CQIntegration") = Path.GetFullPath(Path.Combine(SchemaDb.SchemaFile, "..", "..", "..", "stubs", "compuquote", "INTCALL.EXE"))
+        mEvroren.g_Settings("CQIntegrationEnt") = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName
+        Environment.SetEnvironmentVariable("CQ_COMPAGNIE", "ECMU")
+        Dim Envoi = Libs.CompuQuote.TransfertTo(1, 1, 0, "A", Libs.TypePoliceCQ.Auto).Replace("\", "/")
+        Assert.True(Libs.CompuQuote.GereRetour(Path.Combine(Path.GetDirectoryName(Envoi), "Retour_" & Path.GetFileName(Envoi)), 1, New cEmployee With {.ID = 2}, 1, Drawing.Color.White, e_Classes.AUTO))
+        Assert.Equal(#1985-03-12#, CDate(Db.GetDataScalar("SELECT CondNaissance FROM AutoConducteurs WHERE NoPolice=1 ORDER BY DlSequence DESC LIMIT 1")))
+        ' The return sets the text case of every download (a shared value): put it back for the other tests.
+        Dim Casse As New Libs.cDownload("") With {.CaseText = Libs.cDownload.eCaseText.InChanger}
     End Sub
 
     <Fact>
