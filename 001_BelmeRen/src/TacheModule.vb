@@ -87,12 +87,11 @@ Public Module TacheModule
     End Function
 
     ''' <summary>
-    ''' Takes the earliest open task due today or before that nobody holds; 0 when there is none.
+    ''' The earliest open task due today or before that nobody holds; 0 when there is none. Showing
+    ''' it marks it held (ucVirageStart.ShowTache).
     ''' </summary>
-    Public Function PrendreTache(ByVal FKEmployer As Integer) As Integer
-        Dim PKTache As Integer = EvrorenCInt(G_DBConnection.GetDataScalar("SELECT PkTache FROM Taches WHERE ArchiveTache = 0 AND FKEmployerOpenBy IS NULL AND DATE(DatePour) <= DATE(NOW()) ORDER BY DatePour LIMIT 1", 0), 0)
-        If PKTache <> 0 Then G_DBConnection.ExecuteNonQueryDistant("UPDATE Taches SET FKEmployerOpenBy = " & FKEmployer.ToString & " WHERE PkTache = " & PKTache.ToString)
-        Return PKTache
+    Public Function PrendreTache() As Integer
+        Return EvrorenCInt(G_DBConnection.GetDataScalar("SELECT PkTache FROM Taches WHERE ArchiveTache = 0 AND FKEmployerOpenBy IS NULL AND DATE(DatePour) <= DATE(NOW()) ORDER BY DatePour LIMIT 1", 0), 0)
     End Function
 
     ''' <summary>

@@ -64,7 +64,7 @@ Public Class ucVirageStart
     End Sub
 
     Private Sub btLoad_Click(sender As Object, e As EventArgs) Handles btLoad.Click
-        Dim PKTache As Integer = TacheModule.PrendreTache(m_User.ID)
+        Dim PKTache As Integer = TacheModule.PrendreTache()
         If PKTache <> 0 Then ShowTache(PKTache)
     End Sub
 
