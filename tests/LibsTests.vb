@@ -235,17 +235,26 @@ Public Class LibsTests
         Assert.Equal({"-url 127.0.0.1 -r Users -u u -p p", "-url 127.0.0.1 -signout"}, File.ReadAllLines(Journal).Select(Function(l) l.Trim).Distinct)
     End Sub
 
-    <Fact>
-    Public Sub L6_QuoteSentToCompuQuoteAndReturnApplied()
-        Dim User = PoliceTelechargee("t_libs_cq")
+    ''' <summary>
+    ''' Sends policy 1 of client file 1 to Compu-Quote (its stand-in rates it at insurer ECMU, premium 950) and applies the
+    ''' return; gives the name of the file sent.
+    ''' </summary>
+    Private Shared Function CompuQuoteAllerRetour(ByVal Ligne As String, ByVal Type As Libs.TypePoliceCQ, ByVal User As cEmployee, ByVal Classe As e_Classes) As String
         mEvroren.g_Settings("CQIntegration") = Path.GetFullPath(Path.Combine(SchemaDb.SchemaFile, "..", "..", "..", "stubs", "compuquote", "INTCALL.EXE"))
         mEvroren.g_Settings("CQIntegrationEnt") = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName
         Environment.SetEnvironmentVariable("CQ_COMPAGNIE", "ECMU")
         Environment.SetEnvironmentVariable("CQ_PRIME", "950.00")
-        Dim Envoi = Libs.CompuQuote.TransfertTo(1, 1, 0, "H", Libs.TypePoliceCQ.Habit)
-        Assert.StartsWith("C1P1_Habi", Path.GetFileName(Envoi.Replace("\", "/")))
-        Dim Retour = Path.Combine(Path.GetDirectoryName(Envoi.Replace("\", "/")), "Retour_" & Path.GetFileName(Envoi.Replace("\", "/")))
-        Assert.True(Libs.CompuQuote.GereRetour(Retour, 1, User, 1, Drawing.Color.White, e_Classes.Habitation))
+        Dim Envoi = Libs.CompuQuote.TransfertTo(1, 1, 0, Ligne, Type).Replace("\", "/")
+        Assert.True(Libs.CompuQuote.GereRetour(Path.Combine(Path.GetDirectoryName(Envoi), "Retour_" & Path.GetFileName(Envoi)), 1, User, 1, Drawing.Color.White, Classe))
+        ' The return sets the text case of every download (a shared value): put back for the other tests.
+        Dim Casse As New Libs.cDownload("") With {.CaseText = Libs.cDownload.eCaseText.InChanger}
+        Return Path.GetFileName(Envoi)
+    End Function
+
+    <Fact>
+    Public Sub L6_QuoteSentToCompuQuoteAndReturnApplied()
+        Dim User = PoliceTelechargee("t_libs_cq")
+        Assert.StartsWith("C1P1_Habi", CompuQuoteAllerRetour("H", Libs.TypePoliceCQ.Habit, User, e_Classes.Habitation))
         Dim Db = mEvroren.G_DBConnection
         Assert.Equal("Cotation", Db.GetDataScalar("SELECT NoPolice FROM Downloads WHERE Statut=6"))
         Assert.Equal(950D, CDec(Db.GetDataScalar("SELECT TotPrm FROM HabiProp WHERE FKFicheClient=1 AND NoPolice=1 AND DlSequence=1")))
@@ -347,14 +356,8 @@ Public Class LibsTests
         Assert.Equal("2HGFC2F59LH000001", Db.GetDataScalar("SELECT Serie FROM AutoVehicules WHERE NoPolice=1"))
         Assert.Equal("T1234-567890-01", Db.GetDataScalar("SELECT Permis FROM AutoConducteurs WHERE NoPolice=1"))
         ' The auto policy sent to Compu-Quote comes back with its driver's birth date.
-        mEvroren.g_Settings("CQIntegration") = Path.GetFullPath(Path.Combine(SchemaDb.SchemaFile, "..", "..", "..", "stubs", "compuquote", "INTCALL.EXE"))
-        mEvroren.g_Settings("CQIntegrationEnt") = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName
-        Environment.SetEnvironmentVariable("CQ_COMPAGNIE", "ECMU")
-        Dim Envoi = Libs.CompuQuote.TransfertTo(1, 1, 0, "A", Libs.TypePoliceCQ.Auto).Replace("\", "/")
-        Assert.True(Libs.CompuQuote.GereRetour(Path.Combine(Path.GetDirectoryName(Envoi), "Retour_" & Path.GetFileName(Envoi)), 1, New cEmployee With {.ID = 2}, 1, Drawing.Color.White, e_Classes.AUTO))
+        CompuQuoteAllerRetour("A", Libs.TypePoliceCQ.Auto, New cEmployee With {.ID = 2}, e_Classes.AUTO)
         Assert.Equal(#1985-03-12#, CDate(Db.GetDataScalar("SELECT CondNaissance FROM AutoConducteurs WHERE NoPolice=1 ORDER BY DlSequence DESC LIMIT 1")))
-        ' The return sets the text case of every download (a shared value): put it back for the other tests.
-        Dim Casse As New Libs.cDownload("") With {.CaseText = Libs.cDownload.eCaseText.InChanger}
     End Sub
 
     <Fact>
