@@ -385,5 +385,8 @@ Public Class LibsTests
         Dim dt = Db.GetDataTable("SELECT L.Code, L.SousCode, MontantBrut, IFNULL(MontantTaxe, 0) FROM Operation O JOIN LstCodeSousCodes L ON L.PKCodeSousCode = O.FKCodeSousCode WHERE PkOperation > 3 ORDER BY PkOperation")
         Assert.Equal("ACP,Tr,500.00,0.00;E,Acp,-458.72,-41.28", String.Join(";", dt.Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray))))
         Assert.Equal(808D, CDec(Db.GetDataScalar("SELECT Solde FROM Polices")))
+        ' The deposit codes carry their descriptions, sign and Actif (ACP/CS as the 1.09.23 upgrade writes it).
+        dt = Db.GetDataTable("SELECT PKCodeSousCode, Code, SousCode, DescFR, DescEN, IFNULL(DebitCredit, ''), CAST(Actif AS CHAR) FROM LstCodeSousCodes WHERE Code = 'ACP' AND SousCode IN ('CS', 'R') ORDER BY PKCodeSousCode")
+        Assert.Equal("228,ACP,CS,Acp-CS,Dpt-CS,-1,1;229,ACP,R,Acp-R,Dpt-R,,1", String.Join(";", dt.Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray))))
     End Sub
 End Class
