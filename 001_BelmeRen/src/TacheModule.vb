@@ -102,11 +102,13 @@ Public Module TacheModule
     End Sub
 
     ''' <summary>
-    ''' Moves the task to the next day.
+    ''' Moves the task one day past the later of its due date and now.
     ''' </summary>
     Public Sub RepousserTache(ByVal PKTache As Integer, ByVal FKEmployer As Integer)
         Dim Now As Date = G_DBConnection.GetCurrentDateTime
-        G_DBConnection.ExecuteNonQueryDistant("UPDATE Taches SET DatePour = '" & DateExtension.ToMysqlDateTimeString(Now.AddDays(1)) & "', FkEmployerModifi = " & FKEmployer.ToString & ", DateModifier = '" & DateExtension.ToMysqlDateTimeString(Now) & "' WHERE PkTache = " & PKTache.ToString)
+        Dim Pour As Date = EvrorenCDate(G_DBConnection.GetDataScalar("SELECT DatePour FROM Taches WHERE PkTache = " & PKTache.ToString))
+        If Pour < Now Then Pour = Now
+        G_DBConnection.ExecuteNonQueryDistant("UPDATE Taches SET DatePour = '" & DateExtension.ToMysqlDateTimeString(Pour.AddDays(1)) & "', FkEmployerModifi = " & FKEmployer.ToString & ", DateModifier = '" & DateExtension.ToMysqlDateTimeString(Now) & "' WHERE PkTache = " & PKTache.ToString)
     End Sub
 
     Public Sub LibereTache(ByVal PKTache As Integer)
