@@ -192,6 +192,8 @@ Public Class LibsTests
     <Fact>
     Public Sub L5_HomeUploadFromPolicyParsesBack()
         PoliceTelechargee("t_libs_up")
+        ' The download gave no birth date (Naissance1 holds the null date): the field stays unknown.
+        Assert.Contains("5VELVOVO240   B200015BISB10001    ??????", Libs.ModuleUpload.GenererUploadHabi(1, 1, 0, Libs.TypeTransaction.C, True))
         mEvroren.G_DBConnection.ExecuteNonQueryDistant("UPDATE HabiProp SET Naissance1 = '1970-05-12'")
         Dim Texte = Libs.ModuleUpload.GenererUploadHabi(1, 1, 0, Libs.TypeTransaction.C, True)
         Dim Relu As New Libs.cDownload(Texte)

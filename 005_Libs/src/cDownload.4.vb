@@ -379,9 +379,9 @@ Partial Public Class cDownload
 
         Public WriteOnly Property SetValue As Object
             Set(value As Object)
-                ' Values that are not dates are ignored silently, and the field keeps its previous
-                ' value.
-                If IsDate(value) Then
+                ' Values that are not dates, and the null date, are ignored silently, and the field
+                ' keeps its previous value.
+                If IsDate(value) AndAlso CDate(value) <> mEvroren.g_DateNull Then
                     Me.Value = CDate(value)
                 End If
             End Set
