@@ -110,6 +110,16 @@ Public Class CardTests
         Raise(Btn.Controls("pb"), "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
     End Sub
 
+    ''' <summary>The pixels of a list's row, as the list draws itself, that are not the row's background: its text.</summary>
+    Private Shared Function Ink(Lst As ListBox, Row As Integer) As Integer
+        Using Bmp As New Drawing.Bitmap(Lst.Width, Lst.Height)
+            Lst.DrawToBitmap(Bmp, New Drawing.Rectangle(Drawing.Point.Empty, Lst.Size))
+            Dim r = Drawing.Rectangle.Intersect(Lst.GetItemRectangle(Row), New Drawing.Rectangle(Drawing.Point.Empty, Lst.Size))
+            Dim Px = (From x In Enumerable.Range(r.Left, r.Width) From y In Enumerable.Range(r.Top, r.Height) Select Bmp.GetPixel(x, y)).ToList
+            Return Px.Count - Px.GroupBy(Function(c) c).Max(Function(g) g.Count)
+        End Using
+    End Function
+
     <Fact>
     Public Sub B8_B9_CompanyCardRelationChangeAndSecondAddress()
         Dim Fiche As Integer
@@ -235,15 +245,20 @@ Public Class CardTests
             Application.DoEvents()
             ' A saved message appended to the body (frmMessageSelector).
             G_DBConnection.ExecuteNonQueryDistant("INSERT INTO QuickMessage (Type, TexteSujet, MessageFR, MessageEN) VALUES ('Courriel', 'Renouvellement', 'Texte du modele', 'Template text')")
+            ' The saved messages and the attachments are listed by name.
+            Dim Shown As Integer
             Using tm = Answer(Of frmMessageSelector)(Sub(f)
+                                                         Shown = Ink(Find(Of ListBox)(f, "lstMessage"), 0)
                                                          Find(Of ListBox)(f, "lstMessage").SelectedIndex = 0
                                                          Find(Of Button)(f, "btnOk").PerformClick()
                                                      End Sub)
                 Find(Of Button)(frm, "btImportText").PerformClick()
             End Using
             Assert.EndsWith(vbCrLf & "Texte du modele", Find(Of TextBox)(frm, "txtBody").Text)
+            Assert.True(Shown > 0)
             Dim lst = Find(Of ListBox)(frm, "lstAttachement")
             Raise(lst, "OnDragDrop", New DragEventArgs(New DataObject(New SansPapierDragDrop(PKFile.ToString, frm, Nothing)), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+            Assert.True(Ink(lst, 0) > 0)
             Dim Attached = CType(lst.Items(0), DataRowView)("PathFile").ToString
             Assert.True(File.Exists(Path.ChangeExtension(Attached, ".pdf")))
             Find(Of TextBox)(frm, "txtNomSansPapier").Text = "Courriel offre"

@@ -63,8 +63,10 @@ Public Class EvrorenListbox
             End If
             MyBase.OnDrawItem(e)
         Else
-            ' With no extension column, drawing is left to ParentHandlesDraw handlers.
+            ' With no extension column, drawing is left to ParentHandlesDraw handlers; in normal
+            ' draw mode (Mono draws such lists through OnDrawItem) the base call draws the item.
             RaiseEvent ParentHandlesDraw(Me, e)
+            If DrawMode = Windows.Forms.DrawMode.Normal Then MyBase.OnDrawItem(e)
         End If
     End Sub
 
