@@ -188,16 +188,22 @@ Public Class ControlsTests
             host.Controls.AddRange({dateBox, numBox})
             host.Show()
             Application.DoEvents()
-            ' Date box typed in, then left: the whole date is completed and shown; 31 February is taken as the month's last day.
+            ' Date box typed in, then left: the whole date is completed and shown; 31 February is taken as the month's last day; "t" gives today.
+            ' Each key reaches the focused box as the message loop brings it: WM_KEYDOWN, WM_CHAR, WM_KEYUP.
             Dim msk = Find(Of MaskedTextBox)(dateBox, "mskCalandarText")
             Dim TypeIn = Function(Keys As String)
                              msk.Focus()
-                             For Each c In Keys : Raise(dateBox, "OnKeyPress", New KeyPressEventArgs(c)) : Next
+                             For Each c In Keys
+                                 For Each m In {Message.Create(msk.Handle, &H100, New IntPtr(AscW(Char.ToUpper(c))), IntPtr.Zero), Message.Create(msk.Handle, &H102, New IntPtr(AscW(c)), IntPtr.Zero), Message.Create(msk.Handle, &H101, New IntPtr(AscW(Char.ToUpper(c))), IntPtr.Zero)}
+                                     If msk.PreProcessControlMessage(m) <> PreProcessControlState.MessageProcessed Then msk.WindowTarget.OnMessage(m)
+                                 Next
+                             Next
                              numBox.Focus()
                              Return msk.Text & " " & dateBox.Value.ToString("yyyy-MM-dd")
                          End Function
             Assert.Equal("25-Déc-2026 2026-12-25", TypeIn("25122026"))
             Assert.Equal("28-Fév-2026 2026-02-28", TypeIn("31022026"))
+            Assert.EndsWith(" " & mEvroren.G_DBConnection.GetCurrentDateTime.ToString("yyyy-MM-dd"), TypeIn("t"))
             ' Date box: the popup calendar's pick becomes the value.
             Raise(Find(Of Label)(dateBox, "lblPopupCalendar"), "OnClick", EventArgs.Empty)
             Dim cal = Application.OpenForms.OfType(Of frmSmallCalendar).Single

@@ -601,7 +601,8 @@ Public Class ucDropDownCalandar
     End Sub
 
     Private Sub SetDateText()
-        mskCalandarText.Text = FormatDateToString(CurrentFormat, mValue, Separator, CurrentLangCode)
+        ' The null date is shown as an empty box.
+        mskCalandarText.Text = If(mValue = mNullDate, String.Empty, FormatDateToString(CurrentFormat, mValue, Separator, CurrentLangCode))
         Me.mskCalandarText.SelectAll()
     End Sub
 
@@ -712,7 +713,21 @@ Public Class ucDropDownCalandar
     Private Sub ucDropDownCalandar_KeyDown(sender As Object, e As KeyEventArgs) Handles mskCalandarText.KeyDown, mFrm.KeyDown, Me.KeyDown
     End Sub
 
-    Private Sub ucDropDownCalandar_KeyPress(sender As Object, e As KeyPressEventArgs) Handles mskCalandarText.KeyPress, Me.KeyPress
+    Private Const WM_CHAR As Integer = &H102
+    ''' <summary>
+    ''' A character typed in the box (WM_CHAR) reaches the KeyPress handler here, before the masked
+    ''' box takes it: Mono's masked box raises no KeyPress event. A handled key goes no further.
+    ''' </summary>
+    Protected Overrides Function ProcessKeyPreview(ByRef m As Message) As Boolean
+        If m.Msg = WM_CHAR AndAlso mskCalandarText.Focused Then
+            Dim e As New KeyPressEventArgs(ChrW(m.WParam.ToInt32))
+            ucDropDownCalandar_KeyPress(mskCalandarText, e)
+            If e.Handled Then Return True
+        End If
+        Return MyBase.ProcessKeyPreview(m)
+    End Function
+
+    Private Sub ucDropDownCalandar_KeyPress(sender As Object, e As KeyPressEventArgs)
         If m_Read_Only = False Then
             Dim Charactere As String = e.KeyChar.ToString.ToLower()
             ' Shortcuts apply only at the start of the box or when it is empty. Otherwise the
@@ -775,7 +790,7 @@ Public Class ucDropDownCalandar
             End If
 
             If e.Handled Then
-                ' Blanking the character keeps the box from inserting it as well.
+                ' The character is blanked; ProcessKeyPreview keeps a handled key from the box.
                 e.KeyChar = ChrW(0)
             End If
         End If
