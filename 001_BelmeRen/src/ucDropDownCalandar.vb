@@ -727,7 +727,7 @@ Public Class ucDropDownCalandar
         Return MyBase.ProcessKeyPreview(m)
     End Function
 
-    Private Sub ucDropDownCalandar_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub ucDropDownCalandar_KeyPress(sender As Object, e As KeyPressEventArgs) Handles Me.KeyPress
         If m_Read_Only = False Then
             Dim Charactere As String = e.KeyChar.ToString.ToLower()
             ' Shortcuts apply only at the start of the box or when it is empty. Otherwise the
