@@ -193,7 +193,13 @@ Public Class LibsTests
     Public Sub L5_HomeUploadFromPolicyParsesBack()
         PoliceTelechargee("t_libs_up")
         ' The download gave no birth date (Naissance1 holds the null date): the field stays unknown.
-        Assert.Contains("5VELVOVO240   B200015BISB10001    ??????", Libs.ModuleUpload.GenererUploadHabi(1, 1, 0, Libs.TypeTransaction.C, True))
+        Assert.Contains("5VELVOVO240   B200015BISB10001    ??????", Libs.ModuleUpload.GenererUploadHabi(1, 1, 0, Libs.TypeTransaction.N, True))
+        ' A renewal takes the insured's own birth date instead, also when Naissance1 is NULL; no occupation (CodeProfess1 NULL) is sent as ???.
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("UPDATE Clients SET DateNaissance = '1970-05-12'")
+        For Each Naissance In {"Naissance1", "NULL"}
+            mEvroren.G_DBConnection.ExecuteNonQueryDistant("UPDATE HabiProp SET Naissance1 = " & Naissance)
+            Assert.Matches("5VELVOVO240   B200015BISB10001    700512.{122}\?\?\?", Libs.ModuleUpload.GenererUploadHabi(1, 1, 0, Libs.TypeTransaction.RSA, True))
+        Next
         mEvroren.G_DBConnection.ExecuteNonQueryDistant("UPDATE HabiProp SET Naissance1 = '1970-05-12'")
         Dim Texte = Libs.ModuleUpload.GenererUploadHabi(1, 1, 0, Libs.TypeTransaction.C, True)
         Dim Relu As New Libs.cDownload(Texte)

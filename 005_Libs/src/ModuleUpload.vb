@@ -451,10 +451,10 @@ LIMIT 1;", ld_6HRU.HACFC.Value)
         ld_5VELVOVO.SousEntete.SetParent(ld_5BIS)
         ld_5VELVOVO.BIRDT.SetValue = dt2.Rows(0)("Naissance1")
         If TypeTransaction = Libs.TypeTransaction.RSA Then
-            If IsDate(dt2.Rows(0)("Naissance1")) = False AndAlso CDate(dt2.Rows(0)("Naissance1")) <> g_DateNull Then
+            If IsDate(dt2.Rows(0)("Naissance1")) = False OrElse CDate(dt2.Rows(0)("Naissance1")) = g_DateNull Then
                 ld_5VELVOVO.BIRDT.SetValue = G_DBConnection.GetDataScalar("SELECT C.DateNaissance FROM Clients AS C JOIN Polices AS P ON P.FKAssure = C.PKClient WHERE P.FKFicheCLient=" & noFicheClient & " AND P.PoliceNum=" & noPolice & ";")
             End If
-            ld_5VELVOVO.EMPCD.Value = ConvertirCodeProf(dt2.Rows(0)("CodeProfess1"))
+            ld_5VELVOVO.EMPCD.Value = ConvertirCodeProf(dt2.Rows(0)("CodeProfess1").ToString)
             If ld_5VELVOVO.EMPCD.ValueSans.Trim() = "" Then
                 ld_5VELVOVO.EMPCD.Value = "???"
             End If
