@@ -130,9 +130,9 @@ Public Class BoundedCheckListBoxFiltered
 
             If listOfItemsChecked.Any Then
 
-                formatText = WhereColumnConditionForTextualFormat + " {0} ('"
+                formatText = formatText + WhereColumnConditionForTextualFormat + " {0} ("
                 For Index = 0 To listOfItemsChecked.Count - 1
-                    formatText = formatText + "'" + listOfItemsChecked(Index) + "'"
+                    formatText = formatText + "'" + listOfItemsChecked(Index).Replace("{", "{{").Replace("}", "}}") + "'"
                     If Index <> listOfItemsChecked.Count - 1 Then
                         formatText = formatText + ", "
                     End If
@@ -142,7 +142,7 @@ Public Class BoundedCheckListBoxFiltered
                         formatText = formatText + Environment.NewLine
                     End If
                 Next
-                formatText = formatText + "')"
+                formatText = formatText + ")"
                 ' Replaces the {0} placeholder with "In" or "Dans".
                 formatText = String.Format(formatText, test)
             End If
@@ -267,8 +267,8 @@ Public Class BoundedCheckListBoxFiltered
     End Sub
 
     ''' <summary>
-    ''' The fallbacks here apply only when nothing is set yet, and both use displayMember. Values
-    ''' set by an earlier call persist.
+    ''' The fallbacks here apply only when nothing is set yet: the IN column uses valueMember and
+    ''' the summary column uses displayMember. Values set by an earlier call persist.
     ''' </summary>
     Public Sub SetDataSource(ByVal dataSource As System.Data.DataView, ByVal displayMember As String, ByVal valueMember As String)
         Me.cblList.DataSource = dataSource
@@ -277,7 +277,7 @@ Public Class BoundedCheckListBoxFiltered
 
 
         If String.IsNullOrEmpty(Me.WhereColumnCondition) Then
-            Me.WhereColumnCondition = displayMember
+            Me.WhereColumnCondition = valueMember
         End If
 
         If String.IsNullOrEmpty(Me.WhereColumnConditionForTextualFormat) Then
