@@ -33,7 +33,7 @@ Public Class CSysMsgBoxHookEn
     Private Const BUT_CANCLE As String = "Cancel"
     Private Const BUT_ABORT As String = "Abort"
     Private Const BUT_RETRY As String = "Retry"
-    Private Const BUT_IGNORE As String = "Ignor"
+    Private Const BUT_IGNORE As String = "Ignore"
     Private Const BUT_YES As String = "Yes"
     Private Const BUT_NO As String = "No"
 
@@ -61,6 +61,8 @@ Public Class CSysMsgBoxHookEn
 
     ''' <summary> The retrieved system Windows hook identifyer. This variable is used needed to remove the hook. </summary>
     Private _hook As IntPtr
+    ''' <summary> Keeps the hook callback delegate alive while the native hook may call it. </summary>
+    Private _hookProc As HookProc
 
     ''' <summary>
     ''' Creates the system Windows hook object.
@@ -70,7 +72,8 @@ Public Class CSysMsgBoxHookEn
         ' not cause a chain of Windows hooks to occure
         UnHookDialog()
         ' Hooking windows specifically for the current application thread.
-        _hook = SetWindowsHookEx(WH_CBT, New HookProc(AddressOf DialogHookProc), IntPtr.Zero, AppDomain.GetCurrentThreadId())
+        _hookProc = New HookProc(AddressOf DialogHookProc)
+        _hook = SetWindowsHookEx(WH_CBT, _hookProc, IntPtr.Zero, AppDomain.GetCurrentThreadId())
     End Sub
 
     ''' <summary>
