@@ -212,10 +212,10 @@ O.FKSuccursale AS ID")
         ' The HAVING keeps only CustomOrder values shared by more than one genre of this class. A
         ' count above 0 therefore means duplicates exist.
         If G_DBConnection.GetDataScalarNumeric(String.Format("SELECT COUNT(CustomOrder) AS Counter FROM Genres WHERE Classe = '{0}' GROUP BY CustomOrder HAVING Counter > 1", classe)) > 0 Then
-            Dim val As cEvrorenDataTable = G_DBConnection.GetDataTable($"SELECT CustomOrder, PKGenre FROM Genres WHERE Classe = '{classe}'")
+            Dim val As cEvrorenDataTable = G_DBConnection.GetDataTable($"SELECT CustomOrder, PKGenre FROM Genres WHERE Classe = '{classe}' ORDER BY CustomOrder, PKGenre")
             Dim Tmp As New Dictionary(Of String, Object) From {{"CustomOrder", 0}}
             For x As Integer = 0 To val.DefaultView.Count - 1
-                Tmp("CustomOrder") = val.DefaultView(x)("CustomOrder")
+                Tmp("CustomOrder") = x + 1
                 ' Each update is keyed on PKGenre, so exactly one row is written per pass.
                 G_DBConnection.Update("Genres", Tmp, $"PKGenre = {val.DefaultView(x)("PKGenre")}")
             Next
