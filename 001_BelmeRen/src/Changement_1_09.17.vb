@@ -189,11 +189,11 @@ LEFT JOIN Employers AS P
 ") ENGINE=InnoDB AUTO_INCREMENT=4 DEFAULT CHARSET=utf8 COLLATE=utf8_unicode_ci;", "0", "DATABASE()")
 
         G_DBConnection.GenerateTrigger("GLGestion", "GLGestion_AfterInsert", "AFTER INSERT", "BEGIN 
-INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'1000','ACTIF','','1','','0','0','0','1',' ','0','1','1');
-INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'2000','PASSIF','','','','0','0','0','1','','0','1','1');
-INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'3000','AVOIR DES PROPRIÉTAIRES','','','','0','0','0','1','','0','1','1');
-INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'4000','PRODUIT (ou Revenus)','','','','0','0','0','1','','0','1','1');
-INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'5000','CHARGE (ou Dépenses)','','1','','0','0','0','1','','0','1','1');
+INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'1000','ACTIF','','1','0','0','0','0','1',' ','0','1','1');
+INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'2000','PASSIF','','0','0','0','0','0','1','','0','1','1');
+INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'3000','AVOIR DES PROPRIÉTAIRES','','0','0','0','0','0','1','','0','1','1');
+INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'4000','PRODUIT (ou Revenus)','','0','0','0','0','0','1','','0','1','1');
+INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'5000','CHARGE (ou Dépenses)','','1','0','0','0','0','1','','0','1','1');
 END", False)
 
     End Sub
@@ -268,8 +268,8 @@ SET @vCode = (SELECT `CodeUtil` FROM Employers WHERE PKEmployer = vFKEmployer);
 INSERT INTO `DroitProducteurs` (`FKCabinet`,`FKSuccursale`,`FKModule`,`FKEmployer`,`FKTypeProduction`,`Nom`,`Code`)(SELECT vFKCabinet,VLCSM.Succ,VLCSM.Mod,vFKEmployer,1,vNom,@vCode  FROM `V_P_ListcabinetSuccModule` VLCSM WHERE VLCSM.Cab = vFKCabinet);
 INSERT INTO `DroitRapport` (`FKCabinet`,`FKSuccursale`,`FKModule`,`FKEmployer`)(SELECT vFKCabinet,VLCSM.Succ,VLCSM.Mod,vFKEmployer FROM `V_P_ListcabinetSuccModule` VLCSM WHERE VLCSM.Cab = vFKCabinet);
 INSERT INTO `DroitUtilisateurs` (`FKCabinet`,`FKSuccursale`,`FKModule`,`FKEmployer`)(SELECT vFKCabinet,VLCSM.Succ,VLCSM.Mod,vFKEmployer FROM `V_P_ListcabinetSuccModule` VLCSM WHERE VLCSM.Cab = vFKCabinet);
-INSERT INTO `DroitProducteursRegroupement` (`FKCabinet`,`FKSuccursale`,`FKModule`,`FKParent`,`FkEnfant`,`Actif`) (SELECT vFKCabinet,0,0,FKemployer,@vFKEmployer,0  FROM (SELECT DISTINCT(`FKEmployer`) FROM `DroitProducteurs` DP WHERE DP.FKEmployer < 0 AND DP.FKCabinet = vFKCabinet ) AS FKemployer);
-INSERT INTO `DroitProducteursRegroupementHistory` (`FKCabinet`,`FKSuccursale`,`FKModule`,`FKParent`,`FkEnfant`,`Actif`) (SELECT vFKCabinet,0,0,FKemployer,@vFKEmployer,0  FROM (SELECT DISTINCT(`FKEmployer`) FROM `DroitProducteurs` DP WHERE DP.FKEmployer < 0 AND DP.FKCabinet = vFKCabinet ) AS FKemployer);
+INSERT INTO `DroitProducteursRegroupement` (`FKCabinet`,`FKSuccursale`,`FKModule`,`FKParent`,`FkEnfant`,`Actif`) (SELECT vFKCabinet,0,0,FKemployer,vFKEmployer,0  FROM (SELECT DISTINCT(`FKEmployer`) FROM `DroitProducteurs` DP WHERE DP.FKEmployer < 0 AND DP.FKCabinet = vFKCabinet ) AS FKemployer);
+INSERT INTO `DroitProducteursRegroupementHistory` (`FKCabinet`,`FKSuccursale`,`FKModule`,`FKParent`,`FkEnfant`,`Actif`) (SELECT vFKCabinet,0,0,FKemployer,vFKEmployer,0  FROM (SELECT DISTINCT(`FKEmployer`) FROM `DroitProducteurs` DP WHERE DP.FKEmployer < 0 AND DP.FKCabinet = vFKCabinet ) AS FKemployer);
 INSERT INTO `DroitRapportModule` (`FKRapport`,`FKEmployer`) (SELECT R.PKRapport, vFKEmployer FROM Rapports AS R LEFT JOIN DroitRapportModule AS DRM ON DRM.FKRapport = R.PKRapport AND DRM.FKEmployer = vFKEmployer WHERE DRM.FKRapport IS NULL);
 END"
 
