@@ -115,7 +115,7 @@ SUM(IFNULL(F.Montant, 0)) AS FD,
 SUM(IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS Hon,
 SUM(ROUND(
 IF( Ci.HisCIME, O.MontantComiProd,
-IF(O.TauxComiComp = O.MontantComiComp,O.MontantComiComp, O.MontantBrut * IFNULL(O.NewTauxComiComp,O.`TauxComiComp`) / 100.0) * (O.TauxComiProd / 100.0)) * (PP.PartPaye / 100.0) ,2)) + (SUM(IFNULL(F.Montant, 0))) + (IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS Payable")
+IF(O.TauxComiComp = O.MontantComiComp,O.MontantComiComp, O.MontantBrut * IFNULL(O.NewTauxComiComp,O.`TauxComiComp`) / 100.0) * (O.TauxComiProd / 100.0)) * (PP.PartPaye / 100.0) ,2)) + (SUM(IFNULL(F.Montant, 0))) + (SUM(IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0))))) AS Payable")
             ' The same SelectColumns and FooterSum text goes to all four producer payable reports,
             ' so they stay identical after this step.
             G_DBConnection.Update("Rapports", man, "Ident IN ('payable_producteur','payable_producteur_Agence','payable_producteur_Direct','payable_sous-agents')", False)
@@ -544,7 +544,7 @@ SUM(IF(Ci.`Tax`='Assureur', `MontantTaxe`, 0 )) + SUM(`MontantBrut`) AS MontantT
 '' AS TauxComiComp,
 SUM(`MontantComiComp`) AS MontantComiComp,
 SUM(IF(Ci.FKMode = 1, IFNULL(VMTF.MtFDCie,0) + IF(Ci.`Tax` = 'Assureur',`MontantTaxe`,0) + `MontantBrut` - `MontantComiComp`,0)) AS Payable,
-SUM(IF(Ci.FKMode = 2, IFNULL(VMTF.MtFDCie,0) + IF(Ci.`Tax` = 'Cabinet',`MontantTaxe`,0) + `MontantComiComp` + O.Honoraire,0)) AS Recevable,
+SUM(IF(Ci.FKMode = 2, IFNULL(VMTF.MtFDCabinet + VMTF.MtFDProd,0) + IF(Ci.`Tax` = 'Cabinet',`MontantTaxe`,0) + `MontantComiComp` + O.Honoraire,0)) AS Recevable,
 '' AS NomCourtFR,
 '' AS NomCourtEN")
             ' Only the Payable_Ass row is rewritten here.
