@@ -53,7 +53,7 @@ Partial Public Module Changement_1_09
         End If
 
         If G_DBConnection.GetDataScalar("SELECT COUNT(*) FROM QuestionType WHERE PKQuestionType = 41") = 0 Then
-            G_DBConnection.GetDataScalar("insert into `QuestionType` (`PKQuestionType`, `Name`, `DataBaseSource`, `PKField`, `ValueEN`, `ValueFR`, `InList`, `SelectIn`, `ColumnToApplySelectIn`) values('41','YesNo','SELECT * FROM EvrorenPublic.CodeNonCSIO WHERE Groupe =\'YN\'','Code','DescFR','DescEN','" & ChrW(1) & "',NULL,NULL);")
+            G_DBConnection.GetDataScalar("insert into `QuestionType` (`PKQuestionType`, `Name`, `DataBaseSource`, `PKField`, `ValueEN`, `ValueFR`, `InList`, `SelectIn`, `ColumnToApplySelectIn`) values('41','YesNo','SELECT * FROM EvrorenPublic.CodeNonCSIO WHERE Groupe =\'YN\'','Code','DescEN','DescFR','" & ChrW(1) & "',NULL,NULL);")
         End If
 
     End Sub
