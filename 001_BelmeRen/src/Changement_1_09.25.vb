@@ -107,7 +107,7 @@ SET pRequete = CONCAT(""FROM `Polices` `P`
                       GROUP BY `Sinistres`.`FKFicheClient`,`Sinistres`.`NoPolice`) AS `NS` 
             ON `P`.`FKFicheClient` = `NS`.`FKFicheClient` 
             AND `P`.`PoliceNum` = `NS`.`NoPolice`"");                        
-IF TRIM(pChamps) = """" THEN SET @pRequete = CONCAT(""Select "",pChampsDefault,"" "",pRequete,"" "",pWhere, ""  "",pGroup);         ELSE SET @pRequete = CONCAT(""Select "",pChamps,"" "",pRequete,"" "",pWhere, ""  "",pGroup);        END IF;                    
+IF TRIM(pChamps) = """" THEN SET @pRequete = CONCAT(""Select "",pChampsDefault,"" "",pRequete,"" "",pWhere, ""  "",pGroup,"" "",pOrder);         ELSE SET @pRequete = CONCAT(""Select "",pChamps,"" "",pRequete,"" "",pWhere, ""  "",pGroup,"" "",pOrder);        END IF;                    
 PREPARE stmt FROM @pRequete; 
   EXECUTE stmt;     
   END"
