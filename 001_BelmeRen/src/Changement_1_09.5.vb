@@ -175,7 +175,7 @@ SUM(O.MontantBrut) AS MontantBrut,
 '' AS PartPaye,
 '' AS TauxResultant,
 SUM(IFNULL(F.Montant, 0)) AS FD,
-CAST(O.MontantBrut * ROUND(((IFNULL(O.NewTauxComiComp,O.TauxComiComp) * (O.TauxComiProd / 100.0)) * (PP.PartPaye / 100.0)),3) / 100.0 + (SUM(IFNULL(F.Montant, 0))) + (IF (O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF (O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF (O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS DECIMAL (12, 2)) AS Commission,
+SUM(CAST(O.MontantBrut * ROUND(((IFNULL(O.NewTauxComiComp,O.TauxComiComp) * (O.TauxComiProd / 100.0)) * (PP.PartPaye / 100.0)),3) / 100.0 + ((IFNULL(F.Montant, 0))) + (IF (O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF (O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF (O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS DECIMAL (12, 2))) AS Commission,
 SUM(IF (O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF (O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF (O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS Hon,
 SUM(CAST(O.MontantBrut * (((IFNULL(O.NewTauxComiComp,O.TauxComiComp) * (O.TauxComiProd / 100)) * (PP.PartPaye / 100)) / 100) + ((IFNULL(F.Montant, 0))) + (IF (O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF (O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF (O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS DECIMAL (12, 2))) AS Payable")
 
@@ -258,7 +258,7 @@ IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montan
 '' AS PartPaye,
 '' AS TauxResultant,
 SUM(IFNULL(F.Montant, 0)) AS FD,
-CAST(O.MontantBrut * ROUND(((IFNULL(O.NewTauxComiComp,O.TauxComiComp) * (O.TauxComiProd / 100.0)) * (PP.PartPaye / 100.0)),3) / 100.0 + (SUM(IFNULL(F.Montant, 0))) + (IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS DECIMAL (12, 2)) AS Commission,
+SUM(CAST(O.MontantBrut * ROUND(((IFNULL(O.NewTauxComiComp,O.TauxComiComp) * (O.TauxComiProd / 100.0)) * (PP.PartPaye / 100.0)),3) / 100.0 + ((IFNULL(F.Montant, 0))) + (IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS DECIMAL (12, 2))) AS Commission,
 SUM(IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS Hon,
 -1 * (SUM(CAST(O.MontantBrut * (((IFNULL(O.NewTauxComiComp,O.TauxComiComp) * (O.TauxComiProd / 100)) * (PP.PartPaye / 100)) / 100) + ((IFNULL(F.Montant, 0))) + (IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS DECIMAL (12, 2)))) AS Payable")
 
@@ -339,7 +339,7 @@ SUM(O.MontantBrut) AS MontantBrut,
 '' AS PartPaye,
 '' AS TauxResultant,
 SUM(IFNULL(F.Montant,0)) AS FD,
-CAST(O.MontantBrut * ROUND(((IFNULL(O.NewTauxComiComp,O.TauxComiComp) * (O.TauxComiProd / 100.0)) * (PP.PartPaye / 100.0)),3) / 100.0 + (SUM(IFNULL(F.Montant, 0))) + (IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS DECIMAL (12, 2)) AS Commission,
+SUM(CAST(O.MontantBrut * ROUND(((IFNULL(O.NewTauxComiComp,O.TauxComiComp) * (O.TauxComiProd / 100.0)) * (PP.PartPaye / 100.0)),3) / 100.0 + ((IFNULL(F.Montant, 0))) + (IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS DECIMAL (12, 2))) AS Commission,
 SUM(IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS Hon,
 SUM(CAST(O.MontantBrut * (((IFNULL(O.NewTauxComiComp,O.TauxComiComp) * (O.TauxComiProd / 100)) * (PP.PartPaye / 100)) / 100) + ((IFNULL(F.Montant, 0))) + (IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS DECIMAL (12, 2))) AS Payable")
 
@@ -420,7 +420,7 @@ SUM(O.MontantBrut) AS MontantBrut,
 '' AS PartPaye,
 '' AS TauxResultant,
 SUM(IFNULL(F.Montant, 0)) AS FD,
-CAST(O.MontantBrut * ROUND(((IFNULL(O.NewTauxComiComp,O.TauxComiComp) * (O.TauxComiProd / 100.0)) * (PP.PartPaye / 100.0)),3) / 100.0 + (SUM(IFNULL(F.Montant, 0))) + (IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS DECIMAL (12, 2)) AS Commission,
+SUM(CAST(O.MontantBrut * ROUND(((IFNULL(O.NewTauxComiComp,O.TauxComiComp) * (O.TauxComiProd / 100.0)) * (PP.PartPaye / 100.0)),3) / 100.0 + ((IFNULL(F.Montant, 0))) + (IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS DECIMAL (12, 2))) AS Commission,
 SUM(IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS Hon,
 SUM(CAST(O.MontantBrut * (((IFNULL(O.NewTauxComiComp,O.TauxComiComp) * (O.TauxComiProd / 100)) * (PP.PartPaye / 100)) / 100) + ((IFNULL(F.Montant, 0))) + (IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS DECIMAL (12, 2))) AS Payable")
 
