@@ -159,7 +159,7 @@ Partial Public Module Changement_1_09
                                        "                            COUNT(`Sinistres`.`FKFicheClient`) AS `NbSin` " & vbTab & _
                                        "                      FROM `Sinistres` WHERE Sinistres.FKFicheClient = "", pFicheClient, """ & vbTab & _
                                        "                      GROUP BY `Sinistres`.`FKFicheClient`,`Sinistres`.`NoPolice`) AS `NS` ON (((`P`.`FKFicheClient` = `NS`.`FKFicheClient`)        AND (`P`.`PoliceNum` = `NS`.`NoPolice`)))"");                        " & vbTab & _
-                                       "IF TRIM(pChamps) = """" THEN SET @pRequete = CONCAT(""Select "",pChampsDefault,"" "",pRequete,"" "",pWhere, ""  "",pGroup);         ELSE SET @pRequete = CONCAT(""Select "",pChamps,"" "",pRequete,"" "",pWhere, ""  "",pGroup);        END IF;                    " & vbTab & _
+                                       "IF TRIM(pChamps) = """" THEN SET @pRequete = CONCAT(""Select "",pChampsDefault,"" "",pRequete,"" "",pWhere, ""  "",pGroup,"" "",pOrder);         ELSE SET @pRequete = CONCAT(""Select "",pChamps,"" "",pRequete,"" "",pWhere, ""  "",pGroup,"" "",pOrder);        END IF;                    " & vbTab & _
                                        "PREPARE stmt FROM @pRequete; " & vbTab & _
                                        "  EXECUTE stmt;     " & vbTab & _
                                        "  END"
@@ -199,8 +199,8 @@ Partial Public Module Changement_1_09
                                        "  CAST(MAX(`P`.`DateEffective`) AS DATE) AS `DateEffective`," & vbTab & _
                                        "  CAST(MAX(`P`.`DateEcheance`) AS DATE) AS `DateEcheance`," & vbTab & _
                                        "  CAST(MAX(`P`.`DateCreation`) AS DATE) AS `DateCreation`," & vbTab & _
-                                       "  DateDlk(CAST(`P`.`DateEcheance` AS DATE), 1) AS `DateEcheanceDlkEn`," & vbTab & _
-                                       "  DateDlk(CAST(`P`.`DateEcheance` AS DATE), 0) AS `DateEcheanceDlkFR`," & vbTab & _
+                                       "  DateDlk(CAST(MAX(`P`.`DateEcheance`) AS DATE), 1) AS `DateEcheanceDlkEn`," & vbTab & _
+                                       "  DateDlk(CAST(MAX(`P`.`DateEcheance`) AS DATE), 0) AS `DateEcheanceDlkFR`," & vbTab & _
                                        "  SUM(`P`.`Montant`)       AS `Montant`," & vbTab & _
                                        "  SUM(`P`.`PrimeTotal`)    AS `PrimeTotal`," & vbTab & _
                                        "  SUM(`P`.`PrimeAnnuel`)   AS `PrimeAnnuel`," & vbTab & _
