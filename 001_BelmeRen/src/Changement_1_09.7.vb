@@ -139,7 +139,7 @@ Partial Public Module Changement_1_09
                                 "	         SUM(IF(Polices.FKMode = 2, IFNULL(PrimeAnnuel, 0), 0)) AS PrimeAnnuelDirect," +
                                 "		 SUM(IF(Polices.FKMode = 1, IFNULL(CommissionMontant, 0), 0)) AS CommissionAgence," +
                                 "	         SUM(IF(Polices.FKMode = 2, IFNULL(CommissionMontant, 0), 0)) AS CommissionDirect," +
-                                "	         IFNULL(CommissionMontant, 0) AS CommissionTotal"";" +
+                                "	         SUM(IFNULL(CommissionMontant, 0)) AS CommissionTotal"";" +
                                 "	              " +
                                 "	SET pRequeteDefault = "" FROM     Employers" +
                                 "	         JOIN Polices" +
