@@ -227,12 +227,12 @@ Partial Public Module Changement_1_10
         ' For an update, the open history row with the same FKCabinet, FKSuccursale, FKModule and
         ' FKEmployer gets Expire = @DateUpdate. Then a new open row is inserted with Cree =
         ' new.UpdateDate. '3000-1-1' marks an open row and must match what the insert trigger
-        ' writes. Only rows created strictly before @DateUpdate are closed. This trigger does not
-        ' assign @DateUpdate; it reads whatever the session last set. If it was never set it is
-        ' NULL, Cree < NULL matches no row, and the old row stays open while the new row is still
-        ' added.
+        ' writes. Only rows created strictly before @DateUpdate are closed. This trigger sets
+        ' @DateUpdate to NOW() itself before closing, so it does not depend on what the session
+        ' last set.
         mEvroren.G_DBConnection.ExecuteNonQueryDistantWithVariable("CREATE TRIGGER `Commissions_BeforeUpdate` BEFORE UPDATE ON `Commissions` 
    FOR EACH ROW BEGIN
+	    SET @DateUpdate = NOW();
 	    UPDATE CommissionsHistory C SET Expire = @DateUpdate WHERE C.FKCabinet = new.FKCabinet AND C.FKSuccursale = new.FKSuccursale AND C.FKModule = new.FKModule AND C.FKEmployer = new.FKEmployer AND C.Expire = '3000-1-1' AND C.Cree < @DateUpdate;
 	    INSERT INTO CommissionsHistory (FKCabinet,FKSuccursale,FKModule,FKEmployer,FKType,Taux,TypeUser,Cree,Expire,Actif,TauxHon) VALUES (new.FKCabinet, new.FKSuccursale, new.FKModule, new.FKEmployer, new.FKType, new.Taux, new.TypeUser, new.UpdateDate,'3000-1-1', new.Actif, new.TauxHon);
    END;", True)
