@@ -330,8 +330,8 @@ Partial Public Module Changement_1_10
                                "				IFNULL(TRIM(CONCAT(IFNULL(CR.`Ville`,''),', ', IFNULL(CR.`Province`,''),' ', IFNULL(CR.`CodePostal`,''))),'') AS VilProvCP, " & vbCrLf &
                                "				IFNULL(CR.`FKPolice`,'') AS FKPolice, " & vbCrLf &
                                "				IFNULL(CR.`NoPolice`,'') AS NoPolice, " & vbCrLf &
-                               "				IFNULL(DATE_FORMAT(CR.`DateDebut`,'%d-%m-%Y'),'1753-01-01') AS DateDebut, " & vbCrLf &
-                               "				IFNULL(DATE_FORMAT(CR.`DateFin`,'%d-%m-%Y'),'1753-01-01') AS DateFin, " & vbCrLf &
+                               "				IFNULL(DATE_FORMAT(CR.`DateDebut`,'%d-%m-%Y'),'01-01-1753') AS DateDebut, " & vbCrLf &
+                               "				IFNULL(DATE_FORMAT(CR.`DateFin`,'%d-%m-%Y'),'01-01-1753') AS DateFin, " & vbCrLf &
                                "				IFNULL(CR.`FKAssureur`,'') AS FKAssureur, " & vbCrLf &
                                "				IFNULL(IF(CR.`AutoAnnee1` = 0,'', CR.AutoAnnee1),'') AS AutoAnnee1, " & vbCrLf &
                                "				IFNULL(CR.`AutoMarque1`,'') AS AutoMarque1, " & vbCrLf &
