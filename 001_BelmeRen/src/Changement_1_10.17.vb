@@ -134,7 +134,7 @@ UNION ALL
 SELECT '' AS NoReference, '' AS DatePeriode, GO.NoReference AS Ref, GT.PKGLTransaction AS NoTransaction, GC.`Code`, GC.Name, IF(GO.`FKCodeSource` = 0,GO.Amount,0), IF(GO.`FKCodeSource` <> 0,GO.Amount,0), 0 AS NeeToBeBold, GO.`FKCodeSource`, GO.`FKCodeDestination`, GT.PKGLTransaction 
 FROM GLTransaction AS GT
 JOIN
-(SELECT GO.FKGLTransaction 
+(SELECT DISTINCT GO.FKGLTransaction 
 FROM GLOperation AS GO 
 JOIN GLTransaction AS GT
   ON GT.PKGLTransaction = GO.`FKGLTransaction`
