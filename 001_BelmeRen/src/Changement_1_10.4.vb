@@ -28,7 +28,7 @@ Partial Public Module Changement_1_10
     ' a wrong default and gets altered. When the default already reads 0, the ALTER is skipped,
     ' which keeps this step harmless when it runs again. The CHANGE keeps the column INT(11) and
     ' nullable and only moves the default to 0, so existing rows keep their values.
-    If G_DBConnection.GetDataScalar("SELECT IFNULL(column_default,-1) FROM information_schema.`COLUMNS` WHERE TABLE_SCHEMA = DATABASE() AND table_name = 'Sucursales' AND column_name = 'TacheAutomatiqueSurFusionDelais';") <> 0 Then
+    If G_DBConnection.GetDataScalar("SELECT IFNULL(NULLIF(column_default,'NULL'),-1) FROM information_schema.`COLUMNS` WHERE TABLE_SCHEMA = DATABASE() AND table_name = 'Succursales' AND column_name = 'TacheAutomatiqueSurFusionDelais';") <> 0 Then
       ' 2022-06-08 On ne touche pas à la colonne lors d'une update sous le réseau (sécurité)
       G_DBConnection.ExecuteNonQueryDistant(
         "ALTER TABLE `Succursales` CHANGE `TacheAutomatiqueSurFusionDelais` `TacheAutomatiqueSurFusionDelais` INT(11) DEFAULT 0 NULL;")
