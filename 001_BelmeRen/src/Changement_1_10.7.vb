@@ -15,7 +15,7 @@ Partial Public Module Changement_1_10
         ' the drop from running twice.
         If G_DBConnection.GetDataScalar("SELECT COUNT(*) FROM INFORMATION_SCHEMA.`COLUMNS` WHERE table_name = 'GLCode' AND table_schema = DATABASE() AND column_name = 'FKGLCompteBancaire';") = 0 Then
             'Reinstallation du maudit systeme
-            oDt = G_DBConnection.GetDataTable("SELECT table_name FROM INFORMATION_SCHEMA.`TABLES` WHERE table_schema = DATABASE() AND table_name LIKE 'GL%'", False)
+            oDt = G_DBConnection.GetDataTable("SELECT table_name FROM INFORMATION_SCHEMA.`TABLES` WHERE table_schema = DATABASE() AND table_type = 'BASE TABLE' AND table_name LIKE 'GL%'", False)
             For Each oDr As System.Data.DataRow In oDt.Rows
                 ' Dropping GLGestion also removes any trigger on it, so the CREATE TRIGGER at the
                 ' end does not meet an existing GLGestion_AfterInsert.
@@ -413,11 +413,11 @@ insert into `GLTransactionType` (`PKGLTransactionType`, `NameFR`, `NameEN`) valu
             ' after GLGestion, the table it is attached to, exists.
             G_DBConnection.ExecuteNonQueryDistantWithVariable("CREATE TRIGGER `GLGestion_AfterInsert` AFTER INSERT ON `GLGestion` 
     FOR EACH ROW BEGIN 
-       INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'1000','ACTIF','','1','','0','0','0','1',' ','0','1','1');
-       INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'2000','PASSIF','','','','0','0','0','1','','0','1','1');
-       INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'3000','AVOIR DES PROPRIÉTAIRES','','','','0','0','0','1','','0','1','1');
-       INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'4000','PRODUIT (ou Revenus)','','','','0','0','0','1','','0','1','1');
-       INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'5000','CHARGE (ou Dépenses)','','1','','0','0','0','1','','0','1','1');
+       INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'1000','ACTIF','','1','0','0','0','0','1',' ','0','1','1');
+       INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'2000','PASSIF','','0','0','0','0','0','1','','0','1','1');
+       INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'3000','AVOIR DES PROPRIÉTAIRES','','0','0','0','0','0','1','','0','1','1');
+       INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'4000','PRODUIT (ou Revenus)','','0','0','0','0','0','1','','0','1','1');
+       INSERT INTO `GLCode` (`FKGLGestion`, `Code`, `Name`, `Note`, `IsDebit`, `IsBankAccount`, `FKCode`, `SousTotalDe`, `SousTotalA`, `DeepLevel`, `DeepPrequel`, `IncludeInSousTotal`, `FKTypeCode`, `Active`) VALUES(new.PKGLGestion,'5000','CHARGE (ou Dépenses)','','1','0','0','0','0','1','','0','1','1');
 END;", True)
         End If
 
