@@ -189,7 +189,6 @@ Partial Public Module Changement_1_11
       "  PREPARE stmt FROM @pRequete ;" & vbCrLf &
       "  EXECUTE stmt ;" & vbCrLf &
       "END"
-    AddToDictio("SP_V_FactureInfo", lRoutine)
 
 
     ' --------------- SP_V_FactureInfo ----------------
@@ -285,7 +284,8 @@ Partial Public Module Changement_1_11
       "  TRIM(`Factures`.`Ville`)                  AS `FA_Ville`," & vbCrLf &
       "  TRIM(`Factures`.`Province`)               AS `FA_Province`," & vbCrLf &
       "  TRIM(CONCAT(TRIM(IFNULL(`Factures`.`Ville`,'')),' ',TRIM(IFNULL(`Factures`.`Province`,'')))) AS `FA_VilleProv`," & vbCrLf &
-      "  TRIM(`Factures`.`CodePostal`)             AS `FA_CodePostal`," & vbCrLf &
+      "  TRIM(IFNULL(`Factures`.`CodePostal`,''))             AS `FA_CodePostal`," & vbCrLf &
+      "  TRIM(CONCAT(TRIM(IFNULL(`Factures`.`Ville`,'')),' ',TRIM(IFNULL(`Factures`.`Province`,'')),' ',TRIM(IFNULL(`Factures`.`CodePostal`,'')))) AS `FA_VilleProvCP`," & vbCrLf &
       "  TRIM(`Factures`.`NomAssure`)              AS `FA_NomAssure`," & vbCrLf &
       "  IF(TRIM(Factures.Nom) = TRIM(`Factures`.`NomAssure`),'',TRIM(`Factures`.`NomAssure`))     AS `FA_NomAssureIfDiff`," & vbCrLf &
       "  IF(TRIM(Factures.Nom) = TRIM(`Factures`.`NomAssure`),'',TRIM(CONCAT(TRIM(IFNULL(`Factures`.`SalutAssure`,'')),' ',TRIM(`Factures`.`NomAssure`))))   AS `FA_SalutEtNomAssure`," & vbCrLf &
