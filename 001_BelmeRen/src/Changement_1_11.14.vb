@@ -158,9 +158,9 @@ Partial Public Module Changement_1_11
         UpdateRapportTable.UpdateTable(NomTable, ColSQL, UpdateRapportCol.Tables)
 
         NomTable = "BordereauEmetteur"
-        ' When no material is linked, CM.Fixed is NULL and the IF takes the text branch. If
-        ' CC.MaterielText is also NULL, CONCAT gives NULL for the whole MaterielText value.
-        ColSQL = "REPLACE(TRIM(CONCAT(TRIM(IFNULL(CC.`Rue`,'')),' ',TRIM(IFNULL(CC.App,'')),' ', TRIM(IFNULL(CC.Province,'')),' ', TRIM(IFNULL(CC.CodePostal,'')))),'  ',' ') AS AdressChantier," & Chr(13) & Chr(10) &
+        ' When no material is linked, CM.Fixed is NULL and counts as fixed, so no text is
+        ' appended. A NULL CC.MaterielText counts as empty text.
+        ColSQL = "REPLACE(TRIM(CONCAT(TRIM(IFNULL(CC.`Rue`,'')),' ',TRIM(IFNULL(CC.App,'')),' ', TRIM(IFNULL(CC.Ville,'')),' ', TRIM(IFNULL(CC.Province,'')),' ', TRIM(IFNULL(CC.CodePostal,'')))),'  ',' ') AS AdressChantier," & Chr(13) & Chr(10) &
 "TRIM(IFNULL(CC.`Rue`,'')) AS RueChantier," & Chr(13) & Chr(10) &
 "TRIM(IFNULL(CC.App,'')) AS AppChantier," & Chr(13) & Chr(10) &
 "TRIM(IFNULL(CC.CodePostal,'')) AS CodePostalChantier," & Chr(13) & Chr(10) &
@@ -169,8 +169,8 @@ Partial Public Module Changement_1_11
 "IFNULL(CA.`Display_FR`,'') AS AffectationFR," & Chr(13) & Chr(10) &
 "IFNULL(CT.`Display_EN`,'') AS TypeChantierEN," & Chr(13) & Chr(10) &
 "IFNULL(CT.`Display_FR`,'') AS TypeChantierFR," & Chr(13) & Chr(10) &
-"CONCAT(IFNULL(CM.`Display_EN`,''),IF(CM.`Fixed`,'',CONCAT(': ',CC.MaterielText))) AS MaterielTextEN," & Chr(13) & Chr(10) &
-"CONCAT(IFNULL(CM.`Display_FR`,''),IF(CM.`Fixed`,'',CONCAT(': ',CC.MaterielText))) AS MaterielTextFR," & Chr(13) & Chr(10) &
+"CONCAT(IFNULL(CM.`Display_EN`,''),IF(IFNULL(CM.`Fixed`,1),'',CONCAT(': ',IFNULL(CC.MaterielText,'')))) AS MaterielTextEN," & Chr(13) & Chr(10) &
+"CONCAT(IFNULL(CM.`Display_FR`,''),IF(IFNULL(CM.`Fixed`,1),'',CONCAT(': ',IFNULL(CC.MaterielText,'')))) AS MaterielTextFR," & Chr(13) & Chr(10) &
 "P.`NoPolice`, " & Chr(13) & Chr(10) &
 "TRIM(CONCAT(TRIM(IFNULL(C.`Prenom`,'')), ' ', TRIM(IFNULL(C.`Nom`,'')))) AS Nom," & Chr(13) & Chr(10) &
 "C.`Rue`," & Chr(13) & Chr(10) &
@@ -183,7 +183,7 @@ Partial Public Module Changement_1_11
 "CP.`NbRepresentant`," & Chr(13) & Chr(10) &
 "CAST(P.`DateEffective` AS DATE) AS `DateEffective`," & Chr(13) & Chr(10) &
 "CAST(P.`DateEcheance` AS DATE) AS `DateExpiration`," & Chr(13) & Chr(10) &
-"SUM(ROUND(CP.`Prime`/((100 + CP.Flex)/100),0)) AS Prime," & Chr(13) & Chr(10) &
+"ROUND(CP.`Prime`/((100 + CP.Flex)/100),0) AS Prime," & Chr(13) & Chr(10) &
 "CP.`Flex`," & Chr(13) & Chr(10) &
 "CP.`PrimeAnnuel`," & Chr(13) & Chr(10) &
 "SUM(O.`MontantBrut`) AS MontantBrut," & Chr(13) & Chr(10) &
@@ -223,7 +223,7 @@ Partial Public Module Changement_1_11
 "P.`FKFicheClient`," & Chr(13) & Chr(10) &
 "P.`Solde`," & Chr(13) & Chr(10) &
 "P.`PoliceNum`," & Chr(13) & Chr(10) &
-"REPLACE(TRIM(CONCAT(TRIM(IFNULL(CC.`Rue`,'')),' ',TRIM(IFNULL(CC.App,'')),' ', TRIM(IFNULL(CC.Province,'')),' ', TRIM(IFNULL(CC.CodePostal,'')))),'  ',' ') AS AdressChantier," & Chr(13) & Chr(10) &
+"REPLACE(TRIM(CONCAT(TRIM(IFNULL(CC.`Rue`,'')),' ',TRIM(IFNULL(CC.App,'')),' ', TRIM(IFNULL(CC.Ville,'')),' ', TRIM(IFNULL(CC.Province,'')),' ', TRIM(IFNULL(CC.CodePostal,'')))),'  ',' ') AS AdressChantier," & Chr(13) & Chr(10) &
 "TRIM(IFNULL(CC.`Rue`,'')) AS RueChantier," & Chr(13) & Chr(10) &
 "TRIM(IFNULL(CC.App,'')) AS AppChantier," & Chr(13) & Chr(10) &
 "TRIM(IFNULL(CC.CodePostal,'')) AS CodePostalChantier," & Chr(13) & Chr(10) &
@@ -232,8 +232,8 @@ Partial Public Module Changement_1_11
 "IFNULL(CA.`Display_FR`,'') AS AffectationFR," & Chr(13) & Chr(10) &
 "IFNULL(CT.`Display_EN`,'') AS TypeChantierEN," & Chr(13) & Chr(10) &
 "IFNULL(CT.`Display_FR`,'') AS TypeChantierFR," & Chr(13) & Chr(10) &
-"CONCAT(IFNULL(CM.`Display_EN`,''),IF(CM.`Fixed`,'',CONCAT(': ',CC.MaterielText))) AS MaterielTextEN," & Chr(13) & Chr(10) &
-"CONCAT(IFNULL(CM.`Display_FR`,''),IF(CM.`Fixed`,'',CONCAT(': ',CC.MaterielText))) AS MaterielTextFR," & Chr(13) & Chr(10) &
+"CONCAT(IFNULL(CM.`Display_EN`,''),IF(IFNULL(CM.`Fixed`,1),'',CONCAT(': ',IFNULL(CC.MaterielText,'')))) AS MaterielTextEN," & Chr(13) & Chr(10) &
+"CONCAT(IFNULL(CM.`Display_FR`,''),IF(IFNULL(CM.`Fixed`,1),'',CONCAT(': ',IFNULL(CC.MaterielText,'')))) AS MaterielTextFR," & Chr(13) & Chr(10) &
 "P.`NoPolice`, " & Chr(13) & Chr(10) &
 "TRIM(CONCAT(TRIM(IFNULL(C.`Prenom`,'')), ' ', TRIM(IFNULL(C.`Nom`,'')))) AS Nom," & Chr(13) & Chr(10) &
 "C.`Rue`," & Chr(13) & Chr(10) &
@@ -246,7 +246,7 @@ Partial Public Module Changement_1_11
 "CP.`NbRepresentant`," & Chr(13) & Chr(10) &
 "CAST(P.`DateEffective` AS DATE) AS `DateEffective`," & Chr(13) & Chr(10) &
 "CAST(P.`DateEcheance` AS DATE) AS `DateExpiration`," & Chr(13) & Chr(10) &
-"SUM(ROUND(CP.`Prime`/((100 + CP.Flex)/100),0)) AS Prime," & Chr(13) & Chr(10) &
+"ROUND(CP.`Prime`/((100 + CP.Flex)/100),0) AS Prime," & Chr(13) & Chr(10) &
 "CP.`Flex`," & Chr(13) & Chr(10) &
 "CP.`PrimeAnnuel`," & Chr(13) & Chr(10) &
 "SUM(O.`MontantBrut`) AS MontantBrut," & Chr(13) & Chr(10) &
