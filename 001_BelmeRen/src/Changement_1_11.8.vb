@@ -318,7 +318,7 @@ Partial Public Module Changement_1_11
 "						SuccursaleDisplay, " & vbCrLf & _
 "						NomAssure1, " & vbCrLf & _
 "						NomAssure2, " & vbCrLf & _
-"						CONCAT(CarteRose.Rue, CarteRose.App, CarteRose.Ville, CarteRose.Province, CarteRose.CodePostal) AS Adress, " & vbCrLf & _
+"						CONCAT_WS(' ', CarteRose.Rue, CarteRose.App, CarteRose.Ville, CarteRose.Province, CarteRose.CodePostal) AS Adress, " & vbCrLf & _
 "						CarteRose.NoPolice, " & vbCrLf & _
 "						DateDebut, " & vbCrLf & _
 "						DateFin, " & vbCrLf & _
