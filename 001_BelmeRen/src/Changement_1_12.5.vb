@@ -2,9 +2,9 @@ Partial Public Module Changement_1_12
 
     Private Sub ChangementIxmelix_1_12_30()
         ' Entries without ';' are plain column names; the others give a name, then the footer
-        ' expression. Example: Sum(Prime) 1000 over Sum(trns) 4 gives MoyPrime 500.00, and
+        ' expression. Example: Sum(Prime) 1000 over Sum(trns) 4 gives MoyPrime 250.00, and
         ' Sum(Com) 150 gives ComPour 15.00. A zero divisor yields NULL.
-        UpdateRapportTable.UpdateTable("resultat", "trns,MoyPrime;Sum(Prime) / Sum(trns) * 2.00,Prime,MoyCom;Sum(Com) / Sum(trns) * 2.00,Com,ComPour;Sum(Com) / Sum(Prime) * 100.00,Hon", UpdateRapportCol.FooterSum)
+        UpdateRapportTable.UpdateTable("resultat", "trns,MoyPrime;Sum(Prime) / Sum(trns) * 1.00,Prime,MoyCom;Sum(Com) / Sum(trns) * 1.00,Com,ComPour;Sum(Com) / Sum(Prime) * 100.00,Hon", UpdateRapportCol.FooterSum)
 
         'Demande #830
         G_DBConnection.AddColumnToTable("EmployerFicheClientFavoris", "Commentaire", "ALTER TABLE `EmployerFicheClientFavoris` ADD COLUMN `Commentaire` VARCHAR(50) NULL AFTER `FKFicheClientID`;", True, "DATABASE()")
