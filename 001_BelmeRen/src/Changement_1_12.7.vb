@@ -79,7 +79,7 @@ Partial Public Module Changement_1_12
                 "insert into `eDocsName` (`DisplayFR`, `DisplayEN`, `DisplayDate`) values('NoPolice, Type de Document, Date','Policy No., Document type, Date',NULL);" & vbCrLf &
                 "insert into `eDocsName` (`DisplayFR`, `DisplayEN`, `DisplayDate`) values('Type de document, Date, NoPolice','Document type, Date, Policy No.',NULL);" & vbCrLf &
                 "insert into `eDocsName` (`DisplayFR`, `DisplayEN`, `DisplayDate`) values('Date, NoPolice, Type de document','Date, Policy No., Document type',NULL);" & vbCrLf &
-                "insert into `eDocsName` (`DisplayFR`, `DisplayEN`, `DisplayDate`) values('Date, Type de document, NoPolice','Date, Document type, Polcy No.',NULL);" & vbCrLf &
+                "insert into `eDocsName` (`DisplayFR`, `DisplayEN`, `DisplayDate`) values('Date, Type de document, NoPolice','Date, Document type, Policy No.',NULL);" & vbCrLf &
                 "insert into `eDocsName` (`DisplayFR`, `DisplayEN`, `DisplayDate`) values('NoPolice, Date','Policy No., Date',NULL);" & vbCrLf &
                 "insert into `eDocsName` (`DisplayFR`, `DisplayEN`, `DisplayDate`) values('NoPolice, Type de document','Policy No., Document type',NULL);" & vbCrLf &
                 "insert into `eDocsName` (`DisplayFR`, `DisplayEN`, `DisplayDate`) values('Type de document, NoPolice','Document type, Policy No.',NULL);" & vbCrLf &
@@ -100,7 +100,7 @@ Partial Public Module Changement_1_12
     Private Sub ChangementDavid_1_12_48()
 
         ' The CodeIBM condition turns a repeated run into an update of zero rows.
-        G_DBConnection.ExecuteNonQueryDistant("UPDATE Cies SET CodeIBM='IBM450BAGOT1' WHERE PKCie = 34 AND CodeIBM<>'IBM450BAGOT1';")
+        G_DBConnection.ExecuteNonQueryDistant("UPDATE Cies SET CodeIBM='IBM450BAGOT1' WHERE PKCie = 34 AND (CodeIBM IS NULL OR CodeIBM<>'IBM450BAGOT1');")
 
         G_DBConnection.AddColumnToTable("Employers", "MobileId", "ALTER TABLE `Employers` ADD COLUMN `MobileId` INT(11) NULL AFTER `JappixPwd`;", True, "DATABASE()")
 
