@@ -328,13 +328,13 @@ END"
         ' match is lost once NewFileName has its placeholder replaced. The '{0}_{1}_{2}'
         ' placeholder becomes a date from the XML with '-' turned to '_', so YYYY-MM-DD becomes
         ' YYYY_MM_DD. 'TransactionEffectiveDt' is 22 characters long, so +23 skips the name and
-        ' one following character to land on the value. 'EffectiveDt' is 11 characters, so +12
+        ' one following character to land on the value. '<EffectiveDt' is 12 characters, so +13
         ' does the same. The transaction date is used only when its first character is '2';
         ' otherwise the EffectiveDt value is taken.
-        g_DBConnection.ExecuteNonQueryDistant("UPDATE eDocs AS E JOIN FilesSansPapier AS F ON E.NewFileName=F.FileName  SET F.FileName =  REPLACE(F.FileName,'{0}_{1}_{2}', IF(REPLACE(SUBSTRING(XML,INSTR(XML,'TransactionEffectiveDt')+23,1),'-','_') = 2, REPLACE(SUBSTRING(XML,INSTR(XML,'TransactionEffectiveDt')+23,10),'-','_'),  REPLACE(SUBSTRING(XML,INSTR(XML,'EffectiveDt')+12,10),'-','_') ) ) WHERE E.NewFileName LIKE '%{%' AND F.FileName LIKE '%{%';")
+        g_DBConnection.ExecuteNonQueryDistant("UPDATE eDocs AS E JOIN FilesSansPapier AS F ON E.NewFileName=F.FileName  SET F.FileName =  REPLACE(F.FileName,'{0}_{1}_{2}', IF(REPLACE(SUBSTRING(XML,INSTR(XML,'TransactionEffectiveDt')+23,1),'-','_') = 2, REPLACE(SUBSTRING(XML,INSTR(XML,'TransactionEffectiveDt')+23,10),'-','_'),  REPLACE(SUBSTRING(XML,INSTR(XML,'<EffectiveDt')+13,10),'-','_') ) ) WHERE E.NewFileName LIKE '%{%' AND F.FileName LIKE '%{%';")
         ' Only names still containing '{' are touched. A name holding a '{' but not this exact
         ' placeholder comes out unchanged.
-        g_DBConnection.ExecuteNonQueryDistant("UPDATE eDocs AS E SET E.NewFileName= REPLACE(E.NewFileName,'{0}_{1}_{2}', IF(REPLACE(SUBSTRING(XML,INSTR(XML,'TransactionEffectiveDt')+23,1),'-','_') = 2, REPLACE(SUBSTRING(XML,INSTR(XML,'TransactionEffectiveDt')+23,10),'-','_'),  REPLACE(SUBSTRING(XML,INSTR(XML,'EffectiveDt')+12,10),'-','_') ) ) WHERE E.NewFileName LIKE '%{%' ;")
+        g_DBConnection.ExecuteNonQueryDistant("UPDATE eDocs AS E SET E.NewFileName= REPLACE(E.NewFileName,'{0}_{1}_{2}', IF(REPLACE(SUBSTRING(XML,INSTR(XML,'TransactionEffectiveDt')+23,1),'-','_') = 2, REPLACE(SUBSTRING(XML,INSTR(XML,'TransactionEffectiveDt')+23,10),'-','_'),  REPLACE(SUBSTRING(XML,INSTR(XML,'<EffectiveDt')+13,10),'-','_') ) ) WHERE E.NewFileName LIKE '%{%' ;")
 
     End Sub
 
