@@ -34,7 +34,7 @@ WHERE O.Code IN ('Q','P','N')
    AND {0} 
 GROUP BY O.FKClient, O.FkPolice 
 ORDER BY O.FKClient, O.FkPolice", UpdateRapportCol.Tables)
-    ' PrimeVendu divides by COUNT(O.PkOperation) because each sale row is repeated once for every
+    ' PrimeVendu divides by COUNT(DISTINCT O.PkOperation) because each sale row is repeated once for every
     ' O row in the group. For example, two quote rows and one sale of 500 give a sum of 1000 over
     ' 2 rows, which is 500.
     UpdateRapportTable.UpdateTable("NewNQote", "O.PkOperation, 
@@ -48,7 +48,7 @@ LSP.NomCourtEN AS StatusEN,
 CL.DescCourtFR AS ClasseFR, 
 CL.DescCourtEN AS ClasseEN, 
 IF(OO.PkOperation IS NULL, P.PrimeTotal, 0.00) AS PrimePasVendu, 
-ROUND(SUM(IFNULL(OO.MontantBrut,0)) / COUNT(O.PkOperation),2) AS PrimeVendu, 
+ROUND(SUM(IFNULL(OO.MontantBrut,0)) / COUNT(DISTINCT O.PkOperation),2) AS PrimeVendu, 
 P.DateEffective, 
 OO.PkOperation IS NOT NULL AS Vendu, 
 IF(OO.PkOperation IS NOT NULL,1,0) AS VenduNum, 
