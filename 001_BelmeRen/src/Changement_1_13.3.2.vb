@@ -21,7 +21,7 @@ Partial Public Module Changement_1_13
                 val.Add("AEContribMax", "651.51")
                 val.Add("RQAPMax", "72500")
                 val.Add("RRQMax", "55300")
-                val.Add("RRQContribMax", "2791.20")
+                val.Add("RRQContribMax", "2797.20")
                 val.Add("ImpotFedMin", "11635")
                 val.Add("ImpotProvMin", "11635")
                 val.Add("FKEmployerCreer", "1")
@@ -31,7 +31,7 @@ Partial Public Module Changement_1_13
                 ' maxima, so values already filled are never overwritten.
                 If (G_DBConnection.GetDataScalar("SELECT IFNULL(RRQContribMax,-1) FROM GLInfoImpot WHERE Annee = 2017;", -1) < 0) Then
                     Dim val As New Dictionary(Of String, String)
-                    val.Add("RRQContribMax", "2791.20")
+                    val.Add("RRQContribMax", "2797.20")
                     val.Add("AEContribMax", "651.51")
                     G_DBConnection.Update("GLInfoImpot", val, "Annee = 2017", False)
                 End If
