@@ -355,9 +355,9 @@ vbTab & vbTab & vbTab & vbTab & "    ON `Sa_Cli`.`Code` = `C`.`CodeSalut`" & vbN
         ' drop must all run in this single call. The first drop clears a table left over on the
         ' same connection. For each fiche and policy pair, the earliest DatePour among tasks with
         ' ArchiveTache = 0 becomes TaskDate, so archived tasks never count. For example, two open
-        ' tasks due on the 3rd and the 10th give the 3rd. The <> comparison is NULL when either
-        ' side is NULL, so policies with no open task keep their current TaskDate, and a NULL
-        ' TaskDate is not filled in.
+        ' tasks due on the 3rd and the 10th give the 3rd. The null-safe comparison treats NULL as
+        ' a value, so policies with no open task have their TaskDate cleared, and a NULL
+        ' TaskDate is filled in.
         mEvroren.G_DBConnection.ExecuteNonQueryDistant("DROP TEMPORARY TABLE IF EXISTS tmpPoliceNewTaskDate; " &
         vbNewLine & "CREATE TEMPORARY TABLE IF NOT EXISTS `tmpPoliceNewTaskDate` ( " &
         vbNewLine & "  `NewTaskDate` DATETIME DEFAULT NULL, " &
@@ -366,7 +366,7 @@ vbTab & vbTab & vbTab & vbTab & "    ON `Sa_Cli`.`Code` = `C`.`CodeSalut`" & vbN
         vbNewLine & "  KEY `FKFicheClient` (`FKFicheClient`,`FKPolice`) " &
         vbNewLine & ") ENGINE=INNODB DEFAULT CHARSET=utf8 COLLATE=utf8_unicode_ci; " &
         vbNewLine & "INSERT INTO tmpPoliceNewTaskDate SELECT MIN(DatePour) AS NewTaskDate,FKFicheClient,FKPolice FROM Taches WHERE ArchiveTache = 0  GROUP BY FKFicheClient,FKPolice LIMIT 1000000; " &
-        vbNewLine & "UPDATE Polices AS PU LEFT JOIN tmpPoliceNewTaskDate AS  ND ON ND.FKFicheClient=PU.FKFicheClient AND ND.`FKPolice`=PU.PoliceNum SET PU.TaskDate = ND.NewTaskDate  WHERE PU.TaskDate <> ND.NewTaskDate; " &
+        vbNewLine & "UPDATE Polices AS PU LEFT JOIN tmpPoliceNewTaskDate AS  ND ON ND.FKFicheClient=PU.FKFicheClient AND ND.`FKPolice`=PU.PoliceNum SET PU.TaskDate = ND.NewTaskDate  WHERE NOT (PU.TaskDate <=> ND.NewTaskDate); " &
         vbNewLine & "DROP TEMPORARY TABLE IF EXISTS tmpPoliceNewTaskDate;")
 
         ' The backup table also serves as the run-once marker. Once it exists, neither the copy
