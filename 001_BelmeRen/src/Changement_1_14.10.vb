@@ -150,10 +150,10 @@ Partial Public Module Changement_1_14
              & "FROM FileFusionList" & vbCrLf _
              & "WHERE FusionType IN ('FusionAuto')" & vbCrLf _
              & "  AND INSTR(ChampEN,'@Naissance#@') > 0" & vbCrLf _
-             & "  AND INSTR(ChampFR,'@NaissCond#@') = 0" & vbCrLf _
+             & "  AND INSTR(ChampEN,'@NaissCond#@') = 0" & vbCrLf _
              & "  AND FKFileEN > 0;"
-        ' The EN half checks ChampFR, not ChampEN, for '@NaissCond#@'. Whether an EN row is
-        ' selected therefore depends on the French list.
+        ' The EN half checks ChampEN for '@NaissCond#@'. Whether an EN row is selected
+        ' therefore depends on the English list.
         VTable = G_DBConnection.GetDataTable(VQuery, False)
         '- update du ficher
         VQueryFile = "UPDATE FilesChunk{0}" & vbCrLf _
@@ -367,7 +367,7 @@ Partial Public Module Changement_1_14
         VTable = G_DBConnection.GetDataTable(VQuery, False)
         '- update du ficher
         VQueryFile = "UPDATE FilesChunk{0}" & vbCrLf _
-                   & "SET FileData = REPLACE(FileData,'@RMPour','@RMPourAuto')" & vbCrLf _
+                   & "SET FileData = REPLACE(REPLACE(FileData,'@RMPourAuto','@RMPour'),'@RMPour','@RMPourAuto')" & vbCrLf _
                    & "WHERE FileID = {1};"
         For Each VRow As DataRow In VTable.Rows
             ' If the FR and EN columns point to the same file, that file appears in two rows and
@@ -396,7 +396,7 @@ Partial Public Module Changement_1_14
         VTable = G_DBConnection.GetDataTable(VQuery, False)
         '- update du ficher
         VQueryFile = "UPDATE FilesChunk{0}" & vbCrLf _
-                   & "SET FileData = REPLACE(FileData,'@RMPour','@RMPourHabi')" & vbCrLf _
+                   & "SET FileData = REPLACE(REPLACE(FileData,'@RMPourHabi','@RMPour'),'@RMPour','@RMPourHabi')" & vbCrLf _
                    & "WHERE FileID = {1};"
         For Each VRow As DataRow In VTable.Rows
             G_DBConnection.ExecuteNonQueryDistant(String.Format(VQueryFile, CDate(VRow("UpdateDate")).ToString("yyyy_MM"), VRow("FkFileFR")))
@@ -422,7 +422,7 @@ Partial Public Module Changement_1_14
         VTable = G_DBConnection.GetDataTable(VQuery, False)
         '- update du ficher
         VQueryFile = "UPDATE FilesChunk{0}" & vbCrLf _
-                   & "SET FileData = REPLACE(FileData,'@RMType','@RMTypeAuto')" & vbCrLf _
+                   & "SET FileData = REPLACE(REPLACE(FileData,'@RMTypeAuto','@RMType'),'@RMType','@RMTypeAuto')" & vbCrLf _
                    & "WHERE FileID = {1};"
         For Each VRow As DataRow In VTable.Rows
             G_DBConnection.ExecuteNonQueryDistant(String.Format(VQueryFile, CDate(VRow("UpdateDate")).ToString("yyyy_MM"), VRow("FkFileFR")))
@@ -448,7 +448,7 @@ Partial Public Module Changement_1_14
         VTable = G_DBConnection.GetDataTable(VQuery, False)
         '- update du ficher
         VQueryFile = "UPDATE FilesChunk{0}" & vbCrLf _
-                   & "SET FileData = REPLACE(FileData,'@RMType','@RMTypeHabi')" & vbCrLf _
+                   & "SET FileData = REPLACE(REPLACE(FileData,'@RMTypeHabi','@RMType'),'@RMType','@RMTypeHabi')" & vbCrLf _
                    & "WHERE FileID = {1};"
         For Each VRow As DataRow In VTable.Rows
             G_DBConnection.ExecuteNonQueryDistant(String.Format(VQueryFile, CDate(VRow("UpdateDate")).ToString("yyyy_MM"), VRow("FkFileFR")))
