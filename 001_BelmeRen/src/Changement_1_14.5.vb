@@ -28,7 +28,7 @@ LSP.NomCourtEN AS StatusEN,
 CL.DescCourtFR AS ClasseFR, 
 CL.DescCourtEN AS ClasseEN, 
 IF(OO.PkOperation IS NULL, P.PrimeTotal, 0.00) AS PrimePasVendu, 
-ROUND(SUM(IFNULL(OO.MontantBrut,0)) / COUNT(O.PkOperation),2) AS PrimeVendu, 
+ROUND(SUM(IFNULL(OO.MontantBrut,0)) / COUNT(DISTINCT O.PkOperation),2) AS PrimeVendu, 
 P.DateEffective, 
 OO.PkOperation IS NOT NULL AS Vendu, 
 IF(OO.PkOperation IS NOT NULL,1,0) AS VenduNum, 
@@ -203,7 +203,7 @@ SUM(IFNULL(F.Montant, 0)) AS FD,
 SUM(IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS Hon,
 SUM(ROUND(
 IF( Ci.HisCIME, O.MontantComiProd,
-IF(O.TauxComiComp = O.MontantComiComp,O.MontantComiComp, O.MontantBrut * (O.`TauxComiComp`) / 100.0) * (O.TauxComiProd / 100.0)) * (PP.PartPaye / 100.0) ,2)) + (SUM(IFNULL(F.Montant, 0))) + (IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS Payable,
+IF(O.TauxComiComp = O.MontantComiComp,O.MontantComiComp, O.MontantBrut * (O.`TauxComiComp`) / 100.0) * (O.TauxComiProd / 100.0)) * (PP.PartPaye / 100.0) ,2)) + (SUM(IFNULL(F.Montant, 0))) + SUM(IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS Payable,
 SUM(ROUND(O.MontantBrut * 0.05,2)) AS Commission5Pourcent", UpdateRapportCol.FooterSum)
 
         UpdateRapportTable.UpdateTable("payable_producteur_Direct",
@@ -265,7 +265,7 @@ SUM(IFNULL(F.Montant, 0)) AS FD,
 SUM(IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS Hon,
 SUM(ROUND(
 IF( Ci.HisCIME, O.MontantComiProd,
-IF(O.TauxComiComp = O.MontantComiComp,O.MontantComiComp, O.MontantBrut * (O.`TauxComiComp`) / 100.0) * (O.TauxComiProd / 100.0)) * (PP.PartPaye / 100.0) ,2)) + (SUM(IFNULL(F.Montant, 0))) + (IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS Payable,
+IF(O.TauxComiComp = O.MontantComiComp,O.MontantComiComp, O.MontantBrut * (O.`TauxComiComp`) / 100.0) * (O.TauxComiProd / 100.0)) * (PP.PartPaye / 100.0) ,2)) + (SUM(IFNULL(F.Montant, 0))) + SUM(IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS Payable,
 SUM(ROUND(O.MontantBrut * 0.05,2)) AS Commission5Pourcent", UpdateRapportCol.FooterSum)
 
         UpdateRapportTable.UpdateTable("payable_sous-agents",
@@ -326,7 +326,7 @@ SUM(IFNULL(F.Montant, 0)) AS FD,
 SUM(IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS Hon,
 SUM(ROUND(
 IF( Ci.HisCIME, O.MontantComiProd,
-IF(O.TauxComiComp = O.MontantComiComp,O.MontantComiComp, O.MontantBrut * (O.`TauxComiComp`) / 100.0) * (O.TauxComiProd / 100.0)) * (PP.PartPaye / 100.0) ,2)) + (SUM(IFNULL(F.Montant, 0))) + (IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS Payable", UpdateRapportCol.FooterSum)
+IF(O.TauxComiComp = O.MontantComiComp,O.MontantComiComp, O.MontantBrut * (O.`TauxComiComp`) / 100.0) * (O.TauxComiProd / 100.0)) * (PP.PartPaye / 100.0) ,2)) + (SUM(IFNULL(F.Montant, 0))) + SUM(IF(O.Hon1Type = 2,IFNULL(O.Hon1Montant, 0),IF(O.Hon2Type = 2,IFNULL(O.Hon2Montant, 0),IF(O.Hon3Type = 2,IFNULL(O.Hon3Montant, 0),0)))) AS Payable", UpdateRapportCol.FooterSum)
 
         UpdateRapportTable.UpdateTable("payable_sous-agents", "SP_V_PayableProducteur", UpdateRapportCol.Tables)
         UpdateRapportTable.UpdateTable("payable_producteur_Direct", "SP_V_PayableProducteur", UpdateRapportCol.Tables)
