@@ -283,11 +283,11 @@ Partial Public Module Changement_1_14
         DataRoutine.RoutineType = e_RoutineType.Fonction
         DataRoutine.RoutineVariables = "(FKList VARCHAR(20) CHARSET utf8) RETURNS TEXT CHARSET utf8"
         ' GROUP_CONCAT over no matching rows gives NULL, so the function returns NULL when no
-        ' eMail row has that key. @eMail is a session variable and keeps its value after the
+        ' eMail row has any of the listed keys. @eMail is a session variable and keeps its value after the
         ' call.
         DataRoutine.RoutineDefinition = "BEGIN " & Chr(13) & Chr(10) & _
             " " & Chr(13) & Chr(10) & _
-            "SET @eMail = (SELECT GROUP_CONCAT(E.eMail SEPARATOR ';') FROM eMail AS E WHERE E.PKeMail = FKList); " & Chr(13) & Chr(10) & _
+            "SET @eMail = (SELECT GROUP_CONCAT(E.eMail SEPARATOR ';') FROM eMail AS E WHERE FIND_IN_SET(E.PKeMail, FKList) > 0); " & Chr(13) & Chr(10) & _
             " " & Chr(13) & Chr(10) & _
             "RETURN @eMail; " & Chr(13) & Chr(10) & _
             "END"
