@@ -157,7 +157,7 @@ Partial Public Module Changement_1_14
         vbTab & vbCrLf &
         vbTab & "TRUNCATE BenificeNonRep;" & vbCrLf &
         vbTab & vbCrLf &
-        vbTab & "INSERT INTO BenificeNonRep(SELECT SUM(GO.Amount) AS BenificeNonRep" & vbCrLf &
+        vbTab & "INSERT INTO BenificeNonRep(SELECT IFNULL(SUM(GO.Amount),0) AS BenificeNonRep" & vbCrLf &
         vbTab & vbTab & vbTab & vbTab & "FROM GLCode AS GC " & vbCrLf &
         vbTab & vbTab & vbTab & vbTab & "JOIN  (" & vbCrLf &
         vbTab & vbTab & vbTab & vbTab & "SELECT FKGLTransaction, FKCodeSource, 0 AS FKCodeDestination, Amount  AS Amount, DateOperation, DateEffective, DatePeriode" & vbCrLf &
@@ -173,7 +173,7 @@ Partial Public Module Changement_1_14
         vbTab & vbTab & vbTab & vbTab & "  ON GO.`FKCodeSource` = GC.`PKGLCode` OR GO.`FKCodeDestination` = GC.`PKGLCode`" & vbCrLf &
         vbTab & vbTab & vbTab & vbTab & "WHERE GC.`Active` AND GC.`FKTypeCode` = 2" & vbCrLf &
         vbTab & vbTab & vbTab & vbTab & "AND GC.`FKGLGestion` = pOrder" & vbCrLf &
-        vbTab & vbTab & vbTab & vbTab & "AND (GC.`Code` > 4000 OR GC.HisDividende));" & vbCrLf &
+        vbTab & vbTab & vbTab & vbTab & "AND (GC.`Code` >= 4000 OR GC.HisDividende));" & vbCrLf &
         vbTab & vbTab & vbTab & vbTab & vbCrLf &
         vbTab & "UPDATE BenificeNonRep AS BNR" & vbCrLf &
         vbTab & "JOIN (SELECT SUM(IFNULL(GO.Amount,0) * IF(GO.FKCodeSource = 0, -1, 1)) AS Amount" & vbCrLf &
