@@ -23,7 +23,7 @@ Partial Public Module Changement_1_15
                            "UNION ALL\r\n" &
                            "SELECT AV.FKFicheClient,AV.NoPolice AS PoliceNum,\'\' AS PutInOneText,AV.`Marque` AS Info1,VT.`DescFR` AS Info2 ,AV.Annee AS Info3 ,CAST(CONCAT(P.FKFicheClient,LPAD(P.PoliceNum,5,0),1) AS UNSIGNED) AS DLSequence, 0 AS PutInOne, 0 AS NeedToBeBold \r\n" &
                             "FROM `AutoVehicules` AS AV \r\n" &
-                            "	JOIN (SELECT FKFicheClient,NoPolice,`DlSequence` FROM `AutoVehicules` GROUP BY FKFicheClient,NoPolice) AS MDlSeq\r\n" &
+                            "	JOIN (SELECT FKFicheClient,NoPolice,MAX(`DlSequence`) AS `DlSequence` FROM `AutoVehicules` GROUP BY FKFicheClient,NoPolice) AS MDlSeq\r\n" &
                             "		ON AV.`FKFicheClient` = MDlSeq.`FKFicheClient` AND AV.`NoPolice`=MDlSeq.`NoPolice` AND AV.`DlSequence`=MDlSeq.`DlSequence`\r\n" &
                             "	JOIN Polices AS P ON P.`FKFicheClient`= AV.FKFicheClient AND P.`PoliceNum` = AV.NoPolice\r\n" &
                             "	LEFT JOIN (SELECT `Code`,DescFR,DescEN FROM EvrorenPublic.CodeCSIO WHERE Groupe=\'BODCT\' GROUP BY `Code`) AS VT\r\n" &
@@ -32,7 +32,7 @@ Partial Public Module Changement_1_15
                             "UNION ALL\r\n" &
                             "SELECT HE.FKFicheClient,HE.NoPolice AS PoliceNum,\'\' AS PutInOneText,HE.`DescrFormule` AS Info1,HE.`Rue` AS Info2 ,HE.`Ville` AS Info3 ,CAST(CONCAT(P.FKFicheClient,LPAD(P.PoliceNum,5,0),2) AS UNSIGNED) ASDLSequence, 0 AS PutInOne, 0 AS NeedToBeBold \r\n" &
                             "FROM `HabiEmplacements` AS HE \r\n" &
-                            "	JOIN (SELECT FKFicheClient,NoPolice,`DlSequence` FROM `HabiEmplacements` GROUP BY FKFicheClient,NoPolice) AS MDlSeq\r\n" &
+                            "	JOIN (SELECT FKFicheClient,NoPolice,MAX(`DlSequence`) AS `DlSequence` FROM `HabiEmplacements` GROUP BY FKFicheClient,NoPolice) AS MDlSeq\r\n" &
                             "		ON HE.`FKFicheClient` = MDlSeq.`FKFicheClient` AND HE.`NoPolice`=MDlSeq.`NoPolice` AND HE.`DlSequence`=MDlSeq.`DlSequence`\r\n" &
                             "	JOIN Polices AS P ON P.`FKFicheClient`= HE.FKFicheClient AND P.`PoliceNum` = HE.NoPolice\r\n" &
                             "WHERE P.`FKStatusPolice` IN (3,4) {0}\r\n" &
