@@ -97,7 +97,7 @@ Partial Public Module Changement_1_15
 				LCSC.DescMoyenFR,
 				LCSC.DescMoyenEN,
 				CP.Recette,
-				GROUP_CONCAT(IF(CCV.`Code` IN (SELECT CodesXML FROM `CommCouvOrdre` WHERE Categ LIKE 'Responsabilité%'), CCV.Description, NULL)) AS DescOp,
+				GROUP_CONCAT(DISTINCT IF(CCV.`Code` IN (SELECT CodesXML FROM `CommCouvOrdre` WHERE Categ LIKE 'Responsabilité%'), CCV.Description, NULL)) AS DescOp,
 				CP.`LimParSin`,
 				CP.`LimParYear`,
 				CP.`Franchise`,
@@ -498,7 +498,7 @@ WHERE O.Code IN ('Q','P','N')
 GROUP BY O.FKClient, O.FkPolice 
 ORDER BY O.FKClient, O.FkPolice", UpdateRapportCol.Tables)
 
-        ' PrimeVendu divides by the joined row count because each quote row is repeated for a
+        ' PrimeVendu divides by the distinct O row count because each quote row is repeated for a
         ' matching sale: two quote rows and one sale of 1200 give SUM 2400 over COUNT 2 = 1200.
         ' PrimePasVendu carries the policy's PrimeTotal only when no sale matched, and 0.00
         ' otherwise. Vendu and VenduNum both flag a sale, once as a comparison result and once as
@@ -514,7 +514,7 @@ LSP.NomCourtEN AS StatusEN,
 CL.DescCourtFR AS ClasseFR,
 CL.DescCourtEN AS ClasseEN,
 IF(OO.PkOperation IS NULL, P.PrimeTotal, 0.00) AS PrimePasVendu,
-ROUND(SUM(IFNULL(OO.MontantBrut,0)) / COUNT(O.PkOperation),2) AS PrimeVendu,
+ROUND(SUM(IFNULL(OO.MontantBrut,0)) / COUNT(DISTINCT O.PkOperation),2) AS PrimeVendu,
 P.DateEffective,
 OO.PkOperation IS NOT NULL AS Vendu,
 IF(OO.PkOperation IS NOT NULL,1,0) AS VenduNum,
@@ -573,7 +573,7 @@ LSP.NomCourtEN AS StatusEN,
 CL.DescCourtFR AS ClasseFR,
 CL.DescCourtEN AS ClasseEN,
 IF(OO.PkOperation IS NULL, P.PrimeTotal, 0.00) AS PrimePasVendu,
-ROUND(SUM(IFNULL(OO.MontantBrut,0)) / COUNT(O.PkOperation),2) AS PrimeVendu,
+ROUND(SUM(IFNULL(OO.MontantBrut,0)) / COUNT(DISTINCT O.PkOperation),2) AS PrimeVendu,
 P.DateEffective,
 OO.PkOperation IS NOT NULL AS Vendu,
 IF(OO.PkOperation IS NOT NULL,1,0) AS VenduNum,
