@@ -71,7 +71,7 @@ Partial Public Module Changement_1_15
 "						`O`.`Honoraire` AS `Honoraire`, " & vbCrLf & _
 "						`O`.`FDMontant` AS `FDMontant`, " & vbCrLf & _
 "						IF(((((((IF((`O`.`TypePol` = 'D' AND LCS.Code IN ('N', 'P', 'Q', 'R', 'X', 'A')),0,(`O`.`MontantBrut` + `O`.`MontantTaxe`)) + `O`.`Honoraire`)))) + `O`.`FDMontant`) < 0.00000001) OR `O`.`Code`='DUP' OR `O`.`Code`='D',NULL,CAST((((((IF((`O`.`TypePol` = 'D' AND LCS.Code IN ('N', 'P', 'Q', 'R', 'X', 'A')),0,(`O`.`MontantBrut` + `O`.`MontantTaxe`)) + `O`.`Honoraire`)))) + `O`.`FDMontant`) AS DECIMAL(12,2))) AS `Debit`, " & vbCrLf & _
-"						IF(((((((IF((`O`.`TypePol` = 'D' AND LCS.Code IN ('N', 'P', 'Q', 'R', 'X', 'A')),0,(`O`.`MontantBrut` + `O`.`MontantTaxe`)) + `O`.`Honoraire`)))) + `O`.`FDMontant`) > -(0.00000001)) OR `O`.`Code`='DUP' OR (`O`.`Code`='D' AND LCS.Code IN ('N', 'P', 'Q', 'R', 'X', 'A')),NULL,CAST(((((((IF((`O`.`TypePol` = 'D' AND LCS.DebitCredit <> 1),0,(`O`.`MontantBrut` + `O`.`MontantTaxe`)) + `O`.`Honoraire`)))) + `O`.`FDMontant`) * -(1)) AS DECIMAL(12,2))) AS `Credit`, " & vbCrLf & _
+"						IF(((((((IF((`O`.`TypePol` = 'D' AND LCS.Code IN ('N', 'P', 'Q', 'R', 'X', 'A')),0,(`O`.`MontantBrut` + `O`.`MontantTaxe`)) + `O`.`Honoraire`)))) + `O`.`FDMontant`) > -(0.00000001)) OR `O`.`Code`='DUP' OR (`O`.`Code`='D' AND LCS.Code IN ('N', 'P', 'Q', 'R', 'X', 'A')),NULL,CAST(((((((IF((`O`.`TypePol` = 'D' AND LCS.Code IN ('N', 'P', 'Q', 'R', 'X', 'A')),0,(`O`.`MontantBrut` + `O`.`MontantTaxe`)) + `O`.`Honoraire`)))) + `O`.`FDMontant`) * -(1)) AS DECIMAL(12,2))) AS `Credit`, " & vbCrLf & _
 "						`O`.`TypePol` AS `TypePol`, " & vbCrLf & _
 "						IF(ISNULL(`O`.`FkDownload`),'','#') AS `#` ""; " & vbCrLf & _
 "						SET pRequete = ""FROM `Operation` `O` " & vbCrLf & _
