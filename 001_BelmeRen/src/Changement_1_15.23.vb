@@ -44,13 +44,13 @@ Partial Public Module Changement_1_15
                                 "			    IF(CELMil.`ValeurFR` IS NULL,'',IF(CELMil.PKChiffreEnLettre = 1,CONCAT(CELMil.`ValeurFR`,' million'),CONCAT(CELMil.`ValeurFR`,' millions'))),' ',   " & vbNewLine &
                                 "			    IF(CELTho.`ValeurFR` IS NULL,'',IF(CELTho.`PKChiffreEnLettre` = 1,'mille',CONCAT(CELTho.`ValeurFR`,' mille'))),' ',   " & vbNewLine &
                                 "			    IF(CELCent.`ValeurFR` IS NULL,'',IF((CELCent.`ValeurFR` LIKE '%cent' AND CELCent.PKChiffreEnLettre > 199) OR CELCent.`ValeurFR` LIKE '%quatre-vingt',CONCAT(CELCent.`ValeurFR`,'s'),CELCent.`ValeurFR`)))  " & vbNewLine &
-                                "			    ),GREATEST(55,IFNULL(LENGTH(CELBil.`ValeurFR`),-11)+11+IFNULL(LENGTH(CELMil.`ValeurFR`),-10)+10+IFNULL(LENGTH(CELTho.`ValeurFR`),-7)+7+IFNULL(LENGTH(CELCent.`ValeurFR`),0)+1),'-'),IFNULL(CELSous.`PKChiffreEnLettre`,'00'))AS ValeurCentFR , " & vbNewLine &
+                                "			    ),GREATEST(55,IFNULL(LENGTH(CELBil.`ValeurFR`),-11)+11+IFNULL(LENGTH(CELMil.`ValeurFR`),-10)+10+IFNULL(LENGTH(CELTho.`ValeurFR`),-7)+7+IFNULL(LENGTH(CELCent.`ValeurFR`),0)+1),'-'),SUBSTRING_INDEX(FORMAT(GH.Amount,2),'.',-1))AS ValeurCentFR , " & vbNewLine &
                                 "			  CONCAT(RPAD(TRIM(CONCAT( " & vbNewLine &
                                 " 			    IF(CELBil.`ValeurEN` IS NULL,'',CONCAT(CELBil.`ValeurEN`,' billion')),' ',   " & vbNewLine &
                                 "			    IF(CELMil.`ValeurEN` IS NULL,'',CONCAT(CELMil.`ValeurEN`,' million')),' ',   " & vbNewLine &
                                 "			    IF(CELTho.`ValeurEN` IS NULL,'',CONCAT(CELTho.`ValeurEN`,' thousand')),' ',   " & vbNewLine &
                                 "			    IF(CELCent.`ValeurEN` IS NULL,'',CELCent.`ValeurEN`))  " & vbNewLine &
-                                " 			    ),GREATEST(55,IFNULL(LENGTH(CELBil.`ValeurEN`),-9)+9+IFNULL(LENGTH(CELMil.`ValeurEN`),-9)+9+IFNULL(LENGTH(CELTho.`ValeurEN`),-10)+10+IFNULL(LENGTH(CELCent.`ValeurEN`),0)+1),'-'),IFNULL(CELSous.`PKChiffreEnLettre`,'00')) AS ValeurCentEN, " & vbNewLine &
+                                " 			    ),GREATEST(55,IFNULL(LENGTH(CELBil.`ValeurEN`),-9)+9+IFNULL(LENGTH(CELMil.`ValeurEN`),-9)+9+IFNULL(LENGTH(CELTho.`ValeurEN`),-10)+10+IFNULL(LENGTH(CELCent.`ValeurEN`),0)+1),'-'),SUBSTRING_INDEX(FORMAT(GH.Amount,2),'.',-1)) AS ValeurCentEN, " & vbNewLine &
                                 "			  DATE_FORMAT(GH.`Date`,'%y-%m-%d') AS DateAMJ,  " & vbNewLine &
                                 "			  DATE_FORMAT(GH.`Date`,'%d-%m-%y') AS DateJMA,  " & vbNewLine &
                                 "			  DATE_FORMAT(GT.`DatePeriodePaye`,'%d-%m-%Y') AS DateFinPerJMA,  " & vbNewLine &
@@ -402,9 +402,9 @@ G.DescCourtEN AS GenreEN",
   ADD COLUMN `D_ChangerComment-Factures` TINYINT(1) DEFAULT 0 NULL;",
                                         True, "DATABASE()")
 
-        ' Same routine as rtHistoriqueSomme plus a HonoraireCie column. HonoraireCie is not
-        ' summed, and it treats a NULL HonPayedByCie as paid by the company. Honoraire treats NULL
-        ' the other way, so such a row's fee shows in both columns.
+        ' Same routine as rtHistoriqueSomme plus a HonoraireCie column. HonoraireCie is summed
+        ' and, like Honoraire, treats a NULL HonPayedByCie as not paid by the company, so each
+        ' fee shows in one column only.
         Dim rtHistoriqueSommeBeta As New mEvroren.Routine
         With rtHistoriqueSommeBeta
             .ChangeTab = False
@@ -453,7 +453,7 @@ G.DescCourtEN AS GenreEN",
                     "CONCAT(LPAD(CAST(`O`.`NumOperation` AS CHAR CHARSET utf8),4,'0'),' ',`LCS`.`DescEN`) AS `TransactionEN`, " & vbNewLine &
                     "SUM(`O`.`NonTaxable`)   AS `NonTaxable`, " & vbNewLine &
                     "SUM(IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire)) AS `Honoraire`, " & vbNewLine &
-                    "IF(IFNULL(O.HonPayedByCie,TRUE),O.Honoraire,0) AS HonoraireCie," & vbNewLine &
+                    "SUM(IF(IFNULL(O.HonPayedByCie,FALSE),O.Honoraire,0)) AS HonoraireCie," & vbNewLine &
                     "SUM(`O`.`FDMontant`)    AS `FDMontant`, " & vbNewLine &
                     "IF(((((((IF((`O`.`TypePol` = 'D' AND O.Code IN ('N', 'P', 'Q', 'R', 'X', 'A','DEP')) OR O.Code IN ('ACP','PRE'),0,(SUM(`O`.`MontantBrut`) + SUM(`O`.`MontantTaxe`))) + SUM(IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire)))))) + SUM(`O`.`FDMontant`)) < 0.00000001) OR `O`.`Code`='DUP' OR (`O`.`Code`='D' AND O.Code IN ('N', 'P', 'Q', 'R', 'X', 'A','DEP')) OR O.Code IN ('ACP','PRE'),NULL,CAST((((((IF((`O`.`TypePol` = 'D' AND O.Code IN ('N', 'P', 'Q', 'R', 'X', 'A','DEP')) OR O.Code IN ('ACP','PRE'),0,(SUM(`O`.`MontantBrut`) + SUM(`O`.`MontantTaxe`))) + SUM(IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire)))))) + SUM(`O`.`FDMontant`)) AS DECIMAL(12,2))) AS `Debit`, " & vbNewLine &
                     "IF(((((((IF((`O`.`TypePol` = 'D' AND O.Code IN ('N', 'P', 'Q', 'R', 'X', 'A','DEP')) OR O.Code IN ('ACP','PRE'),0,(SUM(`O`.`MontantBrut`) + SUM(`O`.`MontantTaxe`))) + SUM(IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire)))))) + SUM(`O`.`FDMontant`)) > -(0.00000001)) OR `O`.`Code`='DUP' OR (`O`.`Code`='D' AND O.Code IN ('N', 'P', 'Q', 'R', 'X', 'A','DEP')) OR O.Code IN ('ACP','PRE'),NULL,CAST(((((((IF((`O`.`TypePol` = 'D'  AND O.Code IN ('N', 'P', 'Q', 'R', 'X', 'A','DEP')) OR O.Code IN ('ACP','PRE'),0,(SUM(`O`.`MontantBrut`) + SUM(`O`.`MontantTaxe`))) + SUM(IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire)))))) + SUM(`O`.`FDMontant`)) * -(1)) AS DECIMAL(12,2))) AS `Credit`," & vbNewLine &
