@@ -31,7 +31,7 @@ Partial Public Module Changement_1_15
         ' 150 and MontantFixe 20, the results are PrimePourcent 50.00, CommPourcent 7.50 and Total
         ' 77.50.
         mEvroren.G_DBConnection.addRapport("PommoCommPol", "insert into `Rapports` (`FKCabinet`, `Ident`, `DescFR`, `DescEN`, `DescTxtFR`, `DescTxtEN`, `ChampsVisibleDefault`, `ChampsTotalDispo`, `SelectColumns`, `Tables`, `Where`, `GroupBy`, `Having`, `Order`, `FooterSum`, `FooterResumeFR`, `FooterResumeEN`, `Filtrer`, `UI`, `DateDefault`, `TypeRapport`, `ChampGLGestionName`, `ChampSuccName`, `ChampModuleName`, `ChampDateEffName`, `ChampDateEchName`, `ChampDateOpName`, `ChampDatePerName`, `ChampFKProdName`, `ChampFKUserName`, `ChampFKCategorieClient`, `ChampFKCategorieVie`, `ChampFKStatusPoliceName`, `ChampFKCIeName`, `ChampFKGenreName`, `ChampFKCodeSousCodeName`, `ChampChoixAgenceDirect`, `ChampFKLstCommissionPaye`, `ShowInRapportWindow`, `SpecialVisualize`, `ShowRowLine`, `TypeDeRapport`, `WhereFinDeMois`, `Comptabilite`, `ChartLstColName`, `ChartLstName`, `ChartDisplay`, `ChartLstNameEN`, `ChartDisplayEN`, `Actif`, `Updatedate`)" &
-                                     vbCrLf & "values('0','PommoCommPol','Commission promoteur par Police','Commission promoteur par Police','Commission promoteur par Police','Commission promoteur par Police',NULL,'FKFicheClient,PoliceNum,DescFR,DescEN,PrimeTotal,MontantFixe,PrimePourcent,PrimePourcent,Total','P.`FKFicheClient`,\" &
+                                     vbCrLf & "values('0','PommoCommPol','Commission promoteur par Police','Commission promoteur par Police','Commission promoteur par Police','Commission promoteur par Police',NULL,'FKFicheClient,PoliceNum,DescFR,DescEN,PrimeTotal,MontantFixe,PrimePourcent,CommPourcent,Total','P.`FKFicheClient`,\" &
                                      "r\" &
                                      "nP.`PoliceNum`,\" &
                                      "r\" &
@@ -98,7 +98,7 @@ Partial Public Module Changement_1_15
 
         ' Each UpdateTable call rewrites one column of the PromoComm report row.
         UpdateRapportTable.UpdateTable("PromoComm",
-                                       "FKClient,FkPolice,DescFR,DescEN,MontantBrut,MontantComiComp,MontantFixe,PrimePourcent,PrimePourcent,Total",
+                                       "FKClient,FkPolice,DescFR,DescEN,MontantBrut,MontantComiComp,MontantFixe,PrimePourcent,ComPourcent,Total",
                                UpdateRapportCol.ChampsTotalDispo)
 
         ' Same rounding as PommoCommPol, but it works from operation amounts (MontantBrut,
