@@ -128,7 +128,7 @@ Partial Public Module Changement_1_15
                                  vbNewLine & "						IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire) AS `Honoraire`, " & _
                                  vbNewLine & "						`O`.`FDMontant` AS `FDMontant`, " & _
                                  vbNewLine & "						IF(((((((IF((`O`.`TypePol` = 'D' AND LCS.Code IN ('N', 'P', 'Q', 'R', 'X', 'A')),0,(`O`.`MontantBrut` + `O`.`MontantTaxe`)) + IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire))))) + `O`.`FDMontant`) < 0.00000001) OR `O`.`Code`='DUP' OR `O`.`Code`='D',NULL,CAST((((((IF((`O`.`TypePol` = 'D' AND LCS.Code IN ('N', 'P', 'Q', 'R', 'X', 'A')),0,(`O`.`MontantBrut` + `O`.`MontantTaxe`)) + IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire))))) + `O`.`FDMontant`) AS DECIMAL(12,2))) AS `Debit`, " & _
-                                 vbNewLine & "						IF(((((((IF((`O`.`TypePol` = 'D' AND LCS.Code IN ('N', 'P', 'Q', 'R', 'X', 'A')),0,(`O`.`MontantBrut` + `O`.`MontantTaxe`)) + IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire))))) + `O`.`FDMontant`) > -(0.00000001)) OR `O`.`Code`='DUP' OR (`O`.`Code`='D' AND LCS.Code IN ('N', 'P', 'Q', 'R', 'X', 'A')),NULL,CAST(((((((IF((`O`.`TypePol` = 'D' AND LCS.DebitCredit <> 1),0,(`O`.`MontantBrut` + `O`.`MontantTaxe`)) + IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire))))) + `O`.`FDMontant`) * -(1)) AS DECIMAL(12,2))) AS `Credit`, " & _
+                                 vbNewLine & "						IF(((((((IF((`O`.`TypePol` = 'D' AND LCS.Code IN ('N', 'P', 'Q', 'R', 'X', 'A')),0,(`O`.`MontantBrut` + `O`.`MontantTaxe`)) + IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire))))) + `O`.`FDMontant`) > -(0.00000001)) OR `O`.`Code`='DUP' OR (`O`.`Code`='D' AND LCS.Code IN ('N', 'P', 'Q', 'R', 'X', 'A')),NULL,CAST(((((((IF((`O`.`TypePol` = 'D' AND LCS.Code IN ('N', 'P', 'Q', 'R', 'X', 'A')),0,(`O`.`MontantBrut` + `O`.`MontantTaxe`)) + IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire))))) + `O`.`FDMontant`) * -(1)) AS DECIMAL(12,2))) AS `Credit`, " & _
                                  vbNewLine & "						`O`.`TypePol` AS `TypePol`, " & _
                                  vbNewLine & "						IF(ISNULL(`O`.`FkDownload`),'','#') AS `#` ""; " & _
                                  vbNewLine & "						SET pRequete = ""FROM `Operation` `O` " & _
@@ -262,7 +262,7 @@ Partial Public Module Changement_1_15
                                    "'' AS TauxComiComp," & vbNewLine &
                                    "SUM(`MontantComiComp`) AS MontantComiComp," & vbNewLine &
                                    "SUM(IF(Ci.FKMode = 1, IFNULL(VMTF.MtFDCie,0) + IF(Ci.`Tax` = 'Assureur',`MontantTaxe`,0) + `MontantBrut` - `MontantComiComp`,0)) AS Payable," & vbNewLine &
-                                   "SUM(IF(Ci.FKMode = 2, IFNULL(VMTF.MtFDCie,0) + IF(Ci.`Tax` = 'Cabinet',`MontantTaxe`,0) + `MontantComiComp` + O.Honoraire,0)) AS Recevable," & vbNewLine &
+                                   "SUM(IF(Ci.FKMode = 2, IFNULL(VMTF.MtFDCabinet + VMTF.MtFDProd,0) + IF(Ci.`Tax` = 'Cabinet',`MontantTaxe`,0) + `MontantComiComp` + O.Honoraire,0)) AS Recevable," & vbNewLine &
                                    "SUM(O.Honoraire) AS Honoraire," & vbNewLine &
                                    "SUM(IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire)) AS HonoraireCie," & vbNewLine &
                                    "'' AS NomCourtFR," & vbNewLine &
