@@ -98,7 +98,7 @@ SET pChampsDefault =""  `P`.`PKPolice`           AS `P_PKPolice`,
   `DateSelberix`( 
 `P`.`DateEcheance`,0)  AS `P_DateEcheanceFR`, 
   `DateSelberix`( 
-`P`.`DateEcheance`,0)  AS `P_DateEcheanceEN`, 
+`P`.`DateEcheance`,1)  AS `P_DateEcheanceEN`, 
   `P`.`DateCreation`       AS `P_DateCreation`, 
   `P`.`FKMode`             AS `P_FKMode`, 
   `P`.`Montant`            AS `P_Montant`, 
