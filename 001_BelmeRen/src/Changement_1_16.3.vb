@@ -205,8 +205,8 @@ Partial Public Module Changement_1_16
 				AND `P`.`PoliceNum` = `NS`.`NoPolice`
 		  LEFT JOIN `Clients` `C`
 				ON `P`.`FKAssure` = `C`.`PKClient`"");
-	IF TRIM(pChamps) = """" THEN SET @pRequete = CONCAT(""Select "",pChampsDefault,"" "",pRequete,"" "",pWhere, ""  "",pGroup);
-	ELSE SET @pRequete = CONCAT(""Select "",pChamps,"" "",pRequete,"" "",pWhere, ""  "",pGroup);
+	IF TRIM(pChamps) = """" THEN SET @pRequete = CONCAT(""Select "",pChampsDefault,"" "",pRequete,"" "",pWhere, ""  "",pGroup, "" "", IFNULL(pOrder,''));
+	ELSE SET @pRequete = CONCAT(""Select "",pChamps,"" "",pRequete,"" "",pWhere, ""  "",pGroup, "" "", IFNULL(pOrder,''));
 	END IF;
 	PREPARE stmt FROM @pRequete;
 	EXECUTE stmt; 
