@@ -136,7 +136,7 @@ insert into `AssoCodeSousCodeCommercial` (`CodeName`, `DescFR`, `DescEN`) values
         mEvroren.G_DBConnection.AddIndexToTable("AskedRapportLog", "DateAsked", "DateAsked")
 
         ' The parameter names do not match their use. pOrder is compared with FKGLGestion. Result
-        ' accounts (Code > 4000 or HisDividende) dated before pWhere go into one retained-earnings
+        ' accounts (Code >= 4000 or HisDividende) dated before pWhere go into one retained-earnings
         ' amount. pGroup is the exclusive upper bound on DatePeriode. Source rows add and
         ' destination rows subtract. A NULL DatePeriode counts as 1900-01-01, so it falls before
         ' any bound. Both temporary tables are truncated after creation because IF NOT EXISTS
@@ -176,7 +176,7 @@ insert into `AssoCodeSousCodeCommercial` (`CodeName`, `DescFR`, `DescEN`) values
 				  ON GO.`FKCodeSource` = GC.`PKGLCode` OR GO.`FKCodeDestination` = GC.`PKGLCode`
 				WHERE GC.`Active` AND GC.`FKTypeCode` = 2
 				AND GC.`FKGLGestion` = pOrder
-				AND (GC.`Code` > 4000 OR GC.HisDividende));
+				AND (GC.`Code` >= 4000 OR GC.HisDividende));
 				
 	UPDATE BenificeNonRep AS BNR
 	JOIN (SELECT SUM(IFNULL(GO.Amount,0) * IF(GO.FKCodeSource = 0, -1, 1)) AS Amount
