@@ -108,13 +108,13 @@ vbTab & vbTab & vbTab & "    IF(CELBil.`ValeurFR` IS NULL,'',IF(CELBil.PKChiffre
 vbTab & vbTab & vbTab & "    IF(CELMil.`ValeurFR` IS NULL,'',IF(CELMil.PKChiffreEnLettre = 1,CONCAT(CELMil.`ValeurFR`,' million'),CONCAT(CELMil.`ValeurFR`,' millions'))),' ',   " & vbCrLf &
 vbTab & vbTab & vbTab & "    IF(CELTho.`ValeurFR` IS NULL,'',IF(CELTho.`PKChiffreEnLettre` = 1,'mille',CONCAT(CELTho.`ValeurFR`,' mille'))),' ',   " & vbCrLf &
 vbTab & vbTab & vbTab & "    IF(CELCent.`ValeurFR` IS NULL,'',IF((CELCent.`ValeurFR` LIKE '%cent' AND CELCent.PKChiffreEnLettre > 199) OR CELCent.`ValeurFR` LIKE '%quatre-vingt',CONCAT(CELCent.`ValeurFR`,'s'),CELCent.`ValeurFR`)))  " & vbCrLf &
-vbTab & vbTab & vbTab & "    ),GREATEST(55,IFNULL(LENGTH(CELBil.`ValeurFR`),-11)+11+IFNULL(LENGTH(CELMil.`ValeurFR`),-10)+10+IFNULL(LENGTH(CELTho.`ValeurFR`),-7)+7+IFNULL(LENGTH(CELCent.`ValeurFR`),0)+1),'-'),IFNULL(CELSous.`PKChiffreEnLettre`,'00'))AS ValeurCentFR , " & vbCrLf &
+vbTab & vbTab & vbTab & "    ),GREATEST(55,IFNULL(LENGTH(CELBil.`ValeurFR`),-11)+11+IFNULL(LENGTH(CELMil.`ValeurFR`),-10)+10+IFNULL(LENGTH(CELTho.`ValeurFR`),-7)+7+IFNULL(LENGTH(CELCent.`ValeurFR`),0)+1),'-'),IFNULL(LPAD(CELSous.`PKChiffreEnLettre`,2,'0'),'00'))AS ValeurCentFR , " & vbCrLf &
 vbTab & vbTab & vbTab & "  CONCAT(RPAD(TRIM(CONCAT( " & vbCrLf &
 " " & vbTab & vbTab & vbTab & "    IF(CELBil.`ValeurEN` IS NULL,'',CONCAT(CELBil.`ValeurEN`,' billion')),' ',   " & vbCrLf &
 vbTab & vbTab & vbTab & "    IF(CELMil.`ValeurEN` IS NULL,'',CONCAT(CELMil.`ValeurEN`,' million')),' ',   " & vbCrLf &
 vbTab & vbTab & vbTab & "    IF(CELTho.`ValeurEN` IS NULL,'',CONCAT(CELTho.`ValeurEN`,' thousand')),' ',   " & vbCrLf &
 vbTab & vbTab & vbTab & "    IF(CELCent.`ValeurEN` IS NULL,'',CELCent.`ValeurEN`))  " & vbCrLf &
-" " & vbTab & vbTab & vbTab & "    ),GREATEST(55,IFNULL(LENGTH(CELBil.`ValeurEN`),-9)+9+IFNULL(LENGTH(CELMil.`ValeurEN`),-9)+9+IFNULL(LENGTH(CELTho.`ValeurEN`),-10)+10+IFNULL(LENGTH(CELCent.`ValeurEN`),0)+1),'-'),IFNULL(CELSous.`PKChiffreEnLettre`,'00')) AS ValeurCentEN, " & vbCrLf &
+" " & vbTab & vbTab & vbTab & "    ),GREATEST(55,IFNULL(LENGTH(CELBil.`ValeurEN`),-9)+9+IFNULL(LENGTH(CELMil.`ValeurEN`),-9)+9+IFNULL(LENGTH(CELTho.`ValeurEN`),-10)+10+IFNULL(LENGTH(CELCent.`ValeurEN`),0)+1),'-'),IFNULL(LPAD(CELSous.`PKChiffreEnLettre`,2,'0'),'00')) AS ValeurCentEN, " & vbCrLf &
 vbTab & vbTab & vbTab & "  DATE_FORMAT(GH.`Date`,'%y-%m-%d') AS DateAMJ,  " & vbCrLf &
 vbTab & vbTab & vbTab & "  DATE_FORMAT(GH.`Date`,'%d-%m-%y') AS DateJMA,  " & vbCrLf &
 vbTab & vbTab & vbTab & "  DATE_FORMAT(GT.`DatePeriodePaye`,'%d-%m-%Y') AS DateFinPerJMA,  " & vbCrLf &
