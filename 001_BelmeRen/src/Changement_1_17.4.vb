@@ -89,10 +89,10 @@ SUM(-1 * (O.MontantBrut * PP.PartPaye / 100.0)) AS MontantBrut,
 '' AS PartPaye, 
 SUM(ROUND((IFNULL(O.NewTauxComiComp,O.`TauxComiComp`) * (O.TauxComiProd / 100.0)) * (PP.PartPaye / 100.0),3)) AS TauxResultant, 
 -1 * SUM(ROUND(O.MontantBrut * IFNULL(O.NewTauxComiComp,O.`TauxComiComp`) * (O.TauxComiProd / 100.0) * (PP.PartPaye / 100.0)/ 100.0,2)) AS Commission, 
--- -1 * SUM(ROUND(O.Hon2Montant * PP.PartPaye / 100.0,2)) AS HonSplit, 
+-1 * SUM(ROUND(O.Hon2Montant * PP.PartPaye / 100.0,2)) AS HonSplit, 
 -1 * SUM(IFNULL(F.Montant, 0) * PP.PartPaye / 100.0) AS FD, 
 -1 * SUM(IFNULL(O.Hon2Montant, 0) * PP.PartPaye / 100.0) AS Hon, 
--1 * (SUM(ROUND(O.MontantBrut * IFNULL(O.NewTauxComiComp,O.`TauxComiComp`) * (O.TauxComiProd / 100) * (PP.PartPaye / 100) / 100,2) + O.Hon2Montant * PP.PartPaye / 100.0)) AS Payable, 
+-1 * (SUM(ROUND(O.MontantBrut * IFNULL(O.NewTauxComiComp,O.`TauxComiComp`) * (O.TauxComiProd / 100) * (PP.PartPaye / 100) / 100,2) + IFNULL(O.Hon2Montant, 0) * PP.PartPaye / 100.0)) AS Payable, 
 -1 * SUM(ROUND(O.MontantBrut * 0.05 * PP.PartPaye / 100.0,2)) AS Commission5Pourcent 
 /* 
 '' AS FKFicheClient, 
