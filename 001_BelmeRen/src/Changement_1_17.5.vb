@@ -24,8 +24,8 @@ SET @vCode = (SELECT `CodeUtil` FROM Employers WHERE PKEmployer = vFKEmployer);
 INSERT INTO `DroitProducteurs` (`FKCabinet`,`FKSuccursale`,`FKModule`,`FKEmployer`,`FKTypeProduction`,`Nom`,`Code`)(SELECT vFKCabinet,VLCSM.Succ,VLCSM.Mod,vFKEmployer,1,vNom,@vCode  FROM `V_P_ListcabinetSuccModule` VLCSM WHERE VLCSM.Cab = vFKCabinet);
 INSERT INTO `DroitUserRapport` (`FKSuccursale`,`FKModule`,`FKEmployer`)(SELECT VLCSM.Succ,VLCSM.Mod,vFKEmployer FROM `V_P_ListcabinetSuccModule` VLCSM WHERE VLCSM.Cab = vFKCabinet);
 INSERT INTO `DroitUtilisateurs` (`FKCabinet`,`FKSuccursale`,`FKModule`,`FKEmployer`)(SELECT vFKCabinet,VLCSM.Succ,VLCSM.Mod,vFKEmployer FROM `V_P_ListcabinetSuccModule` VLCSM WHERE VLCSM.Cab = vFKCabinet);
-INSERT INTO `DroitProducteursRegroupement` (`FKCabinet`,`FKSuccursale`,`FKModule`,`FKParent`,`FkEnfant`,`Actif`) (SELECT vFKCabinet,0,0,FKemployer,@vFKEmployer,0  FROM (SELECT DISTINCT(`FKEmployer`) FROM `DroitProducteurs` DP WHERE DP.FKEmployer < 0 AND DP.FKCabinet = vFKCabinet ) AS FKemployer);
-INSERT INTO `DroitProducteursRegroupementHistory` (`FKCabinet`,`FKSuccursale`,`FKModule`,`FKParent`,`FkEnfant`,`Actif`) (SELECT vFKCabinet,0,0,FKemployer,@vFKEmployer,0  FROM (SELECT DISTINCT(`FKEmployer`) FROM `DroitProducteurs` DP WHERE DP.FKEmployer < 0 AND DP.FKCabinet = vFKCabinet ) AS FKemployer);
+INSERT INTO `DroitProducteursRegroupement` (`FKCabinet`,`FKSuccursale`,`FKModule`,`FKParent`,`FkEnfant`,`Actif`) (SELECT vFKCabinet,0,0,FKemployer,vFKEmployer,0  FROM (SELECT DISTINCT(`FKEmployer`) FROM `DroitProducteurs` DP WHERE DP.FKEmployer < 0 AND DP.FKCabinet = vFKCabinet ) AS FKemployer);
+INSERT INTO `DroitProducteursRegroupementHistory` (`FKCabinet`,`FKSuccursale`,`FKModule`,`FKParent`,`FkEnfant`,`Actif`) (SELECT vFKCabinet,0,0,FKemployer,vFKEmployer,0  FROM (SELECT DISTINCT(`FKEmployer`) FROM `DroitProducteurs` DP WHERE DP.FKEmployer < 0 AND DP.FKCabinet = vFKCabinet ) AS FKemployer);
 INSERT INTO `DroitRapportModule` (`FKRapport`,`FKEmployer`) (SELECT `PKRapport`, vFKEmployer FROM Rapports);
 END"
     AddToDictio("SP_NewUserInserted", vRoutine)
