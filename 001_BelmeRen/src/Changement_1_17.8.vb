@@ -174,6 +174,7 @@ values('0','FactureImpression','Liste de demande d\'impression de facture','List
         ' are found, so whatever remains after the loop is a wanted index the table lacks.
         lstKeyName = lstIndex
         For Each row As DataRow In dt.Rows
+            If CInt(row.Item("Seq_in_index")) <> 1 Then Continue For
             strKeyName = row.Item("Key_name")
             If lstKeyName.Contains(strKeyName) Then
                 lstKeyName.Remove(strKeyName)
