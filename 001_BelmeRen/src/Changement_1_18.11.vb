@@ -105,6 +105,7 @@ WHERE FSP.FKVie = 1 AND FSP.FKPolice <> 0;"
 			         ON C.PKB2B2C > B.PKB2B2C
 			         AND B.UniqueID = C.UniqueID
 			       WHERE IFNULL(CalledExtension,0) = "", vPoste,""
+			       GROUP BY B.PKB2B2C, B.UniqueID, B.CalledExtension
 			       HAVING UpdateDate > '"", vDate,""'"");
 	SET @pRequete = pRequete;
 	PREPARE stmt FROM @pRequete;
@@ -545,7 +546,7 @@ DECLARE pWhere TEXT;
 	CONCAT(LPAD(CAST(`O`.`NumOperation` AS CHAR CHARSET utf8),4,'0'),' ',`LCS`.`DescEN`) AS `TransactionEN`,  
 	SUM(`O`.`NonTaxable`)   AS `NonTaxable`,  
 	SUM(IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire)) AS `Honoraire`,  
-	SUM(IF(IFNULL(O.HonPayedByCie,TRUE),O.Honoraire,0)) AS HonoraireCie,  
+	SUM(IF(IFNULL(O.HonPayedByCie,FALSE),O.Honoraire,0)) AS HonoraireCie,  
 	SUM(`O`.`FDMontant`)    AS `FDMontant`,  
 	IF(((((((IF((`O`.`TypePol` = 'D' AND O.Code IN ('N', 'P', 'Q', 'R', 'X', 'A','DEP')) OR O.Code IN ('ACP','PRE'),0,(SUM(`O`.`MontantBrut`) + SUM(`O`.`MontantTaxe`))) + SUM(IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire)))))) + SUM(`O`.`FDMontant`)) < 0.00000001) OR `O`.`Code`='DUP' OR (`O`.`Code`='D' AND O.Code IN ('N', 'P', 'Q', 'R', 'X', 'A','DEP')) OR O.Code IN ('ACP','PRE'),NULL,CAST((((((IF((`O`.`TypePol` = 'D' AND O.Code IN ('N', 'P', 'Q', 'R', 'X', 'A','DEP')) OR O.Code IN ('ACP','PRE'),0,(SUM(`O`.`MontantBrut`) + SUM(`O`.`MontantTaxe`))) + SUM(IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire)))))) + SUM(`O`.`FDMontant`)) AS DECIMAL(12,2))) AS `Debit`,  
 	IF(((((((IF((`O`.`TypePol` = 'D' AND O.Code IN ('N', 'P', 'Q', 'R', 'X', 'A','DEP')) OR O.Code IN ('ACP','PRE'),0,(SUM(`O`.`MontantBrut`) + SUM(`O`.`MontantTaxe`))) + SUM(IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire)))))) + SUM(`O`.`FDMontant`)) > -(0.00000001)) OR `O`.`Code`='DUP' OR (`O`.`Code`='D' AND O.Code IN ('N', 'P', 'Q', 'R', 'X', 'A','DEP')) OR O.Code IN ('ACP','PRE'),NULL,CAST(((((((IF((`O`.`TypePol` = 'D'  AND O.Code IN ('N', 'P', 'Q', 'R', 'X', 'A','DEP')) OR O.Code IN ('ACP','PRE'),0,(SUM(`O`.`MontantBrut`) + SUM(`O`.`MontantTaxe`))) + SUM(IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire)))))) + SUM(`O`.`FDMontant`)) * -(1)) AS DECIMAL(12,2))) AS `Credit`,  
@@ -606,7 +607,7 @@ END"
 
 
         If G_DBConnection.GetDataScalar("SELECT COUNT(*) FROM LstCodeSousCodes WHERE PKCodeSousCode = 223", 1) = 0 Then
-            G_DBConnection.ExecuteNonQueryDistant("INSERT INTO LstCodeSousCodes(`PKCodeSousCode`,`Code`,`SousCode`,`DescFR`,`DescEN`,`NotesEN`,`NotesFR`,`DescCourteFR`,`DescCourteEN`,`DescMoyenFR`,`DescMoyenEN`,`GroupeDescFR`,`GroupeDescEN`)
+            G_DBConnection.ExecuteNonQueryDistant("INSERT INTO LstCodeSousCodes(`PKCodeSousCode`,`Code`,`SousCode`,`DescFR`,`DescEN`,`NotesFR`,`NotesEN`,`DescCourteFR`,`DescCourteEN`,`DescMoyenFR`,`DescMoyenEN`,`GroupeDescFR`,`GroupeDescEN`)
 VALUES (223, 'J', 'AS', 'Ajust-Assu', 'Ins-Chg', 'Changement d\'assureur', 'Insurer change', 'AjAss', 'AdIns', 'Ajt Assu', 'Adj Insur', 'Ajust-Ass', 'Adjust-Ins');")
         End If
 
@@ -884,7 +885,7 @@ SUM(IF(IFNULL(O.Tax, `Ci`.`Tax`) = 'Assureur', `MontantTaxe`, 0 )) + SUM(`Montan
 '' AS TauxComiComp, 
 SUM(`MontantComiComp`) AS MontantComiComp, 
 SUM(IF(Ci.FKMode = 1, IFNULL(VMTF.MtFDCie,0) + IF(IFNULL(O.Tax, `Ci`.`Tax`) = 'Assureur',`MontantTaxe`,0) + `MontantBrut` - `MontantComiComp`,0)) AS Payable, 
-SUM(IF(Ci.FKMode = 2, IFNULL(VMTF.MtFDCie,0) + IF(IFNULL(O.Tax, `Ci`.`Tax`) = 'Cabinet',`MontantTaxe`,0) + `MontantComiComp` + O.Honoraire,0)) AS Recevable, 
+SUM(IF(Ci.FKMode = 2, IFNULL(VMTF.MtFDCabinet + VMTF.MtFDProd,0) + IF(IFNULL(O.Tax, `Ci`.`Tax`) = 'Cabinet',`MontantTaxe`,0) + `MontantComiComp` + O.Honoraire,0)) AS Recevable, 
 SUM(O.Honoraire) AS Honoraire, 
 SUM(IF(IFNULL(O.HonPayedByCie,FALSE),O.Honoraire,0)) AS HonoraireCie, 
 '' AS NomCourtFR, 
