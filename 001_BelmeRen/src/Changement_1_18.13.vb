@@ -442,7 +442,7 @@ vbTab & "LCSC.GroupeDescEN AS LCSC_GroupeDescEN,     " & vbCrLf &
 vbTab & "O.DateOp,     " & vbCrLf &
 vbTab & "O.DateEff,     " & vbCrLf &
 vbTab & "O.MontantBrut,     " & vbCrLf &
-vbTab & "SUM(O.MontantTaxe) AS MontantTaxe,     " & vbCrLf &
+vbTab & "O.MontantTaxe AS MontantTaxe,     " & vbCrLf &
 vbTab & "IFNULL(O.NewTauxComiComp,O.`TauxComiComp`) AS TauxComiComp,     " & vbCrLf &
 vbTab & "O.TauxComiProd,     " & vbCrLf &
 vbTab & "PP.PartPaye,     " & vbCrLf &
@@ -1046,7 +1046,7 @@ vbTab & "CONCAT(LPAD(CAST(`O`.`NumOperation` AS CHAR CHARSET utf8),4,'0'),' ',`L
 vbTab & "CONCAT(LPAD(CAST(`O`.`NumOperation` AS CHAR CHARSET utf8),4,'0'),' ',`LCS`.`DescEN`) AS `TransactionEN`,   " & vbCrLf &
 vbTab & "SUM(`O`.`NonTaxable`)   AS `NonTaxable`,   " & vbCrLf &
 vbTab & "SUM(IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire)) AS `Honoraire`,   " & vbCrLf &
-vbTab & "SUM(IF(IFNULL(O.HonPayedByCie,TRUE),O.Honoraire,0)) AS HonoraireCie,   " & vbCrLf &
+vbTab & "SUM(IF(IFNULL(O.HonPayedByCie,FALSE),O.Honoraire,0)) AS HonoraireCie,   " & vbCrLf &
 vbTab & "SUM(`O`.`FDMontant`)    AS `FDMontant`,   " & vbCrLf &
 vbTab & "IF(((((((IF((`O`.`TypePol` = 'D' AND O.Code IN ('N', 'P', 'Q', 'R', 'X', 'A','DEP')) OR O.Code IN ('ACP','PRE'),0,(SUM(`O`.`MontantBrut`) + SUM(`O`.`MontantTaxe`))) + SUM(IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire)))))) + SUM(`O`.`FDMontant`)) < 0.00000001) OR `O`.`Code`='DUP' OR (`O`.`Code`='D' AND O.Code IN ('N', 'P', 'Q', 'R', 'X', 'A','DEP')) OR O.Code IN ('ACP','PRE'),NULL,CAST((((((IF((`O`.`TypePol` = 'D' AND O.Code IN ('N', 'P', 'Q', 'R', 'X', 'A','DEP')) OR O.Code IN ('ACP','PRE'),0,(SUM(`O`.`MontantBrut`) + SUM(`O`.`MontantTaxe`))) + SUM(IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire)))))) + SUM(`O`.`FDMontant`)) AS DECIMAL(12,2))) AS `Debit`,   " & vbCrLf &
 vbTab & "IF(((((((IF((`O`.`TypePol` = 'D' AND O.Code IN ('N', 'P', 'Q', 'R', 'X', 'A','DEP')) OR O.Code IN ('ACP','PRE'),0,(SUM(`O`.`MontantBrut`) + SUM(`O`.`MontantTaxe`))) + SUM(IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire)))))) + SUM(`O`.`FDMontant`)) > -(0.00000001)) OR `O`.`Code`='DUP' OR (`O`.`Code`='D' AND O.Code IN ('N', 'P', 'Q', 'R', 'X', 'A','DEP')) OR O.Code IN ('ACP','PRE'),NULL,CAST(((((((IF((`O`.`TypePol` = 'D'  AND O.Code IN ('N', 'P', 'Q', 'R', 'X', 'A','DEP')) OR O.Code IN ('ACP','PRE'),0,(SUM(`O`.`MontantBrut`) + SUM(`O`.`MontantTaxe`))) + SUM(IF(IFNULL(O.HonPayedByCie,FALSE),0,O.Honoraire)))))) + SUM(`O`.`FDMontant`)) * -(1)) AS DECIMAL(12,2))) AS `Credit`,   " & vbCrLf &
