@@ -68,9 +68,11 @@ SELECT * FROM
 SELECT   
 	A.FKFicheClient,   
 	A.`NoPolice`,  
-	A.`DlDate`,  
-	A.`TotPrm`  
+	MIN(A.`DlDate`) AS `DlDate`,  
+	MIN(A.`TotPrm`) AS `TotPrm`  
 FROM AutoProp AS A   
+	JOIN (SELECT FKFicheClient, NoPolice, MIN(DLSequence) AS MinSequence FROM AutoProp WHERE NOT ISNULL(`FkDownload`) GROUP BY FKFicheClient, NoPolice) AS AM  
+	  ON AM.FKFicheClient = A.`FKFicheClient` AND AM.NoPolice = A.`NoPolice` AND AM.MinSequence = A.DLSequence  
 WHERE NOT ISNULL(A.`FkDownload`) -- AND A.`DlDate`>'2014-01-01'   
 GROUP BY A.`FKFicheClient`,A.`NoPolice`  
 ) AS dta  
@@ -91,6 +93,8 @@ SELECT
 	P.`DlDate`,  
 	SUM(HE.Prime) AS TotPrm  
 FROM HabiProp AS P   
+	JOIN (SELECT FKFicheClient, NoPolice, MIN(DLSequence) AS MinSequence FROM HabiProp WHERE NOT ISNULL(`FkDownload`) GROUP BY FKFicheClient, NoPolice) AS PM  
+	  ON PM.FKFicheClient = P.`FKFicheClient` AND PM.NoPolice = P.`NoPolice` AND PM.MinSequence = P.DLSequence  
 	LEFT JOIN HabiEmplacements AS HE ON P.`FKFicheClient`=HE.FKFicheClient AND P.`NoPolice` = HE.NoPolice AND P.DLSequence=HE.DLSequence  
 WHERE NOT ISNULL(P.`FkDownload`) -- AND P.`DlDate`>'2014-01-01'   
 GROUP BY P.`FKFicheClient`,P.`NoPolice`  
@@ -208,9 +212,9 @@ DROP TEMPORARY TABLE IF EXISTS tmpClosing ;
 	'' as `DateCot`, 
 	'' as `DateSoum`, 
 	SUM(TC.`MntSoum`) AS `MntSoum`, 
-	SUM(TC.`MntSoumCom`) AS `MntSoumCom`, 
 	'' as `DateNouv`, 
 	SUM(TC.`MntNouv`) AS MntNouv, 
+	SUM(TC.`MntNouvCom`) AS `MntNouvCom`, 
 	sum(PeriodCot) as PeriodCot, 
 	sum(PeriodSoum) as PeriodSoum, 
 	sum(PeriodNouv) as PeriodNouv, 
@@ -469,7 +473,7 @@ SET pChampsDefault =""  `P`.`PKPolice`           AS `P_PKPolice`,
   `DateDlk`(  
 `P`.`DateEcheance`,0)  AS `P_DateEcheanceFR`,  
   `DateDlk`(  
-`P`.`DateEcheance`,0)  AS `P_DateEcheanceEN`,  
+`P`.`DateEcheance`,1)  AS `P_DateEcheanceEN`,  
   `P`.`DateCreation`       AS `P_DateCreation`,  
   `P`.`FKMode`             AS `P_FKMode`,  
   `P`.`Montant`            AS `P_Montant`,  
