@@ -266,13 +266,13 @@ DECLARE pRequete TEXT;
 			    IF(CELMil.`ValeurFR` IS NULL,'',IF(CELMil.PKChiffreEnLettre = 1,CONCAT(CELMil.`ValeurFR`,' million'),CONCAT(CELMil.`ValeurFR`,' millions'))),' ',    
 			    IF(CELTho.`ValeurFR` IS NULL,'',IF(CELTho.`PKChiffreEnLettre` = 1,'mille',CONCAT(CELTho.`ValeurFR`,' mille'))),' ',    
 			    IF(CELCent.`ValeurFR` IS NULL,'',IF((CELCent.`ValeurFR` LIKE '%cent' AND CELCent.PKChiffreEnLettre > 199) OR CELCent.`ValeurFR` LIKE '%quatre-vingt',CONCAT(CELCent.`ValeurFR`,'s'),CELCent.`ValeurFR`)))   
-			    ),GREATEST(55,IFNULL(LENGTH(CELBil.`ValeurFR`),-11)+11+IFNULL(LENGTH(CELMil.`ValeurFR`),-10)+10+IFNULL(LENGTH(CELTho.`ValeurFR`),-7)+7+IFNULL(LENGTH(CELCent.`ValeurFR`),0)+1),'-'),IFNULL(CELSous.`PKChiffreEnLettre`,'00'))AS ValeurCentFR ,  
+			    ),GREATEST(55,IFNULL(LENGTH(CELBil.`ValeurFR`),-11)+11+IFNULL(LENGTH(CELMil.`ValeurFR`),-10)+10+IFNULL(LENGTH(CELTho.`ValeurFR`),-7)+7+IFNULL(LENGTH(CELCent.`ValeurFR`),0)+1),'-'),IFNULL(LPAD(CELSous.`PKChiffreEnLettre`,2,'0'),'00'))AS ValeurCentFR ,  
 			  CONCAT(RPAD(TRIM(CONCAT(  
  			    IF(CELBil.`ValeurEN` IS NULL,'',CONCAT(CELBil.`ValeurEN`,' billion')),' ',    
 			    IF(CELMil.`ValeurEN` IS NULL,'',CONCAT(CELMil.`ValeurEN`,' million')),' ',    
 			    IF(CELTho.`ValeurEN` IS NULL,'',CONCAT(CELTho.`ValeurEN`,' thousand')),' ',    
 			    IF(CELCent.`ValeurEN` IS NULL,'',CELCent.`ValeurEN`))   
- 			    ),GREATEST(55,IFNULL(LENGTH(CELBil.`ValeurEN`),-9)+9+IFNULL(LENGTH(CELMil.`ValeurEN`),-9)+9+IFNULL(LENGTH(CELTho.`ValeurEN`),-10)+10+IFNULL(LENGTH(CELCent.`ValeurEN`),0)+1),'-'),IFNULL(CELSous.`PKChiffreEnLettre`,'00')) AS ValeurCentEN,  
+ 			    ),GREATEST(55,IFNULL(LENGTH(CELBil.`ValeurEN`),-9)+9+IFNULL(LENGTH(CELMil.`ValeurEN`),-9)+9+IFNULL(LENGTH(CELTho.`ValeurEN`),-10)+10+IFNULL(LENGTH(CELCent.`ValeurEN`),0)+1),'-'),IFNULL(LPAD(CELSous.`PKChiffreEnLettre`,2,'0'),'00')) AS ValeurCentEN,  
 			  DATE_FORMAT(GH.`Date`,'%y-%m-%d') AS DateAMJ,   
 			  DATE_FORMAT(GH.`Date`,'%d-%m-%y') AS DateJMA,   
 			  DATE_FORMAT(GT.`DatePeriodePaye`,'%d-%m-%Y') AS DateFinPerJMA,   
@@ -595,7 +595,7 @@ INSERT  INTO `CommCouvOrdre`(`PKCommCouvOrdre`,`Groupe`,`Codes`,`Categ`,`CodesXM
 (229,'Commercial Property & Liability','Restriction du montant de garantie - trois premiers mois','Autres','2265-LLR3'), 
 (230,'Commercial Property & Liability','Période d\'indemnisation maximale','Autres','2266-MIP'), 
 (231,'Commercial Property & Liability','Carte de crédit personnelle','Autres','2267-PCC'), 
-(232,'Commercial Property & Liability','Assurance des biens de toutes descriptions','Autres','2768-POED'), 
+(232,'Commercial Property & Liability','Assurance des biens de toutes descriptions','Autres','2268-POED'), 
 (233,'Commercial Property & Liability','Détaillants de produits pétroliers ','Autres','2269-PPR'), 
 (234,'Commercial Property & Liability','Ajustement annuel','Autres','2270-QQ'), 
 (235,'Commercial Property & Liability','Basé sur les rapports','Autres','2271-RB'), 
