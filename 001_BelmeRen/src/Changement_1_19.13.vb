@@ -23,6 +23,7 @@ CONCAT(REPLACE(FileName,CONCAT('.',REPLACE(FileType,'.','')),''),'.',REPLACE(Fil
 FSP.Assigned, FSP.Created, IFNULL(FSP.Desc,'') AS Description,
 TRIM(CONCAT(TRIM(IFNULL(E.Prenom,'')),' ',TRIM(IFNULL(E.Nom,'')))) AS NomEmployer,
 FileID,
+FileType,
 IF(FileType = 'B2B2C','Téléphone', FileType) AS FileTypeFR,
 IF(FileType = 'B2B2C','Phone', FileType) AS FileTypeEN,
 FilesDate", UpdateRapportCol.SelectColumns)
@@ -38,7 +39,7 @@ ADD COLUMN `UserCompleted` TINYINT (1) DEFAULT 0 NULL AFTER `Actif`;", True, "DA
         UpdateRapportTable.UpdateTable("HonParPol", "LIMIT 18446744073709551615", UpdateRapportCol.Order)
 
         ' IFNULL keeps a missing CodeAgent from turning the whole CONCAT label into NULL.
-        UpdateRapportTable.UpdateTable("AutoCreancier", "SELECT CAST(CONCAT('CD.PKCieDetail = ', CD.`PKCieDetail`) AS CHAR) AS `Where`, CAST(CONCAT(CD.NomLongFR, '-',LM.TextFR, '(', IFNULL(CD.CodeAgent,''), ')') AS CHAR) AS ParametreFR, CAST(CONCAT(CD.NomLongEN, '-',LM.TextEN, '(', IFNULL(CD.CodeAgent,''), ')') AS CHAR) AS ParametreEN FROM `CieDetails` AS CD LEFT JOIN `LstMode` AS LM ON LM.`PKMode` = CD.`FKMode`;", UpdateRapportCol.WhereFinDeMois)
+        UpdateRapportTable.UpdateTable("AutoCreancier", "SELECT CAST(CONCAT('CD.PKCieDetail = ', CD.`PKCieDetail`) AS CHAR) AS `Where`, CAST(CONCAT(CD.NomLongFR, '-',IFNULL(LM.TextFR,''), '(', IFNULL(CD.CodeAgent,''), ')') AS CHAR) AS ParametreFR, CAST(CONCAT(CD.NomLongEN, '-',IFNULL(LM.TextEN,''), '(', IFNULL(CD.CodeAgent,''), ')') AS CHAR) AS ParametreEN FROM `CieDetails` AS CD LEFT JOIN `LstMode` AS LM ON LM.`PKMode` = CD.`FKMode`;", UpdateRapportCol.WhereFinDeMois)
         UpdateRapportTable.UpdateTable("AppelIgnorer", "", UpdateRapportCol.DateDefault)
         UpdateRapportTable.UpdateTable("ClasseRisque", "", UpdateRapportCol.DateDefault)
         UpdateRapportTable.UpdateTable("MoisAnneeDeuxAns", "ChampDateEffName", UpdateRapportCol.DateDefault)
