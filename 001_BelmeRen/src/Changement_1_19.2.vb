@@ -322,8 +322,8 @@ SET InfoVehicule = CONCAT(""SELECT AV.NoPolice + AV.VehNo/1000 + F.DF AS Profond
 				W.FKFicheClient,  
 				W.FKPolice, 
 				'',  
-				concat('   <a href=\""showfile.php?fid=', FSP.FileID, '&file=''',FSP.FileName , '''&fdate=', FSP.FilesDate, '&ftype=', 'application/pdf', '\"">',FSP.FileName , '</a>') AS DescFR, 
-				concat('   <a href=\""showfile.php?fid=', FSP.FileID, '&file=''',FSP.FileName , '''&fdate=', FSP.FilesDate, '&ftype=', 'application/pdf', '\"">',FSP.FileName , '</a>') AS DescEN, 
+				concat('   <a href=\""showfile.php?fid=', FSP.FileID, '&file=''',REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(FSP.FileName,'%','%25'),'&','%26'),'#','%23'),'\""','%22'),'<','%3C'),'>','%3E') , '''&fdate=', FSP.FilesDate, '&ftype=', 'application/pdf', '\"">',REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(FSP.FileName,'&','&amp;'),'<','&lt;'),'>','&gt;'),'\""','&quot;'),'''','&#39;') , '</a>') AS DescFR, 
+				concat('   <a href=\""showfile.php?fid=', FSP.FileID, '&file=''',REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(FSP.FileName,'%','%25'),'&','%26'),'#','%23'),'\""','%22'),'<','%3C'),'>','%3E') , '''&fdate=', FSP.FilesDate, '&ftype=', 'application/pdf', '\"">',REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(FSP.FileName,'&','&amp;'),'<','&lt;'),'>','&gt;'),'\""','&quot;'),'''','&#39;') , '</a>') AS DescEN, 
 				'' AS ColColapse,  
 				'' AS TagInfo, 
 				'?' AS HTML 
@@ -378,7 +378,7 @@ END "})
 
         'Page de conficguration de la page Web Assurer
         If Not G_DBConnection.TableExist("WebConfig", "DATABASE()") Then
-            ' The table is created with no row. The portal procedure joins WebConfig with no
+            ' The table is created with one row of default settings. The portal procedure joins WebConfig with no
             ' condition, so until a row exists the procedure returns no policy lines. With several
             ' rows, each policy line repeats once for each distinct combination of settings.
             ' AfficherPrime and AfficherSolde default to 1, so the premium and balance are shown
@@ -391,6 +391,7 @@ END "})
   `UrlLogo` VARCHAR(500) DEFAULT '', 
   PRIMARY KEY (`PKWebConfig`) 
 ) ENGINE=INNODB CHARSET=utf8 COLLATE=utf8_unicode_ci;")
+            G_DBConnection.ExecuteNonQueryDistant("INSERT INTO `WebConfig` () VALUES ();")
         End If
 
         '============================================================================================
