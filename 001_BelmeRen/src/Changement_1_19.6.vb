@@ -503,8 +503,8 @@ INSERT INTO PhoneNumberType(DescFR, DescEN, Locked, IsMobile, Ordre)
 VALUES('Cellullaire','Mobile', 1, 1, 3);
 INSERT INTO PhoneNumberType(DescFR, DescEN, Locked, Ordre)
 VALUES('Pagette','Pager', 1, 5);
-INSERT INTO PhoneNumberType(DescFR, DescEN, IsFax, Locked, Ordre)
-VALUES('international','international', 1, 1, 6);")
+INSERT INTO PhoneNumberType(DescFR, DescEN, Locked, Ordre)
+VALUES('international','international', 1, 6);")
 
       ' The (FKClient, Actif) key serves lookups of one client's numbers, optionally limited to
       ' active ones. Number holds at most 10 digits from the migration, and ConvertValue keeps the
