@@ -78,7 +78,7 @@ SET pChampsDefault = ""
   cd.`SinEmail`,
   cd.`SinFax`,
   cd.`SinSansFraisTel`,
-  CONCAT(IFNULL(TRIM(cd.`SinTel`),''),IF(IFNULL(TRIM(cd.`SinSansFraisTel`),'')<>'',' (',''),IFNULL(TRIM(cd.`SinSansFraisTel`),''),IF(IFNULL(TRIM(cd.`SinSansFraisTel`),'')<>'',')',''),' ',IF(IFNULL(TRIM(s.`ContactAj`),'') <> '' AND IFNULL(TRIM(s.`Ajusteur`),'') <> '',CONCAT(TRIM(s.`ContactAj`), ' / ', TRIM(s.`Ajusteur`)), CONCAT(TRIM(s.`ContactAj`), TRIM(s.`Ajusteur`)))) AS SinTel,
+  CONCAT(IFNULL(TRIM(cd.`SinTel`),''),IF(IFNULL(TRIM(cd.`SinSansFraisTel`),'')<>'',' (',''),IFNULL(TRIM(cd.`SinSansFraisTel`),''),IF(IFNULL(TRIM(cd.`SinSansFraisTel`),'')<>'',')',''),' ',IF(IFNULL(TRIM(s.`ContactAj`),'') <> '' AND IFNULL(TRIM(s.`Ajusteur`),'') <> '',CONCAT(TRIM(s.`ContactAj`), ' / ', TRIM(s.`Ajusteur`)), CONCAT(IFNULL(TRIM(s.`ContactAj`),''), IFNULL(TRIM(s.`Ajusteur`),'')))) AS SinTel,
   cli.`Rue`,
   cli.`Ville`,
   cli.`CodePostal`,
