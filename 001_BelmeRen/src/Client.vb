@@ -9,6 +9,7 @@ Public Class Client
 
         If dtTmp.Rows.Count > 0 Then
             returnClient = New Client
+            returnClient.ID = clientID
             returnClient.Emails = ParseEmail(dtTmp.Rows(0).Item("Courriel").ToString(), Langue).ToList()
             Return returnClient
         End If
@@ -19,7 +20,7 @@ Public Class Client
     Public Shared Function ParseEmail(ByVal emails As String, ByRef langue As String) As IEnumerable(Of Email)
         Dim lstEmails As List(Of Email) = New List(Of Email)()
         If Not String.IsNullOrEmpty(emails.Trim()) Then
-            For Each EmailRow As DataRow In G_DBConnection.GetDataTable("SELECT E.eMail, ET.AcronymeFR, ET. AcronymeEN FROM eMail AS E LEFT JOIN eMailType AS ET ON ET.PKeMailType = E.FKeMailType WHERE PKeMail IN ('" & emails & "')", False).Rows
+            For Each EmailRow As DataRow In G_DBConnection.GetDataTable("SELECT E.eMail, ET.AcronymeFR, ET. AcronymeEN FROM eMail AS E LEFT JOIN eMailType AS ET ON ET.PKeMailType = E.FKeMailType WHERE FIND_IN_SET(PKeMail, '" & emails.MySQLEscape & "') > 0", False).Rows
                 lstEmails.Add(New Email() With {
                     .Type = EmailRow("Acronyme" + langue).ToString(),
                     .ak = EmailRow("eMail").ToString()
