@@ -340,6 +340,14 @@ Public Class DataGridViewComboProfCell
         
     End Sub
 
+    Public Overrides Sub DetachEditingControl()
+        If Not (Me.DataGridView Is Nothing) Then
+            Dim ComboPRFEditor As EvrorenComboboxProfession = TryCast(Me.DataGridView.EditingControl, EvrorenComboboxProfession)
+            If Not (ComboPRFEditor Is Nothing) Then RemoveHandler ComboPRFEditor.ProfessionAdded, AddressOf HaveToReload
+        End If
+        MyBase.DetachEditingControl()
+    End Sub
+
     ''' <summary>
     ''' Has no effect unless this cell's row is the one currently being edited.
     ''' </summary>
@@ -400,7 +408,7 @@ Friend Class ComboBoxProffEdit
 
     Property EditingControlFormattedValue() As Object Implements System.Windows.Forms.IDataGridViewEditingControl.EditingControlFormattedValue
         Get
-            Return Me.SelectedValue.ToString
+            Return Me.GetEditingControlFormattedValue(DataGridViewDataErrorContexts.Formatting)
         End Get
         Set(ByVal value As Object)
             ' Nothing, or any value whose selection throws, falls back to the first entry in the
@@ -464,6 +472,14 @@ Friend Class ComboBoxProffEdit
 
     Sub PrepareEditingControlForEdit(ByVal selectAll As Boolean) Implements System.Windows.Forms.IDataGridViewEditingControl.PrepareEditingControlForEdit
         ' No preparation needs to be done.
+    End Sub
+
+    Protected Overrides Sub OnSelectedIndexChanged(ByVal e As EventArgs)
+        MyBase.OnSelectedIndexChanged(e)
+        If Not (DataGridViewControl Is Nothing) Then
+            valueIsChanged = True
+            DataGridViewControl.NotifyCurrentCellDirty(True)
+        End If
     End Sub
 
     ''' <summary>
@@ -886,8 +902,8 @@ Public Class EvrorenDataGridViewNumbox
         End Get
 
         Set(value As Boolean)
-            If Not IsNothing(Me.DataGridView) AndAlso Not IsNothing(Me.DataGridView.EditingControl) Then
-                Dim test As NumboxControlEdit = CType(Me.DataGridView.EditingControl, NumboxControlEdit)
+            If Me.OwnsEditingNumbox(MyBase.RowIndex) Then
+                Dim test As NumboxControlEdit = Me.EditingNumbox
                 test.AllowNegative = value
             End If
             Me.m_AllowNegatif = value
