@@ -80,6 +80,7 @@ Public Class DataToExcell
                 If iTotalRows + iRow >= 70000 Then
                     truncated = True
                     workbook.Worksheets.Add(worksheet)
+                    iTotalRows = iTotalRows + iRow
                     Return True
                 End If
                 If iRow >= 35000 Then
@@ -246,6 +247,7 @@ Public Class DataToExcell
                 If iTotalRows + iRow >= 90000 Then
                     truncated = True
                     workbook.Worksheets.Add(worksheet)
+                    iTotalRows = iTotalRows + iRow
                     Return True
                 End If
                 ' Stores the full sheet, adds its rows to iTotalRows and starts a new sheet with a
