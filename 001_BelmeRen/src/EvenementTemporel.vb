@@ -39,7 +39,7 @@ Public Class EvenementTemporel
                                    userID,
                                    IIf(LogInformation.SuccursaleID IsNot Nothing, LogInformation.SuccursaleID.ToString, NullValue).ToString,
                                    IIf(LogInformation.ClientID IsNot Nothing, LogInformation.ClientID.ToString, NullValue).ToString,
-                                   String.Join(",", LogInformation.PoliceIDs),
+                                   If(LogInformation.PoliceIDs IsNot Nothing, String.Join(",", LogInformation.PoliceIDs), NullValue),
                                    IIf(LogInformation.FicheClientID IsNot Nothing, LogInformation.FicheClientID.ToString, NullValue).ToString,
                                    IIf(LogInformation.TacheID IsNot Nothing, LogInformation.TacheID.ToString, NullValue).ToString,
                                    IIf(LogInformation.ModuleID IsNot Nothing, LogInformation.ModuleID.ToString, NullValue).ToString,
@@ -95,9 +95,16 @@ Public Class EvenementTemporel
     Public Shared Sub FermerEvenement(ByRef connexion As cConnectDatabase, eventId As Long, parentEvent As String, userID As Integer,
                                                clienID As String, policeID As String,
                                                nomForm As String, dateFin As Date)
-        Dim data As New List(Of String)
+        Dim data As New Dictionary(Of String, Object)
+        data.Add("IDEventTempParent", GetDbFrendlyIfNull(parentEvent))
+        data.Add("IDPersonne", GetDbFrendlyIfNull(userID.ToString))
+        data.Add("IDClient", GetDbFrendlyIfNull(clienID))
+        data.Add("IDPolice", GetDbFrendlyIfNull(policeID))
+        data.Add("NomForm", GetDbFrendlyIfNull(nomForm))
+        data.Add("DateFin", dateFin.ToString("yyyy-MM-dd HH:mm:ss"))
+        data.Add("UpdateDate", DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"))
 
-        connexion.Update("EventTemporel", _updateCloseFields, data, "IDEventTemporel = " & eventId.ToString, False)
+        connexion.Update("EventTemporel", data, "IDEventTemporel = " & eventId.ToString, False)
     End Sub
 
 
