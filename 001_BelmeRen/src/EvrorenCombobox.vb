@@ -10,10 +10,11 @@ Public Class EvrorenCombobox
     Private m_CurrentIndex As Integer = -1
     Private AllowAutoDrop As Boolean = True
     ''' <summary>
-    ''' LostFocus restores this field, captured at construction, not the public MyDefaultColors
+    ''' LostFocus restores this field, captured on GotFocus, not the public MyDefaultColors
     ''' property.
     ''' </summary>
     Private m_MyDefaultColors As Color = Me.BackColor
+    Private m_SavedDropDownStyle As ComboBoxStyle = ComboBoxStyle.DropDown
 
 
     Private m_AutoOrder As Boolean = False
@@ -169,10 +170,12 @@ Public Class EvrorenCombobox
         Set(ByVal value As Boolean)
             If value = True Then
                 ' DropDownList stops typing, and a height of 1 leaves the list with no visible
-                ' rows. Turning read-only off restores height 150 but keeps DropDownList.
+                ' rows. Turning read-only off restores height 150 and the previous style.
+                If Not m_Read_only Then m_SavedDropDownStyle = Me.DropDownStyle
                 Me.DropDownStyle = ComboBoxStyle.DropDownList
                 Me.DropDownHeight = 1
             Else
+                If m_Read_only Then Me.DropDownStyle = m_SavedDropDownStyle
                 Me.DropDownHeight = 150
             End If
             m_Read_only = value
@@ -269,6 +272,7 @@ Public Class EvrorenCombobox
     End Sub
 
     Private Sub on_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.GotFocus
+        m_MyDefaultColors = Me.BackColor
         Me.BackColor = mEvroren.g_DisplayColors.SelectedColor
         If AllowAutoDrop Then
             ' When DropMeDownOnFocus is False, this also closes an open list.
