@@ -126,8 +126,10 @@ Public Class EvrorenComboboxProfession
                 TextBrush = New SolidBrush(TextColor)
                 NewFont = New Font(e.Font.FontFamily, e.Font.Size, FontStyle.Regular)
                 e.DrawBackground()
-                e.Graphics.DrawString(rowView.Item("DescFR").ToString, NewFont, TextBrush, New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
+                e.Graphics.DrawString(CType(sender, ComboBox).GetItemText(rowView), NewFont, TextBrush, New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
                 e.DrawFocusRectangle()
+                TextBrush.Dispose()
+                NewFont.Dispose()
 
             End If
         End If
@@ -222,7 +224,7 @@ Public Class EvrorenComboboxProfession
                 lang = "DescFR"
             End If
 
-            DataSource = m_con.GetDataTable(String.Format(qListProfesssion, lang), False).DefaultView
+            DataSource = m_con.GetDataTable(String.Format(If(m_TypeProfession = "EMPL", qListEmployeur, qListProfesssion), lang), False).DefaultView
             DisplayMember = lang
             ValueMember = ValueMembers
         End If
