@@ -318,11 +318,11 @@ Public Class EvrorenDataGridView
         ElseIf MyRows.Length <= 1 Then
 
             If Me.m_CurrentCodeLang <> "" Then
-                If Not IsDBNull(MyRows(0)("Display_" + m_CurrentCodeLang).ToString) Then
+                If Not IsDBNull(MyRows(0)("Display_" + m_CurrentCodeLang)) Then
                     Column.HeaderText = MyRows(0)("Display_" + m_CurrentCodeLang).ToString
                 End If
             Else
-                If Not IsDBNull(MyRows(0)("Display_FR").ToString) Then
+                If Not IsDBNull(MyRows(0)("Display_FR")) Then
                     Column.HeaderText = MyRows(0)("Display_FR").ToString
                 End If
             End If
@@ -549,6 +549,7 @@ Public Class EvrorenDataGridView
         For Each L As EvrorenLabel In HeaderLabelsList
             Me.Parent.Controls.Remove(L)
             HeaderRemove = L.Height
+            L.Dispose()
         Next
         ' All labels have the same height, so subtracting the last one's height takes the stored
         ' height back to 0. It is then 14 when HeaderLabel rows exist and 0 otherwise.
@@ -579,7 +580,7 @@ Public Class EvrorenDataGridView
                 ' the caption below the overlaid label.
                 Me.ColumnHeadersDefaultCellStyle.Alignment = DataGridViewContentAlignment.BottomCenter
 
-                If Not IsDBNull(row("Display_" + LangCode).ToString) Then
+                If Not IsDBNull(row("Display_" + LangCode)) Then
                     temp_lbl.Text = row("Display_" + LangCode).ToString
                 Else
                     temp_lbl.Text = "--"
@@ -915,7 +916,9 @@ Public Class EvrorenDataGridView
         End If
 
         InternalColumnAdd = False
-        SetColumnsParameters(M_ColumnDisplayNames.Select("ChampName = '" & Me.Columns(0).Name & "'"), Me.Columns(0))
+        If Me.Columns.Count > 0 Then
+            SetColumnsParameters(M_ColumnDisplayNames.Select("ChampName = '" & Me.Columns(0).Name & "'"), Me.Columns(0))
+        End If
 
         If Me.Columns.Count > 0 Then
             OnColumnWidthChanged(New DataGridViewColumnEventArgs(Me.Columns(0)))
@@ -1083,6 +1086,8 @@ Public Class EvrorenDataGridView
             OnColumnWidthChanged(New DataGridViewColumnEventArgs(Me.Columns(0)))
         End If
 
+        groupmenuItem.Dispose()
+
         ' Header-click sorting is turned on only when users may reorder columns.
         If Me.AllowUserToOrderColumns Then
             For Each col As DataGridViewColumn In Me.Columns
@@ -1216,7 +1221,9 @@ Public Class EvrorenDataGridView
                 Dim MyTextRenderingHint As Drawing.Text.TextRenderingHint
                 MyTextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
                 e.Graphics.TextRenderingHint = MyTextRenderingHint
-                e.Graphics.DrawString(e.Value.ToString(), New Font(Me.Font, FontStyle.Bold), Brushes.Black, New PointF(0, 0))
+                Using BoldFont As New Font(Me.Font, FontStyle.Bold)
+                    e.Graphics.DrawString(e.Value.ToString(), BoldFont, Brushes.Black, New PointF(0, 0))
+                End Using
 
                 ' The rotation and translation are undone in reverse order so later painting uses
                 ' an untransformed Graphics.
@@ -1254,7 +1261,9 @@ Public Class EvrorenDataGridView
                         Using gridLinePen As Pen = New Pen(GridLineBrush)
                             DisplayRect = New Rectangle(0, e.CellBounds.Y, MyWidth, MyHeitgh)
                             e.Graphics.FillRectangle(backColorBrush, DisplayRect)
-                            e.Graphics.DrawString(x, New Font(e.CellStyle.Font, FontStyle.Bold), Brushes.Black, DisplayRect)
+                            Using BoldFont As New Font(e.CellStyle.Font, FontStyle.Bold)
+                                e.Graphics.DrawString(x, BoldFont, Brushes.Black, DisplayRect)
+                            End Using
                             e.Handled = True
                             Return
                         End Using
@@ -1615,6 +1624,7 @@ Public Class EvrorenDataGridView
 
             If CType(sender, System.Windows.Forms.DataGridView).CurrentCell.GetType.ToString = "BelmeRen.DataGridViewComboProfCell" Then
                 Dim MyComboBoxProf As EvrorenComboboxProfession = (TryCast(e.Control, EvrorenComboboxProfession))
+                RemoveHandler MyComboBoxProf.ProfessionAdded, AddressOf ReloadProfDatabind
                 AddHandler MyComboBoxProf.ProfessionAdded, AddressOf ReloadProfDatabind
             End If
         End If
