@@ -223,7 +223,9 @@ Public Class EvrorenDockTabcontrol
             FRM = sender
             FRM.FirstPass = False
             For Each item As TabPage In TabControl1.TabPages
-                If DirectCast(item.Controls(0), EvrorenForm).Name = FRM.Name Then
+                If item.Controls.Count = 0 Then
+                    If FRM Is MainWindow Then tab = item
+                ElseIf DirectCast(item.Controls(0), EvrorenForm).Name = FRM.Name Then
                     tab = item
                 End If
             Next
@@ -257,10 +259,13 @@ Public Class EvrorenDockTabcontrol
         TabControl1.TabPages.Remove(TabPageToRemove)
         CurrentTabMenu = -1
         If index = CurrentTabIndex Then
+            If index < PreviousTabIndex Then
+                PreviousTabIndex -= 1
+            End If
             CurrentTabIndex = PreviousTabIndex
             PreviousTabIndex = 0
 
-            TabControl1.SelectTab(CurrentTabIndex)
+            If TabControl1.TabCount > 0 Then TabControl1.SelectTab(CurrentTabIndex)
         Else
             If index < PreviousTabIndex Then
                 PreviousTabIndex -= 1
@@ -307,7 +312,9 @@ Public Class EvrorenDockTabcontrol
                 End If
                 CurrentTabIndex = PreviousTabIndex
                 PreviousTabIndex = 0
-                TabControl1.SelectTab(CurrentTabIndex)
+                If TabControl1.TabCount > 0 Then
+                    TabControl1.SelectTab(CurrentTabIndex)
+                End If
             Else
                 If index < PreviousTabIndex Then
                     PreviousTabIndex -= 1
