@@ -137,7 +137,7 @@ Partial Public Class EvrorenForm
             tsdbLangues.ComboBox.DataSource = CopyLangue
             tsdbLangues.ComboBox.DisplayMember = "Nom"
             tsdbLangues.ComboBox.ValueMember = "PKLangue"
-            tsdbLangues.ComboBox.SelectionLength = m_user.IdLangueCourrant
+            tsdbLangues.ComboBox.SelectedValue = m_user.IdLangueCourrant
             tsdbLangues.ComboBox.DropDownStyle = ComboBoxStyle.DropDownList
             tsdbLangues.ComboBox.FlatStyle = System.Windows.Forms.FlatStyle.Standard
             AddHandler tsdbLangues.SelectedIndexChanged, AddressOf LangueBtn_Click
@@ -1064,7 +1064,7 @@ fin:
                 UserID = m_user.ID
             End If
             If G_Settings.Count > 0 Then
-                EvenementTemporel.UpdateEvenement(G_DBConnection, Me.LogInformation.OpenEventID, IIf(Me.LogInformation.ParentLogginID.HasValue, Me.LogInformation.ParentLogginID.GetValueOrDefault(0).ToString, "NULL").ToString, UserID, IIf(Me.LogInformation.ClientID.HasValue, Me.LogInformation.ClientID.GetValueOrDefault(0).ToString, "NULL").ToString, IIf(Me.LogInformation.FicheClientID.HasValue, Me.LogInformation.FicheClientID.GetValueOrDefault(0).ToString, "NULL").ToString, IIf(Me.LogInformation.PoliceIDs.Any, String.Join(",", Me.LogInformation.PoliceIDs), "NULL").ToString, Me.Name)
+                EvenementTemporel.UpdateEvenement(G_DBConnection, Me.LogInformation.OpenEventID, IIf(Me.LogInformation.ParentLogginID.HasValue, Me.LogInformation.ParentLogginID.GetValueOrDefault(0).ToString, "NULL").ToString, UserID, IIf(Me.LogInformation.ClientID.HasValue, Me.LogInformation.ClientID.GetValueOrDefault(0).ToString, "NULL").ToString, IIf(Me.LogInformation.FicheClientID.HasValue, Me.LogInformation.FicheClientID.GetValueOrDefault(0).ToString, "NULL").ToString, If(Me.LogInformation.PoliceIDs IsNot Nothing AndAlso Me.LogInformation.PoliceIDs.Any, String.Join(",", Me.LogInformation.PoliceIDs), "NULL").ToString, Me.Name)
                 EvenementTemporel.FermerEvenement(G_DBConnection, Me.LogInformation.OpenEventID)
 
             End If
@@ -1204,7 +1204,9 @@ fin:
         ' item position and size.
         e.DrawBackground()
         If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
-            e.Graphics.FillRectangle(New SolidBrush(DirectCast(sender, EvrorenCombobox).SelectColor), e.Bounds)
+            Using mySelectBrush As New SolidBrush(DirectCast(sender, EvrorenCombobox).SelectColor)
+                e.Graphics.FillRectangle(mySelectBrush, e.Bounds)
+            End Using
 
         End If
 
@@ -1319,6 +1321,7 @@ fin:
                     Else
                         Me.Height = EvrorenCInt(dt.Rows(0)("Height"), 0)
                         Me.Width = EvrorenCInt(dt.Rows(0)("Width"), 0)
+                        Me.Location = New Point(EvrorenCInt(dt.Rows(0)("PositionX"), 0), EvrorenCInt(dt.Rows(0)("PositionY"), 0))
                     End If
 
                 End If
