@@ -27,7 +27,9 @@ Public Class EvrorenGroupRadioBox
         Set(ByVal value As Integer)
             ' -1 unchecks every child and clears the selection. Otherwise the first child with a
             ' matching NumValue is checked. If nothing matches, the current state is left as is.
-            ' Setting Checked fires EnfantCheckChange, which raises the change events.
+            ' Checking a button fires EnfantCheckChange, which raises the change events. Clearing
+            ' raises them here.
+            Dim hadSelection As Boolean = Not IsNothing(m_SelectedRadionButton)
             For i As Integer = 0 To Me.Controls.Count - 1
                 If TypeOf (Me.Controls.Item(i)) Is EvrorenRadioButton Then
                     Dim toto = DirectCast(Me.Controls.Item(i), EvrorenRadioButton)
@@ -41,6 +43,11 @@ Public Class EvrorenGroupRadioBox
                     End If
                 End If
             Next
+            If value = -1 AndAlso hadSelection Then
+                NotifyPropertyChanged("SelectedRadionButtonNumValue")
+                NotifyPropertyChanged("SelectedRadionButtonStringValue")
+                RaiseEvent CheckValueChanged(Me, Nothing)
+            End If
         End Set
     End Property
 
