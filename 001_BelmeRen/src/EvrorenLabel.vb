@@ -161,17 +161,22 @@ Public Class EvrorenLabel
                 e.Graphics.Restore(gs)
                 If BackColor.A > 0 Then
                     Using p As New SolidBrush(BackColor)
+                        e.Graphics.FillRectangle(p, New Rectangle(0, 0, Msw, msh))
                     End Using
                 End If
 
                 e.Graphics.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
                 If m_AngleTexte = 90 Or m_AngleTexte = 270 Then
-                    e.Graphics.DrawString(Me.Text, Me.Font, New SolidBrush(Me.ForeColor), New Rectangle(0, 0, Msw, msh))
+                    Using tb As New SolidBrush(Me.ForeColor)
+                        e.Graphics.DrawString(Me.Text, Me.Font, tb, New Rectangle(0, 0, Msw, msh))
+                    End Using
                 Else
                     MyBase.OnPaint(e)
                 End If
                 If BordColor <> Color.Black Then
-                    e.Graphics.DrawRectangle(New Pen(BordColor, 3), New Rectangle(e.ClipRectangle.Location, New Size(Msw - 1, msh - 1)))
+                    Using bp As New Pen(BordColor, 3)
+                        e.Graphics.DrawRectangle(bp, New Rectangle(Point.Empty, New Size(Msw - 1, msh - 1)))
+                    End Using
                 End If
             End Using
         Else
@@ -195,12 +200,13 @@ Public Class EvrorenLabel
                     Case ContentAlignment.TopRight : format.LineAlignment = StringAlignment.Near : format.Alignment = StringAlignment.Far
                 End Select
                 format.SetMeasurableCharacterRanges({New CharacterRange(0, Me.Text.Length)})
-                ' The text is measured inside the clip rectangle. Lines are drawn from the left
+                ' The text is measured inside the client rectangle. Lines are drawn from the left
                 ' edge to the start of the text and from its end to the right edge, at its
                 ' vertical middle.
-                Dim Regions As Region() = e.Graphics.MeasureCharacterRanges(Me.Text, Me.Font.Clone, e.ClipRectangle, format)
+                Using mf As Font = CType(Me.Font.Clone, Font)
+                Dim Regions As Region() = e.Graphics.MeasureCharacterRanges(Me.Text, mf, Me.ClientRectangle, format)
                 For Each r As Region In Regions
-                    Dim p As New Pen(Brushes.Blue, 1)
+                    Using p As New Pen(Brushes.Blue, 1)
                     Dim FirstRect As RectangleF = r.GetBounds(e.Graphics)
                     e.Graphics.DrawLine(p, 0, FirstRect.Top + FirstRect.Height / 2, FirstRect.Left, FirstRect.Top + FirstRect.Height / 2)
                     e.Graphics.DrawLine(p, FirstRect.Right, FirstRect.Top + FirstRect.Height / 2, Me.Width, FirstRect.Top + FirstRect.Height / 2)
@@ -208,7 +214,9 @@ Public Class EvrorenLabel
                     ' 100, Top 10, Height 12 in a 150-wide label gives "0,16,40,16|100,16,150,16".
                     ' Numbers use the current culture.
                     m_SetLigneAvantApres = 0 & "," & (FirstRect.Top + FirstRect.Height / 2) & "," & FirstRect.Left & "," & (FirstRect.Top + FirstRect.Height / 2) & "|" & FirstRect.Right & "," & (FirstRect.Top + FirstRect.Height / 2) & "," & Me.Width & "," & (FirstRect.Top + FirstRect.Height / 2)
+                    End Using
                 Next
+                End Using
             Catch ex As Exception
 
             End Try
