@@ -33,13 +33,13 @@ Public Class EvrorenListbox
                     Dim LaRowView As DataRowView = DirectCast(Me.DataSource, DataView).Item(e.Index)
                     Ext = LaRowView(m_ColExtension).ToString
                     Icon = LaRowView.Item(Me.DisplayMember).ToString
-                ElseIf TypeOf Me.DataSource Is DataTable AndAlso e.Index < DirectCast(Me.DataSource, DataTable).Rows.Count AndAlso DirectCast(Me.DataSource, DataTable).Rows(e.Index).RowState <> DataRowState.Detached Then
-                    Dim LaRow As DataRow = DirectCast(Me.DataSource, DataTable).Rows(e.Index)
+                ElseIf TypeOf Me.DataSource Is DataTable AndAlso e.Index < DirectCast(Me.DataSource, DataTable).DefaultView.Count Then
+                    Dim LaRow As DataRowView = DirectCast(Me.DataSource, DataTable).DefaultView.Item(e.Index)
                     Ext = LaRow(m_ColExtension).ToString
                     Icon = LaRow.Item(Me.DisplayMember).ToString
                 End If
             End If
-            If e.Index > -1 AndAlso Ext.ToString <> String.Empty Then
+            If e.Index > -1 Then
                 e.DrawBackground()
                 e.DrawFocusRectangle()
                 ' A dot is prefixed so the key matches the ones AddIconInList stores.
@@ -59,7 +59,9 @@ Public Class EvrorenListbox
                 End If
                 ' The text is offset by the icon width even when no image exists for the
                 ' extension, so rows stay aligned.
-                e.Graphics.DrawString(Icon, e.Font, New SolidBrush(e.ForeColor), rect.Left + mi.Width, rect.Top)
+                Using br As New SolidBrush(e.ForeColor)
+                    e.Graphics.DrawString(Icon, e.Font, br, rect.Left + mi.Width, rect.Top)
+                End Using
             End If
             MyBase.OnDrawItem(e)
         Else
@@ -149,6 +151,7 @@ Public Class EvrorenListbox
                 If File.Exists(strpath) Then theIcon = Icon.ExtractAssociatedIcon(strpath)
                 If Not IsNothing(theIcon) Then
                     m_ImageList.Images.Add(extF, theIcon.ToBitmap)
+                    theIcon.Dispose()
                 Else
                     m_ImageList.Images.Add(extF, My.Resources.Transparent)
                 End If
