@@ -16,7 +16,7 @@ Public Class EvrorenLogin
             If JourComplet Then DateDebut = DateTime.Now.Date
             ' The scalar takes the first match only, and any user's sign-in in the window
             ' qualifies.
-            myLoginDate = G_DBConnection.GetDataScalarLocal("SELECT UserID FROM ClientLogin WHERE LoginDate >= '" & DateDebut.ToMysqlDateTimeString & "' AND LoginDate <= '" & DateTime.Now.ToMysqlDateTimeString & "'")
+            myLoginDate = G_DBConnection.GetDataScalarLocal("SELECT UserID FROM ClientLogin WHERE LoginDate >= '" & DateDebut.ToMysqlDateTimeString & "' AND LoginDate <= '" & DateTime.Now.ToMysqlDateTimeString & "' ORDER BY LoginDate DESC")
             If myLoginDate IsNot Nothing Then
                 UserTemp = New cEmployee
                 UserTemp.LoadEmploye(Integer.Parse(myLoginDate.ToString))
