@@ -300,7 +300,7 @@ Public Class EvrorenTextbox
     Private Sub GetNextWord()
         For i As Integer = 0 To lstMotTrouve.Count - 1
             ' Check if cursor is before this occurence index
-            If lstMotTrouve(i) >= (Me.SelectionStart + LongueurMot) Then
+            If lstMotTrouve(i) >= (Me.SelectionStart + Me.SelectionLength) Then
                 SetIndexTo(i)
                 Exit For
             End If
@@ -350,6 +350,7 @@ Public Class EvrorenTextbox
 
         'Show printpreview dialog
         clsPreview.ShowDialog()
+        clsPreview.Dispose()
     End Sub
 
     ''' <summary>Dealing with PrintPage Event (send text to printer)</summary>
@@ -365,12 +366,13 @@ Public Class EvrorenTextbox
         Dim TextSize As SizeF = e.Graphics.MeasureString(TextPrint, fntFontComplet, e.MarginBounds.Size, StringFormat.GenericTypographic, charsFitted, linesFitted)
 
         'Print Text
-        e.Graphics.DrawString(TextPrint, fntFontComplet, Brushes.Black, CType(e.MarginBounds, RectangleF))
+        e.Graphics.DrawString(TextPrint, fntFontComplet, Brushes.Black, CType(e.MarginBounds, RectangleF), StringFormat.GenericTypographic)
 
         ' Drops the characters that fit on this page, e.g. 5000 characters with 2100 fitted leaves
         ' 2900 for the next page. An empty remainder ends the document.
         TextPrint = TextPrint.Substring(charsFitted)
         e.HasMorePages = Not TextPrint.IsNullOrEmpty
+        fntFontComplet.Dispose()
 
     End Sub
 
