@@ -140,7 +140,7 @@ Public Class EvrorenTreeview
     Private Sub drawnode(ByVal node As TreeNode, ByVal pic As String)
         If Not Disposing And Not IsDisposed Then
             Dim b As New SolidBrush(node.ForeColor)
-            If b.Color = Color.FromArgb(0, 0, 0, 0) Then b = CType(Brushes.Black, SolidBrush)
+            If b.Color.IsEmpty OrElse b.Color = Color.FromArgb(0, 0, 0, 0) Then b.Color = Color.Black
             Dim fo As Font = node.NodeFont
             If fo Is Nothing Then fo = node.TreeView.Font
             Dim g As Graphics = node.TreeView.CreateGraphics()
@@ -153,6 +153,8 @@ Public Class EvrorenTreeview
             Else
                 g.DrawString(node.Text, fo, b, node.Bounds.Left, node.Bounds.Top)
             End If
+            g.Dispose()
+            b.Dispose()
         End If
     End Sub
     Public Sub CreateNode(ByVal Name As String, ByVal state As Integer, Optional ByVal StartingPoint As Integer = 1)
@@ -245,7 +247,7 @@ Public Class EvrorenTreeview
         End If
         ' Lets the NodeMouseClick that follows a check-box click skip toggling the node a second
         ' time; that handler clears the flag.
-        IgnoreCheck = True
+        If e.Action = TreeViewAction.ByMouse Then IgnoreCheck = True
         If MyTreeView.SelectedNode Is Nothing OrElse MyTreeView.SelectedNode.Index <> e.Node.Index Then
             MyTreeView.SelectedNode = e.Node
         End If
@@ -385,10 +387,10 @@ Public Class EvrorenTreeview
 
     Private Sub MyTreeView_BeforeCollapse(ByVal sender As Object, ByVal e As TreeViewCancelEventArgs) Handles MyTreeView.BeforeCollapse
         ' Clicking the expand sign also raises NodeMouseClick, which must not toggle the node.
-        IgnoreCheck = True
+        If Control.MouseButtons <> MouseButtons.None Then IgnoreCheck = True
     End Sub
 
     Private Sub MyTreeView_BeforeExpand(ByVal sender As Object, ByVal e As TreeViewCancelEventArgs) Handles MyTreeView.BeforeExpand
-        IgnoreCheck = True
+        If Control.MouseButtons <> MouseButtons.None Then IgnoreCheck = True
     End Sub
 End Class
