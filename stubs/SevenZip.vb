@@ -11,6 +11,12 @@ Namespace SevenZip
 
     Public Enum CompressionMethod
         Lzma
+        Deflate
+    End Enum
+
+    Public Enum OutArchiveFormat
+        SevenZip
+        Zip
     End Enum
 
     Public Class SevenZipExtractor
@@ -68,6 +74,7 @@ Namespace SevenZip
     Public Class SevenZipCompressor
         Public Property CompressionLevel As CompressionLevel = CompressionLevel.Normal
         Public Property CompressionMethod As CompressionMethod = CompressionMethod.Lzma
+        Public Property ArchiveFormat As OutArchiveFormat = OutArchiveFormat.SevenZip
 
         ''' <summary>Replaces archiveName with the files of directory that match searchPattern.</summary>
         Public Sub CompressDirectory(directory As String, archiveName As String, password As String, searchPattern As String, recursion As Boolean)

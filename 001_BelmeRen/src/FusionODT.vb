@@ -3,19 +3,19 @@ Imports SharedControls
 
 Public Class FusionODT
     Public Shared Function GetChampsFusionUsed(ByRef connexion As cConnectDatabase, ByRef pathToFile As String) As String
-        Using fileStream As New IO.FileStream(pathToFile, IO.FileMode.OpenOrCreate)
+        Using fileStream As New IO.FileStream(pathToFile, IO.FileMode.Open)
             Return GetChampsFusionUsed(connexion, fileStream)
         End Using
     End Function
 
     Private Shared Function ExtractDocument(ByRef file As IO.FileStream) As String
-        Dim hComp = New SevenZipExtractor(file)
-        ' The temp folder path is joined by plain concatenation, so it must end with a path
-        ' separator.
-        Dim folderExtraction As String = g_FolderIntermediaireTemp + Guid.NewGuid.ToString()
-        hComp.ExtractArchive(folderExtraction)
-        hComp.Dispose()
-        Return folderExtraction
+        Using hComp = New SevenZipExtractor(file)
+            ' The temp folder path is joined by plain concatenation, so it must end with a path
+            ' separator.
+            Dim folderExtraction As String = g_FolderIntermediaireTemp + Guid.NewGuid.ToString()
+            hComp.ExtractArchive(folderExtraction)
+            Return folderExtraction
+        End Using
     End Function
 
     Public Shared Function GetChampsFusionUsed(ByRef connexion As cConnectDatabase, fileStream As System.IO.FileStream) As String
@@ -24,7 +24,7 @@ Public Class FusionODT
         ' Names starting with '@' and containing "#@" are paired with the first 8 employer keys,
         ' and '#' becomes each key. For example, '@Sal#@' with keys 1 and 2 yields '@Sal1@' and
         ' '@Sal2@'. A '#' row with no join match gets a NULL champ.
-        Dim table As DataTable = G_DBConnection.GetDataTable(
+        Dim table As DataTable = connexion.GetDataTable(
 "SELECT IF(INSTR(DC.ChampName,'#') > 0,REPLACE(CONVERT(DC.ChampName USING utf8),'#',CONVERT(TP.Nb USING utf8)),DC.ChampName) AS champ, DC.ChampName " & _
 "FROM EvrorenPublic.`ColumnDisplayName` AS DC " & _
 "LEFT JOIN (SELECT PKEmployer AS Nb FROM Employers ORDER BY PKEmployer LIMIT 8) AS TP ON DC.ChampName LIKE '%#@%' " & _
@@ -80,10 +80,11 @@ Public Class FusionODT
     End Sub
 
     Public Shared Function Replace(G_DBConnection As cConnectDatabase, pathToFile As String, paternsReplacements As Dictionary(Of String, String)) As String
-        Dim oFileStream = New IO.FileStream(pathToFile, IO.FileMode.Open)
-        Dim folderExtraction As String = ExtractDocument(oFileStream)
-        ' The stream is released here so the archive can later be rewritten at the same path.
-        oFileStream.Dispose()
+        Dim folderExtraction As String
+        Using oFileStream = New IO.FileStream(pathToFile, IO.FileMode.Open)
+            folderExtraction = ExtractDocument(oFileStream)
+            ' The stream is released here so the archive can later be rewritten at the same path.
+        End Using
         ' Only top-level files are rewritten; entries in subfolders are left unchanged.
         For Each filename As String In System.IO.Directory.GetFiles(folderExtraction)
             Dim fileContentStr As String
@@ -100,13 +101,16 @@ Public Class FusionODT
                 writer.Write(fileContentStr)
             End Using
         Next
-        Return FusionODT.CompressFolder(pathToFile, folderExtraction)
+        Dim result As String = FusionODT.CompressFolder(pathToFile, folderExtraction)
+        DeleteFileAndSubFolder(folderExtraction)
+        Return result
     End Function
 
     Private Shared Function CompressFolder(pathToFile As String, folderExtraction As String) As String
         Dim hComp As SevenZipCompressor = New SevenZipCompressor
         hComp.CompressionLevel = CompressionLevel.Normal
-        hComp.CompressionMethod = CompressionMethod.Lzma
+        hComp.ArchiveFormat = OutArchiveFormat.Zip
+        hComp.CompressionMethod = CompressionMethod.Deflate
         hComp.CompressDirectory(folderExtraction, pathToFile, "", "*", True)
         Return pathToFile
     End Function
