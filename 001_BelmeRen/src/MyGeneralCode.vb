@@ -152,6 +152,7 @@ Public Class cEvrorenDataTable
             Return Me.P_MySqlAdater.DeleteCommand.CommandText
         End Get
         Set(value As String)
+            If Me.P_MySqlAdater.DeleteCommand Is Nothing Then Me.P_MySqlAdater.DeleteCommand = New MySql.Data.MySqlClient.MySqlCommand()
             Me.P_MySqlAdater.DeleteCommand.CommandText = value
         End Set
     End Property
@@ -162,6 +163,7 @@ Public Class cEvrorenDataTable
             Return Me.P_MySqlAdater.UpdateCommand.CommandText
         End Get
         Set(value As String)
+            If Me.P_MySqlAdater.UpdateCommand Is Nothing Then Me.P_MySqlAdater.UpdateCommand = New MySql.Data.MySqlClient.MySqlCommand()
             Me.P_MySqlAdater.UpdateCommand.CommandText = value
         End Set
     End Property
