@@ -173,6 +173,7 @@ Class NumboxControlEdit
 
         If MyBase.Text.Trim = "" Then
             EditingControlDataGridView.CurrentCell.Value = DBNull.Value
+            Exit Sub
         End If
 
 
