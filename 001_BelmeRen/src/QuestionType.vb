@@ -1,5 +1,5 @@
 ''' <summary>
-''' Values are explicit and leave gaps: 26 to 28, 32 to 35 and 38 are unused.
+''' Values are explicit and leave gaps: 26 to 28 and 32 to 35 are unused.
 ''' </summary>
 Public Enum QuestionType
     RadioButtonList = 1
@@ -32,7 +32,7 @@ Public Enum QuestionType
     Employers = 31
     UserControlVilles = 36
     Majuscule = 37
-    Sexe = 39
+    Sexe = 38
     Quotation = 39
     ExistingClient = 40
 End Enum
