@@ -112,8 +112,18 @@ Public Class TacheAsker
     Public Sub CleanSolution()
         ' Clears only the top panel; the personal task list stays.
         If Me.scTacheShower.Panel1.Controls.Count > 0 Then
-            RemoveHandler CType(Me.scTacheShower.Panel1.Controls(0), ucVirageStart).TacheSelected, AddressOf TaskInterpreter_GotFocus
+            Dim removed(Me.scTacheShower.Panel1.Controls.Count - 1) As Control
+            Me.scTacheShower.Panel1.Controls.CopyTo(removed, 0)
             Me.scTacheShower.Panel1.Controls.Clear()
+            For Each ctrl As Control In removed
+                Dim selection = TryCast(ctrl, ucVirageStart)
+                If selection IsNot Nothing Then
+                    RemoveHandler selection.TacheSelected, AddressOf TaskInterpreter_GotFocus
+                    RemoveHandler selection.NewClient, AddressOf GetFCQuestionnaire
+                    RemoveHandler selection.TaskClosed, AddressOf TaskClosed
+                End If
+                ctrl.Dispose()
+            Next
         End If
     End Sub
 End Class
