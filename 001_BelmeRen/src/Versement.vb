@@ -49,7 +49,7 @@ Public Module Versement
 
         ' Cette requete récupére les infos les versements en changeant les selects dynamiques. 
         Dim LstVersementInfo = G_DBConnection.GetDataTable( _
-            String.Format(SelectVersementInfo,
+            String.Format(System.Globalization.CultureInfo.InvariantCulture, SelectVersementInfo,
                           EvrorenCDec(TotalFacture),
                           DateEffFac.ToMysqlDateString,
                           VersementSelected,
