@@ -985,6 +985,7 @@ WHERE CA.FKClient = {1}
 			'Read file by using datareader
 			While myReader.Read()
 				strFile += myReader.GetString("FileData")
+				intFileSize += 1
 				If FuntionToCall IsNot Nothing Then
 					Dim ArgList As New ArrayList
 					ArgList.Add(intFileSize.ToString)
@@ -1043,6 +1044,7 @@ WHERE CA.FKClient = {1}
 				MyOpenCmd.ExecuteNonQuery()
 			Catch ex As Exception
 				SaveQuerryError(m_CommandText, ex.Message)
+				Throw
 			End Try
 			MyOpenCmd.Parameters.Clear()
 			MyOpenCmd.CommandText = "SELECT LAST_INSERT_ID()"
@@ -1260,7 +1262,7 @@ WHERE CA.FKClient = {1}
 					fsSource.Close()
 					command.Parameters.Clear()
 				Catch ex As Exception
-
+					Throw
 				End Try
 
 				m_MyOpenConnection.Close()
@@ -1583,7 +1585,7 @@ WHERE TABLE_NAME = '{0}'
 					SQLText = dr("Text" & langue).ToString()
 					Concernat = dr("Sujet" & langue).ToString()
 				Else
-					SQLText = "Erreur, textes de tâche prégénérée non trouvé: " & Join(tache.ToArray(), ", ").ToString()
+					SQLText = "Erreur, textes de tâche prégénérée non trouvé: " & If(tache IsNot Nothing, Join(tache.ToArray(), ", ").ToString(), "")
 				End If
 				drt = Nothing
 				If tache IsNot Nothing Then
@@ -1800,7 +1802,7 @@ WHERE table_name = '" & Table & "'
 			G_DBConnection.ExecuteNonQueryDistant("RENAME TABLE " & OldName & " TO " & NewName & ";")
 			G_DBConnection.ExecuteNonQueryDistant("UPDATE Versions SET `Version` = CONCAT(`Version`,'1'),`Nom` = '" & NewName & "'  WHERE `Nom` = '" & OldName & "'")
 
-			G_DBConnection.ExecuteNonQueryDistant("UPDATE Versions SET `Version` = CONCAT(`Version`,'1'),  WHERE `Nom` = 'Version'")
+			G_DBConnection.ExecuteNonQueryDistant("UPDATE Versions SET `Version` = CONCAT(`Version`,'1')  WHERE `Nom` = 'Version'")
 		End If
 	End Sub
 	Public Sub Update(ByVal Table As String, ByVal FieldsValues As Dictionary(Of String, String), ByVal [Where] As String, Optional Compress As Boolean = False)
@@ -2014,24 +2016,30 @@ WHERE table_name = '" & Table & "'
 	Private Function InternalUpdateDataTableLocal(ByVal dt As cEvrorenDataTable) As Boolean
 
 		m_MutexExecuteLocal.WaitOne()
+		Try
 
 		Dim SqlCeAdapter As New SqlCeDataAdapter(dt.Query, m_SqlConn)
 		Dim SqlCeBuilder As New SqlCeCommandBuilder(SqlCeAdapter)
 		Dim updatedRows As Integer
 		updatedRows = SqlCeAdapter.Update(dt)
 		dt.AcceptChanges()
-		m_MutexExecuteLocal.ReleaseMutex()
+		Finally
+			m_MutexExecuteLocal.ReleaseMutex()
+		End Try
 		Return False
 	End Function
 
 	Public Function UpdateDataSetLocal(ByVal ds As cEvrorenDataSet) As Boolean
 		m_MutexExecuteLocal.WaitOne()
+		Try
 
 		Dim SqlCeAdapter As New SqlCeDataAdapter(ds.Query, m_SqlConn)
 		Dim SqlCeBuilder As New SqlCeCommandBuilder(SqlCeAdapter)
 		SqlCeAdapter.Update(ds, ds.Tables(0).TableName)
 		ds.AcceptChanges()
-		m_MutexExecuteLocal.ReleaseMutex()
+		Finally
+			m_MutexExecuteLocal.ReleaseMutex()
+		End Try
 		Return False
 	End Function
 
@@ -2252,6 +2260,7 @@ WHERE table_name = '" & Table & "'
 
 	Private Function InternalGetDataScalarLocal(ByVal sSql As String) As Object
 		m_MutexExecuteLocal.WaitOne()
+		Try
 		Dim sqlComm As New SqlCeCommand(sSql, m_SqlConn)
 		SqlConn_Open()
 
@@ -2262,7 +2271,9 @@ WHERE table_name = '" & Table & "'
 
 
 		m_SqlConn.Close()
-		m_MutexExecuteLocal.ReleaseMutex()
+		Finally
+			m_MutexExecuteLocal.ReleaseMutex()
+		End Try
 
 
 	End Function
@@ -2271,6 +2282,7 @@ WHERE table_name = '" & Table & "'
 		m_MutexExecuteLocal.WaitOne()
 
 		Dim Ds As New cEvrorenDataSet
+		Try
 
 		Dim SqlCeAdapter As New SqlCeDataAdapter(sSql, m_SqlConn)
 		Dim SqlCeBuilder As New SqlCeCommandBuilder(SqlCeAdapter)
@@ -2279,7 +2291,9 @@ WHERE table_name = '" & Table & "'
 		SqlCeAdapter.Fill(Ds, sSql)
 		SqlCeAdapter.Dispose()
 		SqlCeAdapter = Nothing
-		m_MutexExecuteLocal.ReleaseMutex()
+		Finally
+			m_MutexExecuteLocal.ReleaseMutex()
+		End Try
 
 		Return Ds
 	End Function
@@ -2289,6 +2303,7 @@ WHERE table_name = '" & Table & "'
 		m_MutexExecuteLocal.WaitOne()
 
 		Dim Dt As New cEvrorenDataTable
+		Try
 		sSql = sSql.Replace("CONCAT(CrCode,' - ',CrNom)", " CrCode + ' - ' + CrNom ")
 		If g_TablesCache.ContainsKey(sSql) And Not NoCache Then
 			Dt = g_TablesCache.Item(sSql).Copy()
@@ -2313,8 +2328,9 @@ WHERE table_name = '" & Table & "'
 			End If
 
 		End If
-
-		m_MutexExecuteLocal.ReleaseMutex()
+		Finally
+			m_MutexExecuteLocal.ReleaseMutex()
+		End Try
 		Return Dt
 	End Function
 
@@ -2324,6 +2340,7 @@ WHERE table_name = '" & Table & "'
 		m_MutexExecuteLocal.WaitOne()
 
 		Dim Dt As New cEvrorenDataTable
+		Try
 		Dim SqlCeAdapter As New SqlCeDataAdapter(sSql.Replace("`", ""), m_SqlConn)
 		Dim SqlCeBuilder As New SqlCeCommandBuilder(SqlCeAdapter)
 
@@ -2337,7 +2354,9 @@ WHERE table_name = '" & Table & "'
 		SqlCeAdapter.Fill(Dt)
 		Dt.SqlCeAdater = SqlCeAdapter
 
-		m_MutexExecuteLocal.ReleaseMutex()
+		Finally
+			m_MutexExecuteLocal.ReleaseMutex()
+		End Try
 
 		Return Dt
 	End Function
@@ -2348,6 +2367,7 @@ WHERE table_name = '" & Table & "'
 		m_MutexExecuteLocal.WaitOne()
 
 		Dim Dt As New cEvrorenDataTable
+		Try
 		Dt.PrimaryKeyColumnName = PKField
 		Dim SqlCeAdapter As New SqlCeDataAdapter(sSql.Replace("`", ""), m_SqlConn)
 		Dim SqlCeBuilder As New SqlCeCommandBuilder(SqlCeAdapter)
@@ -2373,7 +2393,9 @@ WHERE table_name = '" & Table & "'
 		SqlCeAdapter.Fill(Dt)
 		Dt.SqlCeAdater = SqlCeAdapter
 
-		m_MutexExecuteLocal.ReleaseMutex()
+		Finally
+			m_MutexExecuteLocal.ReleaseMutex()
+		End Try
 
 		Return Dt
 	End Function
@@ -2463,7 +2485,7 @@ WHERE table_name = '" & Table & "'
 
 		ElseIf CDate(localVersions(0)("LastDataUpdate")) < lastDataUpdate And keepLocal = 1 Then
 
-			UpdateTable(tableName, SqlDateTime(CDate(localVersions(0)("LastDataUpdate"))), lastDataUpdate.ToString(), Nothing, databaseName, 1, 1, New BackgroundWorker())
+			UpdateTable(tableName, SqlDateTime(CDate(localVersions(0)("LastDataUpdate"))), lastDataUpdate.ToString(), Nothing, databaseName, 1, 1, New BackgroundWorker() With {.WorkerReportsProgress = True})
 
 		End If
 	End Sub
