@@ -187,7 +187,7 @@ WHERE PKEmployer = {1};"
     Private Function WhereUserRightDictio(ByVal MyRightName As String) As Dictionary(Of Integer, ArrayList)
         Dim MyToReturn As New Dictionary(Of Integer, ArrayList)
         Dim MyFindSttring As String = "FKSuccursale = {0} AND {1} = 1"
-        Dim DtTabl As DataTable = m_DroitProducteur.DefaultView.ToTable(True, {"FKSuccursale"})
+        Dim DtTabl As DataTable = m_DroitUser.DefaultView.ToTable(True, {"FKSuccursale"})
         For Each MyDropRow As DataRow In DtTabl.Rows
             Dim MyNewRangeList As New ArrayList
             Dim MyRow() As DataRow = m_DroitUser.Select(String.Format(MyFindSttring, MyDropRow.Item("FKSuccursale"), MyRightName))
@@ -322,7 +322,7 @@ WHERE PKEmployer = {2};"
 
         m_NomComplet = m_Data.Item("Prenom").ToString & " " & m_Data.Item("Nom").ToString
         m_CodeUtil = m_Data.Item("CodeUtil").ToString
-        m_FKCabinet = CInt(m_Data("FKCabinet"))
+        If Not IsDBNull(m_Data("FKCabinet")) Then m_FKCabinet = CInt(m_Data("FKCabinet"))
         If Data.Table.Columns.Contains("LineNumberInPDF") Then
             ShowHeaderRow = CBool(Data.Item("LineNumberInPDF"))
         End If
@@ -360,7 +360,7 @@ WHERE PKEmployer = {2};"
         If G_DBConnection.TableExist("SMSConfig", "DATABASE()") Then
             Dim MyQuery As String = "SELECT COUNT(PKSMSConfig)
 FROM SMSConfig 
-WHERE FKEmployer IN (0,21) 
+WHERE FKEmployer IN (0,{0}) 
   AND Actif
   AND IFNULL(FKSuccursaleAcces,0) IN (0,{1});"
             If CInt(G_DBConnection.GetDataScalar(String.Format(MyQuery, ID, SuccAvailListString), 0)) > 0 Then
@@ -1243,6 +1243,7 @@ GROUP BY PKEmployer;", False)
                             End While
                         End If
                         myReader.Close()
+                        If FileLength = 0 Then Throw New InvalidFileException("The provided file is empty", pathToFile)
 
                         For Each SignatureID As Integer In SignatureIds
                             command.Parameters.Clear()
@@ -1255,7 +1256,6 @@ GROUP BY PKEmployer;", False)
                             command.Parameters.AddWithValue("@EmployerSignatureID", SignatureID)
                             command.ExecuteNonQuery()
                         Next
-                        If FileLength = 0 Then Throw New InvalidFileException("The provided file is empty", pathToFile)
                         Dim TabName = pathToFile.Split(New String() {"/", "\"}, StringSplitOptions.None)
                         Dim FileName As String = TabName(TabName.Count - 1)
 
@@ -1381,7 +1381,7 @@ GROUP BY PKEmployer;", False)
     End Sub
 
     Public Sub SavePreferenceTacheCompletAfficheNow(ByVal NewValue As Boolean)
-        SavePreferenceBool("TacheSansPapierDrop", NewValue)
+        SavePreferenceBool("TacheCompletAfficheNow", NewValue)
     End Sub
 
     Public Sub SavePreferenceClientVeriferOnOuverture(ByVal NewValue As Boolean)
@@ -1723,10 +1723,10 @@ GROUP BY PKEmployer;", False)
             If Not IsDBNull(MyRow.Item("FKModule")) And Not IsDBNull(MyRow.Item("FKSuccursale")) Then
                 MyToReturn &= " (FKModule = " & MyRow.Item("FKModule").ToString & " AND FKSuccursale = " & MyRow.Item("FKSuccursale").ToString & ") OR "
             ElseIf IsDBNull(MyRow.Item("FKModule")) And Not IsDBNull(MyRow.Item("FKSuccursale")) Then
-                MyToReturn &= " OR FKSuccursale = " & MyRow.Item("FKSuccursale").ToString & " OR "
+                MyToReturn &= " FKSuccursale = " & MyRow.Item("FKSuccursale").ToString & " OR "
             End If
         Next
-        MyToReturn &= " (FKModule is 0 OR FKSuccursale is 0)"
+        MyToReturn &= " (FKModule = 0 OR FKSuccursale = 0)"
         Return "( " & MyToReturn & " )"
     End Function
 
@@ -1737,10 +1737,10 @@ GROUP BY PKEmployer;", False)
             If Not IsDBNull(MyRow.Item("FKModule")) And Not IsDBNull(MyRow.Item("FKSuccursale")) Then
                 MyToReturn &= " (FKModule = " & MyRow.Item("FKModule").ToString & " AND FKSuccursale = " & MyRow.Item("FKSuccursale").ToString & ") OR "
             ElseIf IsDBNull(MyRow.Item("FKModule")) And Not IsDBNull(MyRow.Item("FKSuccursale")) Then
-                MyToReturn &= " OR FKSuccursale = " & MyRow.Item("FKSuccursale").ToString & " OR "
+                MyToReturn &= " FKSuccursale = " & MyRow.Item("FKSuccursale").ToString & " OR "
             End If
         Next
-        MyToReturn &= " (FKModule is 0 OR FKSuccursale is 0)"
+        MyToReturn &= " (FKModule = 0 OR FKSuccursale = 0)"
         Return "( " & MyToReturn & " )"
     End Function
 
@@ -1751,10 +1751,10 @@ GROUP BY PKEmployer;", False)
             If Not IsDBNull(MyRow.Item("FKModule")) And Not IsDBNull(MyRow.Item("FKSuccursale")) Then
                 MyToReturn &= " (FKModule = " & MyRow.Item("FKModule").ToString & " AND FKSuccursale = " & MyRow.Item("FKSuccursale").ToString & ") OR "
             ElseIf IsDBNull(MyRow.Item("FKModule")) And Not IsDBNull(MyRow.Item("FKSuccursale")) Then
-                MyToReturn &= " OR FKSuccursale = " & MyRow.Item("FKSuccursale").ToString & " OR "
+                MyToReturn &= " FKSuccursale = " & MyRow.Item("FKSuccursale").ToString & " OR "
             End If
         Next
-        MyToReturn &= " (FKModule is 0 OR FKSuccursale is 0)                                                                                                                                                       "
+        MyToReturn &= " (FKModule = 0 OR FKSuccursale = 0)                                                                                                                                                       "
         Return "( " & MyToReturn & " )"
     End Function
 
@@ -1802,22 +1802,25 @@ GROUP BY PKEmployer;", False)
     Public Function AdminAvailableModule(ByVal ColumnName As String, ByVal ColumnChoosen As String) As String
         Dim OldFilter As String = m_DroitAdmin.DefaultView.RowFilter
         m_DroitAdmin.DefaultView.RowFilter = "`" & ColumnChoosen & "` = 1"
+        Dim MyModuleList As New List(Of String)
         For Each MyRow As DataRowView In m_DroitAdmin.DefaultView
-            If Not m_AdminAvailableModule.Contains(MyRow.Item("FKModule").ToString) Then m_AdminAvailableModule.Add(MyRow.Item("FKModule").ToString)
+            If Not MyModuleList.Contains(MyRow.Item("FKModule").ToString) Then MyModuleList.Add(MyRow.Item("FKModule").ToString)
         Next
         m_DroitAdmin.DefaultView.RowFilter = OldFilter
-        Return ColumnName & " IN (" & Join(m_AdminAvailableModule.ToArray, ",") & ")"
+        If MyModuleList.Count = 0 Then Return "1 = 0"
+        Return ColumnName & " IN (" & Join(MyModuleList.ToArray, ",") & ")"
     End Function
 
     Public Function AdminAvailableSuccursales(ByVal ColumnName As String, ByVal ColumnChoosen As String) As String
         Dim OldFilter As String = m_DroitAdmin.DefaultView.RowFilter
         m_DroitAdmin.DefaultView.RowFilter = "`" & ColumnChoosen.ToString & "` = 1"
+        Dim MySuccList As New List(Of String)
         For Each MyRow As DataRowView In m_DroitAdmin.DefaultView
-            If Not m_AdminAVailableSuccursale.Contains(MyRow.Item("FKSuccursale").ToString) Then m_AdminAVailableSuccursale.Add(MyRow.Item("FKSuccursale").ToString)
+            If Not MySuccList.Contains(MyRow.Item("FKSuccursale").ToString) Then MySuccList.Add(MyRow.Item("FKSuccursale").ToString)
         Next
         m_DroitAdmin.DefaultView.RowFilter = OldFilter
-        If m_AdminAVailableSuccursale.Count > 0 Then
-            Return ColumnName & " = " & Join(m_AdminAVailableSuccursale.ToArray, " OR " & ColumnName & " = ")
+        If MySuccList.Count > 0 Then
+            Return ColumnName & " = " & Join(MySuccList.ToArray, " OR " & ColumnName & " = ")
         End If
         Return "1 = 0"
     End Function
