@@ -401,15 +401,16 @@ Public Class cFirstInsurance
         Return TROUVE
     End Function
     ''' <summary>
-    ''' A NULL column becomes "" through DBNull.ToString. When SafeValue is set, only "#" and
-    ''' "&amp;" are changed, so a value cannot cut the query string or start a fragment. Example:
-    ''' "12 &amp; 14 #3" becomes "12 %26 14 Numéro3". Spaces, "=" and accents pass through as they
-    ''' are.
+    ''' A NULL column becomes "" through DBNull, and numbers are written with the invariant
+    ''' culture. When SafeValue is set, "#" becomes "Numéro" and the whole value is then
+    ''' percent-encoded, so a value cannot cut the query string or start a fragment. Example:
+    ''' "12 &amp; 14 #3" becomes "12%20%26%2014%20Num%C3%A9ro3". Spaces, "=", "+", "%" and accents
+    ''' are encoded as well.
     ''' </summary>
     Private Function GetValue(ByVal myColumn As String, ByVal SafeValue As Boolean) As String
-        Dim TEST As String = RowInfo.Item(myColumn).ToString
+        Dim TEST As String = Convert.ToString(RowInfo.Item(myColumn), System.Globalization.CultureInfo.InvariantCulture)
         If SafeValue Then
-            TEST = TEST.Replace("#", "Numéro").Replace("&", "%26")
+            TEST = Uri.EscapeDataString(TEST.Replace("#", "Numéro"))
         End If
         Return TEST
     End Function
