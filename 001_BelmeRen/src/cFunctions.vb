@@ -61,8 +61,8 @@ Public Class cFunctions
               {"DateEcheance", DateEcheance.ToMysqlDateString},
               {"DatePeriode", Dateperiode.ToMysqlDateString},
               {"FKOperation", FKOperation.ToString},
-              {"MontantJournalier", MontantJournalier.ToString},
-              {"MontantFD", FDMontant.ToString},
+              {"MontantJournalier", MontantJournalier.ToString(System.Globalization.CultureInfo.InvariantCulture)},
+              {"MontantFD", FDMontant.ToString(System.Globalization.CultureInfo.InvariantCulture)},
               {"FKFicheClient", FKFicheCLient.ToString},
               {"FKPolice", FKPolice.ToString},
               {"FKEmployerProd", FKProducteur.ToString}
