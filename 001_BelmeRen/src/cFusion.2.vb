@@ -42,7 +42,9 @@ Partial Public Class cFusion
         TotPrm = Prm1 + Prm2
 
         If FusionedData.ContainsKey("@TotPrm@") Then
-            FusionedData("@TotPrm@") = (EvrorenCInt(FusionedData("@TotPrm@"), 0) + TotPrm).ToString("# ### ##0.00")
+            Dim OldTotPrm As Decimal
+            Decimal.TryParse(FusionedData("@TotPrm@").Replace(" ", ""), OldTotPrm)
+            FusionedData("@TotPrm@") = (OldTotPrm + TotPrm).ToString("# ### ##0.00")
         Else
             FusionedData.Add("@TotPrm@", TotPrm.ToString("# ### ##0.00"))
         End If
@@ -91,7 +93,7 @@ Partial Public Class cFusion
                                                    "(1 + (G.TauxTaxe) / 100) * (IFNULL(TotPrm, 0)) AS TotalPlusTaux," & vbCrLf &
                                                    "DATE_FORMAT(NOW(), '%Y-%m-%d') AS DateNow," & vbCrLf &
                                                    "DateDlk (NOW(), 0) AS DLKDateFR," & vbCrLf &
-                                                   "DateDlk (NOW(), 1) AS DLKDateFR," & vbCrLf &
+                                                   "DateDlk (NOW(), 1) AS DLKDateEN," & vbCrLf &
                                                    "JourTexte (NOW(), 0) AS DayFR," & vbCrLf &
                                                    "JourTexte (NOW(), 1) AS DayEN," & vbCrLf &
                                                    "TRIM(CONCAT(TRIM(IFNULL(CD.Rue,'')), ' ', TRIM(IFNULL(CD.App,'')))) AS RueAppAssureur," & vbCrLf &
@@ -189,7 +191,7 @@ Partial Public Class cFusion
                                                    "  AND S.`NoPolice`= " & NoPolice & vbCrLf &
                                                    "  AND S.`NoEmplacement` NOT IN (" & EmpNo & ", -2)" & vbCrLf &
                                                    "  AND S.`DlSequence`=" & DlSequence & vbCrLf &
-                                                   "ORDER BY Poid,SDateEff_formated DESC", False)
+                                                   "ORDER BY Poid DESC,SDateEff_formated DESC", False)
 
         If DtSin.Rows.Count > 0 Then
             FusionedData.Add("@SinY@", "X")
