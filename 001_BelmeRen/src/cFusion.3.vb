@@ -65,8 +65,8 @@ Partial Public Class cFusion
                                                                                "IF(CodeChauffPrinc = 'F', DescrChauffPrinc ,'') AS ChaufCentPx, " &
                                                                                "IF(CodeChauffSec = 'F', DescrChauffSec,'') AS ChaufCentAx, " &
                                                                                "IF(CodeChauffPrinc = 'G', DescrChauffPrinc ,IF(CodeChauffSec = 'G' ,DescrChauffSec,'')) AS ChaufBiAvBoisEx, " &
-                                                                               "IF(CodeChauffPrinc = 'G', DescrChauffPrinc ,'') AS ChaufBiAvBoisEx, " &
-                                                                               "IF(CodeChauffSec = 'G', DescrChauffSec,'') AS ChaufBiAvBoisEx, " &
+                                                                               "IF(CodeChauffPrinc = 'G', DescrChauffPrinc ,'') AS ChaufBiAvBoisPx, " &
+                                                                               "IF(CodeChauffSec = 'G', DescrChauffSec,'') AS ChaufBiAvBoisAx, " &
                                                                                "IF(CodeChauffPrinc = 'O', DescrChauffPrinc ,IF(CodeChauffSec = 'O' ,DescrChauffSec,'')) AS ChaufBiSansBoisEx, " &
                                                                                "IF(CodeChauffPrinc = 'O', DescrChauffPrinc ,'') AS ChaufBiSansBoisPx, " &
                                                                                "IF(CodeChauffSec = 'O', DescrChauffSec,'') AS ChaufBiSansBoisAx, " &
@@ -104,7 +104,7 @@ Partial Public Class cFusion
                                                                                "IF(NbPieceLoue <> 0 AND NOT NbPieceLoue IS NULL, 'X','') AS NbPieceLoueYx, " &
                                                                                "IF(NbPieceLoue <> 0 AND NOT NbPieceLoue IS NULL, '','X') AS NbPieceLoueNx, " &
                                                                                "CAST(IF(NbFamille > 0, NbFamille, '') AS CHAR) AS NbFamilleVal, " &
-                                                                               "IF(NbFamille <> 0 AND NOT NbFamilleResp IS NULL, 'X','') AS NbFamilleYx, " &
+                                                                               "IF(NbFamille <> 0 AND NOT NbFamille IS NULL, 'X','') AS NbFamilleYx, " &
                                                                                "IF(NbFamille <> 0 AND NOT NbFamille IS NULL, '','X') AS NbFamilleNx, " &
                                                                                "IF(NbEnfantGarderie <> 0 AND NOT NbEnfantGarderie IS NULL, 'X','') AS NbEnfantGarderieYx, " &
                                                                                "IF(NbEnfantGarderie <> 0 AND NOT NbEnfantGarderie IS NULL, '','X') AS NbEnfantGarderieNx, " &
@@ -233,8 +233,8 @@ Partial Public Class cFusion
         dtFusionHabiAvenant = G_DBConnection.GetDataTable("SELECT  SUM(CASE CodeAvenant WHEN 'BURG' THEN 1 " &
                                                           "WHEN 'VM' THEN 1 ELSE 0 END) AS `Count`," &
                                                           "IF(SUM(CASE CodeAvenant WHEN 'BURG' THEN 1 " &
-                                                          "WHEN 'VM' THEN 1 ELSE 0 END)  = 0,'','X') AS AvenCVCamb," &
-                                                          "IF(SUM(CASE CodeAvenant WHEN 'BURG' THEN 1 " &
+                                                          "ELSE 0 END)  = 0,'','X') AS AvenCVCamb," &
+                                                          "IF(SUM(CASE CodeAvenant " &
                                                           "WHEN 'VM' THEN 1 ELSE 0 END)  = 0,'','X') AS AvenCVVand," &
                                                           "IF(SUM(CASE CodeAvenant WHEN 'BURG' THEN 1 " &
                                                           "WHEN 'VM' THEN 1 ELSE 0 END)  = 0,'','X') AS AvenCVY," &
