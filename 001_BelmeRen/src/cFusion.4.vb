@@ -97,6 +97,7 @@ Partial Public Class cFusion
                 Else
                     TotPrime2 += EvrorenCDec(dt_flottante.Compute("Sum(Prime)", aFiltre(I - 1)))
                 End If
+                If FlotList <> "" Then FlotList &= ", "
                 If TotGar > 0 Then
                     FlotList &= g_valFlotTitre(I, idLangue) & " (" & TotGar.ToString("# ### ##0.00 $") & ")"
                 Else
@@ -146,7 +147,7 @@ WHERE Actif='O'
 
         FusionedData.Add("@BatTotPrime@", Double.Parse(mEvroren.G_DBConnection.GetDataScalar("SELECT SUM(IFNULL(Prime,0)) AS TotPrime
 FROM HabiBateaux
-WHERE `FKFicheClient` = " & FKFicheClient & "  AND `NoPolice`= " & NoPolice & "  AND `NoEmplacement` IN (" & EmpNo & ")
+WHERE Actif='O' AND `FKFicheClient` = " & FKFicheClient & "  AND `NoPolice`= " & NoPolice & "  AND `NoEmplacement` IN (" & EmpNo & ")
   AND `DlSequence`=" & DlSequence, 0).ToString()).ToString("# ### ##0.00 $"))
 
         For I As Integer = 1 To 5
@@ -234,7 +235,7 @@ WHERE Actif='O'
                                                                         "WHERE TableName = 'FusionAutoVehicule#' " & _
                                                                         sChamp, False)
 
-        sSQLRead = "SELECT LEFT(csio.`DescFR`,1) AS NUF, LEFT(csio.`DescFR`,1) AS NUE,
+        sSQLRead = "SELECT LEFT(csio.`DescFR`,1) AS NUF, LEFT(csio.`DescEN`,1) AS NUE,
 if(`DisY` <> 0,'X','') AS DisYx,IF(`DisN` <> 0,'X','') AS DisNx,
 IF(`CoVoitY` <> 0,'X','') AS CoVoitYx,IF(`CoVoitN` <> 0,'X','') AS CoVoitNx,
 IF(`GasY` <> 0,'X','') AS GasYx,IF(`GasN` <> 0,'X','') AS GasNx,
