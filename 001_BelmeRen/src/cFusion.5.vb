@@ -8,7 +8,7 @@ Partial Public Class cFusion
         If Champ.Trim <> "" Then
             ChampFilter = String.Format("AND (REPLACE(ChampName,'#','') IN ({0}) OR ChampName IN ({0}))", Champ)
         End If
-        resultConvert = mEvroren.G_DBConnection.GetDataTable("SELECT * FROM EvrorenPublic.ColumnDisplayName WHERE TableName = 'FusionAutoConducteur#'", False)
+        resultConvert = mEvroren.G_DBConnection.GetDataTable("SELECT * FROM EvrorenPublic.ColumnDisplayName WHERE TableName = 'FusionAutoConducteur#' " + ChampFilter, False)
         result = mEvroren.G_DBConnection.GetDataTable("SELECT SUM(Weight),T.* FROM 
 (SELECT csio.`DescFR` AS LienAssFR, csio.DescEN AS LienAssEN, AC.*,fctDateFormat(CondNaissance) AS CondNaissance_fromated,CoursConduite AS CoursConduite_fromated,fctDateFormat(DatePermCan)   AS DatePermCan_fromated,fctDateFormat(DatePermExt)   AS DatePermExt_fromated,fctDateFormat(DateEmb)       AS DateEmb_fromated,fctDateFormat(DateCondam1)   AS DateCondam1_fromated,fctDateFormat(DateCondam2)   AS DateCondam2_fromated,fctDateFormat(DateCondam3)   AS DateCondam3_fromated,fctDateFormat(DateCondam4)   AS DateCondam4_fromated,AV.VehNo, 7 AS Weight FROM `AutoConducteurs` AC LEFT JOIN `AutoVehicules` AV ON AV.`FKFicheClient` = AC.`FKFicheClient` AND AV.`NoPolice` = AC.`NoPolice` AND AV.`DlSequence` = AC.`DlSequence` AND AC.`NoCond` = NoCondPrinc LEFT JOIN `EvrorenPublic`.`CodeCSIO` as csio on csio.`Groupe` = 'DRACD' and csio.`Code` = AC.`LienAss` 
 WHERE AC.`FKFicheClient` = " & FKFicheClient & "
@@ -156,7 +156,7 @@ ORDER BY SUM(Weight)DESC ,NoCond LIMIT 4;", False)
         Next
 
         For i = index To 3
-            currentIndexToAdd = Keys(index)
+            currentIndexToAdd = (i + 1).ToString()
             For Each elem As DataRow In resultConvert.Rows
                 If Not condamFusionedData.ContainsKey(elem("ChampName").ToString().Replace("#", currentIndexToAdd)) Then
                     condamFusionedData.Add(elem("ChampName").ToString().Replace("#", currentIndexToAdd), String.Empty)
