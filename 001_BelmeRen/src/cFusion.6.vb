@@ -10,7 +10,7 @@ Partial Public Class cFusion
 			condChamp = String.Format("AND (REPLACE(ChampName,'#','') IN ({0}) OR ChampName IN ({0}))", Champ)
 		End If
 
-		_Columns = G_DBConnection.GetDataTable("SELECT * FROM EvrorenPublic.ColumnDisplayName WHERE TableName = 'FusionAutoAvenant#'", False)
+		_Columns = G_DBConnection.GetDataTable("SELECT * FROM EvrorenPublic.ColumnDisplayName WHERE TableName = 'FusionAutoAvenant#' " & condChamp, False)
 
 		_Data = G_DBConnection.GetDataTable("SELECT * FROM `AutoAvenants`" & vbCrLf &
 													"WHERE `FKFicheClient` = " & FKFicheClient & vbCrLf &
