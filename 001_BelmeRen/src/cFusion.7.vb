@@ -37,10 +37,12 @@ Partial Public Class cFusion
                     })
 
             For Each rowcoldis As DataRow In dtcoldis.Rows
+                Dim valeur As String = ""
+                If dtinfo.Rows.Count > 0 Then valeur = dtinfo.Rows(0)(rowcoldis("Display_" & CodeLang).ToString).ToString
                 If FusionedData.ContainsKey(rowcoldis("ChampName").ToString.Replace("#", suffix)) Then
-                    FusionedData(rowcoldis("ChampName").ToString.Replace("#", suffix)) = dtinfo.Rows(0)(rowcoldis("Display_" & CodeLang).ToString).ToString
+                    FusionedData(rowcoldis("ChampName").ToString.Replace("#", suffix)) = valeur
                 Else
-                    FusionedData.Add(rowcoldis("ChampName").ToString.Replace("#", suffix), dtinfo.Rows(0)(rowcoldis("Display_" & CodeLang).ToString).ToString)
+                    FusionedData.Add(rowcoldis("ChampName").ToString.Replace("#", suffix), valeur)
                 End If
 
             Next
