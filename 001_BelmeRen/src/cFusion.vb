@@ -30,10 +30,10 @@ Partial Public Class cFusion
 
         If CheckedItems IsNot Nothing Then
             For Each CI As DataRowView In CheckedItems
-                If mEvroren.EvrorenCInt(CI("NoEmplacement"), 0) >= 0 Then
+                If mEvroren.EvrorenCInt(CI("NoEmplacement"), -1) >= 0 Then
                     EmpNo.Add(CI("NoEmplacement").ToString)
                 End If
-                If mEvroren.EvrorenCInt(CI("VehNo"), 0) >= 0 Then
+                If mEvroren.EvrorenCInt(CI("VehNo"), -1) >= 0 Then
                     Vehnos.Add(CI("VehNo").ToString)
                 End If
             Next
@@ -268,7 +268,7 @@ Partial Public Class cFusion
 "ROUND((1 + (G.TauxTaxe) / 100) * (IFNULL(Prm, 0)) + HP.MPFrais,2) AS TotalPlusTaux," &
 "DATE_FORMAT(NOW(), '%Y-%m-%d') AS DateNow," &
 "`DateDlk` (NOW(), 0) AS DLKDateFR," &
-"`DateDlk` (NOW(), 1) AS DLKDateFR," &
+"`DateDlk` (NOW(), 1) AS DLKDateEN," &
 "Jourtexte (NOW(), 0) AS DayFR," &
 "Jourtexte (NOW(), 1) AS DayEN," &
 "IF(HP.ResilAss IS NULL OR HP.ResilAss IN ('', 'NON', 'NO', 'non', 'no'),'','X') AS ResilYx," &
