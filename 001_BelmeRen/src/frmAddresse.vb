@@ -42,6 +42,7 @@ Public Class frmAddresse
             ' Without a connection, or with LoadVille False, both lists stay empty, so the App
             ' setter puts the whole value in txtApp.
             m_APPList = New cEvrorenDataTable
+            m_APPList.Columns.Add("DescFR")
             m_VileList = New cEvrorenDataTable
         End If
 
@@ -65,7 +66,7 @@ Public Class frmAddresse
             ' goes into txtApp and cbApp is left as is.
             If rws.Count = 1 Then
                 If StrTab(0).Length > 0 Then
-                    txtApp.Text = value.Replace(StrTab(0), "").TrimStart
+                    txtApp.Text = value.TrimStart.Substring(StrTab(0).Length).TrimStart
                 Else
                     txtApp.Text = ""
                 End If
@@ -257,7 +258,7 @@ Public Class frmAddresse
                     RaiseEvent TabKeyDown((keyData And Keys.Control) = Keys.Control, (keyData And Keys.Shift) = Keys.Shift)
                 End If
 
-            ElseIf (keyData And Keys.Tab) = Keys.Tab Then
+            ElseIf (keyData And Keys.KeyCode) = Keys.Tab Then
 
                 RaiseEvent TabKeyDown((keyData And Keys.Control) = Keys.Control, (keyData And Keys.Shift) = Keys.Shift)
 
