@@ -21,6 +21,7 @@ Public Class frmBasicDropDown
         lblQuestion.Text = questionText
         m_Question = questionText
         m_Titre = TitreText
+        If Not String.IsNullOrEmpty(TitreText) Then Me.Text = TitreText
         cboList.DisplayMember = dropdownDisplayText
         cboList.ValueMember = dropDownValueMember
         ' Set after the member names so the first binding already uses them.
