@@ -60,7 +60,6 @@ Partial Public Class frmCourriel
         If eMailTo <> "" Then
             Me.txtTo.Text = eMailTo
         End If
-        Me.txtCC.Text = String.Empty
         Me.txtBcc.Text = String.Empty
         txtSujet.Text = Sujet
         txtBody.Text = Body
@@ -180,7 +179,7 @@ Partial Public Class frmCourriel
                         dctEmbbedImg.AddIfNotExist(ori, "imgSing" & imgPath.ToString)
                         imgPath += 1
 
-                        img.SetAttribute("src", dctEmbbedImg.Item(ori))
+                        img.SetAttribute("src", "cid:" & dctEmbbedImg.Item(ori))
                     End If
                 Next
 
@@ -206,7 +205,7 @@ Partial Public Class frmCourriel
                 End If
 
                 ' Keys containing ".gif" are sent as image/gif. All others are sent as JPEG.
-                If cardeImg.Key.Contains(".gif") Then
+                If cardeImg.Key.ToLower.Contains(".gif") Then
                     StreamRessource = New IO.MemoryStream(bytes)
                     LinkRessource = New System.Net.Mail.LinkedResource(StreamRessource, Net.Mime.MediaTypeNames.Image.Gif)
                     LinkRessource.ContentId = cardeImg.Value
@@ -344,7 +343,7 @@ Partial Public Class frmCourriel
 
                             CopySansPapierRow(NewPoice)
                         Catch ex As Exception
-
+                            MsgBox("Copie Sans-Papier non enregistrée" & vbCrLf & ex.Message)
                         End Try
                     End If
                 Else
@@ -353,6 +352,8 @@ Partial Public Class frmCourriel
 
                 ' The form closes whether or not the send succeeded, and FormClosing writes the
                 ' log.
+                EmailMessage.Dispose()
+                SMTPClient.Dispose()
                 Me.Close()
             Else
                 MsgBox("Veuillez avoir un destinataire.")
@@ -484,7 +485,7 @@ Partial Public Class frmCourriel
         Dim sqlstat As String = "(SELECT IF(LSP.PKStatusPolice <> 2,0,1) AS StatusOrdre,
 CONVERT(CAST(PoliceNum AS CHAR(11)) USING utf8) AS PoliceNum,
 CONVERT(CONCAT(CAST(PoliceNum AS CHAR(11)), ' - ', C.Classe,' - ',NoPolice,' (', LSP.NomCourtFR, ')') USING utf8) AS DisplayFR,
-CONVERT(CONCAT(C.Classe, CAST(PoliceNum AS CHAR(11)), ' - ', C.Classe,' - ',NoPolice,' (', LSP.NomCourtEN, ')') USING utf8) AS DisplayEN
+CONVERT(CONCAT(CAST(PoliceNum AS CHAR(11)), ' - ', C.Classe,' - ',NoPolice,' (', LSP.NomCourtEN, ')') USING utf8) AS DisplayEN
 FROM Polices AS P
 LEFT JOIN lstStatusPolice AS LSP
   ON P.FKStatusPolice = LSP.PKStatusPolice
@@ -499,8 +500,8 @@ CONVERT(CONCAT('V',CAST(PoliceNum AS CHAR(11)),' - ',NoPolice,' (', LSP.NomCourt
 FROM PoliceVie AS PV
 LEFT JOIN lstStatusPolice AS LSP
   ON PV.FKStatusPolice = LSP.PKStatusPolice
-WHERE FKFicheClient = {0}
-ORDER BY StatusOrdre,LPAD(PoliceNum,4,0));"
+WHERE FKFicheClient = {0})
+ORDER BY StatusOrdre,LPAD(PoliceNum,4,0);"
 
         Me.bclbPolice.DataSource = G_DBConnection.GetDataTable(String.Format(sqlstat, m_PKFicheClient), False)
         Me.bclbPolice.DisplayMember = "Display" & m_user.CodeLangueCourrante
