@@ -39,10 +39,10 @@ Public Class frmDropDownList
 
         Set(ByVal Value As Integer)
 
-            ' The fit test uses ItemHeight but the height uses ItemHeight + 2. With ItemHeight 13
+            ' The fit test and the height both use ItemHeight + 2. With ItemHeight 13
             ' and a limit of 200, 10 items give 150 plus padding and 20 items give 200 plus
             ' padding.
-            If (Value * ListBox1.ItemHeight) <= Me.DropDownHeight Then
+            If (Value * (ListBox1.ItemHeight + 2)) <= Me.DropDownHeight Then
                 Me.Height = (Value * (ListBox1.ItemHeight + 2)) + m_defaultHeightPadding
             Else
                 Me.Height = Me.DropDownHeight + m_defaultHeightPadding
@@ -130,7 +130,11 @@ Public Class frmDropDownList
             RaiseEvent SelectedIndexChanged(ListBox1, ListBox1.SelectedIndex)
             RaiseEvent GiveFocusBack()
             e.Handled = True
-            System.Windows.Forms.SendKeys.Send(e.KeyChar)
+            If ("+^%~(){}[]".IndexOf(e.KeyChar) >= 0) Then
+                System.Windows.Forms.SendKeys.Send("{" & e.KeyChar & "}")
+            Else
+                System.Windows.Forms.SendKeys.Send(e.KeyChar)
+            End If
 
         End If
 
@@ -140,7 +144,9 @@ Public Class frmDropDownList
         e.DrawBackground()
 
         If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
-            e.Graphics.FillRectangle(New SolidBrush(SelectedColor), e.Bounds)
+            Using selBrush As New SolidBrush(SelectedColor)
+                e.Graphics.FillRectangle(selBrush, e.Bounds)
+            End Using
         End If
 
         If e.Index > -1 Then
