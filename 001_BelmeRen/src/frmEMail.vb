@@ -166,6 +166,7 @@ Public Class frmEMail
     ''' goes below the last one.
     ''' </summary>
     Private Sub RepositionUC()
+        Me.pnlEmailDisplay.VerticalScroll.Value = 0
         CurrentTop = 0
         For Each uc As ucEmailDisplay In lstDisplay
             uc.Location = New Point(0, CurrentTop)
@@ -371,6 +372,7 @@ Public Class frmEMail
             RemoveHandler LastSelectedMail.AsFocus, AddressOf focusedChanged
             RemoveHandler LastSelectedMail.eMailChanged, AddressOf emailTextChange
             RemoveHandler LastSelectedMail.NoMoreFocus, AddressOf btnAdd_LostFocus
+            If LastSelectedMail.GetPKeMail <= 0 Then LastSelectedMail.Dispose()
 
             LastSelectedMail = Nothing
             AdjustFormSize()
@@ -385,7 +387,7 @@ Public Class frmEMail
     Private Sub btnAdd_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles btnRemove.LostFocus, btnAdd.LostFocus
         Dim b As Boolean = False
         For Each item As ucEmailDisplay In lstDisplay
-            If item.Focused Then
+            If item.ContainsFocus Then
                 b = True
                 Exit For
             End If
