@@ -22,7 +22,9 @@ Public Class frmErrorLogguer
     Private Sub frmErrorLogguer_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Cancelling the close keeps the form and its text alive, so hiding lets logging continue
         ' and reopening shows earlier lines.
-        e.Cancel = True
-        Me.Visible = False
+        If e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True
+            Me.Visible = False
+        End If
     End Sub
 End Class
