@@ -236,10 +236,10 @@ S.NomLongFR AS NomSucc"
         ' AdressChantier collapses the double space left by one empty part: Rue "12 Main", an
         ' empty App, Province "QC" and CodePostal "H1A" give "12 Main QC H1A". MaterielText shows
         ' only the label when CM.Fixed is true. Otherwise it appends ": " and the text, and a NULL
-        ' CC.MaterielText makes the whole value NULL. With no CM row, Fixed is NULL and the text
-        ' branch is used.
+        ' CC.MaterielText counts as empty text. With no CM row, Fixed counts as true and only the
+        ' empty label is shown.
         pColumnList = "C.`Rue`,
-REPLACE(TRIM(CONCAT(TRIM(IFNULL(CC.`Rue`,'')),' ',TRIM(IFNULL(CC.App,'')),' ', TRIM(IFNULL(CC.Province,'')),' ', TRIM(IFNULL(CC.CodePostal,'')))),'  ',' ') AS AdressChantier,
+REPLACE(TRIM(CONCAT(TRIM(IFNULL(CC.`Rue`,'')),' ',TRIM(IFNULL(CC.App,'')),' ', TRIM(IFNULL(CC.Ville,'')),' ', TRIM(IFNULL(CC.Province,'')),' ', TRIM(IFNULL(CC.CodePostal,'')))),'  ',' ') AS AdressChantier,
 TRIM(IFNULL(CC.`Rue`,'')) AS RueChantier,
 TRIM(IFNULL(CC.App,'')) AS AppChantier,
 TRIM(IFNULL(CC.CodePostal,'')) AS CodePostalChantier,
@@ -248,8 +248,8 @@ IFNULL(CA.`Display_EN`,'') AS AffectationEN,
 IFNULL(CA.`Display_FR`,'') AS AffectationFR,
 IFNULL(CT.`Display_EN`,'') AS TypeChantierEN,
 IFNULL(CT.`Display_FR`,'') AS TypeChantierFR,
-CONCAT(IFNULL(CM.`Display_EN`,''),IF(CM.`Fixed`,'',CONCAT(': ',CC.MaterielText))) AS MaterielTextEN,
-CONCAT(IFNULL(CM.`Display_FR`,''),IF(CM.`Fixed`,'',CONCAT(': ',CC.MaterielText))) AS MaterielTextFR,
+CONCAT(IFNULL(CM.`Display_EN`,''),IF(IFNULL(CM.`Fixed`,1),'',CONCAT(': ',IFNULL(CC.MaterielText,'')))) AS MaterielTextEN,
+CONCAT(IFNULL(CM.`Display_FR`,''),IF(IFNULL(CM.`Fixed`,1),'',CONCAT(': ',IFNULL(CC.MaterielText,'')))) AS MaterielTextFR,
 P.`NoPolice`, 
 TRIM(CONCAT(TRIM(IFNULL(C.`Prenom`,'')), ' ', TRIM(IFNULL(C.`Nom`,'')))) AS Nom,
 C.`Ville`,
