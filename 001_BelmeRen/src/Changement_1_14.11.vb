@@ -272,8 +272,8 @@ Partial Public Module Changement_1_14
 "LCSC.DebitCredit*(O.MontantBrut) as MontantBrut," & vbCrLf &
 "LCSC.DebitCredit*(O.MontantBrut+MontantTaxe) AS PrimeTx," & vbCrLf &
 "LCSC.DebitCredit*(IFNULL(O.Honoraire,0)) AS Hon," & vbCrLf &
-"LCSC.DebitCredit*(SUM(O.FDMontant)) AS FD," & vbCrLf &
-"LCSC.DebitCredit*(SUM(O.FDMontant)) - IFNULL(FDI.Interet,0) AS FDSansInt," & vbCrLf &
+"LCSC.DebitCredit*(O.FDMontant) AS FD," & vbCrLf &
+"LCSC.DebitCredit*(O.FDMontant) - IFNULL(FDI.Interet,0) AS FDSansInt," & vbCrLf &
 "DP.Nom as Prod_Nom," & vbCrLf &
 "LCSC.DescFR as LCSC_DescFR," & vbCrLf &
 "LCSC.DescEN as LCSC_DescEN," & vbCrLf &
