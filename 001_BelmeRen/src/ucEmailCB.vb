@@ -208,25 +208,25 @@ WHERE e.FKCLient = {0} AND e.Actif AND FKProp = 0;"
               "  LEFT JOIN eMail AS E ON E.FKClient = C.PKClient" & _
                                                           " LEFT JOIN eMailType AS ET ON ET.PKeMailType = E.FKeMailType" & _
               " WHERE C.PKClient = " & m_fkClient _
-              & " AND E.FaceType = 0 AND E.FKProp = 0 AND E.Actif <> 0 AND E.PKeMail = C.Courriel;", False)
+              & " AND E.FaceType = 0 AND E.FKProp = 0 AND E.Actif <> 0 AND FIND_IN_SET(E.PKeMail, C.Courriel) > 0;", False)
             Case Is = e_TypeFace.Auto
                 dt = mEvroren.G_DBConnection.GetDataTable("SELECT CONCAT(ET.DescFR,':') AS TypeFR, CONCAT(ET.DescEN,':') AS TypeEN, E.`eMail` FROM AutoProp AS AP" & _
               " LEFT JOIN eMail AS E ON E.FaceType = " & e_TypeFace.Auto & " AND E.FKProp = AP.`PKAutoProp`" & _
               " LEFT JOIN eMailType AS ET ON ET.`PKeMailType` = E.`FKeMailType`" & _
               " WHERE AP.PKAutoProp = " & m_fkFace _
-              & " AND E.Actif <> 0 AND E.`PKeMail` = AP.`Internet`;", False)
+              & " AND E.Actif <> 0 AND FIND_IN_SET(E.`PKeMail`, AP.`Internet`) > 0;", False)
             Case Is = e_TypeFace.Habi
                 dt = mEvroren.G_DBConnection.GetDataTable("SELECT CONCAT(ET.DescFR,':') AS TypeFR, CONCAT(ET.DescEN,':') AS TypeEN, E.`eMail` FROM HabiProp AS HP" & _
               " LEFT JOIN eMail AS E ON E.FaceType = " & e_TypeFace.Habi & " AND E.FKProp = HP.`PKHabiProp`" & _
               " LEFT JOIN eMailType AS ET ON ET.`PKeMailType` = E.`FKeMailType`" & _
               " WHERE HP.PKHabiProp = " & m_fkFace _
-              & " AND E.Actif <> 0 AND E.`PKeMail` = HP.`Internet`;", False)
+              & " AND E.Actif <> 0 AND FIND_IN_SET(E.`PKeMail`, HP.`Internet`) > 0;", False)
             Case Is = e_TypeFace.Comm
                 dt = mEvroren.G_DBConnection.GetDataTable("SELECT CONCAT(ET.DescFR,':') AS TypeFR, CONCAT(ET.DescEN,':') AS TypeEN, E.`eMail` FROM CommProp AS HP" & _
               " LEFT JOIN eMail AS E ON E.FaceType = " & e_TypeFace.Comm & " AND E.FKProp = HP.`PKCommProp`" & _
               " LEFT JOIN eMailType AS ET ON ET.`PKeMailType` = E.`FKeMailType`" & _
               " WHERE HP.PKCommProp = " & m_fkFace _
-              & " AND E.Actif <> 0 AND E.`PKeMail` = HP.`Internet`;", False)
+              & " AND E.Actif <> 0 AND FIND_IN_SET(E.`PKeMail`, HP.`Internet`) > 0;", False)
         End Select
         Dim eLst As New List(Of String)
         Dim tLst As New List(Of String)
