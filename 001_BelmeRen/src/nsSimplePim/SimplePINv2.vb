@@ -342,7 +342,7 @@ WHERE C.PKClient = " & PKClient & ";", False)
   CAST(CONCAT(SUM(IFNULL(`Factures`.`Acompte`,0)),'') AS CHAR CHARSET utf8) AS `FA_Acompte`, 
   CAST(CONCAT(FORMAT(SUM(`Factures`.`Montant`),2),'') AS CHAR CHARSET utf8) AS `FA_Montant`, 
   IF(IFNULL(RabaisPourcent,0) = 0,'', CONCAT('Crédit: Fonds de stabilisation -',RabaisPourcent,'')) AS `RabaisText_FR`, 
-  IF(IFNULL(RabaisPourcent,0) = 0,'', CONCAT('Crédit: Fonds de stabilisation -',RabaisPourcent,'')) AS `RabaisText_EN`,   
+  IF(IFNULL(RabaisPourcent,0) = 0,'', CONCAT('Credit: Stabilization fund -',RabaisPourcent,'')) AS `RabaisText_EN`,   
   CAST(CONCAT(FORMAT(SUM(`Factures`.`TaxeMontan`),2),'') AS CHAR CHARSET utf8) AS `FA_TaxeMontan`, 
   GROUP_CONCAT(DISTINCT CONCAT(`Factures`.`TaxeTaux`,' %') SEPARATOR ' / ') AS `FA_TaxeTaux`, 
   CAST(IF(SUM(`Factures`.`Taxable`)<>SUM(`Factures`.`Montant`), CONCAT(FORMAT(SUM(`Factures`.`Taxable`),2),''),'') AS CHAR CHARSET utf8) AS `FA_Taxable`, 
