@@ -271,7 +271,7 @@ Public Class frmLogin
 
         If Not ForUserOverload Then
             If G_DBConnection.TableExistLocale("ClientLogin") Then
-                Dim ID As Object = G_DBConnection.GetDataScalarLocal("SELECT UserID FROM ClientLogin WHERE LoginDate >= '" & DateTime.Now.AddMinutes(-30).ToMysqlDateTimeString & "' AND LoginDate <= '" & DateTime.Now.ToMysqlDateTimeString & "'")
+                Dim ID As Object = G_DBConnection.GetDataScalarLocal("SELECT UserID FROM ClientLogin WHERE LoginDate >= '" & DateTime.Now.AddMinutes(-30).ToMysqlDateTimeString & "' AND LoginDate <= '" & DateTime.Now.ToMysqlDateTimeString & "' ORDER BY LoginDate DESC")
                 If ID IsNot Nothing Then
                     user = New cEmployee()
                     user.LoadEmploye(Integer.Parse(ID.ToString))
