@@ -59,10 +59,9 @@ Public Module RemoteDownload
 
         For Each fichier As FileInfo In dir.GetFiles("*.gz")
             AddLog("7z " & fichier.Name, txtlog)
-            Dim x = New SevenZipExtractor(fichier.FullName)
-            x.ExtractArchive(l_DirectoryStr)
-            x.Dispose()
-            x = Nothing
+            Using x = New SevenZipExtractor(fichier.FullName)
+                x.ExtractArchive(l_DirectoryStr)
+            End Using
             System.IO.File.Delete(fichier.FullName)
         Next
 
