@@ -337,7 +337,7 @@ Public Class ucLignAss
         Else
             czColumns.Add("CommissionMontant")
         End If
-        czValues.Add(Comm.Montant.ToString())
+        czValues.Add(Comm.Montant.ToString(System.Globalization.CultureInfo.InvariantCulture))
 
 
         czColumns.Add("Solde")

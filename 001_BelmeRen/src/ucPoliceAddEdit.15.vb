@@ -223,12 +223,12 @@ Partial Public Class ucPoliceAddEdit
                             ' In PreFacturation the policy's SoldeFraisDivers is left unchanged,
                             ' while the operation and invoice are still updated.
                             If Not m_Mode = e_Mode.PreFacturation Then
-                                G_DBConnection.Update("Polices", New List(Of String) From {"SoldeFraisDivers"}, New List(Of String) From {soldefraisdivers.ToString}, " FKFicheClient = " & CStr(FKFicheClient) & "  AND PoliceNum =" & FKPolice & ";", False)
+                                G_DBConnection.Update("Polices", New List(Of String) From {"SoldeFraisDivers"}, New List(Of String) From {soldefraisdivers.ToString(System.Globalization.CultureInfo.InvariantCulture)}, " FKFicheClient = " & CStr(FKFicheClient) & "  AND PoliceNum =" & FKPolice & ";", False)
                             End If
-                            G_DBConnection.Update("Operation", New List(Of String) From {"FDMontant", "FDMontantTaxe"}, New List(Of String) From {listeMultiAnnee.Item(i).getFDMontantTotal().ToString, tauxTotalTaxe.ToString}, "PkOperation = " & dt(i)("PkOperation").ToString, False)
+                            G_DBConnection.Update("Operation", New List(Of String) From {"FDMontant", "FDMontantTaxe"}, New List(Of String) From {listeMultiAnnee.Item(i).getFDMontantTotal().ToString(System.Globalization.CultureInfo.InvariantCulture), tauxTotalTaxe.ToString(System.Globalization.CultureInfo.InvariantCulture)}, "PkOperation = " & dt(i)("PkOperation").ToString, False)
                             ' The invoice gets the total over all terms, and it is rewritten for
                             ' each enabled term.
-                            G_DBConnection.Update("Factures", New List(Of String) From {"FDMontant", "FDMontantTaxe"}, New List(Of String) From {m_FDMultiLigneMontantTotal.ToString, tauxTotalTaxe.ToString}, "PKFacture = " & FKFacture, False)
+                            G_DBConnection.Update("Factures", New List(Of String) From {"FDMontant", "FDMontantTaxe"}, New List(Of String) From {m_FDMultiLigneMontantTotal.ToString(System.Globalization.CultureInfo.InvariantCulture), tauxTotalTaxe.ToString(System.Globalization.CultureInfo.InvariantCulture)}, "PKFacture = " & FKFacture, False)
                         End If
                     End If
                 Next
@@ -251,10 +251,10 @@ Partial Public Class ucPoliceAddEdit
                     Dim soldefraisdivers As Decimal = G_DBConnection.GetDataScalar("Select SoldeFraisDivers from Polices WHERE FKFicheClient = " & FKFicheClient & "  AND PoliceNum =" & FKPolice & ";")
                     soldefraisdivers += m_FDMontantTotal
                     If Not m_Mode = e_Mode.PreFacturation Then
-                        G_DBConnection.Update("Polices", New List(Of String) From {"SoldeFraisDivers"}, New List(Of String) From {soldefraisdivers.ToString}, " FKFicheClient = " & CStr(FKFicheClient) & "  AND PoliceNum =" & FKPolice & ";", False)
+                        G_DBConnection.Update("Polices", New List(Of String) From {"SoldeFraisDivers"}, New List(Of String) From {soldefraisdivers.ToString(System.Globalization.CultureInfo.InvariantCulture)}, " FKFicheClient = " & CStr(FKFicheClient) & "  AND PoliceNum =" & FKPolice & ";", False)
                     End If
-                    G_DBConnection.Update("Operation", New List(Of String) From {"FDMontant", "FDMontantTaxe"}, New List(Of String) From {m_FDMontantTotal.ToString, tauxTotalTaxe.ToString}, "PKOperation = " & FKOper & " AND FKPolice = " & FKPolice & " AND FKClient = " & FKFicheClient, False)
-                    G_DBConnection.Update("Factures", New List(Of String) From {"FDMontant", "FDMontantTaxe"}, New List(Of String) From {m_FDMontantTotal.ToString, tauxTotalTaxe.ToString}, "PKFacture = " & FKFacture, False)
+                    G_DBConnection.Update("Operation", New List(Of String) From {"FDMontant", "FDMontantTaxe"}, New List(Of String) From {m_FDMontantTotal.ToString(System.Globalization.CultureInfo.InvariantCulture), tauxTotalTaxe.ToString(System.Globalization.CultureInfo.InvariantCulture)}, "PKOperation = " & FKOper & " AND FKPolice = " & FKPolice & " AND FKClient = " & FKFicheClient, False)
+                    G_DBConnection.Update("Factures", New List(Of String) From {"FDMontant", "FDMontantTaxe"}, New List(Of String) From {m_FDMontantTotal.ToString(System.Globalization.CultureInfo.InvariantCulture), tauxTotalTaxe.ToString(System.Globalization.CultureInfo.InvariantCulture)}, "PKFacture = " & FKFacture, False)
                 End If
 
             End If

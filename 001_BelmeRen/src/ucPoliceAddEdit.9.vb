@@ -443,8 +443,8 @@ Partial Public Class ucPoliceAddEdit
         End If
 
         values.Add("NoContractFinancement", Me.txtNoFinancement.Text)
-        values.Add("PrimeTotal", Me.txtPrimeTerme.Value.ToString)
-        values.Add("PrimeAnnuel", Me.txtPrimAnuel.Value.ToString)
+        values.Add("PrimeTotal", Me.txtPrimeTerme.Value.ToString(System.Globalization.CultureInfo.InvariantCulture))
+        values.Add("PrimeAnnuel", Me.txtPrimAnuel.Value.ToString(System.Globalization.CultureInfo.InvariantCulture))
 
         values.Add("NoPolice", Me.txtNoPol.Text)
         values.Add("DateEffective", Me.ucddcDateDebut.DateInMySqlString)
@@ -473,27 +473,27 @@ Partial Public Class ucPoliceAddEdit
         values.Add("DateCreation", Me.ucddcDateDebut.DateInMySqlString)
         values.Add("Notes", Notes)
 
-        values.Add("Taxe", Me.m_Taxe.ToString)
-        values.Add("TaxeTaux", Me.txtTaxTPA.Value.ToString)
+        values.Add("Taxe", Me.m_Taxe.ToString(System.Globalization.CultureInfo.InvariantCulture))
+        values.Add("TaxeTaux", Me.txtTaxTPA.Value.ToString(System.Globalization.CultureInfo.InvariantCulture))
 
         If m_TypeCommission = e_TypeCommission.Fixe Then
             values.Add("CommissionIsFixe", "1")
         Else
-            values.Add("CommissionPourcent", Me.txtCommission.Value.ToString)
+            values.Add("CommissionPourcent", Me.txtCommission.Value.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
-        values.Add("CommissionMontant", Me.m_Commission.ToString)
+        values.Add("CommissionMontant", Me.m_Commission.ToString(System.Globalization.CultureInfo.InvariantCulture))
 
-        values.Add("NonTaxable", Me.txtNonTax.Value.ToString)
+        values.Add("NonTaxable", Me.txtNonTax.Value.ToString(System.Globalization.CultureInfo.InvariantCulture))
 
-        values.Add("Honoraire", Me.m_HonMontantTotal.ToString)
+        values.Add("Honoraire", Me.m_HonMontantTotal.ToString(System.Globalization.CultureInfo.InvariantCulture))
 
-        values.Add("Hon1TauxTaxe", Me.m_HonTaxes(0).ToString)
-        values.Add("Hon1Montant", Me.m_HonMontants(0).ToString)
-        values.Add("Hon1Pourcent", Me.m_HonPourcents(0).ToString)
+        values.Add("Hon1TauxTaxe", Me.m_HonTaxes(0).ToString(System.Globalization.CultureInfo.InvariantCulture))
+        values.Add("Hon1Montant", Me.m_HonMontants(0).ToString(System.Globalization.CultureInfo.InvariantCulture))
+        values.Add("Hon1Pourcent", Me.m_HonPourcents(0).ToString(System.Globalization.CultureInfo.InvariantCulture))
 
-        values.Add("Hon2TauxTaxe", Me.m_HonTaxes(1).ToString)
-        values.Add("Hon2Montant", Me.m_HonMontants(1).ToString)
-        values.Add("Hon2Pourcent", Me.m_HonPourcents(1).ToString)
+        values.Add("Hon2TauxTaxe", Me.m_HonTaxes(1).ToString(System.Globalization.CultureInfo.InvariantCulture))
+        values.Add("Hon2Montant", Me.m_HonMontants(1).ToString(System.Globalization.CultureInfo.InvariantCulture))
+        values.Add("Hon2Pourcent", Me.m_HonPourcents(1).ToString(System.Globalization.CultureInfo.InvariantCulture))
 
         PoliceNum = mEvroren.EvrorenCInt(mEvroren.G_DBConnection.Insert("Polices", values), 0)
         ' verifier si police Terme

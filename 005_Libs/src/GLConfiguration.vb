@@ -504,17 +504,15 @@ Public Class GLConfiguration
         dico.Add("CompteTVQCharge", TVQCharge.ToString)
         dico.Add("CompteTPSPaye", TPSPaye.ToString)
         dico.Add("CompteTVQPaye", TVQPaye.ToString)
-        ' Decimal.ToString follows the current culture, so the decimal separator depends on
-        ' the thread settings: 0.5 gives "0,5" under a French culture.
-        dico.Add("TauxAE", TauxAE.ToString)
-        dico.Add("TauxRRQ", TauxRRQ.ToString)
-        dico.Add("TauxFSSQ", TauxFSSQ.ToString)
-        dico.Add("TauxRQAP", TauxRQAP.ToString)
-        dico.Add("TauxCSST", TauxCSST.ToString)
+        dico.Add("TauxAE", TauxAE.ToString(System.Globalization.CultureInfo.InvariantCulture))
+        dico.Add("TauxRRQ", TauxRRQ.ToString(System.Globalization.CultureInfo.InvariantCulture))
+        dico.Add("TauxFSSQ", TauxFSSQ.ToString(System.Globalization.CultureInfo.InvariantCulture))
+        dico.Add("TauxRQAP", TauxRQAP.ToString(System.Globalization.CultureInfo.InvariantCulture))
+        dico.Add("TauxCSST", TauxCSST.ToString(System.Globalization.CultureInfo.InvariantCulture))
         dico.Add("NoTPS", NoTPS)
         dico.Add("NoTVQ", NoTVQ)
-        dico.Add("TauxTPS", TauxTPS.ToString)
-        dico.Add("TauxTVQ", TauxTVQ.ToString)
+        dico.Add("TauxTPS", TauxTPS.ToString(System.Globalization.CultureInfo.InvariantCulture))
+        dico.Add("TauxTVQ", TauxTVQ.ToString(System.Globalization.CultureInfo.InvariantCulture))
         dico.Add("CompteARecevoir", CompteARecevoir.ToString)
         ' These fields are added only when they hold a value, so an insert or update with them
         ' unset does not write those columns.

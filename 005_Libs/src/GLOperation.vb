@@ -311,13 +311,13 @@ Public Class GLOperation
             myList.Add("PourEntityName", PourEntityName.Trim)
         End If
         If FKGLConfigurationPayeTypeCompte IsNot Nothing Then myList.Add("FKGLConfigurationPayeTypeCompte", FKGLConfigurationPayeTypeCompte.ToString)
-        myList.Add("Amount", Amount.ToString)
+        myList.Add("Amount", Amount.ToString(System.Globalization.CultureInfo.InvariantCulture))
         ' Booleans are stored as "1" or "0".
         myList.Add("Tps", IIf(Tps, "1", "0").ToString)
         myList.Add("Tvq", IIf(Tvq, "1", "0").ToString)
         ' A rate of 0 counts as unset and is not written.
         If TauxTaxeUsed <> 0 Then
-            myList.Add("TauxTaxeUsed", TauxTaxeUsed.ToString)
+            myList.Add("TauxTaxeUsed", TauxTaxeUsed.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         myList.Add("HisContreEcriture", IIf(HisContreEcriture, "1", "0").ToString)
         ' Description must not be Nothing here, or ToString fails.

@@ -38,9 +38,9 @@ Public Class GLTransaction
         If FKGLTransactionRenverseBy IsNot Nothing Then returnList.Add("FKGLTransactionRenverseBy", FKGLTransactionRenverseBy.Value.ToString)
         If FKGLTransactionAncestor IsNot Nothing Then returnList.Add("FKGLTransactionAncestor", FKGLTransactionAncestor.Value.ToString)
         returnList.Add("FKGLTransactionType", FKGLTransactionType.ToString)
-        returnList.Add("Montant", Montant.ToString)
-        returnList.Add("TPS", TPS.ToString)
-        returnList.Add("TVQ", TVQ.ToString)
+        returnList.Add("Montant", Montant.ToString(System.Globalization.CultureInfo.InvariantCulture))
+        returnList.Add("TPS", TPS.ToString(System.Globalization.CultureInfo.InvariantCulture))
+        returnList.Add("TVQ", TVQ.ToString(System.Globalization.CultureInfo.InvariantCulture))
         Return returnList
     End Function
 

@@ -997,7 +997,7 @@ Public Class Police
             Dim FKFacture As Integer = G_DBConnection.GetDataScalar(String.Format(SqlStrF, EchapperSql(NoFacutre.ToString()), FKFicheClient.ToString(), PoliceNum.ToString()), 0)
             If Not FKFacture = 0 Then
 
-                G_DBConnection.ExecuteNonQueryDistant(String.Format(SqlStr, MontantAcompte.ToString(), FKFacture.ToString()))
+                G_DBConnection.ExecuteNonQueryDistant(String.Format(SqlStr, MontantAcompte.ToString(System.Globalization.CultureInfo.InvariantCulture), FKFacture.ToString()))
 
             End If
 

@@ -28,7 +28,7 @@ Public Class Recu
       RecuQueries.Add("DateEffective", DateExtension.ToMysqlDateString(CDate(dt(0)("DateEff")))) 'le format dans DB est YMD or c'est le format utilisé dans ws.sendV3
       RecuQueries.Add("DateDemande", DateExtension.ToMysqlDateTimeString(mDeltek.G_DBConnection.GetCurrentDateTime))
       RecuQueries.Add("NoCheque", NoCheque)
-      RecuQueries.Add("Montant", Montant.ToString)
+      RecuQueries.Add("Montant", Montant.ToString(System.Globalization.CultureInfo.InvariantCulture))
 
       Dim NumRecu = mDeltek.G_DBConnection.Insert("Recu", RecuQueries)
       Return Fusion(NumRecu, User.CodeLangueCourrante, Folder, File, extention, CleanFolder)
