@@ -136,8 +136,13 @@ ORDER BY P.FKStatusPolice, P.PoliceNum DESC;"
         handlerRemover()
 
         ' Must come after handlerRemover, which walks these same controls. Clear removes the
-        ' controls without disposing them.
+        ' controls, which are then disposed.
+        Dim removed(Me.pnlPolices.Controls.Count - 1) As Control
+        Me.pnlPolices.Controls.CopyTo(removed, 0)
         Me.pnlPolices.Controls.Clear()
+        For Each ctrl As Control In removed
+            ctrl.Dispose()
+        Next
 
         lblTitle.Text = ""
     End Sub
