@@ -75,6 +75,9 @@ Public Class Succursale
                         ' The reader must be closed before the deletes, since the connection
                         ' runs nothing else while a reader is open.
                         dr.Close()
+                        If remainingBytes = 0 Then
+                            Throw New InvalidFileException("The provided file is empty", pathToFile)
+                        End If
                         For Each i As Integer In LL
                             cmd.Parameters.Clear()
                             cmd.CommandText = "DELETE FROM " + table + " WHERE SuccursaleLogoID = @SuccursaleLogoID"
@@ -85,12 +88,6 @@ Public Class Succursale
                             cmd.Parameters.AddWithValue("@SuccursaleLogoID", i)
                             cmd.ExecuteNonQuery()
                         Next
-
-                        ' This check comes after the deletes, so an empty file still removes
-                        ' the current logo before throwing.
-                        If remainingBytes = 0 Then
-                            Throw New InvalidFileException("The provided file is empty", pathToFile)
-                        End If
 
                         ' Either slash kind separates folders: "C:\logos\a.png" gives "a.png".
                         Dim names As String() = pathToFile.Split(New String() {"/", "\"}, StringSplitOptions.None)
