@@ -274,6 +274,17 @@ Public Class CardTests
         Dim Log = G_DBConnection.GetDataTable("SELECT StatusEnvoyer, IsInError, FKFilesSansPapier FROM LogEmail ORDER BY PKLogEmail DESC LIMIT 1").Rows(0)
         Assert.Equal({"True", "False"}, {CBool(Log(0)).ToString, CBool(Log(1)).ToString})
         Assert.NotEqual(DBNull.Value, Log(2))
+        ' With a policy, the insured's address goes to To and the file's client's to CC.
+        Dim Fiche2 As Integer
+        Dim Pk2 = Db.Client("Personnel", Fiche2)
+        Dim Assure = G_DBConnection.Insert("Clients", New Dictionary(Of String, String) From {{"FKFicheClient", Fiche2.ToString}, {"Nom", "Roy"}})
+        For Each c In {Pk2, Assure}
+            G_DBConnection.ExecuteNonQueryDistant("INSERT INTO eMail (eMail, FKClient, FKeMailType, Main, Actif) VALUES ('c" & c & "@exemple.test', " & c & ", 1, 1, 1); UPDATE Clients SET Courriel = LAST_INSERT_ID() WHERE PKClient = " & c)
+        Next
+        G_DBConnection.ExecuteNonQueryDistant("INSERT INTO Polices (FKFicheClient, PoliceNum, FKClient, FKAssure, FKClasse, NoPolice) VALUES (" & Fiche2 & ", 1, " & Pk2 & ", " & Assure & ", 1, 'P-1')")
+        Using frm2 As New frmCourriel(Db.User, Fiche2, 1, "Sujet", "Texte")
+            Assert.Equal({"c" & Assure & "@exemple.test", "c" & Pk2 & "@exemple.test"}, {Find(Of Control)(frm2, "txtTo").Text, Find(Of Control)(frm2, "txtCC").Text})
+        End Using
     End Sub
 
     <Fact>

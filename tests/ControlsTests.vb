@@ -106,6 +106,8 @@ Public Class ControlsTests
         Using local As New SqlCeConnection(mEvroren.g_LocalConnectionString)
             local.Open()
             Call New SqlCeCommand("CREATE TABLE ClientLogin (UserID INT, LoginDate DATETIME)", local).ExecuteNonQuery()
+            ' An earlier sign-in by another user in the same half hour gives way to the latest one.
+            Call New SqlCeCommand("INSERT INTO ClientLogin (UserID, LoginDate) VALUES (1, '" & DateTime.Now.AddMinutes(-20).ToMysqlDateTimeString & "')", local).ExecuteNonQuery()
             Dim Insert As New SqlCeCommand("INSERT INTO ClientLogin (UserID, LoginDate) VALUES (@u, @d)", local)
             Insert.Parameters.Add(New SqlCeParameter With {.ParameterName = "@u", .Value = 2})
             Insert.Parameters.Add(New SqlCeParameter With {.ParameterName = "@d", .Value = DateTime.Now.AddMinutes(-5).ToMysqlDateTimeString})
@@ -130,6 +132,15 @@ Public Class ControlsTests
 
             mEvroren.g_ShowMessages(frm).Invoke("Enregistré")
             Assert.Equal("Enregistré", frm.tsslMessage.Text)
+
+            ' A window whose log parameters were reset (no policy list) still closes its usage-log event.
+            Dim Errors As New List(Of Exception)
+            Dim OnError As Threading.ThreadExceptionEventHandler = Sub(s, ev) Errors.Add(ev.Exception)
+            AddHandler Application.ThreadException, OnError
+            frm.SetLogParameter()
+            frm.Close()
+            RemoveHandler Application.ThreadException, OnError
+            Assert.Empty(Errors)
         End Using
     End Sub
 

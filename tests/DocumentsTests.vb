@@ -165,5 +165,21 @@ Public Class DocumentsTests
             Assert.Contains("<customer_id>C" & Fiche & "-A" & Client & "</customer_id>", Demandes.Rows(2)("Retour").ToString)
             Assert.Contains("<total>1090.00</total>", Demandes.Rows(2)("Retour").ToString)
         End Using
+        ' Instalments of an invoice with cents under a French culture (decimal comma): 1000.50 in four quarters.
+        Sql("t_doc_simplepin", "INSERT INTO Versements (PKVersements, HonOnFirst, FraisOnFirst, DescFR, DescEN, TauxInterest, MontantInteret, NbTransaction) VALUES (9, 0, 0, '4 versements', '4 payments', 0, 0, 4);" &
+            "INSERT INTO VersementsDetails (FKVersement, VersementNum, Part, IntervalMonth, IntervalDay) VALUES (9, 1, 0.25, 0, 0), (9, 2, 0.25, 1, 0), (9, 3, 0.25, 2, 0), (9, 4, 0.25, 3, 0)")
+        Dim Fa As New DataTable
+        For Each c In {"FA_TotalDec", "FA_DateEff", "FA_HonTotal", "FA_FDMOntant", "FA_VersementSelectionne", "FA_ListSelectionVersement", "FA_TaxeMontan", "FA_NePasCorriger"}
+            Fa.Columns.Add(c, GetType(Object))
+        Next
+        Fa.Rows.Add(1000.5D, New Date(2024, 1, 1), 0D, 0D, "9", "9", 0D, False)
+        Dim Avant = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-CA")
+        Try
+            Dim Plan = Versement.LoadInfoVersement(Fa.Rows(0), False)
+            Assert.Equal({250.11D, 250.13D, 250.13D, 250.13D}, Plan.Rows.Cast(Of DataRow).Select(Function(r) CDec(r("Montant"))))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Avant
+        End Try
     End Sub
 End Class

@@ -64,6 +64,17 @@ Public Class UpgradeTests
         Assert.Equal(4L, Db.Scalar("SELECT COUNT(*) FROM INFORMATION_SCHEMA.ROUTINES WHERE ROUTINE_SCHEMA = DATABASE() AND DEFINER = 'evroren@%' AND ROUTINE_NAME IN ('SP_V_InfoChequeGL', 'SP_WebAssurerDetailInfo', 'SP_V_SimpleSearch', 'SP_V_SMSAsigned')"))
         ' 1.18 is the last module that writes FinishedUpdateFor (1.19 never does).
         Assert.Equal(1.18D, CDec(Db.Scalar("SELECT FinishedUpdateFor FROM Licences")))
+        ' The routines the upgrade leaves: every listed e-mail key is joined, the revenue codes (4000 and up) go to
+        ' retained earnings, and a new user is put under the cabinet's producer groups.
+        Dim cn = mEvroren.G_DBConnection
+        Dim A = cn.Insert("eMail", New Dictionary(Of String, String) From {{"eMail", "a@x.ca"}})
+        Dim B = cn.Insert("eMail", New Dictionary(Of String, String) From {{"eMail", "b@x.ca"}})
+        Assert.Equal("a@x.ca;b@x.ca", Db.Scalar("SELECT GetEmailsFormated('" & A & "," & B & "')"))
+        cn.ExecuteNonQueryDistant("INSERT INTO GLCode (FKGLGestion, Code, Name, FKTypeCode, BenificeNonRep) VALUES (77, 4000, 'Revenus', 2, 0), (77, 3500, 'BNR', 2, 1);" &
+            "INSERT INTO GLOperation (FKGLTransaction, FKCodeSource, FKEmployerFait, Amount, DateEffective, DatePeriode) SELECT 1, PKGLCode, 1, 100, '2020-06-01', '2020-06-01' FROM GLCode WHERE FKGLGestion = 77 AND Code = 4000")
+        Assert.Equal(100D, CDec(cn.GetDataTable("CALL SP_V_BalanceVerif('2021-01-01', '77', '', '2021-12-31')", False).Select("Code = 3500")(0)("Credit")))
+        cn.ExecuteNonQueryDistant("INSERT INTO DroitProducteurs (FKCabinet, FKSuccursale, FKModule, FKEmployer, Nom) VALUES (1, 1, 1, -1, 'Groupe'); CALL SP_NewUserInserted(1, 2, 'Test')")
+        Assert.Equal(1L, Db.Scalar("SELECT COUNT(*) FROM DroitProducteursRegroupement WHERE FKParent = -1 AND FkEnfant = 2"))
     End Sub
 
     <Fact>
