@@ -86,16 +86,16 @@ Public Class frmEvrorenWebViewer
         ' "Factures" becomes n=Site.Factures.
         If (URL.Contains(".")) Then
             If (estComptabilite) Then
-                FullURL = "http://comptabilite.helpwiki.example/pmwiki.php?n=" & URL & "?authpw=PASSWORD_PLACEHOLDER"
+                FullURL = "http://comptabilite.helpwiki.example/pmwiki.php?n=" & URL & "&authpw=PASSWORD_PLACEHOLDER"
             Else
-                FullURL = "http://aide.helpwiki.example/pmwiki.php?n=" & URL & "?authpw=PASSWORD_PLACEHOLDER"
+                FullURL = "http://aide.helpwiki.example/pmwiki.php?n=" & URL & "&authpw=PASSWORD_PLACEHOLDER"
             End If
 
         Else
             If (estComptabilite) Then
-                FullURL = "http://comptabilite.helpwiki.example/pmwiki.php?n=Site." & URL & "?authpw=PASSWORD_PLACEHOLDER"
+                FullURL = "http://comptabilite.helpwiki.example/pmwiki.php?n=Site." & URL & "&authpw=PASSWORD_PLACEHOLDER"
             Else
-                FullURL = "http://aide.helpwiki.example/pmwiki.php?n=Site." & URL & "?authpw=PASSWORD_PLACEHOLDER"
+                FullURL = "http://aide.helpwiki.example/pmwiki.php?n=Site." & URL & "&authpw=PASSWORD_PLACEHOLDER"
             End If
 
 
@@ -118,7 +118,7 @@ Public Class frmEvrorenWebViewer
 
     Private Sub selberixFroward_Click(sender As Object, e As EventArgs) Handles selberixFroward.Click
         selberixAideWeb.GoForward()
-        If (selberixAideWeb.GoForward() = False) Then
+        If (selberixAideWeb.CanGoForward = False) Then
             selberixFroward.Enabled = False
         End If
     End Sub
