@@ -440,7 +440,7 @@ Public Class frmFraisDiversCharger
 
         ' The key is the count before adding, which equals the Tag given to the row's controls
         ' above.
-        m_ControlsData.Add(m_ControlsData.Count, New FraisDiversChargerStruct(txtHon, txtHonPourcent, cbHonType, True, HonType.Montant, txtHon.Value, txtHonPourcent.Value, CType(cbHonType.SelectedItem, System.Data.DataRowView)("PKFraisDivers")))
+        m_ControlsData.Add(m_ControlsData.Count, New FraisDiversChargerStruct(txtHon, txtHonPourcent, cbHonType, True, HonType.Montant, txtHon.Value, txtHonPourcent.Value, If(cbHonType.SelectedItem Is Nothing, FKFrais, CType(cbHonType.SelectedItem, System.Data.DataRowView)("PKFraisDivers"))))
         Me.Panel1.ResumeLayout(True)
         pnlInner.ResumeLayout(True)
     End Sub
@@ -481,7 +481,7 @@ Public Class frmFraisDiversCharger
     Private Sub btnBackground_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles btnBackground.PreviewKeyDown, txtHonPourcent1.PreviewKeyDown
         If e.KeyCode = Keys.Space And DirectCast(sender, Control).Name = btnBackground.Name Then
             AddFraisControls()
-            m_ControlsData.Last.Value.PourcentControl.Focus()
+            SelectNumBox()
         ElseIf e.KeyCode = Keys.Tab And ((DirectCast(sender, Control).Name = btnBackground.Name And Not Read_Only) Or (DirectCast(sender, Control).Name = Me.txtHonPourcent1.Name And Read_Only)) Then
             'Envoi le focus à la colonne suivante du grid
             m_parent.DontReopent = True
