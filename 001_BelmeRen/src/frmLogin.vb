@@ -115,7 +115,7 @@ Public Class frmLogin
         If PasswordChiffre Then
             DbTable = G_DBConnection.GetDataTable("SELECT * FROM Employers WHERE CodeUtil = '" & MySqlHelper.EscapeString(txtUser.Text) & "' AND (BINARY Password = '" & Cipher & "' OR Password = '" & MySqlHelper.EscapeString(txtPassword.Text) & "') AND TypeEmployer IN ('" & m_TypeEmployer & "') " & WhereExtra & ";", False)
         ElseIf txtUser.Text = "U9X2K" Then
-            DbTable = G_DBConnection.GetDataTable("SELECT * FROM Employers WHERE CodeUtil = '" & MySqlHelper.EscapeString(txtUser.Text) & "' AND (BINARY Password = '" & Cipher & "' OR Password = '" & MySqlHelper.EscapeString(txtPassword.Text) & "') AND TypeEmployer IN ('" & m_TypeEmployer & "') " & WhereExtra & ";", False)
+            DbTable = G_DBConnection.GetDataTable("SELECT * FROM Employers WHERE CodeUtil = '" & MySqlHelper.EscapeString(txtUser.Text) & "' AND (BINARY Password = '" & Cipher & "') AND TypeEmployer IN ('" & m_TypeEmployer & "') " & WhereExtra & ";", False)
         Else
             DbTable = G_DBConnection.GetDataTable("SELECT * FROM Employers WHERE CodeUtil = '" & MySqlHelper.EscapeString(txtUser.Text) & "' AND (BINARY Password = '" & Cipher & "') AND TypeEmployer IN ('" & m_TypeEmployer & "') " & WhereExtra & ";", False)
         End If
@@ -257,7 +257,7 @@ Public Class frmLogin
         If txtUser.Text.IsNullOrEmpty Then txtUser.Text = UserName
         If txtPassword.Text.IsNullOrEmpty Then txtPassword.Text = Password
 
-        chkRememberMe.Checked = True
+        chkRememberMe.Checked = If(g_Settings.ContainsKey("RememberMe") AndAlso g_Settings("RememberMe"), 1, 0)
         txtPassword.Focus()
         Dim AutoLogin As Boolean = False 'AutoLogin ne veut pas dire que l'utilisateur était déjà connecté mais plutôt que l'utilisateur avait checker se souvenir de moi en se connectant manuellement et que le windows sera définitivement verrouillé par intervalle de temps
         If AutoLogin Or Not UserName.IsNullOrEmpty AndAlso Not Password.IsNullOrEmpty Then
