@@ -41,6 +41,9 @@ Public Class frmMessageSelector
         If lstMessage.SelectedIndex > -1 Then
             btnOk.Enabled = True
             txtPreview.Text = (CType(CType(lstMessage.SelectedItem, DataRowView).Row("MessageFR").ToString, String))
+        Else
+            btnOk.Enabled = False
+            txtPreview.Text = String.Empty
         End If
     End Sub
 
@@ -66,6 +69,8 @@ Public Class frmMessageSelector
 
             lstMessage.DataSource = dtTemp
         End If
+        ' A new DataSource does not raise SelectedIndexChanged, so OK and the preview follow here.
+        lstMessage_SelectedIndexChanged(lstMessage, EventArgs.Empty)
     End Sub
 
 #End Region
