@@ -179,7 +179,9 @@ Public Class frmPhoneClient
         ' Removal goes by index because removing inside a For Each over the same collection would
         ' fail.
         While pnlPhoneDisplay.Controls.Count > 0
+            Dim ctl As Control = pnlPhoneDisplay.Controls(0)
             pnlPhoneDisplay.Controls.RemoveAt(0)
+            ctl.Dispose()
         End While
         MainPhone = Nothing
         lstDisplay.Clear()
@@ -371,7 +373,7 @@ Public Class frmPhoneClient
     Private Sub btnRemove_Load(sender As Object, e As EventArgs) Handles btnRemove.MouseClick
         If Not LastSelectedPhone Is Nothing Then
             ' Only rows loaded from the database are kept for disposal on closing. New rows with
-            ' negative keys are simply dropped.
+            ' negative keys are disposed once removed.
             If LastSelectedPhone.GetPKPhone > 0 Then
                 lstRemoved.Add(LastSelectedPhone)
             End If
@@ -379,6 +381,7 @@ Public Class frmPhoneClient
 
             ' Removing the main number clears the host's display.
             If LastSelectedPhone.isMain Then
+                If MainPhone Is LastSelectedPhone Then MainPhone = Nothing
                 RaiseEvent PhoneChange("", "", "", False, False)
             End If
             pnlPhoneDisplay.Controls.Remove(LastSelectedPhone)
@@ -386,6 +389,7 @@ Public Class frmPhoneClient
             RemoveHandler LastSelectedPhone.AsFocus, AddressOf focusedChanged
             RemoveHandler LastSelectedPhone.PhoneChanged, AddressOf PhoneTextChange
             RemoveHandler LastSelectedPhone.NoMoreFocus, AddressOf btnAdd_LostFocus
+            If LastSelectedPhone.GetPKPhone <= 0 Then LastSelectedPhone.Dispose()
             LastSelectedPhone = Nothing
             AdjustFormSize()
             RepositionUC()
