@@ -10,6 +10,7 @@ Public Class frmRecherche
     Private TableToSearchOnLoad As cEvrorenDataTable
     Public Event ReturnPKFicheClient(ByVal PKFicheClient As Integer)
     Private RechercheSurLoad As Boolean = False
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
 
     ''' <summary>
     ''' Constructeur par défaut
@@ -253,7 +254,10 @@ Public Class frmRecherche
             img.MakeTransparent(colorToMakeTransparent)
         End If
         Dim handle As IntPtr = img.GetHicon()
-        Return Icon.FromHandle(handle)
+        Dim result As Icon = CType(Icon.FromHandle(handle).Clone(), Icon)
+        ' user32 exists only on Windows; under Mono on Unix the call is skipped.
+        If Environment.OSVersion.Platform <> PlatformID.Unix Then DestroyIcon(handle)
+        Return result
     End Function
 
     ''' <summary>
@@ -426,10 +430,11 @@ Public Class frmRecherche
         End If
 
         '-----Polices annulées
+        Dim cancelFilter As String = ""
         If Not chkShowCancelPolicies.Checked Then
             ' When the box is unchecked, rows whose policy status is 2 are dropped. The status
             ' comes from PV when P has no row.
-            lstWhereClause.Add("(IF(P.PKPolice IS NULL, PV.FKStatusPolice,P.FKStatusPolice) <> 2)")
+            cancelFilter = "(IF(P.PKPolice IS NULL, PV.FKStatusPolice,P.FKStatusPolice) <> 2)"
         End If
 
         ' With no criterion, only a message is shown and the previous results stay in the grid.
@@ -441,6 +446,9 @@ Public Class frmRecherche
                 whereClause = Join(lstWhereClause.ToArray(), " OR ")
             Else 'ET
                 whereClause = Join(lstWhereClause.ToArray(), " AND ")
+            End If
+            If cancelFilter <> "" Then
+                whereClause = "(" & whereClause & ") AND " & cancelFilter
             End If
 
             ' The previous table is cleared and disposed before the new one is bound.
