@@ -113,6 +113,7 @@ WHERE {0};"
         Me.Close()
     End Sub
     Private Sub btnOk_Click(sender As System.Object, e As System.EventArgs) Handles btnOk.Click
+        If lstMessage.SelectedValue Is Nothing Then Return
         DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
@@ -131,12 +132,11 @@ WHERE {0};"
 
     ''' <summary>
     ''' A key equal to a Code, ignoring case, picks that message and confirms at once. Only
-    ''' one-character codes can match. All table rows are scanned, including rows hidden by the
-    ''' filter.
+    ''' one-character codes can match. Only rows shown by the filter are scanned.
     ''' </summary>
     Private Sub lstMessage_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles lstMessage.KeyPress
-        Dim r As DataRow
-        For Each r In CType(lstMessage.DataSource, DataView).Table.Rows
+        Dim r As DataRowView
+        For Each r In CType(lstMessage.DataSource, DataView)
             If r("Code").ToString.ToLowerInvariant = e.KeyChar.ToString.ToLowerInvariant Then
                 lstMessage.SelectedValue = r("Message" & LangueToUse).ToString
                 btnOk_Click(lstMessage, Nothing)
