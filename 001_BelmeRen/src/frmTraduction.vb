@@ -140,6 +140,7 @@ Public Class frmTraduction
     End Sub
 
     Private Sub dgvData_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvData.CellDoubleClick
+        If e.RowIndex < 0 Then Return
         Ping(dgvData.Rows(e.RowIndex).Cells("NomControl").Value.ToString)
     End Sub
 
