@@ -498,6 +498,6 @@ Public Class ucAddresse
     End Sub
 
     Private Sub txtValue_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtValue.TextChanged
-        RaiseEvent ValueChanged(sender, e.ToString())
+        RaiseEvent ValueChanged(sender, txtValue.Text)
     End Sub
 End Class
