@@ -35,9 +35,8 @@ Public Class ucAutoSplitTableLayoutPanel
         End Get
         Set(ByVal value As Boolean)
             MyReadOnly = value
-            ' Applies to every text box in the table, label column included. Handlers are only
-            ' hooked in SplitText, so value boxes created read-only stay silent even after this is
-            ' cleared.
+            ' Applies to the value column only. Clearing it also hooks the change handlers on
+            ' value boxes that were created read-only.
             SetReadOnly(value)
         End Set
     End Property
@@ -47,8 +46,15 @@ Public Class ucAutoSplitTableLayoutPanel
       ' This is an exact type match, so subclasses of either control are skipped.
       If MyCtrl.GetType() = GetType(TableLayoutPanel) Then
         For Each MySubCtrl In DirectCast(MyCtrl, TableLayoutPanel).Controls
-          If MySubCtrl.GetType() = GetType(EvrorenTextBoxAutoSize) Then
-            DirectCast(MySubCtrl, EvrorenTextBoxAutoSize).ReadOnly = newState
+          If MySubCtrl.GetType() = GetType(EvrorenTextBoxAutoSize) AndAlso DirectCast(MyCtrl, TableLayoutPanel).GetPositionFromControl(DirectCast(MySubCtrl, Control)).Column <> 0 Then
+            Dim ValueBox As EvrorenTextBoxAutoSize = DirectCast(MySubCtrl, EvrorenTextBoxAutoSize)
+            ValueBox.ReadOnly = newState
+            If Not newState Then
+              RemoveHandler ValueBox.TextChanged, AddressOf TextBox_TextChanged
+              AddHandler ValueBox.TextChanged, AddressOf TextBox_TextChanged
+              RemoveHandler ValueBox.SizeModified, AddressOf HeightChange
+              AddHandler ValueBox.SizeModified, AddressOf HeightChange
+            End If
           End If
         Next
       End If
@@ -209,6 +215,8 @@ Public Class ucAutoSplitTableLayoutPanel
         tocopy = tocopy.Replace("æ", "")
 
         ' Clipboard.SetText throws on an empty string, which is what an unfilled control returns.
-        Clipboard.SetText(tocopy)
+        If Not String.IsNullOrEmpty(tocopy) Then
+            Clipboard.SetText(tocopy)
+        End If
     End Sub
 End Class
