@@ -12,8 +12,8 @@ Public Class ucChoixCombobox
 
     Public ReadOnly Property isSavable() As Boolean
         Get
-            ' Only the target list is checked; the source list can still have no selection.
-            Return cbTo.SelectedIndex > -1
+            ' Both lists must have a selection.
+            Return cbFrom.SelectedIndex > -1 AndAlso cbTo.SelectedIndex > -1
         End Get
     End Property
 
