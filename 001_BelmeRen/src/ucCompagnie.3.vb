@@ -160,11 +160,11 @@ Partial Public Class ucCompagnie
             d = mEvroren.G_DBConnection.GetCurrentDateTime
             Dim x As Integer
             x = d.Year - value.Year
-            ' Age is the difference in years, minus one when the birth day-of-year falls later
-            ' than today's. For example, a year difference of 34, birth day 200 and today day 150
-            ' gives 33. Day-of-year counts are compared directly, without adjusting for leap
-            ' years.
-            If value.DayOfYear > d.DayOfYear Then x -= 1
+            ' Age is the difference in years, minus one when the birth month and day fall later
+            ' in the year than today's. For example, a year difference of 34, a birthday in July
+            ' and today in May gives 33. Month and day are compared, so leap days do not shift
+            ' the result.
+            If value.Month > d.Month OrElse (value.Month = d.Month AndAlso value.Day > d.Day) Then x -= 1
 
             txtAge.Text = x.ToString
         Else
