@@ -291,7 +291,7 @@ Partial Public Class ucCompagnie
         If dtRelation.Rows.Count > 0 Then
             ' The display column is built from the language code, e.g. "FR" gives DescFR. Only
             ' DescFR and DescEN are selected, so any other code has no matching column.
-            Dim selectRelation As New frmPopupDropDown(m_user, GetTraduction("CustomStringChangeRelation", m_ParentFormName, m_user.LangueCourrante), dtRelation, "Desc" & m_user.CodeLangueCourrante, "PKRelIndividu", GetTraduction("CustomStringChangeRelation", m_ParentFormName, m_user.LangueCourrante))
+            Using selectRelation As New frmPopupDropDown(m_user, GetTraduction("CustomStringChangeRelation", m_ParentFormName, m_user.LangueCourrante), dtRelation, "Desc" & m_user.CodeLangueCourrante, "PKRelIndividu", GetTraduction("CustomStringChangeRelation", m_ParentFormName, m_user.LangueCourrante))
             ' Only OK changes state; cancelling leaves PKRelIndividus and Title as they were.
             If selectRelation.ShowDialog() = DialogResult.OK Then
                 ' Held in memory only; UpdateClient compares it with FKRelIndividu and writes it
@@ -301,6 +301,7 @@ Partial Public Class ucCompagnie
                 ' the text the user picked.
                 Title = DirectCast((selectRelation.cboList.SelectedItem), DataRowView).Row("Desc" & m_user.CodeLangueCourrante).ToString
             End If
+            End Using
         Else
             MsgBox(GetTraduction("CustomStringAucuneRelation", m_ParentFormName, m_user.LangueCourrante))
         End If
