@@ -22,9 +22,10 @@ Partial Public Class ucCompagnie
     End Sub
 
     Private Sub btGestionAddresse_Click(sender As Object, e As EventArgs) Handles btGestionAddresse.Click
-        Dim frmTemp As New frmGestionAddresse(m_user, m_PKPersonne)
-        ' Modal, so this handler waits until the address form is closed.
-        frmTemp.ShowDialog()
+        Using frmTemp As New frmGestionAddresse(m_user, m_PKPersonne)
+            ' Modal, so this handler waits until the address form is closed.
+            frmTemp.ShowDialog()
+        End Using
     End Sub
 
     Private Sub ucpcNumber_CallNumber(Number As String) Handles ucpcNumber.CallNumber
