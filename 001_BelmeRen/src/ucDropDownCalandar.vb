@@ -325,7 +325,7 @@ Public Class ucDropDownCalandar
             text = text.Substring(0, Pos) & Charactere
         End If
         ' Splitter le resultat
-        Splittext = text.Split(Separator)
+        Splittext = text.Split("-"c)
         SearchJours = Splittext(FormatsSplit(CurrentFormat).IndexOf("J", System.StringComparison.CurrentCultureIgnoreCase))
         SearchMois = Splittext(FormatsSplit(CurrentFormat).IndexOf("M", System.StringComparison.CurrentCultureIgnoreCase))
         SearchA = Splittext(FormatsSplit(CurrentFormat).IndexOf("A", System.StringComparison.CurrentCultureIgnoreCase))
@@ -779,6 +779,7 @@ Public Class ucDropDownCalandar
                 ' Reads the last date stored by UpdateSaveDate for this user, with the null date
                 ' as the default.
                 Me.Value = G_DBConnection.GetDataScalar("SELECT LastDate FROM UserDate WHERE FKEmployer = " & CType(Me.ParentForm, BelmeRen.EvrorenForm).m_user.ID, mNullDate)
+                e.Handled = True
             Else
                 ' Backspace is left to the masked box.
                 If Charactere = Chr(8) Then
