@@ -264,6 +264,8 @@ WHERE e.FKCLient = {0} AND e.Actif AND FKProp = 0;"
             Else
                 RemoveHandler CType(lblEmail, Label).Click, AddressOf lbl_Clicked
             End If
+            lblEmail.DataBindings.Clear()
+            lblEmail.Dispose()
         Next
         ListOfLabel.Clear()
         For i As Integer = 0 To EmailText.Count - 1
@@ -319,6 +321,7 @@ WHERE e.FKCLient = {0} AND e.Actif AND FKProp = 0;"
             widthUsed = widthUsed + (llbl.Width - 3)
         ElseIf widthUsed + llbl.Width < Me.Width - 3 Then
             Me.Controls.Add(llbl)
+            llbl.Location = New Point(widthUsed, 4)
             AddHandler llbl.LinkClicked, AddressOf llblEmail_LinkClicked
             ListOfLabel.Add(llbl)
             add = False
