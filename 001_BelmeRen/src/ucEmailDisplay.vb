@@ -145,7 +145,7 @@ Public Class ucEmailDisplay
         End If
     End Sub
 
-    Private Sub ucEmailDisplay_GotFocus(sender As Object, e As EventArgs) Handles Me.GotFocus, cbTypeEmail.GotFocus, txtEMail.GotFocus, rbMain.GotFocus, txtInfoAdd.GotFocus
+    Private Sub ucEmailDisplay_GotFocus(sender As Object, e As EventArgs) Handles Me.GotFocus, cbTypeEmail.GotFocus, txtEMail.GotFocus, rbMain.GotFocus, chkC28.GotFocus, txtInfoAdd.GotFocus
         Me.BorderStyle = BorderStyle.FixedSingle
         RaiseEvent AsFocus(Me)
     End Sub
