@@ -55,13 +55,11 @@ Public Class ucEmails
 
     ' Returns the emails in a string format
     Public Function GetData() As String
-        ' The form is created if needed so UpdateParentData can always run before m_Data is
+        ' When the form exists, UpdateParentData runs so m_Data holds its values before it is
         ' returned.
-        If mFrm Is Nothing Then
-            mFrm = New frmEmails(Me, m_Data, m_CodeLang, m_Read_Only)
+        If Not mFrm Is Nothing Then
+            mFrm.UpdateParentData()
         End If
-
-        mFrm.UpdateParentData()
 
         Return m_Data
     End Function
@@ -91,7 +89,7 @@ Public Class ucEmails
         ' In read-only mode focus does not open the popup, so the links stay clickable.
         If Not m_Read_Only Then
             ShowEmails()
-            mFrm.SetFocus1Cell()
+            If Not IsNothing(mFrm) Then mFrm.SetFocus1Cell()
         End If
     End Sub
 
@@ -152,6 +150,10 @@ Public Class ucEmails
             ttEmail.SetToolTip(txtbackground, m_Data)
             txtbackground.ReadOnly = True
         Else
+            If txtbackground.Text = "..." Then
+                txtbackground.Text = String.Empty
+                txtbackground.ReadOnly = False
+            End If
             ttEmail.SetToolTip(txtbackground, String.Empty)
         End If
     End Sub
@@ -455,9 +457,14 @@ Public Class ucEmails
                     ' filter literal. The description comes from the column "Desc" plus the
                     ' language code, e.g. DescFR.
                     DirectCast(ListOfLabel.Item(i - 1), Label).Text = Types.Select("Code = '" + anEmail(0).Replace("'", "''") + "'")(0)("Desc" & m_CodeLang).ToString
+                Else
+                    DirectCast(ListOfLabel.Item(i - 1), Label).Text = String.Empty
                 End If
 
                 DirectCast(ListOfLabel.Item(i), LinkLabel).Text = anEmail(1)
+            Else
+                DirectCast(ListOfLabel.Item(i - 1), Label).Text = String.Empty
+                DirectCast(ListOfLabel.Item(i), LinkLabel).Text = String.Empty
             End If
 
             i += 2
