@@ -179,7 +179,7 @@ WHERE NoEmp = {0}
         ' Acts only when exactly one row is selected. Delete only marks the row; the database
         ' delete happens in SaveData.
         If dgvMarchandiseEtendue.SelectedRows.Count = 1 Then
-            m_TableEmpBatiment.Rows.Item(dgvMarchandiseEtendue.SelectedRows(0).Index).Delete()
+            CType(dgvMarchandiseEtendue.SelectedRows(0).DataBoundItem, DataRowView).Row.Delete()
         End If
     End Sub
 End Class
