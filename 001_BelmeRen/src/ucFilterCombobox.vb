@@ -89,6 +89,19 @@ Public Class ucFilterCombobox
         mFrmClose()
     End Sub
 
+    Private Shared Function EscapeLikeValue(ByVal value As String) As String
+        Dim sb As New System.Text.StringBuilder(value.Length)
+        For Each c As Char In value
+            Select Case c
+                Case "*"c, "%"c, "["c, "]"c
+                    sb.Append("["c).Append(c).Append("]"c)
+                Case Else
+                    sb.Append(c)
+            End Select
+        Next
+        Return sb.ToString
+    End Function
+
     Private Sub GiveFocus()
         txtSearch.Focus()
         txtSearch.Select(txtSearch.Text.Length, 0)
@@ -109,6 +122,7 @@ Public Class ucFilterCombobox
         ' Matches the AddHandler in Show_mfrm, so the next open does not add a second
         ' subscription.
         RemoveHandler mFrm.SelectedIndexChanged, AddressOf SelectedIndexChanged
+        RemoveHandler mFrm.GiveFocusBack, AddressOf GiveFocus
         mFrm.Visible = False
         RaiseEvent DataChanged(txtSearch, New System.EventArgs())
 
@@ -120,7 +134,7 @@ Public Class ucFilterCombobox
         ' The popup is placed in screen coordinates and does not follow the control. This check
         ' runs every second (see New) and closes the popup once the control has moved on screen or
         ' no part of it has focus.
-        If mOriginalPos <> Me.PointToScreen(New Point(0, 0)) Or Not Focused Then
+        If mOriginalPos <> Me.PointToScreen(New Point(0, 0)) Or Not (Focused Or mFrm.ListBox1.Focused) Then
             mFrmClose()
             mTimerCheckMove.Stop()
         End If
@@ -163,7 +177,7 @@ Public Class ucFilterCombobox
                 .Top = mOriginalPos.Y + Me.Height + 2
                 .Left = mOriginalPos.X
                 .Visible = True
-                .Width = Me.Width
+                .Width = Math.Max(Me.Width, Me.DropDownWidth)
             End With
             mCreating_mfrm = False
         End If
@@ -193,7 +207,7 @@ Public Class ucFilterCombobox
             ' Single quotes are doubled so a quote typed by the user stays inside the LIKE
             ' literal. The filter applies to DefaultView, which the popup list is bound to, so the
             ' list shrinks to matching rows.
-            m_Data.DefaultView.RowFilter = Me.SearchMember & " like '%" & txtSearch.Text.Replace("'", "''").RemoveDiactrics & "%'"
+            m_Data.DefaultView.RowFilter = Me.SearchMember & " like '%" & EscapeLikeValue(txtSearch.Text.Replace("'", "''").RemoveDiactrics) & "%'"
             mFrm.NumItem = m_Data.DefaultView.Count
             mFrm.ClearSelected()
             m_Value = "nothing"
@@ -318,7 +332,7 @@ Public Class ucFilterCombobox
                 ' that are currently filtered.
                 m_Data.DefaultView.RowFilter = ""
                 mFrm.ListBox1.Text = value
-                Me.SelectedValue = mFrm.ListBox1.SelectedValue.ToString
+                If Not IsNothing(mFrm.ListBox1.SelectedValue) Then Me.SelectedValue = mFrm.ListBox1.SelectedValue.ToString
                 NotifyPropertyChanged("SelectedText")
             End If
         End Set
