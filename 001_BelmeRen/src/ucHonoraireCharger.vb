@@ -150,6 +150,8 @@ Public Class ucHonoraireCharger
                 ' it. Example: width 111 becomes 94.
                 If txtHonMontant.Width = Me.Width Then txtHonMontant.Width = Me.Width - 17
             Else
+                chkAssPaid.Visible = False
+                chkAssPaid.Enabled = False
                 txtHonMontant.Width = Me.Width
             End If
         Else
@@ -316,10 +318,23 @@ Public Class ucHonoraireCharger
 
             If IsNothing(mFrm) Then
                 mFrm = New frmHonoraireCharger(Me, PKCabinet, PKSuccursale, CurrentLangCode, PrimeTerme, Mode)
+                mFrm.PoliceStatus = m_PoliceStatus
+                mFrm.Read_Only = m_Read_Only
+                mFrm.HidePourcent = MoneyOnly
+                mFrm.SetHisDirect = HisDirect
                 mFrm.Opacity = 0
 
                 mFrm.Show(Me)
+                mFrm.justMoney = m_ShowJustMoney
                 AddHandler mFrm.ValuesChanges, AddressOf frmValuesChanges
+
+                m_ParentForm = Me.ParentForm
+                m_TopParentForm = Me.ParentForm
+                If Not IsNothing(m_TopParentForm) Then
+                    While (m_TopParentForm.ParentForm IsNot Nothing)
+                        m_TopParentForm = m_TopParentForm.ParentForm
+                    End While
+                End If
             Else
                 mFrm.Opacity = 0
                 mFrm.Visible = True
