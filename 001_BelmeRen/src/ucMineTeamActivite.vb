@@ -34,7 +34,7 @@ Public Class ucMineTeamActivite
         empNum.Add(MyUser.ID.ToString)
         ' Only open Soumission or Relance tasks are listed, assigned to any of the listed
         ' employees.
-        SQL = "SELECT PkTache " & vbCrLf & _
+        SQL = "SELECT DISTINCT PkTache " & vbCrLf & _
               "FROM Taches AS T" & vbCrLf & _
               "JOIN TachesSousType AS TST" & vbCrLf & _
               "  ON TST.`FkType` = T.`FkType`" & vbCrLf & _
@@ -81,7 +81,12 @@ Public Class ucMineTeamActivite
         For Each UcAct In pnlActivite.Controls
             RemoveHandler UcAct.ActiviteSelected, AddressOf ActiviteSelected
         Next
+        Dim oldCtrls(pnlActivite.Controls.Count - 1) As Control
+        pnlActivite.Controls.CopyTo(oldCtrls, 0)
         pnlActivite.Controls.Clear()
+        For Each oldCtrl As Control In oldCtrls
+            oldCtrl.Dispose()
+        Next
     End Sub
 
     Public Event Activityed(ByRef activite As TaskInterpreter)
