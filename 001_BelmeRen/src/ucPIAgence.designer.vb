@@ -6,6 +6,7 @@ Inherits BelmeRen.ucPILigne
 
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
+        Me.ShapeContainer1 = New Microsoft.VisualBasic.PowerPacks.ShapeContainer()
         Me.lsSlave = New Microsoft.VisualBasic.PowerPacks.LineShape()
         Me.SuspendLayout()
         '
@@ -17,6 +18,15 @@ Inherits BelmeRen.ucPILigne
         Me.lsSlave.X2 = 21
         Me.lsSlave.Y1 = 12
         Me.lsSlave.Y2 = 12
+        '
+        'ShapeContainer1
+        '
+        Me.ShapeContainer1.Location = New System.Drawing.Point(0, 0)
+        Me.ShapeContainer1.Margin = New System.Windows.Forms.Padding(0)
+        Me.ShapeContainer1.Name = "ShapeContainer1"
+        Me.ShapeContainer1.Shapes.AddRange(New Microsoft.VisualBasic.PowerPacks.Shape() {Me.lsSlave})
+        Me.ShapeContainer1.Size = New System.Drawing.Size(24, 24)
+        Me.ShapeContainer1.TabStop = False
         '
         'dlklblFinance
         '
@@ -32,6 +42,7 @@ Inherits BelmeRen.ucPILigne
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoSize = True
+        Me.Controls.Add(Me.ShapeContainer1)
         Me.Name = "ucPIAgence"
         Me.Controls.SetChildIndex(Me.lblNo, 0)
         Me.Controls.SetChildIndex(Me.lblAgence, 0)
