@@ -3,6 +3,7 @@ Partial Class ucPIDirect
 
     Private Sub InitializeComponent()
         Me.lsSlave = New Microsoft.VisualBasic.PowerPacks.LineShape()
+        Me.ShapeContainer1 = New Microsoft.VisualBasic.PowerPacks.ShapeContainer()
         Me.SuspendLayout()
         '
         'lsSlave
@@ -13,6 +14,15 @@ Partial Class ucPIDirect
         Me.lsSlave.X2 = 21
         Me.lsSlave.Y1 = 12
         Me.lsSlave.Y2 = 12
+        '
+        'ShapeContainer1
+        '
+        Me.ShapeContainer1.Location = New System.Drawing.Point(0, 0)
+        Me.ShapeContainer1.Margin = New System.Windows.Forms.Padding(0)
+        Me.ShapeContainer1.Name = "ShapeContainer1"
+        Me.ShapeContainer1.Shapes.AddRange(New Microsoft.VisualBasic.PowerPacks.Shape() {Me.lsSlave})
+        Me.ShapeContainer1.Size = New System.Drawing.Size(24, 24)
+        Me.ShapeContainer1.TabStop = False
         '
         'dlklblFinance
         '
@@ -29,6 +39,7 @@ Partial Class ucPIDirect
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoSize = True
         Me.Name = "ucPIDirect"
+        Me.Controls.Add(Me.ShapeContainer1)
         Me.Controls.SetChildIndex(Me.lblNo, 0)
         Me.Controls.SetChildIndex(Me.lblAgence, 0)
         Me.Controls.SetChildIndex(Me.lblCies, 0)
