@@ -160,7 +160,7 @@ Partial Public Class ucPIDirect
     ''' </summary>
     Public Overrides Sub ChangeLanguage(codeLanguage As String)
         lblAgence.Text = m_data("M_Text" + codeLanguage).ToString
-        lblEcheance.Text = m_data("DateEcheanceDlk" + codeLanguage).ToString().Substring(0, 10)
+        lblEcheance.Text = m_data("DateEcheanceDlk" + codeLanguage).ToString().Substring(0, 11)
         lblCies.Text = m_data("CI_NomMoyen" + codeLanguage).ToString
         lblLignes.Text = m_data("CL_DescLong" + codeLanguage).ToString
         lblGenre.Text = m_data("G_DescCourt" + codeLanguage).ToString
