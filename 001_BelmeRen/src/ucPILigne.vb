@@ -164,6 +164,7 @@ WHERE FKFicheClient = {0}
         Dim regCU As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Procol\I-Blink\Windoc", True)
         If regCU IsNot Nothing Then
             RepertoireProcol = IIf(regCU.GetValue("Répertoire du moteur") Is Nothing, "", regCU.GetValue("Répertoire du moteur")).ToString
+            regCU.Close()
         End If
         If IO.Directory.Exists(RepertoireProcol) Then
             If m_data IsNot Nothing Then
