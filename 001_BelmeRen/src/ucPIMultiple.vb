@@ -96,7 +96,7 @@ Partial Public Class ucPIMultiple
             If Not IsDBNull(s("TaskDate")) Then
                 Dim smallDate = CDate(s("TaskDate").ToString())
 
-                currentDate = DateExtension.Min(currentDate, smallDate)
+                currentDate = If(currentDate = Nothing, smallDate, DateExtension.Min(currentDate, smallDate))
                 currentFirstBookMark = s("PoliceNum").ToString
             End If
             ' Empty and "0" both mean no image colour. When several rows have a colour, the last
@@ -258,7 +258,7 @@ Partial Public Class ucPIMultiple
 
     Private Sub ucPIMultiple_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
-        ttLignePolice.SetToolTip(lblNoPolice, String.Join("/", m_ListeLignes.Select(Function(item) item.Value.lblNoPolice).Distinct().ToList()))
+        ttLignePolice.SetToolTip(lblNoPolice, String.Join("/", m_ListeLignes.Select(Function(item) item.Value.lblNoPolice.Text).Distinct().ToList()))
         Me.BackColor = m_MyDefautBackColor
 
         CheckAutoSize()
