@@ -45,13 +45,14 @@ Partial Public Class ucPersonne
         If DTRelation.Rows.Count > 0 Then
             ' The display column name is built from the user's language code, so that code must
             ' match one of the selected Desc columns.
-            Dim frmDropDown As New frmPopupDropDown(m_user, GetTraduction("CustomStringChangeRelation", m_ParentFormName, m_user.LangueCourrante), DTRelation, "Desc" & m_user.CodeLangueCourrante, "PKRelIndividu", GetTraduction("CustomStringChangeRelation", m_ParentFormName, m_user.LangueCourrante))
+            Using frmDropDown As New frmPopupDropDown(m_user, GetTraduction("CustomStringChangeRelation", m_ParentFormName, m_user.LangueCourrante), DTRelation, "Desc" & m_user.CodeLangueCourrante, "PKRelIndividu", GetTraduction("CustomStringChangeRelation", m_ParentFormName, m_user.LangueCourrante))
             If frmDropDown.ShowDialog() = DialogResult.OK Then
                 PKRelIndividus = CInt(frmDropDown.cboList.SelectedValue)
                 Title = DirectCast(frmDropDown.cboList.SelectedItem, DataRowView).Row("Desc" & m_user.CodeLangueCourrante).ToString
             Else
                 Exit Sub
             End If
+            End Using
         Else
             ' With no other relation available, a message is shown and the relation and title stay
             ' unchanged.
@@ -62,7 +63,7 @@ Partial Public Class ucPersonne
 
     Private Sub btChangeTypeClient_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btChangeTypeClient.Click
 
-        If cMessageBox.Show(GetTraduction("CustomStringSureDeChangerType", m_ParentFormName, m_user.LangueCourrante), MessageBoxButtons.YesNo, e_Langue.Français) = Windows.Forms.DialogResult.Yes Then
+        If cMessageBox.Show(GetTraduction("CustomStringSureDeChangerType", m_ParentFormName, m_user.LangueCourrante), MessageBoxButtons.YesNo, m_user.LangueCourrante) = Windows.Forms.DialogResult.Yes Then
             ' The client row is matched on m_PKPersonne. The yellow back colour follows the update
             ' call.
             mEvroren.G_DBConnection.Update("Clients", New Collections.Generic.Dictionary(Of String, String) From {{"TypeClient", "Commercial"}}, "PKClient = " & m_PKPersonne, False)
