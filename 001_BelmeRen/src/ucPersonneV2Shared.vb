@@ -172,14 +172,14 @@ Partial Public Class ucPersonne
 
         ' Compared by Ticks, so any difference counts, including the time of day. The column is
         ' written from DateNullInMySqlString, while the log records Value.ToString.
-        If EvrorenCDate(m_data.Rows(0)("DateNaissance")).Ticks <> EvrorenCDate(ucNaissance.Value).Ticks AndAlso (FKClient = 0 Or ucNaissance.Value = g_DateNull) Then
+        If EvrorenCDate(m_data.Rows(0)("DateNaissance")).Ticks <> EvrorenCDate(ucNaissance.Value).Ticks AndAlso (FKClient = 0 Or ucNaissance.Value <> g_DateNull) Then
             dic.Add("DateNaissance", New Dictionary(Of String, String) From {{m_data.Rows(0)("DateNaissance").ToString, ucNaissance.Value.ToString}})
             dicParams.Add("DateNaissance", ucNaissance.DateNullInMySqlString)
         End If
 
         ' Compared through ToMysqlDateString, so two values that give the same string count as
         ' unchanged. The string form is what is written.
-        If Not (EvrorenCDate(m_data.Rows(0)("DateDepuisLe")).ToMysqlDateString = (ucddDepuisLe.Value).ToMysqlDateString) AndAlso (FKClient = 0 Or ucddDepuisLe.Value = g_DateNull) Then
+        If Not (EvrorenCDate(m_data.Rows(0)("DateDepuisLe")).ToMysqlDateString = (ucddDepuisLe.Value).ToMysqlDateString) AndAlso (FKClient = 0 Or ucddDepuisLe.Value <> g_DateNull) Then
             dic.Add("DateDepuisLe", New Dictionary(Of String, String) From {{m_data.Rows(0)("DateDepuisLe").ToString, ucddDepuisLe.Value.ToString}})
             dicParams.Add("DateDepuisLe", ucddDepuisLe.Value.ToMysqlDateString)
         End If
