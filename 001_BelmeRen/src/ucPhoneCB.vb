@@ -20,6 +20,7 @@ Public Class ucPhoneCB
     Public WriteOnly Property IsInEditMode As Boolean
         Set(value As Boolean)
             CanEdit = value
+            If Not mfrm Is Nothing Then mfrm.IsEditable = CanEdit
             ChangeImage()
         End Set
     End Property
@@ -155,7 +156,7 @@ Public Class ucPhoneCB
         If Me.Enabled AndAlso Not CheckFormShowed() Then
             If IsNothing(mfrm) Then
                 mfrm = New frmPhoneClient(m_user, PKClient)
-                ' Edit mode reaches the dropdown only here, when it is created.
+                ' Edit mode reaches the dropdown here, when it is created, and in IsInEditMode.
                 mfrm.IsEditable = CanEdit
                 mfrm.ssBotomVisible = False
                 ' The dropdown stays invisible until AlignDropDown has placed it and set its
