@@ -84,8 +84,8 @@ Partial Public Class ucPhoneDisplay
                 ValuetoSave = txtPhone.Text.NumberOnly
             End If
 
-            ' The stored number keeps digits only, while NumberFormated keeps the display form.
-            dictionnary.Add("Number", txtPhone.Text.NumberOnly)
+            ' The stored number keeps the normalized value, while NumberFormated keeps the display form.
+            dictionnary.Add("Number", ValuetoSave)
             dictionnary.Add("NumberFormated", txtPhone.Text.Trim.FormatedPhoneNumber)
             ' A type must be selected, since SelectedValue is converted with ToString.
             dictionnary.Add("FKPhoneNumberType", cbTypePhone.SelectedValue.ToString)
@@ -174,6 +174,7 @@ Partial Public Class ucPhoneDisplay
             ' are recalculated for the stored type.
             cbTypePhone.SelectedValue = PhoneRow.Item("FKPhoneNumberType")
             rbMain.Checked = CBool(PhoneRow.Item("Main"))
+            If rbMain.Checked Then IsChecked = True
             If Not PhoneRow.Item("ConvertValue").ToString.IsNullOrEmpty Then
                 ttOriginal.SetToolTip(txtPhone, PhoneRow.Item("ConvertValue").ToString)
             Else
@@ -186,8 +187,8 @@ Partial Public Class ucPhoneDisplay
     Private Sub rbMain_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbMain.Click
         If txtPhone.ReadOnly Then
             Dim rb As EvrorenRadioButton = CType(sender, EvrorenRadioButton)
-            ' In read-only mode a click puts the radio back to IsChecked. IsChecked is set only
-            ' from HisFirst, so the user cannot change the main number there.
+            ' In read-only mode a click puts the radio back to IsChecked. IsChecked is set from
+            ' HisFirst or the loaded row, so the user cannot change the main number there.
             rb.Checked = IsChecked
         End If
     End Sub
