@@ -130,7 +130,7 @@ Partial Public Class ucPoliceAddEdit
 
                 ' The previously saved fee total is taken back out before the current one is
                 ' added. Example: SoldeHon 80, Honoraire 50 and a new total of 60 give 90.
-                SoldeHon = (mEvroren.EvrorenCDec(m_data(0).Item("SoldeHon")) - mEvroren.EvrorenCDec(m_data(0).Item("Honoraire"))) + mEvroren.EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, m_HonMontantTotal))
+                SoldeHon = (mEvroren.EvrorenCDec(m_data(0).Item("SoldeHon")) - mEvroren.EvrorenCDec(m_data(0).Item("Honoraire"))) + mEvroren.EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, IIf(listeMultiAnnee.Count > 0, m_HonMultiLigneMontantTotal, m_HonMontantTotal)))
             End If
         End If
 
