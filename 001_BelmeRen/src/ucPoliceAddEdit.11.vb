@@ -109,7 +109,7 @@ Partial Public Class ucPoliceAddEdit
         End If
         ' Previous fee balance plus this invoice's fees unless ignored, for example 40 + 100 =
         ' 140.
-        Dim s As Decimal = mEvroren.EvrorenCDec(m_data(0)("SoldeHon")) + mEvroren.EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, m_HonMontantTotal))
+        Dim s As Decimal = If(m_data Is Nothing, 0D, mEvroren.EvrorenCDec(m_data(0)("SoldeHon"))) + mEvroren.EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, m_HonMontantTotal))
         If nbMontantNonCommision.Visible Then
             newFields.Add("PrimeNonCom", nbMontantNonCommision.Value)
         End If
@@ -125,8 +125,8 @@ Partial Public Class ucPoliceAddEdit
 
         ' Each fee line's balance grows by its amount plus its tax, for example 40 + 100 + 15 =
         ' 155. Index 1 is always read, so both fee arrays need at least two entries.
-        newFields.Add("SoldeHon1", CDec(m_data(0)("SoldeHon1")) + mEvroren.EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, m_HonMontants(0) + m_HonTaxes(0))))  'table
-        newFields.Add("SoldeHon2", CDec(m_data(0)("SoldeHon2")) + mEvroren.EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, m_HonMontants(1) + m_HonTaxes(1))))     'table
+        newFields.Add("SoldeHon1", If(m_data Is Nothing, 0D, CDec(m_data(0)("SoldeHon1"))) + mEvroren.EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, m_HonMontants(0) + m_HonTaxes(0))))  'table
+        newFields.Add("SoldeHon2", If(m_data Is Nothing, 0D, CDec(m_data(0)("SoldeHon2"))) + mEvroren.EvrorenCDec(IIf(GetIgnorerHonPolice(), 0, m_HonMontants(1) + m_HonTaxes(1))))     'table
         newFields.Add("Hon1TauxTaxe", m_HonTaxes(0))
         newFields.Add("Hon1Montant", m_HonMontants(0))
         newFields.Add("Hon1Pourcent", m_HonPourcents(0))
