@@ -37,12 +37,11 @@ Partial Public Class ucPoliceAddEdit
             Next
         Else
             For i As Integer = 0 To ligneMultiAnee.m_HonMontants.Count - 1
-                ' The amounts come from ligneMultiAnee, but the tax rate used here is this
-                ' control's m_HonTaxes(i), which needs at least as many entries.
-                TotalHonTTC += ligneMultiAnee.m_HonMontants(i) + ((ligneMultiAnee.m_HonMontants(i) * m_HonTaxes(i)) / 100)
+                ' The amounts and the tax rates both come from ligneMultiAnee.
+                TotalHonTTC += ligneMultiAnee.m_HonMontants(i) + ((ligneMultiAnee.m_HonMontants(i) * ligneMultiAnee.m_HonTaxes(i)) / 100)
                 DictioRef.Add("Hon" & i + 1 & "Type", i + 1)
                 DictioRef.Add("Hon" & i + 1 & "TauxTaxe", ligneMultiAnee.m_HonTaxes(i))
-                DictioRef.Add("Hon" & i + 1 & "MontantTaxe", (ligneMultiAnee.m_HonMontants(i) * m_HonTaxes(i)) / 100)
+                DictioRef.Add("Hon" & i + 1 & "MontantTaxe", (ligneMultiAnee.m_HonMontants(i) * ligneMultiAnee.m_HonTaxes(i)) / 100)
                 DictioRef.Add("Hon" & i + 1 & "Montant", ligneMultiAnee.m_HonMontants(i))
             Next
         End If
