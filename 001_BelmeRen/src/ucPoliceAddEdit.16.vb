@@ -116,11 +116,11 @@ Partial Public Class ucPoliceAddEdit
                     listeMultiAnnee(i).setEnabled = False
                 ElseIf CDate(listeMultiAnnee(i).dateDebut.Value.ToString("yyyy-MM-dd")) < CDate(ucddcDateDebut.Value.ToString("yyyy-MM-dd")) Then
                     PolNbMois = ((listeMultiAnnee(i).dateFin.Value.Year * 12) + listeMultiAnnee(i).dateFin.Value.Month) - ((ucddcDateDebut.Value.Year * 12) + ucddcDateDebut.Value.Month)
-                    Montant = Math.Round((((txtPrimeTerme.Value + nbMontantNonCommision.Value) / Nbmois) * PolNbMois), 2)
+                    Montant = Math.Round(((txtPrimeTerme.Value / Nbmois) * PolNbMois), 2)
                     MontantPrime = MontantPrime - Montant
                     listeMultiAnnee(i).setEnabled = True
                 Else
-                    Montant = Math.Round((((txtPrimeTerme.Value + nbMontantNonCommision.Value) / Nbmois) * 12), 2)
+                    Montant = Math.Round(((txtPrimeTerme.Value / Nbmois) * 12), 2)
                     MontantPrime = MontantPrime - Montant
                     listeMultiAnnee(i).setEnabled = True
                 End If
@@ -200,10 +200,10 @@ Partial Public Class ucPoliceAddEdit
                     Montant = 0
                 ElseIf CDate(listeMultiAnnee(i).dateDebut.Value.ToString("yyyy-MM-dd")) < CDate(ucddcDateDebut.Value.ToString("yyyy-MM-dd")) Then
                     PolNbMois = ((listeMultiAnnee(i).dateFin.Value.Year * 12) + listeMultiAnnee(i).dateFin.Value.Month) - ((ucddcDateDebut.Value.Year * 12) + ucddcDateDebut.Value.Month)
-                    Montant = Math.Round(((txtTaxTPA.Value / Nbmois) * PolNbMois), 2)
+                    Montant = Math.Round(((m_Taxe / Nbmois) * PolNbMois), 2)
                     Total = Total - Montant
                 Else
-                    Montant = Math.Round(((txtTaxTPA.Value / Nbmois) * 12), 2)
+                    Montant = Math.Round(((m_Taxe / Nbmois) * 12), 2)
                     Total = Total - Montant
                 End If
                 listeMultiAnnee(i).taxe = Montant
