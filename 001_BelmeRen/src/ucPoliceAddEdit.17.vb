@@ -17,8 +17,9 @@ Partial Public Class ucPoliceAddEdit
         If Not m_Loading Then
 
             If m_Mode <> e_Mode.Consultation Then
-                If m_Mode = e_Mode.Avenant AndAlso Not String.IsNullOrEmpty(txtNoPol.Text) AndAlso m_RowFicheClient IsNot Nothing Then
-                    Dim rowPolice As DataRow = mEvroren.G_DBConnection.GetDataTable("SELECT DateEffective, DateEcheance FROM Polices WHERE PoliceNum = " & txtPolNum.Text & " AND FKFicheClient = " & m_RowFicheClient("PKFicheClient").ToString(), False).Rows(0)
+                Dim polNumAvenant As Long
+                If m_Mode = e_Mode.Avenant AndAlso Long.TryParse(txtPolNum.Text, NumberStyles.Integer, CultureInfo.InvariantCulture, polNumAvenant) AndAlso m_RowFicheClient IsNot Nothing Then
+                    Dim rowPolice As DataRow = mEvroren.G_DBConnection.GetDataTable("SELECT DateEffective, DateEcheance FROM Polices WHERE PoliceNum = " & polNumAvenant.ToString(CultureInfo.InvariantCulture) & " AND FKFicheClient = " & m_RowFicheClient("PKFicheClient").ToString(), False).Rows(0)
 
                     If ucddcDateDebut.Value.Date < DateTime.Parse(rowPolice("DateEffective").ToString()).Date Then
                         ucddcDateFin.Value = DateTime.Parse(rowPolice("DateEffective").ToString())
