@@ -90,7 +90,7 @@ Partial Public Class ucPoliceAddEdit
         ListeValue.Add("TelCourtier", DtCabinet.Rows(0).Item("TelBurreau"))
         ListeValue.Add("TelSansFraisCourtier", DtCabinet.Rows(0).Item("TelSansFrais"))
         ListeValue.Add("AttDe", DbdAssure.Rows(0).Item("AttDe").ToString)
-        ListeValue.Add("SalutClient", DbdAssure.Rows(0).Item("DescFR").ToString)
+        ListeValue.Add("SalutClient", DbdAssure.Rows(0).Item("Desc" & Lang).ToString)
         ' "Assurer" bills the insured; any other value bills the client.
         If DtCabinet.Rows(0).Item("FactureCliAssu").ToString = "Assurer" Then
             'Information sur le payeur
