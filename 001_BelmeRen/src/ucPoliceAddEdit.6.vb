@@ -429,7 +429,7 @@ ORDER BY LstFKGenre DESC", PKEmetteur.ToString, cbGEnre.SelectedValue), False).R
 
 
             result.Add("PkOperation", EvrorenCInt(SaveOperation(EvrorenCInt(result.Item("PoliceNum"), 0), eCODEOPERATION, FK, NumOperation, CustomNoFacture, False, ""), 0)) 'mettre à jour le num de police associé à la transaction
-            G_DBConnection.Update("Operation", New List(Of String) From {"RaisonCode", "RaisonDesc"}, New List(Of String) From {cbRaisonAnnulation.SelectedIndex.ToString, cbRaisonAnnulation.Text}, "PkOperation =" & result.Item("PkOperation").ToString, False)
+            G_DBConnection.Update("Operation", New List(Of String) From {"RaisonCode", "RaisonDesc"}, New List(Of String) From {If(cbRaisonAnnulation.SelectedValue, -1).ToString, cbRaisonAnnulation.Text}, "PkOperation =" & result.Item("PkOperation").ToString, False)
             CreateGroupIdentificationAndUpdatePolice(result.Item("PoliceNum").ToString, m_RowFicheClient("PKFicheClient").ToString, CreateGroupIfEmpty, Groupe)
             If NumOperation = 0 Then NumOperation = EvrorenCInt(result.Item("PkOperation"), 0)
             result.Add("Groupe", Groupe) ' Je retourne la valeur du groupe parce qu'il a étè créer au niveau de la db vu qu'il a le num de police
