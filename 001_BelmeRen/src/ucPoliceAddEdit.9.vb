@@ -83,8 +83,8 @@ Partial Public Class ucPoliceAddEdit
                 mEvroren.G_DBConnection.Insert("Operation", dictOper)
                 'Annuler ma commission sur mon solde
                 mEvroren.G_DBConnection.ExecuteNonQueryDistant(
-                    "UPDATE Polices SET Solde = Solde + " & _commision &
-                    ",SoldePrime = SoldePrime + " & _commision &
+                    "UPDATE Polices SET Solde = Solde + " & _commision.ToString(System.Globalization.CultureInfo.InvariantCulture) &
+                    ",SoldePrime = SoldePrime + " & _commision.ToString(System.Globalization.CultureInfo.InvariantCulture) &
                     " WHERE FKFicheClient = " & dictOper.Item("FKClient").ToString() & " AND PoliceNum = " & dictOper.Item("FkPolice").ToString() & ";")
 
 
