@@ -66,8 +66,10 @@ Public Class ucPoliceAddEditMaster
             Me.m_NonTaxableTotal = 0
             Me.m_PrimeTermTotal = 0
             Me.m_SoldeTotal = 0
+            Me.m_FDTotal = 0
 
             lblDebitResult.Text = Montant.ToString("0.00$")
+            lblFD.Text = Montant.ToString("0.00$")
             lblPrimeTerme.Text = Montant.ToString("0.00$")
             lblNonTax.Text = Montant.ToString("0.00$")
             lblPrimAnuel.Text = Montant.ToString("0.00$")
@@ -375,6 +377,7 @@ Public Class ucPoliceAddEditMaster
                                 Dim NewNoPolice As String = Patern & Compteur.ToString(Padempt)
                                 Me.txtNoPol.Text = NewNoPolice
                                 G_DBConnection.Update("EmetteurGroupe", New Dictionary(Of String, String) From {{"Compteur", Compteur.ToString}}, "PKEmetteurGroupe = " & Rw("PKEmetteurGroupe").ToString, False)
+                                Exit For
                             End If
 
                         Next
