@@ -492,6 +492,7 @@ Public Class ucPoliceMultiAnnee
         Set(ByVal value As Decimal)
             noTax = value
             txtNonTaxable.Value = value
+            updateTax()
             CalculSolde()
         End Set
     End Property
@@ -531,6 +532,7 @@ Public Class ucPoliceMultiAnnee
             Me.Enabled = setEnabled
             UcFraisDiversCharger1.Visible = setEnabled
             UcHonoraireCharger1.Visible = setEnabled
+            CalculSolde()
 
             ' Both events are raised in every mode, so the host can refresh totals. Those totals
             ' read as 0 while the year is disabled.
