@@ -74,6 +74,7 @@ Public Class ucTacheFC
     Public Event PoliceUnloaded()
     Private Sub TacheAsker1_UnloadPolices() Handles TacheAsker1.UnloadPolices
         UcCallCenterPolice1.CleanSolution()
+        m_FKFicheClient = 0
         RaiseEvent PoliceUnloaded()
     End Sub
 End Class
