@@ -344,9 +344,9 @@ Public Class ucTextboxChoix
 
         'Cumul de Exceed
         mFrm.Opacity = 0
+        mLst = New ListBox()
         ' Shown at zero opacity so it does not appear before being sized and placed.
         mFrm.Show(Me)
-        mLst = New ListBox()
 
         If mListShowNumberItems > 0 Then
             mLstHeight = (mLst.ItemHeight + 2) * mListShowNumberItems
@@ -435,6 +435,15 @@ Public Class ucTextboxChoix
             mFrm.Close()
             mTimerCheckMove.Stop()
         End If
+    End Sub
+
+    Private Sub mFrm_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles mFrm.FormClosed
+        mTimerCheckMove.Stop()
+    End Sub
+
+    Private Sub me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        mTimerCheckMove.Stop()
+        mTimerCheckMove.Dispose()
     End Sub
 
     Private Sub mLst_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles mLst.SelectedIndexChanged
