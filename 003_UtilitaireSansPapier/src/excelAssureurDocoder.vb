@@ -89,7 +89,7 @@ Module excelAssureurDocoder
                 (maColumnName.Contains("REPORT") AndAlso maColumnName.Contains("CREATION")) Then
                 MotClé.Remove("DateEff")
                 DictioEmplacement.Add("DateEff", maColumnName)
-            ElseIf maColumnName.Contains("COMMISSION") Then
+            ElseIf maColumnName.Contains("COMMISSION") AndAlso Not (maColumnName.Contains("TAUX") Or maColumnName.Contains("RATE")) Then
                 MotClé.Remove("MontantCommission")
                 DictioEmplacement.Add("MontantCommission", maColumnName)
             ElseIf maColumnName.Contains("TAUX") Or maColumnName.Contains("RATE") Then
@@ -140,6 +140,9 @@ Module excelAssureurDocoder
             ElseIf maColumnName.Contains("DATE") Then
                 MotClé.Remove("DateEff")
                 DictioEmplacement.Add("DateEff", maColumnName)
+            ElseIf maColumnName.Contains("HONORAIRE") Then
+                MotClé.Remove("Honoraire")
+                DictioEmplacement.Add("Honoraire", maColumnName)
             ElseIf maColumnName.Contains("COMMISSION") AndAlso maColumnName.ToUpper.Contains("MONTANT") Then
                 MotClé.Remove("MontantCommission")
                 DictioEmplacement.Add("MontantCommission", maColumnName)
@@ -320,9 +323,9 @@ WHERE 1 = 0"
             maRow("NoPolice") = spreadRow(translatedDictio("NoPolice")).ToString.Trim
             maRow("NomClient") = spreadRow(translatedDictio("NomClient")).ToString.Trim
             Dim maDate As Date
-            ' An 8-character value is read as yyyyMMdd and rebuilt as yyyy-MM-dd before
-            ' conversion. Any other value goes through CDate, which follows the current culture.
-            If spreadRow(translatedDictio("DateEff")).ToString.Length = 8 Then
+            ' An 8-character value without slashes is read as yyyyMMdd and rebuilt as yyyy-MM-dd
+            ' before conversion. Any other value goes through CDate, which follows the current culture.
+            If spreadRow(translatedDictio("DateEff")).ToString.Length = 8 AndAlso Not spreadRow(translatedDictio("DateEff")).ToString.Contains("/") Then
                 Dim maString As String = spreadRow(translatedDictio("DateEff")).ToString
                 maDate = CType(maString.Substring(0, 4) & "-" & maString.Substring(4, 2) & "-" & maString.Substring(6, 2), Date)
             Else
