@@ -34,7 +34,12 @@ WHERE Actif"
     Private Sub btImport_Click(sender As Object, e As EventArgs) Handles btImport.Click
         btImport.Enabled = False
         Me.Cursor = Cursors.WaitCursor
-        Dim myDT As cEvrorenDataTable = ExcellToDatatable()
+        Dim myDT As cEvrorenDataTable = Nothing
+        Try
+            myDT = ExcellToDatatable()
+        Catch ex As Exception
+            myDT = Nothing
+        End Try
         If Not IsNothing(myDT) Then
             Dim result As Integer
             ' SelectedValue is PKConciliationAssureur, so each case is tied to a key in
@@ -68,7 +73,7 @@ WHERE Actif"
         txtPath.Text = ""
         txtNomDocument.Text = ""
         Me.Cursor = Cursors.Default
-        btImport.Enabled = True
+        btImport.Enabled = Not txtPath.Text = "" AndAlso System.IO.File.Exists(txtPath.Text)
 
 
     End Sub
@@ -81,6 +86,7 @@ WHERE Actif"
         Dim myValues(,) As Object
         Dim rw As Integer
         Dim cl As Integer
+        Try
         'Import de l'excel
         oBooks = oExcel.Workbooks.Open(txtPath.Text)
         ' Only the first worksheet is read.
@@ -126,9 +132,11 @@ WHERE Actif"
             End If
         Next
 
-        oBooks.Close()
-        oExcel.Quit()
         Return myDt
+        Finally
+            If Not IsNothing(oBooks) Then oBooks.Close()
+            oExcel.Quit()
+        End Try
     End Function
 
     Private Sub btCancel_Click(sender As Object, e As EventArgs) Handles btCancel.Click
