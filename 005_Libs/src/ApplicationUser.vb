@@ -7,6 +7,6 @@ Public Module ApplicationUser
     ''' </summary>
     Public Sub SavePreferedPrintMethode(userID As Integer, preferedPrintMethod As PreferedPrintMethod, ByRef connexion As cConnectDatabase)
         Dim str As String = String.Format("UPDATE Employers SET ChoixImpFacture = '{0}' WHERE PKEmployer = {1}", preferedPrintMethod.ToString(), userID)
-        mEvroren.G_DBConnection.ExecuteNonQueryDistant(str)
+        connexion.ExecuteNonQueryDistant(str)
     End Sub
 End Module
