@@ -110,9 +110,12 @@ Public Module B2B2CConnect
             request.Method = "GET"
             response = CType(request.GetResponse(), HttpWebResponse)
 
-            dataStream = response.GetResponseStream()
-            responseReader = New StreamReader(dataStream)
-            responseFromServer = responseReader.ReadToEnd()
+            Using response
+                dataStream = response.GetResponseStream()
+                responseReader = New StreamReader(dataStream)
+                responseFromServer = responseReader.ReadToEnd()
+                responseReader.Close()
+            End Using
             Return responseFromServer
         Catch webEx As WebException
             MsgBox("Error: " & webEx.ToString())
@@ -263,7 +266,20 @@ Public Module B2B2CConnect
             ext_file = ".mp3"
         End If
 
-        Dim aaa() As Byte = HttpB2B2c.Post(url, par, cred)
+        Dim aaa() As Byte
+        Dim OldSecurity = System.Net.ServicePointManager.SecurityProtocol
+        System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12 Or OldSecurity
+        Try
+            Using client As WebClient = New WebClient()
+                client.Credentials = cred
+                aaa = client.UploadValues(url, par)
+            End Using
+        Catch ex As Exception
+            SaveCallDone(Poste, url.Split("?"c)(0), "UniqueID: " & UniqueID, ex.Message)
+            Return ""
+        Finally
+            System.Net.ServicePointManager.SecurityProtocol = OldSecurity
+        End Try
 
         ' An empty Path falls back to the intermediate temp folder.
         If Path.IsNullOrEmpty() Then Path = g_FolderIntermediaireTemp
@@ -421,9 +437,12 @@ Public Module B2B2CConnect
 
             Catch ex As WebException
                 If ex.Response IsNot Nothing Then
-                    Dim resp As IO.StreamReader = New IO.StreamReader(ex.Response.GetResponseStream())
-                    Dim rep As String = resp.ReadToEnd()
-                    response = Encoding.UTF8.GetBytes(ex.Message & vbCrLf & rep)
+                    Using errResponse As WebResponse = ex.Response
+                        Dim resp As IO.StreamReader = New IO.StreamReader(errResponse.GetResponseStream())
+                        Dim rep As String = resp.ReadToEnd()
+                        resp.Close()
+                        response = Encoding.UTF8.GetBytes(ex.Message & vbCrLf & rep)
+                    End Using
                 Else
                     response = Encoding.UTF8.GetBytes(ex.ToString)
                 End If
