@@ -86,10 +86,11 @@ Public Class Brovada
             ediContent = ModuleUpload.GenererUploadHabi(noFicheClient, noPolice, noSequece, TypeTransaction.N, True, "", "", "", "", "")
         End If
 
-        Dim objWriter = New StreamWriter(pathToFile)
-        objWriter.Write(ediContent)
-        objWriter.Flush()
-        objWriter.Dispose()
+        Using objWriter = New StreamWriter(pathToFile)
+            objWriter.Write(ediContent)
+            objWriter.Flush()
+            objWriter.Dispose()
+        End Using
     End Sub
 
     Public Sub ReadMSFTFile(ByVal filePath As String, ByRef connexion As cConnectDatabase)
@@ -113,7 +114,7 @@ Public Class Brovada
         ficheClientId = ficheClientValue.ToString(Globalization.CultureInfo.InvariantCulture)
         policeNum = policeNumValue.ToString(Globalization.CultureInfo.InvariantCulture)
 
-        sqlQuery = "SELECT * FROM Polices WHERE FKClient = " & ficheClientId & " AND PoliceNum = " & policeNum
+        sqlQuery = "SELECT * FROM Polices WHERE FKFicheClient = " & ficheClientId & " AND PoliceNum = " & policeNum
         dt = connexion.GetDataTable(sqlQuery, False)
 
         If dt.Rows.Count > 0 Then
@@ -136,6 +137,7 @@ Public Class Brovada
             'Ajout des ID des fichiers supprimés
             While Not objReader.EndOfStream
                 line = objReader.ReadLine().Trim()
+                If line = String.Empty Then Continue While
 
                 key = Integer.Parse(connexion.GetDataScalar("SELECT MAX(PKFileToUpload) FROM FileToUpload;", -1).ToString()) + 1
                 dico = New Dictionary(Of String, String)
@@ -153,7 +155,7 @@ Public Class Brovada
                 dico.Add("FKSuccursale", currentPolice("FKSuccursales").ToString())
                 dico.Add("Uploader", "1")
                 dico.Add("FileIDOriginal", "-1")
-                dico.Add("FileType", "." + line.Split({"."}, StringSplitOptions.RemoveEmptyEntries)(1))
+                dico.Add("FileType", IO.Path.GetExtension(line))
                 dico.Add("Life", "-1")
                 dico.Add("Status", "ToBeUploaded")
                 mDeltek.G_DBConnection.Insert("FileToUpload", dico)
@@ -174,6 +176,7 @@ Public Class Brovada
             If result = -2 Then
                 p("Status") = "Error"
                 p("Note") = "Cant upload file whit 0K size"
+                mDeltek.G_DBConnection.ExecuteNonQueryDistant("UPDATE `FileToUpload` SET Status = 'Error', Note = 'Cant upload file whit 0K size' WHERE PKFileToUpload = " & p("PKFileToUpload").ToString())
             Else
                 p("Status") = "Uploaded"
                 mDeltek.G_DBConnection.ExecuteNonQueryDistant("UPDATE FileToUpload SET Status = 'Uploaded' WHERE PKFileToUpload = " & p("PKFileToUpload").ToString())
