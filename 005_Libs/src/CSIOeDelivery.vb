@@ -37,8 +37,8 @@ Public Class CSIOeDelivery
         Dim strDemande As String
         strDemande = "<LoginRequest> " & vbCrLf &
                      "  <CommandType>SignIn</CommandType> " & vbCrLf &
-                     "  <UserId>" & m_User & "</UserId> " & vbCrLf &
-                     "  <Password>" & m_Pwd & "</Password> " & vbCrLf &
+                     "  <UserId>" & ValiderText(m_User) & "</UserId> " & vbCrLf &
+                     "  <Password>" & ValiderText(m_Pwd) & "</Password> " & vbCrLf &
                      "</LoginRequest>"
 
         Addlog("Connect : " & m_User & " (" & Now.ToString & ")")
@@ -164,11 +164,11 @@ Public Class CSIOeDelivery
                     vbTab & vbTab & vbTab & vbTab & "</CommlName> " & vbCrLf &
                     vbTab & vbTab & vbTab & "</NameInfo> " & vbCrLf &
                     vbTab & vbTab & vbTab & "<Addr> " & vbCrLf &
-                    vbTab & vbTab & vbTab & vbTab & "<Addr1>" & RueCourtier & "</Addr1> " & vbCrLf &
-               IIf(AppCourtier.Trim() <> "", vbTab & vbTab & vbTab & vbTab & "<Addr2>" & AppCourtier & "</Addr2> " & vbCrLf, "").ToString &
-                    vbTab & vbTab & vbTab & vbTab & "<City>" & validateVille(VilleCourtier) & "</City> " & vbCrLf &
-                    vbTab & vbTab & vbTab & vbTab & "<StateProvCd>" & validateProv(ProvCourtier) & "</StateProvCd> " & vbCrLf &
-                    vbTab & vbTab & vbTab & vbTab & "<PostalCode>" & CPCourtier & "</PostalCode> " & vbCrLf &
+                    vbTab & vbTab & vbTab & vbTab & "<Addr1>" & ValiderText(RueCourtier) & "</Addr1> " & vbCrLf &
+               IIf(AppCourtier.Trim() <> "", vbTab & vbTab & vbTab & vbTab & "<Addr2>" & ValiderText(AppCourtier) & "</Addr2> " & vbCrLf, "").ToString &
+                    vbTab & vbTab & vbTab & vbTab & "<City>" & ValiderText(validateVille(VilleCourtier)) & "</City> " & vbCrLf &
+                    vbTab & vbTab & vbTab & vbTab & "<StateProvCd>" & ValiderText(validateProv(ProvCourtier)) & "</StateProvCd> " & vbCrLf &
+                    vbTab & vbTab & vbTab & vbTab & "<PostalCode>" & ValiderText(CPCourtier) & "</PostalCode> " & vbCrLf &
                     vbTab & vbTab & vbTab & "</Addr> " & vbCrLf &
                     vbTab & vbTab & "</GeneralPartyInfo> " & vbCrLf &
                     vbTab & "</Producer> " & vbCrLf
@@ -207,7 +207,7 @@ Public Class CSIOeDelivery
             Phone = vbTab & vbTab & vbTab & vbTab &
                        "<PhoneInfo> " & vbCrLf &
                        vbTab & vbTab & vbTab & vbTab & vbTab &
-                       "<PhoneNumber>" & PhoneAssurer & "</PhoneNumber> " & vbCrLf &
+                       "<PhoneNumber>" & ValiderText(PhoneAssurer) & "</PhoneNumber> " & vbCrLf &
                        vbTab & vbTab & vbTab & vbTab & "</PhoneInfo> " & vbCrLf
         End If
 
@@ -220,16 +220,16 @@ Public Class CSIOeDelivery
                vbTab & vbTab & vbTab & vbTab & "</CommlName> " & vbCrLf &
                vbTab & vbTab & vbTab & "</NameInfo> " & vbCrLf &
                vbTab & vbTab & vbTab & "<Addr> " & vbCrLf &
-               vbTab & vbTab & vbTab & vbTab & "<Addr1>" & RueAssurer & "</Addr1> " & vbCrLf &
-               IIf(AppAssurer.Trim() <> "", vbTab & vbTab & vbTab & vbTab & "<Addr2>" & AppAssurer & "</Addr2> " & vbCrLf, "").ToString &
-               vbTab & vbTab & vbTab & vbTab & "<City>" & validateVille(VilleAssurer) & "</City> " & vbCrLf &
-               vbTab & vbTab & vbTab & vbTab & "<StateProvCd>" & validateProv(ProvAssurer) & "</StateProvCd> " & vbCrLf &
-               vbTab & vbTab & vbTab & vbTab & "<PostalCode>" & CPAssurer & "</PostalCode> " & vbCrLf &
+               vbTab & vbTab & vbTab & vbTab & "<Addr1>" & ValiderText(RueAssurer) & "</Addr1> " & vbCrLf &
+               IIf(AppAssurer.Trim() <> "", vbTab & vbTab & vbTab & vbTab & "<Addr2>" & ValiderText(AppAssurer) & "</Addr2> " & vbCrLf, "").ToString &
+               vbTab & vbTab & vbTab & vbTab & "<City>" & ValiderText(validateVille(VilleAssurer)) & "</City> " & vbCrLf &
+               vbTab & vbTab & vbTab & vbTab & "<StateProvCd>" & ValiderText(validateProv(ProvAssurer)) & "</StateProvCd> " & vbCrLf &
+               vbTab & vbTab & vbTab & vbTab & "<PostalCode>" & ValiderText(CPAssurer) & "</PostalCode> " & vbCrLf &
                vbTab & vbTab & vbTab & "</Addr> " & vbCrLf &
                vbTab & vbTab & vbTab & "<Communications> " & vbCrLf &
                Phone &
                vbTab & vbTab & vbTab & vbTab & "<EmailInfo> " & vbCrLf &
-               vbTab & vbTab & vbTab & vbTab & vbTab & "<EmailAddr>" & EmailAssurer & "</EmailAddr> " & vbCrLf &
+               vbTab & vbTab & vbTab & vbTab & vbTab & "<EmailAddr>" & ValiderText(EmailAssurer) & "</EmailAddr> " & vbCrLf &
                vbTab & vbTab & vbTab & vbTab & "</EmailInfo> " & vbCrLf &
                vbTab & vbTab & vbTab & vbTab & "<LanguageCd>" & LangueAssurer & "</LanguageCd> " & vbCrLf &
                vbTab & vbTab & vbTab & "</Communications> " & vbCrLf &
@@ -260,11 +260,11 @@ Public Class CSIOeDelivery
                vbTab & vbTab & vbTab & vbTab & vbTab & "</CommlName> " & vbCrLf &
                vbTab & vbTab & vbTab & vbTab & "</NameInfo> " & vbCrLf &
                vbTab & vbTab & vbTab & "<Addr> " & vbCrLf &
-               vbTab & vbTab & vbTab & vbTab & "<Addr1>" & RueCie & "</Addr1> " & vbCrLf &
-               IIf(AppCie.Trim() <> "", vbTab & vbTab & vbTab & vbTab & "<Addr2>" & AppCie & "</Addr2> " & vbCrLf, "").ToString &
-               vbTab & vbTab & vbTab & vbTab & "<City>" & validateVille(VilleCie) & "</City> " & vbCrLf &
-               vbTab & vbTab & vbTab & vbTab & "<StateProvCd>" & validateProv(ProvCie) & "</StateProvCd> " & vbCrLf &
-               vbTab & vbTab & vbTab & vbTab & "<PostalCode>" & CPCie & "</PostalCode> " & vbCrLf &
+               vbTab & vbTab & vbTab & vbTab & "<Addr1>" & ValiderText(RueCie) & "</Addr1> " & vbCrLf &
+               IIf(AppCie.Trim() <> "", vbTab & vbTab & vbTab & vbTab & "<Addr2>" & ValiderText(AppCie) & "</Addr2> " & vbCrLf, "").ToString &
+               vbTab & vbTab & vbTab & vbTab & "<City>" & ValiderText(validateVille(VilleCie)) & "</City> " & vbCrLf &
+               vbTab & vbTab & vbTab & vbTab & "<StateProvCd>" & ValiderText(validateProv(ProvCie)) & "</StateProvCd> " & vbCrLf &
+               vbTab & vbTab & vbTab & vbTab & "<PostalCode>" & ValiderText(CPCie) & "</PostalCode> " & vbCrLf &
                vbTab & vbTab & vbTab & "</Addr> " & vbCrLf &
                vbTab & vbTab & "</GeneralPartyInfo> " & vbCrLf &
                vbTab & "</PartialPolicy> " & vbCrLf
@@ -273,10 +273,10 @@ Public Class CSIOeDelivery
 
     Private Function CarteRoseVehicule(ByVal Marque As String, ByVal Model As String, ByVal Annee As String, ByVal Serie As String) As String
         Return vbTab & "<csio:PCVEH> " & vbCrLf &
-               vbTab & vbTab & "<Manufacturer>" & Marque & "</Manufacturer> " & vbCrLf &
-               vbTab & vbTab & "<Model>" & Model & "</Model> " & vbCrLf &
-               vbTab & vbTab & "<ModelYear>" & Annee & "</ModelYear> " & vbCrLf &
-               vbTab & vbTab & "<VehIdentificationNumber>" & Serie & "</VehIdentificationNumber> " & vbCrLf &
+               vbTab & vbTab & "<Manufacturer>" & ValiderText(Marque) & "</Manufacturer> " & vbCrLf &
+               vbTab & vbTab & "<Model>" & ValiderText(Model) & "</Model> " & vbCrLf &
+               vbTab & vbTab & "<ModelYear>" & ValiderText(Annee) & "</ModelYear> " & vbCrLf &
+               vbTab & vbTab & "<VehIdentificationNumber>" & ValiderText(Serie) & "</VehIdentificationNumber> " & vbCrLf &
                vbTab & "</csio:PCVEH> " & vbCrLf
 
     End Function
@@ -340,8 +340,8 @@ Public Class CSIOeDelivery
                 oWebRequest.Headers("Authorization") = "Bearer " & m_Token
             End If
 
-            ' Create an ASCII encoding object
-            Dim oEncoding As New ASCIIEncoding()
+            ' Create a UTF-8 encoding object
+            Dim oEncoding As New UTF8Encoding()
 
             ' Convert the command to an array of bytes
             Dim oData() As Byte = oEncoding.GetBytes(sCommand)
@@ -351,14 +351,17 @@ Public Class CSIOeDelivery
 
             ' get the request stream and load the byte data for transmission
             Dim oRs As Stream = oWebRequest.GetRequestStream()
-            ' The bytes come from ASCIIEncoding, so any character outside 7-bit ASCII is sent as
-            ' '?'. ContentLength was set from this same byte array.
+            ' The bytes come from UTF8Encoding, matching the declared XML encoding.
+            ' ContentLength was set from this same byte array.
             oRs.Write(oData, 0, oData.Length)
             oRs.Close()
 
             Dim output As String
-            Dim response2 As HttpWebResponse = CType(oWebRequest.GetResponse(), HttpWebResponse)
-            output = New StreamReader(response2.GetResponseStream()).ReadToEnd()
+            Using response2 As HttpWebResponse = CType(oWebRequest.GetResponse(), HttpWebResponse)
+                Using reader As New StreamReader(response2.GetResponseStream())
+                    output = reader.ReadToEnd()
+                End Using
+            End Using
 
             ' A reply that is not well-formed XML throws here and goes to the catch block.
             Response = XElement.Parse(output)
@@ -367,12 +370,13 @@ Public Class CSIOeDelivery
             Return Response
         Catch ex As Exception
             ' A timeout is recognised only by words in the exception text, in French or English.
-            ' It becomes a FAIL Status on the reply. Any other error shows a message box, and the
-            ' caller gets a bare "ID" element.
+            ' It becomes a FAIL Status on the reply. Any other error shows a message box, and also
+            ' becomes a FAIL Status on the reply.
             If ex.ToString.ToLower().Contains("délai d'attente") Or ex.ToString.ToLower().Contains("expir") Or ex.ToString.ToLower().Contains("timed out") Then
                 Response.Add(New XElement("Status", "FAIL: erreur trouvé: " & ex.ToString))
             Else
                 MsgBox("Error: " & ex.ToString)
+                Response.Add(New XElement("Status", "FAIL: " & ex.Message))
             End If
             ServicePointManager.SecurityProtocol = prevTLS
             Return Response
