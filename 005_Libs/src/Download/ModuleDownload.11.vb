@@ -124,6 +124,9 @@ Partial Public Module ModuleDownload
         ' currPolice holds the genre row only to read its tax rate, until the policy row is loaded
         ' below.
         drGenre = getGenre(trs_2TRG.LOBRC.ValueAPC, genreCSIO, dtClient, AutomatDL)
+        If drGenre Is Nothing Then
+            Return False
+        End If
         currPolice = drGenre
         TauxTaxe = currPolice("TauxTaxe")
         ' First match wins. A non-taxable company, a client with TPA "N", or BLMCD "D" gives 0.
@@ -141,8 +144,13 @@ Partial Public Module ModuleDownload
             ' Repeats until a non-negative rate is entered. A rate that differs from the genre
             ' default must also be confirmed, and answering No asks again.
             While TauxInscrit < 0
-                TauxInscrit = InputBox("Veuillez incrire le taux de la taxe pour cette police." + vbTab + vbCr + "Client: " + trans.Get_5BIS().INAME.NomComplet.Trim() + vbTab + vbCr + "Police: " + trs_5BPI.POLNO.Value.Trim() + " (" & trs_5BPI.POLNO.Value.Trim() & ")", "Evroren", TauxTaxe)
-                If TauxInscrit <> TauxTaxe Then
+                strRes = InputBox("Veuillez incrire le taux de la taxe pour cette police." + vbTab + vbCr + "Client: " + trans.Get_5BIS().INAME.NomComplet.Trim() + vbTab + vbCr + "Police: " + trs_5BPI.POLNO.Value.Trim() + " (" & trs_5BPI.POLNO.Value.Trim() & ")", "Evroren", TauxTaxe)
+                If strRes = "" Then
+                    Return False
+                End If
+                If Not Double.TryParse(strRes, TauxInscrit) Then
+                    TauxInscrit = -1
+                ElseIf TauxInscrit <> TauxTaxe Then
                     If MsgBoxDownload(AutomatDL, "Continuer avec le taux de taxe de " & TauxInscrit & "?", vbYesNo, "Evroren") = vbNo Then
                         TauxInscrit = -1
                     End If
