@@ -31,7 +31,7 @@ Partial Public Module ModuleDownload
             Case "PCH"
                 WhereCode = " AND O.Code = 'A' "
             Case "XAA" To "XZZ",
-                 "iXAA" To "iXZZ"
+                 "IXAA" To "IXZZ"
                 WhereCode = " AND O.Code ='X' "
             Case "RAA" To "RZZ" 'Renewer comme new
                 WhereCode = " AND O.Code IN ('R','N','DEP') "
@@ -77,7 +77,7 @@ LEFT JOIN (SELECT SUM(MontantBrut) AS MontantBrut, MIN(DateEff) AS DateEff FROM 
             'Alerte pour les COVID19
             If trans.Get_2TRG.CBPUR.ValueSans.ToUpper = "PCH" AndAlso (trans.Get_1MHG.MSADD.Value.Trim.ToUpper = "418UNIQUEUNIQUE" Or trans.Get_1MHG.MSADD.Value.Trim.ToUpper = "IBM418UNIQUEUNIQUE") Then
                 Dim tmpCSIO = trans.GetDataCSIO.ToString
-                If tmpCSIO.Contains("COVID19") Then
+                If tmpCSIO.Contains("COVID19") AndAlso tmpCSIO.Length >= tmpCSIO.IndexOf("COVID19") + 20 Then
                     Dim strDateCovid = tmpCSIO.Substring((tmpCSIO.IndexOf("COVID19") + 10), 10)
                     Dim blnCovidDetected = False
                     If IsDate(strDateCovid) Then
@@ -116,7 +116,7 @@ WHERE AddrOrigin LIKE '%418UNIQUEUNIQUE%' AND
         Dim FKSousCode As String
 
         Dim _FKCabinet = CInt(dtPolice.Rows(0).Item("FKCabinet"))
-        Dim _FKSuccursale = CInt(dtPolice.Rows(0).Item("FKSuccursale"))
+        Dim _FKSuccursale = CInt(dtPolice.Rows(0).Item("FKSuccursales"))
 
         Select Case trans.Get_2TRG.CBPUR.ValueSans.ToUpper
             Case "NBS"
@@ -162,6 +162,10 @@ WHERE AddrOrigin LIKE '%418UNIQUEUNIQUE%' AND
 
     Public Function AddOperDeCreationPol(ByRef dtPolice As cEvrorenDataTable, ByRef trans As cDownload, ByRef userDL As cEmployee, ByVal AutomatDL As Boolean, ByRef userOuvert As cEmployee, ByVal OperDeplacer As Boolean) As Boolean
         Dim NumOper = CLng(G_DBConnection.GetDataScalar("CALL CreerNewOper();"))
+        If NumOper = Nothing Then
+            MsgBoxDownload(AutomatDL, "Erreur: On a pas de NumOperation, ce que ne devrai pas arriver", MsgBoxStyle.OkOnly, Nothing)
+            Return False
+        End If
         Dim TransInfo As cDownload.ld_5BPI = trans.Get_5BPI
 
         Dim dt As cEvrorenDataTable
@@ -201,10 +205,6 @@ WHERE AddrOrigin LIKE '%418UNIQUEUNIQUE%' AND
         dr("PKUser") = userDL.ID
 
 
-        If NumOper = Nothing Then
-            MsgBoxDownload(AutomatDL, "Erreur: On a pas de NumOperation, ce que ne devrai pas arriver", MsgBoxStyle.OkOnly, Nothing)
-            Return False
-        End If
         dr("NumOperation") = NumOper
 
         dr("MontantBrut") = 0
