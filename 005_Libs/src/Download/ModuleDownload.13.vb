@@ -284,6 +284,7 @@ Namespace Download
                     End If
                 Next
             Catch ex As Exception
+                trans.AjoutWarning = "Erreur lors de l'enregistrement des téléphones: " & ex.Message
             End Try
         End Sub
 
