@@ -61,6 +61,7 @@ Partial Public Module ModuleDownload
                 End If
             Next
         Catch ex As Exception
+            trans.AjoutWarning = "Erreur lors de la lecture des téléphones: " & ex.Message
         End Try
         Dim tel3 As String = " "
         Dim tel2 As String = ""
@@ -179,6 +180,7 @@ Partial Public Module ModuleDownload
             End If
 
         Catch ex As Exception
+            trans.AjoutWarning = "Renversement automatique de RII non effectué: " & ex.Message
             Return
 
         End Try
