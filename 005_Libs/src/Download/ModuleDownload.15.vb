@@ -453,7 +453,7 @@ Partial Public Module ModuleDownload
             For Each l6SAV As ld_6SAV In trans.Get_6SAVs
                 For Each l6SAC As ld_6SAC In trans.Get_6SACs_EnfantDe(l6SAV)
                     'cas rare ou le montant est dans la FPREM. On ne touche à rien.
-                    If Not l6SAC.CPREM.AvecData Then
+                    If l6SAC.CPREM.AvecData Then
                         'Problemes avec les notes de debit. Ajustement non apporté.
                         dernierMontant = l6SAC.CPREM.Value - l6SAC.FPREM(0.0)
                         bAvenantCorrige = True
@@ -492,16 +492,16 @@ Partial Public Module ModuleDownload
 
             '$10 charge ELE par police
             Dim lst5CHG_XX21 As New List(Of ld_5CHG)
-            ' The total is an Integer, so each running sum of the Double amounts is rounded by VB
-            ' conversion. For example, 10 + 0.4 stays 10.
-            Dim Total_5CHG_XX21 As Integer = 0
+            ' The total is a Double, so the cents of each amount are kept in the running sum.
+            ' For example, 10 + 0.4 gives 10.4.
+            Dim Total_5CHG_XX21 As Double = 0
             For Each l5CHG As ld_5CHG In trans.Get_5CHGs(False)
                 Total_5CHG_XX21 += l5CHG.AMNT(0.0)
             Next
             ' If the 5CHG amounts don't add up to the 5BPI current premium, every 5CHG line is
             ' removed. For example, CPREM 250 with one 10.00 charge removes it, while CPREM 10
             ' with one 10.00 charge keeps it.
-            If Total_5CHG_XX21 <> (CType(e5BPI, ld_5BPI).CPREM(0.0)) Then
+            If Math.Round(Total_5CHG_XX21, 2) <> Math.Round(CType(e5BPI, ld_5BPI).CPREM(0.0), 2) Then
                 For Each l5CHG As ld_5CHG In trans.Get_5CHGs(False)
                     lst5CHG_XX21.Add(l5CHG)
                 Next
