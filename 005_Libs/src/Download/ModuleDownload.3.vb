@@ -254,8 +254,8 @@ Partial Public Module ModuleDownload
             '120210 - ajouts des cr/es 
 
             If intsousBatiment = 1 Then 'Seulement 1 les autres ne me concernent pas
-                ' Additional insureds are read on the first location only. RemTarification keeps
-                ' the text of the last ADI line, while AssureAdd counts all of them.
+                ' Additional insureds are read on the first location only. RemTarification gets
+                ' one line per ADI entry, and AssureAdd counts all of them.
                 For Each st5SNG As cDownload.ld_5SNG In trans.Get_5SNGs
                     Dim strCredit As String = ""
                     Select Case CType(st5SNG.NAMTP.ValueSans.Trim.ToUpper(), String)
@@ -271,7 +271,7 @@ Partial Public Module ModuleDownload
                             ' the " - " part.
                             strCredit = tmpNamtp & tmpNamtpLecd & ")"
 
-                            drNew("RemTarification") = strCredit
+                            drNew("RemTarification") += strCredit & vbNewLine
 
                             If IsDBNull(drNew("AssureAdd")) Then drNew("AssureAdd") = 0
                             drNew("AssureAdd") += 1 ' 28/04/2009 pour mettre le nombre d'additionnel
@@ -282,14 +282,14 @@ Partial Public Module ModuleDownload
             'Gestion du 5aoi avec un intcd autre qu'un rararoutier ou autre routier dont l'info est déjà dans les empl ou les creanciers
             '020309 S'assurer de ne pas ajouter à plusieurs remprise les 5AOI non rattacher comme creancier
             DebugMsgBox("S'assurer de ne pas ajouter à plusieurs remprise les 5AOI non rattacher comme creancier", MsgBoxStyle.OkOnly, Nothing)
-            ' This loop runs once per location, so every 5AOI not attached to a 6HRU is appended
-            ' again for each location, with that location's number as prefix.
+            ' This loop runs once per location, but 5AOIs not attached to a 6HRU are appended
+            ' on the first location only, with that location's number as prefix.
             For Each stAtt5AOI As cDownload.ld_5AOI In trans.Get_5AOIs
-                If stAtt5AOI.SousEntete.RefGroupDesignator <> "6HRU" Then
+                If stAtt5AOI.SousEntete.RefGroupDesignator <> "6HRU" AndAlso intsousBatiment = 1 Then
                     Select Case stAtt5AOI.INTCD.ValueSans.Trim.ToUpper
                         Case "RO", "AI"
                             If IsDBNull(dr("AssAdditionnel")) Then dr("AssAdditionnel") = ""
-                            dr("AssAdditionnel") += "Emp" & intsousBatiment & ": " & stAtt5AOI.INAME.NomComplet.Trim()
+                            dr("AssAdditionnel") += "Emp" & intsousBatiment & ": " & stAtt5AOI.INAME.NomComplet.Trim() & vbNewLine
                         Case Else
                             dr("TextRmk") += mEvroren.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='INTCD' AND CODE='" & EchapperSqlHabi(stAtt5AOI.INTCD.ValueSans.Trim) & "';", " ") & ": " & stAtt5AOI.INAME.NomComplet.Trim() & vbNewLine
                     End Select
@@ -304,7 +304,7 @@ Partial Public Module ModuleDownload
                     Select Case stc5AOI.INTCD.ValueSans.Trim.ToUpper
                         Case "RO", "AI"
                             If IsDBNull(dr("AssAdditionnel")) Then dr("AssAdditionnel") = ""
-                            dr("AssAdditionnel") += "Emp" & intsousBatiment & ": " & stc5AOI.INAME.NomComplet.Trim()
+                            dr("AssAdditionnel") += "Emp" & intsousBatiment & ": " & stc5AOI.INAME.NomComplet.Trim() & vbNewLine
 
                         Case "AD", "FC", "LH", "MG", "MO", "MS", "LR", "AL"
                             intCompteurCreanBat = intCompteurCreanBat + 1
@@ -365,7 +365,7 @@ Partial Public Module ModuleDownload
                             Formule05.tmpDWELL = drNew("Batiment")
                         End If
 
-                        If (drNew("CodeFormule") = "05") Then
+                        If (drNew("CodeFormule").ToString = "05") Then
                             ' Provisional only; it is recomputed after all coverages are read. For
                             ' example, DWELL 200000 gives 400000 here.
                             drNew("MontantGlobal") = Formule05.tmpDWELL * 2
@@ -384,13 +384,13 @@ Partial Public Module ModuleDownload
                         If udCov.HALMT.AvecData Then
                             ' On formula 05, an OS limit larger than the dwelling limit is taken
                             ' as the global amount instead of the outbuilding amount.
-                            If Formule05.tmpDWELL > 0 AndAlso udCov.HALMT.Value > Formule05.tmpDWELL AndAlso drNew("CodeFormule") = "05" Then
+                            If Formule05.tmpDWELL > 0 AndAlso udCov.HALMT.Value > Formule05.tmpDWELL AndAlso drNew("CodeFormule").ToString = "05" Then
                                 drNew("MontantGlobal") = udCov.HALMT.Value
                             Else
                                 drNew("Dependance") = udCov.HALMT.Value
                             End If
                         End If
-                        If (drNew("CodeFormule") = "05") Then Formule05.Dependance = udCov.HALMT.Value
+                        If (drNew("CodeFormule").ToString = "05") Then Formule05.Dependance = udCov.HALMT.Value
 
                         ' Adding " " before Trim turns a DBNull into "", so the OS form number is
                         ' used only when no DWELL/BLDG/THFTX set one.
@@ -399,11 +399,11 @@ Partial Public Module ModuleDownload
                         '20070927 met le contenu en contenu et non dans la dépendance
                         If udCov.HALMT.AvecData Then drNew("Contenu") = udCov.HALMT.Value
                         If udCov.HADED.ValueSans.Trim <> "" Then drNew("Franchise") = udCov.HADED.ValueSans.Trim
-                        If (drNew("CodeFormule") = "05") And udCov.HACOV.ValueSans.Trim.ToUpper = "PP" Then Formule05.Contenu = udCov.HALMT.Value
+                        If (drNew("CodeFormule").ToString = "05") And udCov.HACOV.ValueSans.Trim.ToUpper = "PP" Then Formule05.Contenu = udCov.HALMT.Value
 
                     Case "ALVE" 'frais de subsistence
                         If udCov.HALMT.AvecData Then drNew("FraisSubsistance") = udCov.HALMT.Value
-                        If (drNew("CodeFormule") = "05") Then Formule05.Subsistance = udCov.HALMT.Value
+                        If (drNew("CodeFormule").ToString = "05") Then Formule05.Subsistance = udCov.HALMT.Value
 
                     Case "PL", "CPL" 'Responsabilité civile
                         If udCov.HALMT.AvecData Then drNew("RespCivile") = udCov.HALMT.Value
@@ -414,7 +414,7 @@ Partial Public Module ModuleDownload
                         AjouterHabiAvenant(ListDtDeclarationFederales(eHabiTable.HabiAvenants), drNew, udCov, userOuvert)
                     Case "HSL"
                         If udCov.HALMT.AvecData Then drNew("MontantGlobal") = udCov.HALMT.Value
-                        If (drNew("CodeFormule") = "05") Then Formule05.HSL = udCov.HALMT.Value
+                        If (drNew("CodeFormule").ToString = "05") Then Formule05.HSL = udCov.HALMT.Value
                     Case "MEDPM"
                         If udCov.HALMT.AvecData Then drNew("FraisMedicaux") = udCov.HALMT.Value
 
@@ -442,6 +442,9 @@ Partial Public Module ModuleDownload
                         ListDtDeclarationFederales(eHabiTable.HabiAvenants).Rows.Add(NewDRVyg)
 
                     Case "SURAA" To "SURZZ"
+                        AjouterHabiRabMaj(ListDtDeclarationFederales(eHabiTable.HabiRabMaj), drNew, False, udCov, userOuvert)
+
+                    Case "ZAGBA"
                         AjouterHabiRabMaj(ListDtDeclarationFederales(eHabiTable.HabiRabMaj), drNew, False, udCov, userOuvert)
 
 
@@ -491,8 +494,8 @@ Partial Public Module ModuleDownload
                         NewDRVyg("NoEmplacement") = drNew("NoEmplacement") ' 120605 ajout du numéro d'emplacement
                         NewDRVyg("Groupe") = "PCCD" ' On converti codeCSIO en excel pour rentrer la donnée dans l'item 
                         NewDRVyg("Code") = udLine6PPS.PCCD.ValueSans.Trim
-                        NewDRVyg("DescFR") = mEvroren.G_DBConnection.GetDataScalar("SELECT DescFR FROM EvrorenPublic.CodeCSIO WHERE Groupe='PPCD' AND CODE='" & EchapperSqlHabi(udLine6PPS.PCCD.ValueSans.Trim) & "';", " ")
-                        NewDRVyg("DescEN") = mEvroren.G_DBConnection.GetDataScalar("SELECT DescEN FROM EvrorenPublic.CodeCSIO WHERE Groupe='PPCD' AND CODE='" & EchapperSqlHabi(udLine6PPS.PCCD.ValueSans.Trim) & "';", " ")
+                        NewDRVyg("DescFR") = mEvroren.G_DBConnection.GetDataScalar("SELECT DescFR FROM EvrorenPublic.CodeCSIO WHERE Groupe='PCCD' AND CODE='" & EchapperSqlHabi(udLine6PPS.PCCD.ValueSans.Trim) & "';", " ")
+                        NewDRVyg("DescEN") = mEvroren.G_DBConnection.GetDataScalar("SELECT DescEN FROM EvrorenPublic.CodeCSIO WHERE Groupe='PCCD' AND CODE='" & EchapperSqlHabi(udLine6PPS.PCCD.ValueSans.Trim) & "';", " ")
                         NewDRVyg("Prime") = udCov.FPREM.Value
                         NewDRVyg("GarantieTotale") = udCov.HALMT.Value '
                         If udCov.HADED.AvecData Then NewDRVyg("Franchise") = udCov.HADED.ValueSans.Trim
