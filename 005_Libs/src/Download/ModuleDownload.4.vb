@@ -69,7 +69,8 @@ Partial Public Module ModuleDownload
             End If
 
         Catch ex As Exception
-
+            MsgBoxDownload(AutomatDL, "Erreur, aucun client trouvé pour faire la face: " & ex.Message, MsgBoxStyle.OkOnly, Nothing)
+            Throw
         End Try
 
         bil2TRG = trans.Get_2TRG
@@ -551,7 +552,7 @@ Partial Public Module ModuleDownload
                     ' Co-insured joining rule: when the 5BIS name ends with "ET", each ADI name is
                     ' appended after it. When it starts with "ET", each ADI name is placed in
                     ' front. For example, "X ET" followed by ADI "Y" gives "X ET Y".
-                    If Right(RowProp.Item("AssNom"), 2).Trim.ToUpper = "ET" AndAlso _
+                    If (" " & RowProp.Item("AssNom").ToString.Trim.ToUpper).EndsWith(" ET") AndAlso _
                        bil5SNGAss.NAMTP.ValueSans.Trim.ToUpper = "ADI" Then
                         RowProp.Item("AssNom") += " " & bil5SNGAss.INAME.NomComplet.Trim
                     End If
@@ -559,7 +560,7 @@ Partial Public Module ModuleDownload
                     ' 05-03-2013 ajout de la condition nametp=adi
                     '-----------------------------------------------------
 
-                    If (Left(RowProp.Item("AssNom"), 2).Trim.ToUpper = "ET") AndAlso _
+                    If ((RowProp.Item("AssNom").ToString.Trim.ToUpper & " ").StartsWith("ET ")) AndAlso _
                        bil5SNGAss.NAMTP.ValueSans.Trim.ToUpper = "ADI" Then
                         RowProp.Item("AssNom") = bil5SNGAss.INAME.NomComplet.Trim & " " & RowProp.Item("AssNom")
                     End If
@@ -617,7 +618,7 @@ Partial Public Module ModuleDownload
                 RowProp.Item("FD") = 1
                 '
             End If
-            RowProp.Item("Cie") = InfoCie("NomLong" & userOuvert.CodeLangueCourrante)
+            If InfoCie("NomLong" & userOuvert.CodeLangueCourrante).ToString <> "" Then RowProp.Item("Cie") = InfoCie("NomLong" & userOuvert.CodeLangueCourrante)
 
         End If
 
