@@ -13,6 +13,7 @@ Partial Public Module ModuleDownload
         Dim nComplimentCond As Long = -1
 
         For Each ld6ACH As cDownload.ld_6ACH In trans.Get_6ACHs
+            nComplimentCond = -1
 
             DebugMsgBox("Ajouter un sinistre", MsgBoxStyle.OkOnly, Nothing)
             Dim ld9ACH As cDownload.ld_9ACH = trans.Get_9ACH_SuiteDE(ld6ACH.SousEntete.DataBloc)
@@ -178,7 +179,7 @@ Partial Public Module ModuleDownload
                 End If
             End If
 
-            Dim dtRechercheCommentaires As DataTable = G_DBConnection.GetDataTable("SELECT * FROM Sinistres WHERE FKFicheClient=" & rowSinistre("FKFicheClient") & " AND " & "NoPolice=" & rowSinistre("NoPolice") & " AND " & "SDateEff='" & Format(rowSinistre("SDateEff"), "yyyy-MM-dd") & "' " & "ORDER BY DlSequence;", False)
+            Dim dtRechercheCommentaires As DataTable = G_DBConnection.GetDataTable("SELECT * FROM Sinistres WHERE FKFicheClient=" & rowSinistre("FKFicheClient") & " AND " & "NoPolice=" & rowSinistre("NoPolice") & " AND " & "SDateEff='" & If(IsDBNull(rowSinistre("SDateEff")), "", Format(rowSinistre("SDateEff"), "yyyy-MM-dd")) & "' " & "ORDER BY DlSequence;", False)
             For Each rowPrecedent As DataRow In dtRechercheCommentaires.Rows
                 If Trim(rowPrecedent("Details").ToString) <> "" Or Trim(rowPrecedent("Circonstances").ToString) <> "" Then
 
@@ -195,7 +196,7 @@ Partial Public Module ModuleDownload
                         rowSinistre("RespPourc") = rowPrecedent("RespPourc")
                     End If
 
-                    If rowSinistre("Montant").ToString.Trim <> "" Then Exit For
+                    If rowSinistre("Montant").ToString.Trim <> "" AndAlso Not (IsNumeric(rowSinistre("Montant")) AndAlso rowSinistre("Montant") = 0) Then Exit For
 
                     If rowPrecedent("Montant").ToString.Trim() <> "" Then rowSinistre("Montant") = rowPrecedent("Montant")
 
@@ -208,8 +209,9 @@ Partial Public Module ModuleDownload
 
             DebugMsgBox("Vérifier les Kind of loss dans le 9ach et aussi il peut en avoir 6", MsgBoxStyle.OkOnly, Nothing)
 
-            If rowSinistre("SDateEff") >= RowPolice("DateEff") _
-            And rowSinistre("SDateEff") < RowPolice("DateEch") Then rowSinistre("ParAgence") = 1 Else rowSinistre("ParAgence") = 0
+            If Not IsDBNull(rowSinistre("SDateEff")) _
+            AndAlso rowSinistre("SDateEff") >= RowPolice("DateEff") _
+            AndAlso rowSinistre("SDateEff") < RowPolice("DateEch") Then rowSinistre("ParAgence") = 1 Else rowSinistre("ParAgence") = 0
             If Not ld9ACH Is Nothing Then
 
                 If ld9ACH.POLNO.ValueSans.Trim <> "" Then
