@@ -157,7 +157,7 @@ Partial Public Module ModuleDownload
         ' Every client of the file receives the same downloaded address.
         Dim dtClient As BelmeRen.cEvrorenDataTable = mDeltek.G_DBConnection.GetDataTableWithCommands(
             "SELECT PKClient,TRIM(CONCAT(IFNULL(Prenom,''), ' ',IFNULL(Nom,''))) AS NomComplet,Rue,App,Ville,CodePostal,Province FROM Clients WHERE FKFicheClient=" & FKFicheClient & ";",
-            "FKFicheClient", "Clients")
+            "PKClient", "Clients")
 
         Dim Modified As Boolean = False
         For Each r As DataRow In dtClient.Rows
