@@ -51,9 +51,8 @@ Public Module DownloadEnvoieTraite
                 GeneratedFileNameAddition = ligne("XMLName").ToString
                 FilePath = StringExtension.ValideFileName(ligne("OriginalFileName").ToString, False)
             Else
-                ' An unrecognised InfoEnvoie stops the whole loop, so every row after it is left
-                ' unsent.
-                Exit For
+                ' An unrecognised InfoEnvoie skips only this row; the rows after it are still sent.
+                Continue For
             End If
 
             'Creer le fichier XML
@@ -62,10 +61,11 @@ Public Module DownloadEnvoieTraite
                 writer.Write(contenue)
                 writer.Close()
             Catch ex
-                MsgBox("Didn't Work")
+                MsgBox("Didn't Work: " & ex.Message)
+                Continue For
             End Try
 
-            ' The path is added even when the write above failed, so the email is still attempted.
+            ' The path is added only when the write above succeeded.
             DownloadFiles.Add(InfoFolderName & GeneratedFileNameAddition)
 
             'Crée le fichier PDF
@@ -74,14 +74,20 @@ Public Module DownloadEnvoieTraite
                 ' exists.
                 If File.Exists(InfoFolderName & FilePath) Then File.Delete(InfoFolderName & FilePath)
                 StreamFile = New FileStream(InfoFolderName & FilePath, FileMode.CreateNew)
-                ' The chunk table is chosen by the month of FileDate; for example, 2013-01-18
-                ' reads FilesSansPapierChunk2013_01.
-                MS = G_DBConnection.GetFileFromBD(ligne("FKFileID"), "FilesSansPapierChunk" & CType(ligne("FileDate"), Date).ToString("yyyy_MM"), AddressOf StatusUpload, "")
-                MS.Seek(0, SeekOrigin.Begin)
+                Try
+                    ' The chunk table is chosen by the month of FileDate; for example, 2013-01-18
+                    ' reads FilesSansPapierChunk2013_01.
+                    MS = G_DBConnection.GetFileFromBD(ligne("FKFileID"), "FilesSansPapierChunk" & CType(ligne("FileDate"), Date).ToString("yyyy_MM"), AddressOf StatusUpload, "")
+                    MS.Seek(0, SeekOrigin.Begin)
 
-                MS.WriteTo(StreamFile)
-                MS.Close()
-                StreamFile.Close()
+                    MS.WriteTo(StreamFile)
+                    MS.Close()
+                Catch ex
+                    MsgBox("Didn't Work: " & ex.Message)
+                    Continue For
+                Finally
+                    StreamFile.Close()
+                End Try
 
                 DownloadFiles.Add(InfoFolderName & FilePath)
             End If
