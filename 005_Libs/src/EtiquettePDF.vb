@@ -75,6 +75,7 @@ Public Module EtiquettePDF
                 m_plage += 1
             Next
         Next
+        gfx.Dispose()
     End Sub
 
     Private Sub RowAnalysis(ByRef rowDetail As DataRow, ByRef Model As cEvrorenDataTable, ByRef tf As XTextFormatter, _
@@ -111,9 +112,9 @@ Public Module EtiquettePDF
         Dim hgtFont As Double
         Dim nbrLines As Integer
 
-        ' A colour is used only when the string splits into more than four parts. The first four
+        ' A colour is used only when the string splits into four or more parts. The first four
         ' are read as alpha, red, green, blue. Anything else prints black.
-        If colorArray.Length > 4 Then
+        If colorArray.Length >= 4 Then
             brush = New XSolidBrush(XColor.FromArgb(CInt(colorArray(0)), CInt(colorArray(1)), CInt(colorArray(2)), CInt(colorArray(3))))
         Else
             brush = New XSolidBrush(XColor.FromArgb(0, 0, 0))
