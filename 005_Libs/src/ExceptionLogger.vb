@@ -23,13 +23,13 @@ Public Class ExceptionLogger
     Private Shared Sub LogInTextFile(ByRef sender As Object, ByRef ex As System.Exception, additionnalData As String)
         Dim Log As New StringBuilder()
 
-        Log.AppendFormat("----------------------- Start {1} -------------------------------{0}", Environment.NewLine, DateTime.Now.ToString("yyyy-MM-dd-hh-mm-ss"))
+        Log.AppendFormat("----------------------- Start {1} -------------------------------{0}", Environment.NewLine, DateTime.Now.ToString("yyyy-MM-dd-HH-mm-ss"))
         ' A Nothing sender throws here, before anything is written.
         Log.AppendFormat("{0}------- Sender name ------{0}{1}", Environment.NewLine, sender.ToString())
         Log.AppendFormat("{0}------- Exception Message ------{0}{1}", Environment.NewLine, ex.Message)
         Log.AppendFormat("{0}--------- Stack trace ---------{0}{1}", Environment.NewLine, ex.StackTrace)
         Log.AppendFormat("{0}--------- Additionnal Data ---------{0}{1}", Environment.NewLine, additionnalData)
-        Log.AppendFormat("----------------------- End {1} -------------------------------{0}", Environment.NewLine, DateTime.Now.ToString("yyyy-MM-dd-hh-mm-ss"))
+        Log.AppendFormat("----------------------- End {1} -------------------------------{0}", Environment.NewLine, DateTime.Now.ToString("yyyy-MM-dd-HH-mm-ss"))
 
         ' The folder path is built by concatenation, so g_FolderIntermediaireLocalApp must end
         ' with a separator.
