@@ -65,8 +65,7 @@ Public Class Vellatix
             For Each transaction In result
                 ' A transaction is skipped if any detail row already carries its
                 ' PKTransaction, so re-importing an overlapping date range does not duplicate
-                ' it. A transaction with no policies gets a header but no detail row, so this
-                ' check will not see it on a later run.
+                ' it. A transaction with no policies gets neither a header nor a detail row.
                 If Integer.Parse(connexion.GetDataScalar("SELECT COUNT(*) FROM FinancementTransfertDetails WHERE NoTransaction = '" & MySql.Data.MySqlClient.MySqlHelper.EscapeString(transaction.PKTransaction.ToString) & "'").ToString) = 0 Then
                     ' The dictionary is reused for every row and must be cleared first,
                     ' because Add throws on a duplicate key.
@@ -76,10 +75,11 @@ Public Class Vellatix
                     resultFields.Add("RequestedOn", Date.Now.ToMysqlDateTimeString)
                     ' The value Insert returns is written as FKFinancementTransfert on each
                     ' detail row, so this header must be inserted before its policies.
-                    nbTransactions = connexion.Insert("FinancementTransfert", resultFields)
+                    nbTransactions = 0
                     ' Each policy in the transaction becomes its own detail row, and every one
                     ' of them repeats the transaction-level fields.
                     For Each police In transaction.PoliceDetails
+                        If nbTransactions = 0 Then nbTransactions = connexion.Insert("FinancementTransfert", resultFields)
                         resultFields.Clear()
                         resultFields.Add("NoTransaction", transaction.PKTransaction.ToString)
                         resultFields.Add("DateEffective", transaction.DateOperation.ToMysqlDateTimeString)
