@@ -24,6 +24,7 @@ Public Class FusionDocFunction
 
 
         tmpConn = New cConnectDatabase(Settings("CurrentIP"), Settings("CurrentDBUserName"), Settings("CurrentDBUserPass"), Settings("CurrentDBName"), False, 3308)
+        Try
 
         ' FKLangue 0 gives FR and any other value gives EN. This picks the ChampXX, FkFileXX,
         ' DescXX and FileExtXX template columns.
@@ -140,6 +141,9 @@ Public Class FusionDocFunction
             tmpConn = Nothing
 
         End If
+        Finally
+            If tmpConn IsNot Nothing Then tmpConn.Close()
+        End Try
 
         Return Folderpath
     End Function
@@ -205,6 +209,7 @@ Public Class FusionDocFunction
             ' whichever assignment branch ran.
             tmpConn.ExecuteNonQueryDistant(Query & "UPDATE Polices SET HasScans = 1 WHERE FKFicheClient = " & FKFicheClient & " AND PoliceNum = " & FKPolice & ";" & UpdateNameSQL)
         End If
+        tmpConn.Close()
 
     End Sub
 
