@@ -213,12 +213,9 @@ Public Class GLBilan
 				"0 AS FKTypeCode, 0 AS DeepLevel, 0 AS Code, 0 TotalNull " &
 				"FROM GLCode " &
 				"LEFT JOIN GLCodeGroupTotal ON GLCodeGroupTotal.FKCodeTotal = GLCode.PKGLCode " &
-				"LEFT JOIN GLOperation Source ON GLCodeGroupTotal.FKCode = Source.FKCodeSource " &
-				"LEFT JOIN GLOperation Destination ON GLCodeGroupTotal.FKCode = Destination.FKCodeDestination " &
-				"WHERE (Source.PKGLOperation IS NULL AND Destination.PKGLOperation IS NULL) " &
-				"OR (Source.DateEffective >= '{0}' AND Source.DateEffective < '{1}') AND " &
-				" (Destination.DateEffective >= '{0}' AND Destination.DateEffective < '{1}') " &
-				"AND GLCodeGroupTotal.FKCodeTotal NOT IN (SELECT PKGLCode FROM GLCode WHERE GLCode.FKTypeCode = 1 AND GLCode.Code < 2000) AND GLCode.Code < 2000 " &
+				"LEFT JOIN (SELECT FKCodeSource, SUM(Amount) AS Amount FROM GLOperation WHERE DateEffective >= '{0}' AND DateEffective < '{1}' GROUP BY FKCodeSource) Source ON GLCodeGroupTotal.FKCode = Source.FKCodeSource " &
+				"LEFT JOIN (SELECT FKCodeDestination, SUM(Amount) AS Amount FROM GLOperation WHERE DateEffective >= '{0}' AND DateEffective < '{1}' GROUP BY FKCodeDestination) Destination ON GLCodeGroupTotal.FKCode = Destination.FKCodeDestination " &
+				"WHERE GLCodeGroupTotal.FKCodeTotal NOT IN (SELECT PKGLCode FROM GLCode WHERE GLCode.FKTypeCode = 1 AND GLCode.Code < 2000) AND GLCode.Code < 2000 " &
 				"UNION SELECT CAST(0 AS SIGNED INTEGER) AS PKGLCode, CAST('  Bénéfice net' AS CHAR(30)) AS NAME, " &
 				" CAST(SUM(IFNULL(Source.Amount, 0)) AS DECIMAL(12, 2)) AS AmountSource, " &
 				" CAST(SUM(IFNULL(Destination.Amount, 0)) AS DECIMAL(12, 2)) AS AmountDestination, " &
@@ -227,11 +224,9 @@ Public Class GLBilan
 				"0 AS FKTypeCode, 0 AS DeepLevel, 0 AS Code, 0 TotalNull " &
 				"FROM GLCode " &
 				"LEFT JOIN GLCodeGroupTotal ON GLCodeGroupTotal.FKCodeTotal = GLCode.PKGLCode " &
-				"LEFT JOIN GLOperation Source ON GLCodeGroupTotal.FKCode = Source.FKCodeSource " &
-				"LEFT JOIN GLOperation Destination ON GLCodeGroupTotal.FKCode = Destination.FKCodeDestination " &
-				"WHERE ((Source.PKGLOperation Is NULL And Destination.PKGLOperation Is NULL) " &
-				"Or ((Source.DateEffective >= '{2}' And Source.DateEffective < '{3}') And (Destination.DateEffective >= '{2}' And Destination.DateEffective < '{3}'))) " &
-				"AND GLCodeGroupTotal.FKCodeTotal NOT IN (SELECT PKGLCode FROM GLCode WHERE GLCode.FKTypeCode = 1 AND GLCode.Code >= 3000 AND GLCode.Code < 5000)" &
+				"LEFT JOIN (SELECT FKCodeSource, SUM(Amount) AS Amount FROM GLOperation WHERE DateEffective >= '{2}' AND DateEffective < '{3}' GROUP BY FKCodeSource) Source ON GLCodeGroupTotal.FKCode = Source.FKCodeSource " &
+				"LEFT JOIN (SELECT FKCodeDestination, SUM(Amount) AS Amount FROM GLOperation WHERE DateEffective >= '{2}' AND DateEffective < '{3}' GROUP BY FKCodeDestination) Destination ON GLCodeGroupTotal.FKCode = Destination.FKCodeDestination " &
+				"WHERE GLCodeGroupTotal.FKCodeTotal NOT IN (SELECT PKGLCode FROM GLCode WHERE GLCode.FKTypeCode = 1 AND GLCode.Code >= 3000 AND GLCode.Code < 5000)" &
 				"AND GLCode.Code >= 3000 AND GLCode.Code < 5000",
 				startDate.AddMonths(-1).ToMysqlDateTimeString(),
 				endDate.AddMonths(-1).ToMysqlDateTimeString(),
@@ -329,7 +324,7 @@ Public Class GLBilan
 			' A bank row shows only its balance in NewTotalBankAccount, with NewTotal left null.
 			' Any other row shows Total, except the header rows (TotalNull = 1), which show no
 			' amount at all.
-			If (aItem("TotalBankAccount").ToString = "0.00" Or aItem("TotalBankAccount").ToString = "0") Then
+			If (Convert.ToString(aItem("TotalBankAccount"), CultureInfo.InvariantCulture) = "0.00" Or Convert.ToString(aItem("TotalBankAccount"), CultureInfo.InvariantCulture) = "0") Then
 				aItem("NewTotalBankAccount") = DBNull.Value
 				If aItem("TotalNull").ToString = "0" Then
 					aItem("NewTotal") = aItem("Total")
