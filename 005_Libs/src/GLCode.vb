@@ -151,12 +151,12 @@ Public Class GLCode
     End Function
 
     ''' <summary>
-    ''' Not limited to a GLGestion. The name is lowercased and matched with LIKE, so % and _ in
+    ''' Limited to the given GLGestion. The name is lowercased and matched with LIKE, so % and _ in
     ''' it act as wildcards. Rows(0) throws when nothing matches. The key is returned as a
     ''' string.
     ''' </summary>
     Public Shared Function GetIDFromName(name As String, GLID As Integer, connexion As BelmeRen.cConnectDatabase) As String
-        Dim dt As DataTable = CType(connexion.GetDataTable("SELECT PKGLCode FROM GLCode WHERE Name LIKE '" & EscapeSql(name.ToLowerInvariant) & "' AND Active = 1", False), DataTable)
+        Dim dt As DataTable = CType(connexion.GetDataTable("SELECT PKGLCode FROM GLCode WHERE Name LIKE '" & EscapeSql(name.ToLowerInvariant) & "' AND FKGLGestion = " & GLID & " AND Active = 1", False), DataTable)
         Return dt.Rows(0)("PKGLCode").ToString
     End Function
 
@@ -210,7 +210,7 @@ Public Class GLCode
         dico.Add("FKGLGestion", FKSuccursale.ToString)
         dico.Add("Name", Name)
         dico.Add("Code", Code.ToString)
-        dico.Add("Note", Note.ToString)
+        dico.Add("Note", Note)
         dico.Add("DeepLevel", DeepLevel.ToString)
         dico.Add("IsDebit", If(IsDebit, "1", "0"))
         ' Every save writes Active = 1, so saving a deactivated code makes it active again.
