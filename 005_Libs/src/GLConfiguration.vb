@@ -422,7 +422,7 @@ Public Class GLConfiguration
         _ID = CInt(dataRow("PKGLConfiguration"))
         FKGLGestion = dataRow("FKGLGestion")
         ComptePayeMontantBrut = dataRow("ComptePayeClientRegulier")
-        If dataRow.Table.Columns.Contains("ComptePayeCommission") Then
+        If dataRow.Table.Columns.Contains("ComptePayeCommission") AndAlso Not IsDBNull(dataRow("ComptePayeCommission")) Then
             ' EvrorenCInt is given 0 as its fallback for this column.
             ComptePayeCommission = (mDeltek.EvrorenCInt(dataRow("ComptePayeCommission"), 0))
         End If
