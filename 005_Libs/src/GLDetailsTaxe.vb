@@ -23,12 +23,13 @@ Public Class GLDetailsTaxe
             "	UNION" &
             "	SELECT 'Total TPS' AS Compte, SUM(IFNULL(Destination.Amount, 0)) - SUM(IFNULL(Source.Amount, 0)) AS 'Total', 1 AS NeeToBeBold" &
             "	FROM   GLCode" &
-            "	       LEFT JOIN GLOperation Source" &
+            "	       LEFT JOIN (SELECT FKCodeSource, SUM(Amount) AS Amount FROM GLOperation" &
+            "	         WHERE DatePeriode >= '2013-10-01' AND DatePeriode < '2013-10-31' GROUP BY FKCodeSource) Source" &
             "	         ON GLCode.FKCode = Source.FKCodeSource" &
-            "	       LEFT JOIN GLOperation Destination" &
+            "	       LEFT JOIN (SELECT FKCodeDestination, SUM(Amount) AS Amount FROM GLOperation" &
+            "	         WHERE DatePeriode >= '2013-10-01' AND DatePeriode < '2013-10-31' GROUP BY FKCodeDestination) Destination" &
             "	         ON GLCode.FKCode = Destination.FKCodeDestination" &
-            "	WHERE  GLCode.PKGLCode IN (56, 57) AND ((Source.DatePeriode >= '2013-10-01' AND Source.DatePeriode < '2013-10-31') OR (" &
-            "	       Destination.DatePeriode >= '2013-10-01' AND Destination.DatePeriode < '2013-10-31'))" &
+            "	WHERE  GLCode.PKGLCode IN (56, 57)" &
             "	UNION" &
             "	SELECT GLCode.Name AS Compte, SUM(IFNULL(Source.Amount, 0)), 0 AS NeeToBeBold" &
             "	FROM   GLCode " &
@@ -42,21 +43,23 @@ Public Class GLDetailsTaxe
             "	UNION" &
             "	SELECT 'Total TVQ' AS Compte, SUM(IFNULL(Destination.Amount, 0)) - SUM(IFNULL(Source.Amount, 0)) AS 'Total', 1 AS NeeToBeBold" &
             "	FROM   GLCode" &
-            "	       LEFT JOIN GLOperation Source" &
+            "	       LEFT JOIN (SELECT FKCodeSource, SUM(Amount) AS Amount FROM GLOperation" &
+            "	         WHERE DatePeriode >= '2013-10-01' AND DatePeriode < '2013-10-31' GROUP BY FKCodeSource) Source" &
             "	         ON GLCode.FKCode = Source.FKCodeSource" &
-            "	       LEFT JOIN GLOperation Destination" &
+            "	       LEFT JOIN (SELECT FKCodeDestination, SUM(Amount) AS Amount FROM GLOperation" &
+            "	         WHERE DatePeriode >= '2013-10-01' AND DatePeriode < '2013-10-31' GROUP BY FKCodeDestination) Destination" &
             "	         ON GLCode.FKCode = Destination.FKCodeDestination" &
-            "	WHERE  GLCode.PKGLCode IN (62, 63) AND ((Source.DatePeriode >= '2013-10-01' AND Source.DatePeriode < '2013-10-31') OR (" &
-            "	       Destination.DatePeriode >= '2013-10-01' AND Destination.DatePeriode < '2013-10-31'))" &
+            "	WHERE  GLCode.PKGLCode IN (62, 63)" &
             "	UNION" &
             "	SELECT Name AS Compte, SUM(IFNULL(Destination.Amount, 0)) - SUM(IFNULL(Source.Amount, 0)) AS 'Total', 1 AS NeeToBeBold" &
             "	FROM   GLCode" &
-            "	       LEFT JOIN GLOperation Source" &
+            "	       LEFT JOIN (SELECT FKCodeSource, SUM(Amount) AS Amount FROM GLOperation" &
+            "	         WHERE DatePeriode >= '2013-10-01' AND DatePeriode < '2013-10-31' GROUP BY FKCodeSource) Source" &
             "	         ON GLCode.FKCode = Source.FKCodeSource" &
-            "	       LEFT JOIN GLOperation Destination" &
+            "	       LEFT JOIN (SELECT FKCodeDestination, SUM(Amount) AS Amount FROM GLOperation" &
+            "	         WHERE DatePeriode >= '2013-10-01' AND DatePeriode < '2013-10-31' GROUP BY FKCodeDestination) Destination" &
             "	         ON GLCode.FKCode = Destination.FKCodeDestination" &
-            "	WHERE  GLCode.PKGLCode = 9 AND ((Source.DatePeriode >= '2013-10-01' AND Source.DatePeriode < '2013-10-31') OR (" &
-            "	       Destination.DatePeriode >= '2013-10-01' AND Destination.DatePeriode < '2013-10-31'))"
+            "	WHERE  GLCode.PKGLCode = 9"
 
         Return connexion.GetDataTable(query, False)
 
