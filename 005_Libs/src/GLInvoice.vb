@@ -187,7 +187,7 @@ Public Class GLInvoice
         "JOIN GLOperation AS GO ON GO.FKGLTransaction = GT.PKGLTransaction " +
         "WHERE GO.FKPourEntity = {0} AND GO.FKPourEntityType = 'Client' AND GO.FKCodeSource = 0 AND GT.FKGLTransactionRenverseBy IS NULL AND FKGLInvoicePay IS NOT NULL " +
         "GROUP BY GI.PKGLInvoice) AS AllOperation " +
-        "GROUP BY PKGLInvoice ;", clientID.ToString)
+        "GROUP BY PKGLInvoice HAVING Balance <> 0;", clientID.ToString)
         Return connexion.GetDataTable(requete, False)
     End Function
 
