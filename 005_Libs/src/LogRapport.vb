@@ -69,7 +69,7 @@ Public Class LogRapport
 
     ' With no table to store, no update is sent.
     If LogRapportQueries.Count > 0 Then
-      mDeltek.G_DBConnection.Update("AskedRapportLog", LogRapportQueries, "PKAskedRapportLog = " & FKAskedRapportLog.ToString, True)
+      Connexion.Update("AskedRapportLog", LogRapportQueries, "PKAskedRapportLog = " & FKAskedRapportLog.ToString, True)
     End If
 
   End Sub
