@@ -5,7 +5,7 @@ Imports BelmeRen
 Public Module ModuleGeneral
 
   Public Const g_MysqlDateFormat As String = "yyyy-MM-dd"
-  Public Const g_MysqlDateTimeFormat As String = "yyyy-MM-dd hh:mm:ss"
+  Public Const g_MysqlDateTimeFormat As String = "yyyy-MM-dd HH:mm:ss"
 
   ''' <summary>
   ''' Returns the first free name among FileName, FileName0, FileName1 and so on. Path is
@@ -121,7 +121,7 @@ Public Module ModuleGeneral
             If Val(right(SubAmount, 2)) < 21 Then
 
               ' In the thousands group, last two digits 01 write no "un", so 1000 reads "mille".
-              If Len(AmountTemp) = 6 And Val(SubAmount) = 1 Then Exit Select
+              If Len(AmountTemp) = 6 AndAlso Val(left(AmountTemp, 3)) = 1 Then Exit Select
 
               If Start = True Then
                 ConvChifLettre = ConvChifLettre & " " & Unite02(CInt(Val(right(SubAmount, 2))))
@@ -153,9 +153,9 @@ Public Module ModuleGeneral
                     ConvChifLettre = ConvChifLettre & " et " & Unite(CInt(Val(right(right(SubAmount, 2), 1))))
                   Else
                     ConvChifLettre = ConvChifLettre & " " & Dizaine(CInt(Val(left(right(SubAmount, 2), 1))))
-                    If Start = True Then
+                    If Start = True AndAlso Val(right(SubAmount, 1)) <> 0 Then
                       ConvChifLettre = ConvChifLettre & "-" & Unite02(CInt(Val(right(right(SubAmount, 2), 1))))
-                    Else
+                    ElseIf Start = False Then
                       ConvChifLettre = ConvChifLettre & " " & Unite(CInt(Val(right(right(SubAmount, 2), 1))))
                     End If
                   End If
