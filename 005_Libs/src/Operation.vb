@@ -115,7 +115,7 @@ Public Class Operation
         ' plus the shared types with cabinet and branch 0. Montant is the sum of the client's
         ' existing Frais for that type on this policy, or 0 if there are none. MontantPaye starts
         ' at 0 on every row, so this sum is 0 here.
-        Dim montantTotalPayer As Decimal = Decimal.Parse(dtFraisDivers.Compute("SUM(MontantPaye)", String.Empty).ToString)
+        Dim montantTotalPayer As Decimal = If(dtFraisDivers.Rows.Count = 0, 0D, Decimal.Parse(dtFraisDivers.Compute("SUM(MontantPaye)", String.Empty).ToString))
         Dim FraisDiversLeft As Decimal = fraisDivers
         ' Because the sum above is 0, this branch runs and the fee amount is always split across
         ' the rows.
