@@ -19,7 +19,7 @@ Public Module PrintFiles
         For i = 0 To PrinterSettings.InstalledPrinters.Count - 1
           lstPrinter.Add(PrinterSettings.InstalledPrinters(i))
         Next
-        Dim frmPop As New frmPopup("Veuilliez choisir l'imprimante", user, True)
+        Using frmPop As New frmPopup("Veuilliez choisir l'imprimante", user, True)
         frmPop.Text = "Imprimantes"
         frmPop.cbChoice.DataSource = lstPrinter
         frmPop.ShowDialog()
@@ -29,6 +29,7 @@ Public Module PrintFiles
           MsgBox("Annulation de l'imprimerie")
           Return Nothing
         End If
+        End Using
       ElseIf PrinterSettings.InstalledPrinters.Count = 1 Then
         Dim settings As New PrinterSettings()
         ' A new PrinterSettings holds the default printer, here the only one.
