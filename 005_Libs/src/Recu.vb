@@ -105,10 +105,13 @@ Public Class Recu
         tw = New StreamWriter(filePath)
       End If
 
-      tw.Write(filestring)
-      tw.Flush()
-      tw.Close()
-      tw.Dispose()
+      Try
+        tw.Write(filestring)
+        tw.Flush()
+      Finally
+        tw.Close()
+        tw.Dispose()
+      End Try
 
       Return filePath
 
