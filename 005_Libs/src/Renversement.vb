@@ -103,12 +103,12 @@ Public Module Renversement
 
     ''' <summary>
     ''' This runs whether or not the reversal went through. The caller's own file keeps its lock,
-    ''' and every other client file in the rows has FKEmployerOuvertPar set back to 0.
+    ''' and every other client file in the rows held by this user has FKEmployerOuvertPar set back to 0.
     ''' </summary>
     Private Sub ReleaseLock()
         For Each row As DataRow In m_data.DefaultView.ToTable(True, "FKClient").Rows
             If row.Item("FKClient") <> m_PKFicheClient Then
-                mDeltek.G_DBConnection.ExecuteNonQueryDistant("UPDATE FicheClient SET FKEmployerOuvertPar = 0 WHERE PKFicheClient = " & row.Item("FKClient").ToString())
+                mDeltek.G_DBConnection.ExecuteNonQueryDistant("UPDATE FicheClient SET FKEmployerOuvertPar = 0 WHERE PKFicheClient = " & row.Item("FKClient").ToString() & " AND FKEmployerOuvertPar = " & m_user.ID)
             End If
         Next
     End Sub
@@ -229,10 +229,10 @@ Public Module Renversement
                         ' in the next year is used. An operation in March with an anniversary in
                         ' June gives June of the same year; one in August gives June of the next
                         ' year.
-                        If EffectiveDate < CDate(EffectiveDate.Year.ToString & "-" & EndDate.Month.ToString & "-" & EndDate.Day.ToString) Then
-                            NewEndDate = CDate(EffectiveDate.Year.ToString & "-" & EndDate.Month.ToString & "-" & EndDate.Day.ToString)
+                        If EffectiveDate < AnniversaryDate(EffectiveDate.Year, EndDate) Then
+                            NewEndDate = AnniversaryDate(EffectiveDate.Year, EndDate)
                         Else
-                            NewEndDate = CDate(EffectiveDate.AddYears(1).Year.ToString & "-" & EndDate.Month.ToString & "-" & EndDate.Day.ToString)
+                            NewEndDate = AnniversaryDate(EffectiveDate.AddYears(1).Year, EndDate)
                         End If
 
                         UpdatePoliceAvenant(EffectiveDate, NewEndDate, PoliceRow, OperationRow, IsLast)
@@ -338,13 +338,13 @@ UPDATE Operation SET NSF = 0 WHERE NSF = 1 AND NumOperation IN ({operListStr})")
 
             ' Check if we stil have second payment operation, if yes we need to set NumOperation to the lowest PKOperation dduring the reversing process
             If LastOperation <> 0 Then
-                Dim getMinPKOperation As String = "SELECT MIN(PkOperation) FROM Operation WHERE NumOperation = {0} AND NSF <> 0;"
+                Dim getMinPKOperation As String = "SELECT MIN(PkOperation) FROM Operation WHERE NumOperation IN ({0}) AND NOT Renverse;"
                 Dim res As Integer = CInt(mDeltek.G_DBConnection.GetDataScalar(String.Format(getMinPKOperation, operListStr, LastOperation)))
 
                 Dim query As String = "UPDATE Operation
 SET NumOperation = {0}
-WHERE NumOperation = {1}
-  AND NSF <> 0;"
+WHERE NumOperation IN ({1})
+  AND NOT Renverse;"
                 mDeltek.G_DBConnection.ExecuteNonQueryDistant(String.Format(query, res, operListStr))
             End If
         End If
@@ -642,8 +642,8 @@ WHERE NumOperation = {1}
                     ' moves back by the old term length in days. The leap-year checks can shift
                     ' that by one day.
                     Dim Diff As Integer = DateDiff(DateInterval.Day, NewDateEffective, NewDateEcheance)
-                    NewDateEcheance = NewDateEffective
                     Dim IsNewEcheanceYearBissextille As Boolean = CalculateHasLeapYear(NewDateEffective, NewDateEcheance)
+                    NewDateEcheance = NewDateEffective
                     Dim IsCurrentDateYearBissextille As Boolean = CalculateHasLeapYear(NewDateEffective.AddDays(-Diff), NewDateEffective)
                     If IsNewEcheanceYearBissextille Then
                         Diff -= 1
@@ -687,5 +687,9 @@ WHERE NumOperation = {1}
         Next
 
         Return hasLeapYear
+    End Function
+
+    Private Function AnniversaryDate(year As Integer, refDate As Date) As Date
+        Return New Date(year, refDate.Month, Math.Min(refDate.Day, Date.DaysInMonth(year, refDate.Month)))
     End Function
 End Module
