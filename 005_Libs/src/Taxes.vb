@@ -13,7 +13,7 @@ Public Class Taxes
         Dim formules As New List(Of String)
         Dim dtFormule = G_DBConnection.GetDataTable("SELECT Formule FROM taxe WHERE EXISTS(SELECT * FROM taxesgenres WHERE FKGenre = " & genreID & " AND FKTaxe = PkTaxe) ORDER BY `Order`;", False)
         'Filet de sécurité la formule pour le genre ne doit pas être vide
-        If dtFormule.Rows(0)("Formule") = "" Then
+        If dtFormule.Rows.Count = 0 OrElse dtFormule.Rows(0)("Formule") = "" Then
             Throw New Exception("No formula for genre " & genreID)
         End If
         'Bâtie la liste de chaque compostant de formule
