@@ -70,7 +70,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(1), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
         Public Property FATAL() As YN 'YN
@@ -78,7 +78,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(1), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
         Public Property CIE03() As DT8 'DT8
@@ -571,7 +571,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(1), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
         Public Property REACD() As Svar 'CHAR
@@ -579,7 +579,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(1), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
         Public Property CNR03() As Svar 'CHAR
@@ -587,7 +587,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(2), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
         Public Property POREL() As Svar 'CHAR
@@ -595,7 +595,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(2), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
         Public Property CNR04() As Svar 'CHAR
@@ -603,7 +603,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(3), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(3) = Value
             End Set
         End Property
         Public Property METCD() As Svar 'CHAR
@@ -611,7 +611,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(3), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(3) = Value
             End Set
         End Property
         Public Property CNR05() As YN
@@ -619,7 +619,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(4), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(4) = Value
             End Set
         End Property
         Public Property AUDIT() As YN
@@ -627,7 +627,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(4), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(4) = Value
             End Set
         End Property
         Public Property CNR06() As N3
@@ -635,7 +635,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(5), N3)
             End Get
             Set(ByVal Value As N3)
-                m_lstChamp(0) = Value
+                m_lstChamp(5) = Value
             End Set
         End Property
         Public Property UNFAC() As N3
@@ -643,7 +643,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(5), N3)
             End Get
             Set(ByVal Value As N3)
-                m_lstChamp(0) = Value
+                m_lstChamp(5) = Value
             End Set
         End Property
         Public Property CNR07() As Svar 'CHAR
@@ -651,7 +651,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(6), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(6) = Value
             End Set
         End Property
         Public Property ZZDEL() As Svar 'CHAR
@@ -659,7 +659,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(6), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(6) = Value
             End Set
         End Property
     End Class
@@ -768,7 +768,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(1), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
         Public Property CLMNA() As Svar 'CHAR
@@ -776,7 +776,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(1), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
         Public Property COC03() As Svar 'CHAR
@@ -784,7 +784,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(2), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
         Public Property CLMNI() As Svar 'CHAR
@@ -792,7 +792,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(2), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
         Public Property COC04() As Svar 'CHAR
@@ -800,7 +800,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(3), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(3) = Value
             End Set
         End Property
         Public Property BRIEF() As Svar 'CHAR
@@ -808,7 +808,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(3), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(3) = Value
             End Set
         End Property
         Public Property COC05() As Svar 'CHAR
@@ -816,7 +816,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(4), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(4) = Value
             End Set
         End Property
         Public Property CATCD() As Svar 'CHAR
@@ -824,7 +824,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(4), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(4) = Value
             End Set
         End Property
         Public Property COC06() As DT8 'DT8
@@ -832,7 +832,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(5), DT8)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(5) = Value
             End Set
         End Property
         Public Property LSSDT() As DT8 'DT8
@@ -840,7 +840,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(5), DT8)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(5) = Value
             End Set
         End Property
         Public Property COC07() As N0 'N0
@@ -848,7 +848,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(6), N0)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(6) = Value
             End Set
         End Property
         Public Property LSSTM() As N0 'N0
@@ -856,7 +856,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(6), N0)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(6) = Value
             End Set
         End Property
         Public Property COC08() As S0 'S0
@@ -864,7 +864,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(7), S0)
             End Get
             Set(ByVal Value As S0)
-                m_lstChamp(0) = Value
+                m_lstChamp(7) = Value
             End Set
         End Property
         Public Property DMAMT() As S0 'S0
@@ -872,7 +872,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(7), S0)
             End Get
             Set(ByVal Value As S0)
-                m_lstChamp(0) = Value
+                m_lstChamp(7) = Value
             End Set
         End Property
         Public Property COC09() As Svar 'CHAR
@@ -880,7 +880,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(8), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(8) = Value
             End Set
         End Property
         Public Property CNTCT() As Svar 'CHAR
@@ -888,7 +888,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(8), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(8) = Value
             End Set
         End Property
         Public Property COC10() As Svar 'CHAR
@@ -896,7 +896,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(9), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(9) = Value
             End Set
         End Property
         Public Property PHONE() As Svar 'CHAR
@@ -904,7 +904,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(9), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(9) = Value
             End Set
         End Property
         Public Property COC11() As Svar 'CHAR
@@ -912,7 +912,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(10), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(10) = Value
             End Set
         End Property
         Public Property PHONE_1() As Svar 'CHAR
@@ -920,7 +920,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(10), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(10) = Value
             End Set
         End Property
         Public Property COC12() As DT8 'DT8
@@ -928,7 +928,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(11), DT8)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(11) = Value
             End Set
         End Property
         Public Property CLMDT() As DT8 'DT8
@@ -936,7 +936,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(11), DT8)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(11) = Value
             End Set
         End Property
         Public Property COC13() As N0 'N0
@@ -944,7 +944,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(12), N0)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(12) = Value
             End Set
         End Property
         Public Property CLMTM() As N0 'N0
@@ -952,7 +952,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(12), N0)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(12) = Value
             End Set
         End Property
         Public Property COC14() As Svar 'CHAR
@@ -960,7 +960,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(13), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(13) = Value
             End Set
         End Property
         Public Property RPTBY() As Svar 'CHAR
@@ -968,7 +968,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(13), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(13) = Value
             End Set
         End Property
         Public Property COC15() As YN 'YN
@@ -976,7 +976,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(14), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(14) = Value
             End Set
         End Property
         Public Property PRVRP() As YN 'YN
@@ -984,7 +984,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(14), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(14) = Value
             End Set
         End Property
         Public Property COC16() As DT8 'DT8
@@ -992,7 +992,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(15), DT8)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(15) = Value
             End Set
         End Property
         Public Property RETRO() As DT8 'DT8
@@ -1000,7 +1000,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(15), DT8)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(15) = Value
             End Set
         End Property
     End Class
