@@ -18,7 +18,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(16)
             End Get
             Set(value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(16) = value
             End Set
         End Property
 		Public Property CLLDT As DT8							'Réclamation (droit)/
@@ -26,7 +26,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(16)
             End Get
             Set(value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(16) = value
             End Set
         End Property
 
@@ -165,7 +165,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 		Public Property COMTI As N0								'Temps/
@@ -173,7 +173,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -270,7 +270,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 		Public Property TWNCD As Svar
@@ -278,7 +278,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -287,7 +287,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 		Public Property ZZDEL As Svar
@@ -295,7 +295,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -304,7 +304,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 		Public Property TWNDS As Svar
@@ -312,7 +312,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -321,7 +321,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 		Public Property CNTDS As Svar
@@ -329,7 +329,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -338,7 +338,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 		Public Property MUNCD As Svar
@@ -346,7 +346,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -355,7 +355,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 		Public Property HYDFT As Svar
@@ -363,7 +363,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 
@@ -372,7 +372,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
 		Public Property FIRHD As Svar
@@ -380,7 +380,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
 
@@ -389,7 +389,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
 		Public Property TERCD As Svar
@@ -397,7 +397,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
 
@@ -406,7 +406,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
 		Public Property STATC As Svar
@@ -414,7 +414,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
 
@@ -423,7 +423,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
 		Public Property PROV As Svar
@@ -431,7 +431,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
 
@@ -567,7 +567,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 		Public Property LIMIA As N0							'Limite CreditCard/
@@ -575,7 +575,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -584,7 +584,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 		Public Property LIMIA_1 As N0							'Limite CreditCard/
@@ -592,7 +592,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -604,7 +604,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 		Public Property EXPDT As DT8							'Credit_Card_Exp_Date/
@@ -612,7 +612,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 
@@ -689,7 +689,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 		Public Property COMNR As Svar							'Ligne_composant_le_commentaire/
@@ -697,7 +697,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -726,7 +726,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 		Public Property COMN2 As Svar							'Ligne_composant_le_commentaire/
@@ -734,7 +734,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -831,7 +831,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 		Public Property ADLN1 As Svar							'Address line 1/
@@ -839,7 +839,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -848,7 +848,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 		Public Property ADLN2 As Svar							'Address line 2/
@@ -856,7 +856,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -902,7 +902,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(value As SvarPOSCD)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 		Public Property POSCD As SvarPOSCD							'POS_code/
@@ -910,7 +910,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(value As SvarPOSCD)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
