@@ -1360,7 +1360,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(1), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -1370,7 +1370,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(1), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -1380,7 +1380,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(2), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -1390,7 +1390,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(2), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -1400,7 +1400,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(3), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -1410,7 +1410,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(3), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -1420,7 +1420,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(4), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -1430,7 +1430,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(4), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -1440,7 +1440,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(5), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -1453,7 +1453,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(5), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -1467,7 +1467,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(6), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 
