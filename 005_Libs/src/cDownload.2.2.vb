@@ -104,7 +104,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As DT6)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
         Public Property LSSDT() As DT6
@@ -112,7 +112,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As DT6)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -121,7 +121,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
         Public Property HACOV() As Svar
@@ -129,7 +129,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -138,7 +138,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
         Public Property LOBCD() As Svar
@@ -146,7 +146,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -155,7 +155,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
         Public Property LOBSC() As Svar
@@ -163,7 +163,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -172,7 +172,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
         Public Property LLCD() As Svar
@@ -180,7 +180,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -189,7 +189,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
         Public Property LOCNO() As N0
@@ -197,7 +197,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 
@@ -206,7 +206,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
         Public Property LLOC() As Svar
@@ -214,7 +214,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
 
