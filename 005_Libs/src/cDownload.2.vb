@@ -34,8 +34,8 @@ Partial Public Class cDownload
         '--------------------------------------------------
         Do While intPos < Len(strCSIO)
             strCtrl = Mid(strCSIO, intPos, 4)
-            ' A code with no matching case adds nothing. The advance below then uses the length of
-            ' the record added before it, not the unknown one.
+            ' A code with no matching case adds nothing. An unknown type is stepped over by its own
+            ' length, written after its code; anything else (a blank line) up to the next line break.
             Select Case strCtrl
                 Case "6ACH"
                     ' Each record is cut from its code position, with the length written as three
@@ -231,6 +231,15 @@ Partial Public Class cDownload
                     Me.lstTrans.Add(New ld_6WOI(Mid(strCSIO, intPos, CInt(Mid(strCSIO, intPos + 4, 3)))))
                 Case "6WSG"
                     Me.lstTrans.Add(New ld_6WSG(Mid(strCSIO, intPos, CInt(Mid(strCSIO, intPos + 4, 3)))))
+                Case Else
+                    If IsNumeric(Mid(strCSIO, intPos + 4, 3)) AndAlso CInt(Mid(strCSIO, intPos + 4, 3)) > 0 Then
+                        intPos = CLng(intPos + CInt(Mid(strCSIO, intPos + 4, 3)))
+                    Else
+                        Dim intFin As Integer = strCSIO.IndexOfAny(New Char() {ControlChars.Cr, ControlChars.Lf}, CInt(intPos) - 1)
+                        If intFin < 0 Then Exit Do
+                        intPos = intFin + 2
+                    End If
+                    Continue Do
             End Select
             'Check si GNS
             If CType(Me.lstTrans.Item(0), ld_1MHG).MSADD.Value.Trim.ToUpper = "IBM418UCCA" Then
