@@ -13,7 +13,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(11)
             End Get
             Set(ByVal value As Libs.cDownload.N0)
-                m_lstChamp(0) = value
+                m_lstChamp(11) = value
             End Set
         End Property
 
@@ -360,7 +360,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal value As Libs.cDownload.N0)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
 
@@ -1159,7 +1159,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As Libs.cDownload.S2)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
 
