@@ -15,7 +15,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(26)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(26) = Value
             End Set
         End Property
 
@@ -28,7 +28,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(27)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(27) = Value
             End Set
         End Property
 
@@ -37,7 +37,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(27)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(27) = Value
             End Set
         End Property
 
@@ -49,7 +49,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(28)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(28) = Value
             End Set
         End Property
 
@@ -58,7 +58,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(28)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(28) = Value
             End Set
         End Property
 
@@ -67,7 +67,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(29)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(29) = Value
             End Set
         End Property
 
@@ -76,7 +76,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(29)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(29) = Value
             End Set
         End Property
 
@@ -85,7 +85,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(30)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(30) = Value
             End Set
         End Property
 
@@ -94,7 +94,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(30)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(30) = Value
             End Set
         End Property
 
@@ -107,7 +107,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(31)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(31) = Value
             End Set
         End Property
 
@@ -116,7 +116,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(31)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(31) = Value
             End Set
         End Property
 
@@ -125,7 +125,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(32)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(32) = Value
             End Set
         End Property
 
@@ -134,7 +134,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(32)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(32) = Value
             End Set
         End Property
 
@@ -143,7 +143,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(33)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(33) = Value
             End Set
         End Property
 
@@ -152,7 +152,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(33)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(33) = Value
             End Set
         End Property
 
@@ -161,7 +161,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(34)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(34) = Value
             End Set
         End Property
 
@@ -170,7 +170,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(34)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(34) = Value
             End Set
         End Property
 
@@ -179,7 +179,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(35)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(35) = Value
             End Set
         End Property
 
@@ -188,7 +188,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(35)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(35) = Value
             End Set
         End Property
 
@@ -197,7 +197,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(36)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(36) = Value
             End Set
         End Property
 
@@ -206,7 +206,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(36)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(36) = Value
             End Set
         End Property
 
@@ -218,7 +218,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(37)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(37) = Value
             End Set
         End Property
 
@@ -227,7 +227,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(37)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(37) = Value
             End Set
         End Property
 
@@ -236,7 +236,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(38)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(38) = Value
             End Set
         End Property
 
@@ -245,7 +245,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(38)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(38) = Value
             End Set
         End Property
 
@@ -254,7 +254,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(39)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(39) = Value
             End Set
         End Property
 
@@ -263,7 +263,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(39)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(39) = Value
             End Set
         End Property
 
@@ -272,7 +272,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(40)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(40) = Value
             End Set
         End Property
 
@@ -281,7 +281,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(40)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(40) = Value
             End Set
         End Property
 
@@ -294,7 +294,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(41)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(41) = Value
             End Set
         End Property
 
@@ -303,7 +303,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(41)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(41) = Value
             End Set
         End Property
 
@@ -312,7 +312,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(42)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(42) = Value
             End Set
         End Property
 
@@ -321,7 +321,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(42)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(42) = Value
             End Set
         End Property
 
@@ -490,7 +490,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(1)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
 
@@ -499,7 +499,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(1)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
 
@@ -627,7 +627,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(2)
             End Get
             Set(ByVal Value As NM)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
         '   04 v 60.0  SNG03  I-60.1
@@ -636,7 +636,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(2)
             End Get
             Set(ByVal Value As NM)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
 
@@ -688,7 +688,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(5)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(5) = Value
             End Set
         End Property
 
@@ -697,7 +697,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(5)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(5) = Value
             End Set
         End Property
 
@@ -894,7 +894,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(4)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(4) = Value
             End Set
         End Property
 
@@ -903,7 +903,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(4)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(4) = Value
             End Set
         End Property
 
@@ -913,7 +913,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(5)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(5) = Value
             End Set
         End Property
 
@@ -922,7 +922,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(5)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(5) = Value
             End Set
         End Property
 
@@ -1053,7 +1053,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(1)
             End Get
             Set(ByVal Value As DT2)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
 
@@ -1066,7 +1066,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(1)
             End Get
             Set(ByVal Value As DT2)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
 
