@@ -16,7 +16,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(21)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(21) = value
             End Set
         End Property
         Property ZZDEL() As Svar
@@ -24,7 +24,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(21)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(21) = value
             End Set
         End Property
         ''' <summary>
