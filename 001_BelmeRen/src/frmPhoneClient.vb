@@ -48,6 +48,11 @@ Public Class frmPhoneClient
             CanEdit = value
             btnAdd.Visible = value
             btnRemove.Visible = value
+            For Each display In lstDisplay
+                display.txtPhone.ReadOnly = Not value
+                display.txtPoste.ReadOnly = Not value
+                display.cbTypePhone.Read_Only = Not value
+            Next
         End Set
     End Property
     ''' <summary>
@@ -253,8 +258,7 @@ Public Class frmPhoneClient
         lstDisplay.Add(newDisplay)
         newDisplay.Location = New Point(0, CurrentTop)
         CurrentTop += newDisplay.Height
-        ' Read-only state is set only when a row is created. IsEditable must be set before the
-        ' rows load, since changing it later only shows or hides the buttons.
+        ' Read-only state is set when a row is created, and again on the loaded rows by IsEditable.
         newDisplay.txtPhone.ReadOnly = Not CanEdit
         newDisplay.txtPoste.ReadOnly = Not CanEdit
         newDisplay.cbTypePhone.Read_Only = Not CanEdit
