@@ -134,8 +134,8 @@ Partial Public Class ucPIAgence
 
     Public Overrides Sub ChangeLanguage(codeLanguage As String)
         lblAgence.Text = m_data("M_Text" & codeLanguage).ToString
-        ' The due-date text must be at least 10 characters long, or Substring throws.
-        lblEcheance.Text = m_data("DateEcheanceDlk" & codeLanguage).ToString.Substring(0, 10)
+        ' The due-date text must be at least 11 characters long, or Substring throws.
+        lblEcheance.Text = m_data("DateEcheanceDlk" & codeLanguage).ToString.Substring(0, 11)
         lblCies.Text = m_data("CI_NomMoyen" & codeLanguage).ToString
         lblLignes.Text = m_data("CL_DescLong" & codeLanguage).ToString
         lblGenre.Text = m_data("G_DescCourt" & codeLanguage).ToString
