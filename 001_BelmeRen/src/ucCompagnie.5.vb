@@ -11,7 +11,7 @@ Partial Public Class ucCompagnie
     Private Sub btChangeTypeClient_Click(sender As Object, e As EventArgs) Handles btChangeTypeClient.Click
 
         Dim sTraduction As String = mEvroren.GetTraduction("CustomStringSureDeChangerType", m_ParentFormName, CType(m_user.LangueCourrante, e_LangueCode))
-        If cMessageBox.Show(sTraduction, MessageBoxButtons.YesNo, e_Langue.Français) = Windows.Forms.DialogResult.Yes Then
+        If cMessageBox.Show(sTraduction, MessageBoxButtons.YesNo, m_user.LangueCourrante) = Windows.Forms.DialogResult.Yes Then
             ' Only a Yes answer reaches this: the Clients row whose PKClient equals m_PKPersonne
             ' gets TypeClient set to Personnel.
             G_DBConnection.Update("Clients", New Dictionary(Of String, String) From {{"TypeClient", "Personnel"}}, "PKClient = " & CStr(m_PKPersonne), False)
