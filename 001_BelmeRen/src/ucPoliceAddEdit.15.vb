@@ -195,6 +195,7 @@ Partial Public Class ucPoliceAddEdit
                 Dim dt As cEvrorenDataTable = G_DBConnection.GetDataTable("Select PkOperation from Operation Where FKClient = " & FKFicheClient & " AND FKPolice = " & FKPolice & " AND NumOperation = " & NumOperation & " order by PkOperation", False)
                 For i As Integer = 0 To listeMultiAnnee.Count - 1
                     If listeMultiAnnee.Item(i).setEnabled Then
+                        Dim taxeTerme As Decimal = 0
                         For j As Integer = 0 To listeMultiAnnee.Item(i).m_FDMontants.Count - 1
                             ' Lines where both the amount and the percent are zero are not
                             ' inserted.
@@ -204,8 +205,9 @@ Partial Public Class ucPoliceAddEdit
                                 G_DBConnection.Insert("Frais", columns, Values)
 
                                 ' This adds up a tax amount, not a rate: amount × rate / 100. The
-                                ' total is not reset between terms.
+                                ' total runs over all terms, for the invoice; taxeTerme is this term's.
                                 tauxTotalTaxe += (listeMultiAnnee.Item(i).m_FDMontants.Item(j) * (listeMultiAnnee.Item(i).m_FDTaxes.Item(j) / 100))
+                                taxeTerme += (listeMultiAnnee.Item(i).m_FDMontants.Item(j) * (listeMultiAnnee.Item(i).m_FDTaxes.Item(j) / 100))
                             End If
                         Next
 
@@ -225,7 +227,7 @@ Partial Public Class ucPoliceAddEdit
                             If Not m_Mode = e_Mode.PreFacturation Then
                                 G_DBConnection.Update("Polices", New List(Of String) From {"SoldeFraisDivers"}, New List(Of String) From {soldefraisdivers.ToString(System.Globalization.CultureInfo.InvariantCulture)}, " FKFicheClient = " & CStr(FKFicheClient) & "  AND PoliceNum =" & FKPolice & ";", False)
                             End If
-                            G_DBConnection.Update("Operation", New List(Of String) From {"FDMontant", "FDMontantTaxe"}, New List(Of String) From {listeMultiAnnee.Item(i).getFDMontantTotal().ToString(System.Globalization.CultureInfo.InvariantCulture), tauxTotalTaxe.ToString(System.Globalization.CultureInfo.InvariantCulture)}, "PkOperation = " & dt(i)("PkOperation").ToString, False)
+                            G_DBConnection.Update("Operation", New List(Of String) From {"FDMontant", "FDMontantTaxe"}, New List(Of String) From {listeMultiAnnee.Item(i).getFDMontantTotal().ToString(System.Globalization.CultureInfo.InvariantCulture), taxeTerme.ToString(System.Globalization.CultureInfo.InvariantCulture)}, "PkOperation = " & dt(i)("PkOperation").ToString, False)
                             ' The invoice gets the total over all terms, and it is rewritten for
                             ' each enabled term.
                             G_DBConnection.Update("Factures", New List(Of String) From {"FDMontant", "FDMontantTaxe"}, New List(Of String) From {m_FDMultiLigneMontantTotal.ToString(System.Globalization.CultureInfo.InvariantCulture), tauxTotalTaxe.ToString(System.Globalization.CultureInfo.InvariantCulture)}, "PKFacture = " & FKFacture, False)
