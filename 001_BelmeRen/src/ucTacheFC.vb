@@ -60,6 +60,7 @@ Public Class ucTacheFC
     Public Sub CleanSolution()
 
         Me.UcCallCenterPolice1.CleanSolution()
+        m_FKFicheClient = 0
         TacheAsker1.CleanSolution()
     End Sub
 
