@@ -575,11 +575,11 @@ Partial Public Module ModuleDownload
 
             For Each c5AOI As cDownload.ld_5AOI In trans.Get_5AOIs
                 'V.2.12.0 on ecarte du même coup les 5AOI lié a un 6SAV (voiture)
-                If c5AOI.SousEntete.RefGroupDesignator <> "6SAV" Then
+                If c5AOI.SousEntete.RefGroupDesignator <> "6SAV" AndAlso NoVehicule = 1 Then
                     Select Case c5AOI.INTCD.ValueSans.Trim.ToUpper
                         Case "RO", "AI"
                             If IsDBNull(RowCommande("AssAdditionnel")) Then RowCommande("AssAdditionnel") = ""
-                            RowCommande("AssAdditionnel") += "Veh" & cVeh.VEHNO.Value & ": " & c5AOI.INAME.NomComplet.Trim
+                            RowCommande("AssAdditionnel") += "Veh" & cVeh.VEHNO.Value & ": " & c5AOI.INAME.NomComplet.Trim & vbCrLf
                         Case Else
                             RowCommande("TextRmk") += mDeltek.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='INTCD' AND CODE='" & MySqlHelper.EscapeString(c5AOI.INTCD.ValueSans.Trim) & "';", " ") & ": " & c5AOI.INAME.NomComplet.Trim & vbCrLf
                     End Select
@@ -593,7 +593,7 @@ Partial Public Module ModuleDownload
                 Select Case c5AOI.INTCD.ValueSans.Trim.ToUpper
                     Case "RO", "AI"
                         If IsDBNull(RowCommande("AssAdditionnel")) Then RowCommande("AssAdditionnel") = ""
-                        RowCommande("AssAdditionnel") += "Veh" & cVeh.VEHNO.Value & ": " & c5AOI.INAME.NomComplet.Trim
+                        RowCommande("AssAdditionnel") += "Veh" & cVeh.VEHNO.Value & ": " & c5AOI.INAME.NomComplet.Trim & vbCrLf
                     Case "AD", "FC", "LH", "MG", "MO", "MS"
                         NoCreanciers += 1
                         AjouterAutoCreancier(dts.Item(eAutoTable.AutoCreanciers), drV, c5AOI, trans, "C", NoCreanciers)
