@@ -123,8 +123,10 @@ Public Module B2B2CConnect
             ' returned in place of a reply. Otherwise the server's error body is returned, so
             ' callers log whichever came back.
             If webEx.Response Is Nothing Then Return webEx.ToString()
-            responseReader = New StreamReader(webEx.Response.GetResponseStream())
-            Return responseReader.ReadToEnd()
+            Using webEx.Response
+                responseReader = New StreamReader(webEx.Response.GetResponseStream())
+                Return responseReader.ReadToEnd()
+            End Using
         Catch ex As Exception
             Return ex.ToString()
         End Try
