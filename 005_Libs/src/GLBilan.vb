@@ -40,10 +40,9 @@ Public Class GLBilan
 				"GLCode.FKTypeCode, GLCode.DeepLevel, GLCode.Code, 0 AS TotalNull " &
 				"FROM GLCode " &
 				"LEFT JOIN GLCodeGroupTotal ON GLCodeGroupTotal.FKCodeTotal = GLCode.PKGLCode " &
-				"LEFT JOIN GLOperation Source ON GLCodeGroupTotal.FKCode = Source.FKCodeSource " &
-				"LEFT JOIN GLOperation Destination ON GLCodeGroupTotal.FKCode = Destination.FKCodeDestination " &
-				"WHERE ((Source.PKGLOperation Is NULL And Destination.PKGLOperation Is NULL) Or (Source.DateEffective >= '{0}' And Source.DateEffective < '{1}') OR (Destination.DateEffective >= '{0}' And Destination.DateEffective < '{1}')) " &
-				"AND GLCode.Code < 2000 " &
+				"LEFT JOIN (SELECT FKCodeSource, SUM(Amount) AS Amount FROM GLOperation WHERE DateEffective >= '{0}' AND DateEffective < '{1}' GROUP BY FKCodeSource) Source ON GLCodeGroupTotal.FKCode = Source.FKCodeSource " &
+				"LEFT JOIN (SELECT FKCodeDestination, SUM(Amount) AS Amount FROM GLOperation WHERE DateEffective >= '{0}' AND DateEffective < '{1}' GROUP BY FKCodeDestination) Destination ON GLCodeGroupTotal.FKCode = Destination.FKCodeDestination " &
+				"WHERE GLCode.Code < 2000 " &
 				"GROUP BY GLCodeGroupTotal.FKCodeTotal " &
 				" HAVING (FKTypeCode <> 2 OR (FKTypeCode = 2 AND Total <> 0 OR TotalBankAccount <> 0)) AND (FKTypeCode <> 4 OR (FKTypeCode = 4 AND Total <> 0 OR TotalBankAccount <> 0)) " &
 				"ORDER BY Code",
@@ -105,10 +104,9 @@ Public Class GLBilan
 				"GLCode.FKTypeCode, GLCode.DeepLevel, GLCode.Code, 0 TotalNull " &
 				"FROM GLCode " &
 				"LEFT JOIN GLCodeGroupTotal ON GLCodeGroupTotal.FKCodeTotal = GLCode.PKGLCode " &
-				"LEFT JOIN GLOperation Source ON GLCodeGroupTotal.FKCode = Source.FKCodeSource " &
-				"LEFT JOIN GLOperation Destination ON GLCodeGroupTotal.FKCode = Destination.FKCodeDestination " &
-				"WHERE ((Source.PKGLOperation Is NULL And Destination.PKGLOperation Is NULL) Or ((Source.DateEffective >= '{0}' And Source.DateEffective < '{1}') OR(Destination.DateEffective >= '{0}' And Destination.DateEffective < '{1}'))) " &
-				"AND GLCode.Code < 3000 AND GLCode.Code >= 2000 " &
+				"LEFT JOIN (SELECT FKCodeSource, SUM(Amount) AS Amount FROM GLOperation WHERE DateEffective >= '{0}' AND DateEffective < '{1}' GROUP BY FKCodeSource) Source ON GLCodeGroupTotal.FKCode = Source.FKCodeSource " &
+				"LEFT JOIN (SELECT FKCodeDestination, SUM(Amount) AS Amount FROM GLOperation WHERE DateEffective >= '{0}' AND DateEffective < '{1}' GROUP BY FKCodeDestination) Destination ON GLCodeGroupTotal.FKCode = Destination.FKCodeDestination " &
+				"WHERE GLCode.Code < 3000 AND GLCode.Code >= 2000 " &
 				"GROUP BY GLCodeGroupTotal.FKCodeTotal " &
 				" HAVING (FKTypeCode <> 2 OR (FKTypeCode = 2 AND Total <> 0 OR TotalBankAccount <> 0)) AND (FKTypeCode <> 4 OR (FKTypeCode = 4 AND Total <> 0 OR TotalBankAccount <> 0))" &
 				"ORDER BY Code",
