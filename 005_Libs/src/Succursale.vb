@@ -59,6 +59,8 @@ Public Class Succursale
                     Dim totalChunkNumber As Integer = CInt(Math.Ceiling(remainingBytes / chunkSize)) + 1
                     Dim dtm As DateTime = DateTime.Now
                     Dim table As String = "SuccursaleLogo"
+                    Dim tx As MySql.Data.MySqlClient.MySqlTransaction = conn.BeginTransaction()
+                    cmd.Transaction = tx
                     Try
                         'Try to delete any mistake insert
                         cmd.Parameters.Clear()
@@ -149,7 +151,9 @@ Public Class Succursale
                             CurrentByteForChunk += 1
                         End While
                         cmd.Parameters.Clear()
+                        tx.Commit()
                     Catch ex As Exception
+                        tx.Rollback()
                         Throw ex
                     End Try
                     If cmd.Connection.State = ConnectionState.Open Then
@@ -163,7 +167,7 @@ Public Class Succursale
 
     ''' <summary>
     ''' Joins the chunks of the first matching logo in id order. It then either writes them to a
-    ''' file in pathToSaveFolder and returns that path, or returns final.ToString. The result is
+    ''' file in pathToSaveFolder and returns that path, or returns the bytes as Base64 text. The result is
     ''' empty when there is no header row or no chunk row.
     ''' </summary>
     Public Shared Function GetLogo(ByRef connexion As cConnectDatabase, type As e_LogoType, succursaleID As Integer, saveToDisc As Boolean, pathToSaveFolder As String) As String
@@ -226,7 +230,7 @@ Public Class Succursale
                             End Using
                             Res = Name
                         Else
-                            Res = final.ToString
+                            Res = Convert.ToBase64String(final)
                         End If
                     End If
                 End If
