@@ -230,6 +230,39 @@ Public Class CardTests
     End Sub
 
     <Fact>
+    Public Sub B8_CompanyAgeOnTheBirthdayOfOneBornInALeapYear()
+        Dim Card As New ucCompagnie(Db.User, "frmClientCommercial", "ucCompagnie1") With {.User = Db.User}
+        Using frm = Host(Card)
+            ' Born in 2000 on today's month and day: the birthday has come, so the years are whole.
+            Dim Jour = G_DBConnection.GetCurrentDateTime.Date
+            Find(Of ucDropDownCalandar)(Card, "ucNaissance").Value = New Date(2000, Jour.Month, Jour.Day)
+            Assert.Equal((Jour.Year - 2000).ToString, Find(Of Control)(Card, "txtAge").Text)
+            Done(frm)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub B11_PhoneWithExtensionDigitsSavedOnce()
+        Dim Fiche As Integer
+        Dim Pk = Db.Client("Personnel", Fiche)
+        Dim Card As New ucPersonne(Db.User, "frmClientPersonnel", "ucPersonne1")
+        Using frm = Host(Card)
+            Card.PKRelIndividus = 1
+            Card.LoadPersonne(Pk, e_Mode.Edition)
+            Find(Of Button)(Card, "btEdit").PerformClick()
+            Dim Phones = frm.OwnedForms.OfType(Of frmPhoneClient).Single
+            Press(Find(Of Control)(Phones, "btnAdd"))
+            Find(Of TextBox)(Phones.Controls.Find("pnlPhoneDisplay", True)(0).Controls.OfType(Of ucPhoneDisplay).Last, "txtPhone").Text = "418 555-0101 x22"
+            Card.SaveClient(Fiche)
+            ' Reloaded and saved with no change: the number is not written again.
+            Card.LoadPersonne(Pk, e_Mode.Edition)
+            Card.SaveClient(Fiche)
+            Done(frm)
+        End Using
+        Assert.Equal("4185550101", G_DBConnection.GetDataScalar("SELECT GROUP_CONCAT(Number) FROM PhoneNumber WHERE FKClient = " & Pk))
+    End Sub
+
+    <Fact>
     Public Sub B12_EmailWithPaperlessAttachmentReachesSmtpServer()
         Dim Fiche As Integer
         Db.Client("Personnel", Fiche)
@@ -247,8 +280,13 @@ Public Class CardTests
             G_DBConnection.ExecuteNonQueryDistant("INSERT INTO QuickMessage (Type, TexteSujet, MessageFR, MessageEN) VALUES ('Courriel', 'Renouvellement', 'Texte du modele', 'Template text')")
             ' The saved messages and the attachments are listed by name.
             Dim Shown As Integer
+            Dim OkWithNoMatch As Boolean
             Using tm = Answer(Of frmMessageSelector)(Sub(f)
                                                          Shown = Ink(Find(Of ListBox)(f, "lstMessage"), 0)
+                                                         ' A filter that matches nothing leaves no message to take.
+                                                         Find(Of TextBox)(f, "txtFilter").Text = "zzz"
+                                                         OkWithNoMatch = Find(Of Button)(f, "btnOk").Enabled
+                                                         Find(Of TextBox)(f, "txtFilter").Text = ""
                                                          Find(Of ListBox)(f, "lstMessage").SelectedIndex = 0
                                                          Find(Of Button)(f, "btnOk").PerformClick()
                                                      End Sub)
@@ -256,6 +294,7 @@ Public Class CardTests
             End Using
             Assert.EndsWith(vbCrLf & "Texte du modele", Find(Of TextBox)(frm, "txtBody").Text)
             Assert.True(Shown > 0)
+            Assert.False(OkWithNoMatch)
             Dim lst = Find(Of ListBox)(frm, "lstAttachement")
             Raise(lst, "OnDragDrop", New DragEventArgs(New DataObject(New SansPapierDragDrop(PKFile.ToString, frm, Nothing)), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
             Assert.True(Ink(lst, 0) > 0)

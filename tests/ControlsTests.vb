@@ -188,6 +188,21 @@ Public Class ControlsTests
                 Assert.Equal(Client, frm.GetPKClient)
             End Using
         Next
+        ' Cancelled policies hidden and the OR search type: only the named client is found, not every client with a live policy.
+        Dim Fiche2 = InsertRow(cn, "FicheClient", New Dictionary(Of String, Object) From {{"FKCabinet", 1}, {"FKModule", 1}, {"FKSucc", 1}, {"FKEmploye", 2}})
+        Exec(cn, "UPDATE Clients SET FKFicheClient = " & Fiche2 & " WHERE Prenom = 'Marc'")
+        For Each f In {Fiche, Fiche2}
+            InsertRow(cn, "Polices", New Dictionary(Of String, Object) From {{"FKFicheClient", f}, {"PoliceNum", 1}, {"FKModule", 1}, {"FKStatusPolice", 1}})
+        Next
+        Using frm As New frmRecherche(TestUser(), True)
+            frm.Show()
+            Application.DoEvents()
+            Find(Of CheckBox)(frm, "chkShowCancelPolicies").Checked = False
+            Find(Of ComboBox)(frm, "cbTypeSearch").SelectedIndex = 1
+            Find(Of TextBox)(frm, "txtNom").Text = "julie"
+            Find(Of Button)(frm, "btnSearch").PerformClick()
+            Assert.Equal(1, Find(Of DataGridView)(frm, "dgvResult").Rows.Count)
+        End Using
     End Sub
 
     <Fact>

@@ -141,6 +141,9 @@ Public Class LibsTests
         Assert.Equal(0D, CDec(TotalActif()))
         ' An entry already reversed is not reversed again.
         Assert.Null(Libs.GLOperation.Reverse(Id, Renv.PKGLTransaction.Value, Cn, User))
+        ' A return of 100 out of the supplies, which already have two entries in: each counts once.
+        Cn.Save(New Libs.GLOperation(Achat.PKGLTransaction.Value, User.ID) With {.FKCodeSource = 1, .FKCodeDestination = 2, .Amount = 100, .Description = "Retour", .DateEffective = Today})
+        Assert.Equal(-100D, CDec(TotalActif()))
     End Sub
 
     ''' <summary>A home policy H-100 (premium 1200, tax 9 %) of client file 1, applied from a download.</summary>
@@ -299,6 +302,10 @@ Public Class LibsTests
         Assert.Equal(-12.34, t.Get_5BPI.FPREM.Value, 2)
         Assert.Equal(1200.0, t.Get_5BPI.CPREM.Value, 2)
         Assert.Equal("P-9", t.Get_5BPI.POLNO.Value.Trim)
+        ' A blank line and an unknown record shorter than the one before it are stepped over too.
+        Dim u As New Libs.cDownload(Record("1MHG161", 11, "IBM905TEST01").Substring(0, 161) & Record("2TRG240", 26, "AUTO") & vbLf & vbLf &
+                                    Record("9ZZZ100").Substring(0, 100) & Record("5BPI240", 31, "P-8") & Record("3MTG240"))
+        Assert.Equal("P-8", u.Get_5BPI.POLNO.Value.Trim)
         ' A record length that is not a number stops the parse.
         Assert.ThrowsAny(Of Exception)(Function() New Libs.cDownload(Record("1MHG161").Substring(0, 161) & "2TRGxyz" & New String(" "c, 233)))
     End Sub
@@ -366,6 +373,11 @@ Public Class LibsTests
         ' The auto policy sent to Compu-Quote comes back with its driver's birth date.
         CompuQuoteAllerRetour("A", Libs.TypePoliceCQ.Auto, New cEmployee With {.ID = 2}, e_Classes.AUTO)
         Assert.Equal(#1985-03-12#, CDate(Db.GetDataScalar("SELECT CondNaissance FROM AutoConducteurs WHERE NoPolice=1 ORDER BY DlSequence DESC LIMIT 1")))
+        ' A claim given without its loss date is still applied, not counted as the insured's.
+        File.WriteAllText(Path.Combine(Dossier, "b.dat"), Texte.Replace("A-100", "A-200").Replace(Record("3MTG240"), Record("6ACH240", 31, "0001", 35, "001") & Record("3MTG240")))
+        Libs.DownloadImportFichier.ImporterDossier(Path.GetDirectoryName(Dossier))
+        Assert.Equal(1, Libs.Download.ModuleDownload.TraiterDownloads(New cEmployee With {.ID = 2}, True))
+        Assert.Equal("0", Db.GetDataScalar("SELECT GROUP_CONCAT(ParAgence) FROM Sinistres").ToString)
     End Sub
 
     <Fact>

@@ -409,6 +409,34 @@ Public Class SansPapierTests
         Dim r0 = cn.GetDataTable("SELECT T.*, L.FileName, L.FKEmployer FROM ConciliationTable AS T JOIN ConciliationTableLog AS L ON L.PKConciliationTableLog = T.FKConciliationTableLog", False).Rows.Cast(Of DataRow).Single
         Assert.Equal({"AU-1", "Marie Roy", "2026-12-01", "1200.50", "150.06", "Unique décembre", "2"},
                      {r0("NoPolice"), r0("NomClient"), CDate(r0("DateEff")).ToString("yyyy-MM-dd"), r0("PrimeFacture").ToString, r0("MontantCommission").ToString, r0("FileName"), r0("FKEmployer").ToString})
+        ' Intact: the rate header also names the commission, and the date is d/M/yyyy text.
+        ' Economical: the report has a fee column.
+        cn.ExecuteNonQueryDistant("INSERT INTO ConciliationAssureur (PKConciliationAssureur, NomAssu) VALUES (3, 'Economical')")
+        Seen.Clear()
+        For i = 2 To 3
+            Dim Ent = If(i = 2, {"NUMERO POLICE", "NOM ASSURE", "DATE DE PROD.", "PRIME", "COMMISSION", "TAUX COMMISSION"},
+                                {"POLICE", "ASSURÉ", "DATE EFFECTIVE", "PRIME", "HONORAIRE", "MONTANT COMMISSION", "TAUX COMMISSION"})
+            Dim Cel = If(i = 2, New Object() {"IN-1", "Jean Roy", "1/2/2026", 1000, 120, 12}, New Object() {"EC-1", "Luc Roy", "20261115", 800, 30, 96, 12})
+            Using wb As New NPOI.XSSF.UserModel.XSSFWorkbook()
+                Dim h = wb.CreateSheet("Feuil1").CreateRow(0), v = wb.GetSheetAt(0).CreateRow(1)
+                For c = 0 To Ent.Length - 1
+                    h.CreateCell(c).SetCellValue(Ent(c))
+                    If TypeOf Cel(c) Is String Then v.CreateCell(c).SetCellValue(CStr(Cel(c))) Else v.CreateCell(c).SetCellValue(CDbl(Cel(c)))
+                Next
+                Using fs = File.Create(Xlsx & i & ".xlsx")
+                    wb.Write(fs)
+                End Using
+            End Using
+            Using t = Answer(), frm As New frmImportExcel(User)
+                frm.Show()
+                Application.DoEvents()
+                Ctl(Of ComboBox)(frm, "cbAssureur").SelectedValue = i
+                Ctl(Of TextBox)(frm, "txtPath").Text = Xlsx & i & ".xlsx"
+                Ctl(Of Button)(frm, "btImport").PerformClick()
+            End Using
+        Next
+        Assert.Equal({"Importation terminé", "Importation terminé"}, Seen)
+        Assert.Equal("IN-1|120.00|12.00 ; EC-1|30.00|96.00|12.00", Scalar("SELECT GROUP_CONCAT(CONCAT_WS('|', NoPolice, Honoraire, MontantCommission, TauxCommission) ORDER BY PKConciliationTable SEPARATOR ' ; ') FROM ConciliationTable WHERE NoPolice <> 'AU-1'"))
     End Sub
 
     <Fact>

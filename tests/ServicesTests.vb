@@ -48,6 +48,8 @@ Public Class ServicesTests
                 Assert.Equal("", Sender.SendCarteRose(Row, True, "BK1", "5145551234", "m@x.ca", "FR", ""))
             End Using
             Assert.Contains("<Manufacturer>Honda</Manufacturer>", Service.Slips("POL-9").ToString)
+            ' Accented letters reach the service as written.
+            Assert.Contains("<City>Montréal</City>", Service.Slips("POL-9").ToString)
         End Using
     End Sub
 
@@ -80,6 +82,16 @@ Public Class ServicesTests
         Assert.Contains("lastName=Roy&firstName=Marie", Quote)
         Assert.Contains("&postalCode=H7A1A1&effective=2026-06-01", Quote)
         Assert.Contains("&trackingnumber=C5P1&language=FRENCH", Quote)
+    End Sub
+
+    <Fact>
+    Public Sub L11_FinancedOperationCreatedWithoutFeeTypes()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_finop")
+        Dim db = mEvroren.G_DBConnection
+        ' No FraisDivers row: the operation is still created, with no fee line.
+        db.ExecuteNonQueryDistant("INSERT INTO Polices (PoliceNum, FKFicheClient, FKClient, FKSuccursales, FKMode) VALUES (1, 5, 1, 1, 1)")
+        Dim Pk = Libs.Operation.FinancierCreate(User("TEST"), 0, 1, 1, 5, 1, 1, "POL-1", "A", Today, Today, 1, 1, "E", "F", 0, 0, 100D, 0D, 0D, 0D, 0D, "Vellatix")
+        Assert.Equal(Pk, CInt(db.GetDataScalar("SELECT NumOperation FROM Operation WHERE PKOperation = " & Pk)))
     End Sub
 
     <Fact>
@@ -173,7 +185,7 @@ Public Class ServicesTests
         Dim db = mEvroren.G_DBConnection
         db.ExecuteNonQueryDistant("INSERT INTO EtiquetteEvroren VALUES (1, 2, 0.2, 0.2, 0.5, 1, 4);" &
             "INSERT INTO EtiquetteModel (Model, NomChamp, FontName, FontSize, FontColor, FontBold, FontUnderline, FontStrikeout, FontItalic, TextAlign, `Left`, `Top`, Width, Height) VALUES " &
-            "(1, 'Nom', 'Arial', 10, '', 1, 0, 0, 0, 0, 5, 5, 250, 14), (1, 'Adresse', 'Arial', 9, '', 0, 0, 0, 0, 0, 5, 20, 250, 14), (1, 'Ville', 'Arial', 9, '', 0, 0, 0, 0, 0, 5, 35, 250, 14);" &
+            "(1, 'Nom', 'Arial', 10, '255,255,0,0', 1, 0, 0, 0, 0, 5, 5, 250, 14), (1, 'Adresse', 'Arial', 9, '', 0, 0, 0, 0, 0, 5, 20, 250, 14), (1, 'Ville', 'Arial', 9, '', 0, 0, 0, 0, 0, 5, 35, 250, 14);" &
             "INSERT INTO Clients (Nom, Adresse, Ville) VALUES ('Tremblay', '12 rue Principale', 'Laval'), ('Roy', '5 avenue du Parc', 'Gatineau'), ('Gagnon', '8 chemin du Lac', 'Sherbrooke')")
         Dim Doc As New PdfSharp.Pdf.PdfDocument
         Doc.Options.CompressContentStreams = False
@@ -185,6 +197,8 @@ Public Class ServicesTests
         For Each a In {"(Tremblay)", "(Principale)", "(Gagnon)", "(Parc)", "(Sherbrooke)"} ' XTextFormatter writes word by word
             Assert.Contains(a, Content)
         Next
+        ' The name's stored colour (alpha, red, green, blue: opaque red) is the one printed.
+        Assert.Contains("1 0 0 rg", Content)
     End Sub
 
     <Fact>
