@@ -48,6 +48,11 @@ Public Class frmPhoneClient
             CanEdit = value
             btnAdd.Visible = value
             btnRemove.Visible = value
+            For Each display In lstDisplay
+                display.txtPhone.ReadOnly = Not value
+                display.txtPoste.ReadOnly = Not value
+                display.cbTypePhone.Read_Only = Not value
+            Next
         End Set
     End Property
     ''' <summary>
@@ -179,7 +184,9 @@ Public Class frmPhoneClient
         ' Removal goes by index because removing inside a For Each over the same collection would
         ' fail.
         While pnlPhoneDisplay.Controls.Count > 0
+            Dim ctl As Control = pnlPhoneDisplay.Controls(0)
             pnlPhoneDisplay.Controls.RemoveAt(0)
+            ctl.Dispose()
         End While
         MainPhone = Nothing
         lstDisplay.Clear()
@@ -251,8 +258,7 @@ Public Class frmPhoneClient
         lstDisplay.Add(newDisplay)
         newDisplay.Location = New Point(0, CurrentTop)
         CurrentTop += newDisplay.Height
-        ' Read-only state is set only when a row is created. IsEditable must be set before the
-        ' rows load, since changing it later only shows or hides the buttons.
+        ' Read-only state is set when a row is created, and again on the loaded rows by IsEditable.
         newDisplay.txtPhone.ReadOnly = Not CanEdit
         newDisplay.txtPoste.ReadOnly = Not CanEdit
         newDisplay.cbTypePhone.Read_Only = Not CanEdit
@@ -371,7 +377,7 @@ Public Class frmPhoneClient
     Private Sub btnRemove_Load(sender As Object, e As EventArgs) Handles btnRemove.MouseClick
         If Not LastSelectedPhone Is Nothing Then
             ' Only rows loaded from the database are kept for disposal on closing. New rows with
-            ' negative keys are simply dropped.
+            ' negative keys are disposed once removed.
             If LastSelectedPhone.GetPKPhone > 0 Then
                 lstRemoved.Add(LastSelectedPhone)
             End If
@@ -379,6 +385,7 @@ Public Class frmPhoneClient
 
             ' Removing the main number clears the host's display.
             If LastSelectedPhone.isMain Then
+                If MainPhone Is LastSelectedPhone Then MainPhone = Nothing
                 RaiseEvent PhoneChange("", "", "", False, False)
             End If
             pnlPhoneDisplay.Controls.Remove(LastSelectedPhone)
@@ -386,6 +393,7 @@ Public Class frmPhoneClient
             RemoveHandler LastSelectedPhone.AsFocus, AddressOf focusedChanged
             RemoveHandler LastSelectedPhone.PhoneChanged, AddressOf PhoneTextChange
             RemoveHandler LastSelectedPhone.NoMoreFocus, AddressOf btnAdd_LostFocus
+            If LastSelectedPhone.GetPKPhone <= 0 Then LastSelectedPhone.Dispose()
             LastSelectedPhone = Nothing
             AdjustFormSize()
             RepositionUC()

@@ -60,6 +60,7 @@ Public Class ucTacheFC
     Public Sub CleanSolution()
 
         Me.UcCallCenterPolice1.CleanSolution()
+        m_FKFicheClient = 0
         TacheAsker1.CleanSolution()
     End Sub
 
@@ -74,6 +75,7 @@ Public Class ucTacheFC
     Public Event PoliceUnloaded()
     Private Sub TacheAsker1_UnloadPolices() Handles TacheAsker1.UnloadPolices
         UcCallCenterPolice1.CleanSolution()
+        m_FKFicheClient = 0
         RaiseEvent PoliceUnloaded()
     End Sub
 End Class
