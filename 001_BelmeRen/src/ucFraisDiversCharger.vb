@@ -172,20 +172,9 @@ Public Class ucFraisDiversCharger
                 mCreatingCalader = True
                 ' The panel is created here if InitializeMe has not already built it.
                 If IsNothing(mFrm) Then
-                    mFrm = New frmFraisDiversCharger(Me, Me.PKCabinet, Me.PKSuccursale, Me.CurrentLangCode, Me.PrimeTerme, Mode)
-                    mFrm.HidePourcent = CacherPourcent
-                    mFrm.PoliceStatus = m_PolisStatus
-                    mFrm.Read_Only = m_Read_Only
+                    InitializeMe()
                     mFrm.Opacity = 0
-                    mFrm.Show(Me)
-                    AddHandler mFrm.ValuesChanges, AddressOf Me.frmValuesChanges
-                    m_parentForm = Me.ParentForm
-                    m_TopParentForm = Me.ParentForm
-                    If Not IsNothing(m_TopParentForm) Then
-                        Do While Not IsNothing(m_TopParentForm.ParentForm)
-                            m_TopParentForm = m_TopParentForm.ParentForm
-                        Loop
-                    End If
+                    mFrm.Visible = True
                 Else
                     mFrm.Opacity = 0
                     mFrm.Visible = True

@@ -316,31 +316,10 @@ Public Class ucHonoraireCharger
 
             mCreatingCalader = True
 
-            If IsNothing(mFrm) Then
-                mFrm = New frmHonoraireCharger(Me, PKCabinet, PKSuccursale, CurrentLangCode, PrimeTerme, Mode)
-                mFrm.PoliceStatus = m_PoliceStatus
-                mFrm.Read_Only = m_Read_Only
-                mFrm.HidePourcent = MoneyOnly
-                mFrm.SetHisDirect = HisDirect
-                mFrm.Opacity = 0
-
-                mFrm.Show(Me)
-                mFrm.justMoney = m_ShowJustMoney
-                AddHandler mFrm.ValuesChanges, AddressOf frmValuesChanges
-
-                m_ParentForm = Me.ParentForm
-                m_TopParentForm = Me.ParentForm
-                If Not IsNothing(m_TopParentForm) Then
-                    While (m_TopParentForm.ParentForm IsNot Nothing)
-                        m_TopParentForm = m_TopParentForm.ParentForm
-                    End While
-                End If
-            Else
-                mFrm.Opacity = 0
-                mFrm.Visible = True
-                
-
-            End If
+            ' Built as InitializeMe builds it, when it has not run yet.
+            If IsNothing(mFrm) Then InitializeMe(honoraireProf)
+            mFrm.Opacity = 0
+            mFrm.Visible = True
 
             With mFrm
                 .PointToClient(mOriginalPos)

@@ -204,12 +204,13 @@ Partial Public Class ucPoliceAddEdit
                                 Values = New ArrayList From {FKCabinet, FKFicheClient, FKPolice, dt.Rows(i).Item("PkOperation"), FKFacture, listeMultiAnnee.Item(i).m_FDTypes.Item(j), listeMultiAnnee.Item(i).m_FDMontants.Item(j), listeMultiAnnee.Item(i).m_FDPourcents.Item(j), listeMultiAnnee.Item(i).m_FDTaxes.Item(j), listeMultiAnnee.Item(i).dateDebut.DateInMySqlString}
                                 G_DBConnection.Insert("Frais", columns, Values)
 
-                                ' This adds up a tax amount, not a rate: amount × rate / 100. The
-                                ' total runs over all terms, for the invoice; taxeTerme is this term's.
-                                tauxTotalTaxe += (listeMultiAnnee.Item(i).m_FDMontants.Item(j) * (listeMultiAnnee.Item(i).m_FDTaxes.Item(j) / 100))
+                                ' This adds up a tax amount, not a rate: amount × rate / 100, for
+                                ' this term.
                                 taxeTerme += (listeMultiAnnee.Item(i).m_FDMontants.Item(j) * (listeMultiAnnee.Item(i).m_FDTaxes.Item(j) / 100))
                             End If
                         Next
+                        ' The total runs over all terms, for the invoice.
+                        tauxTotalTaxe += taxeTerme
 
 
                         ' Fee rows with FKOper = 0 for this policy are deleted only after the new

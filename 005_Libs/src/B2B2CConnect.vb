@@ -269,18 +269,11 @@ Public Module B2B2CConnect
         End If
 
         Dim aaa() As Byte
-        Dim OldSecurity = System.Net.ServicePointManager.SecurityProtocol
-        System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12 Or OldSecurity
         Try
-            Using client As WebClient = New WebClient()
-                client.Credentials = cred
-                aaa = client.UploadValues(url, par)
-            End Using
+            aaa = HttpB2B2c.Post(url, par, cred, True)
         Catch ex As Exception
             SaveCallDone(Poste, url.Split("?"c)(0), "UniqueID: " & UniqueID, ex.Message)
             Return ""
-        Finally
-            System.Net.ServicePointManager.SecurityProtocol = OldSecurity
         End Try
 
         ' An empty Path falls back to the intermediate temp folder.
@@ -418,10 +411,11 @@ Public Module B2B2CConnect
         End Sub
 
         ''' <summary>
-        ''' Errors are turned into UTF-8 text bytes instead of being thrown. Every caller therefore
-        ''' gets an array to decode and log, whether the call worked or not.
+        ''' Errors are turned into UTF-8 text bytes instead of being thrown, unless throwErrors is
+        ''' set. Every other caller therefore gets an array to decode and log, whether the call
+        ''' worked or not.
         ''' </summary>
-        Public Shared Function Post(uri As String, pairs As System.Collections.Specialized.NameValueCollection, cred As NetworkCredential) As [Byte]()
+        Public Shared Function Post(uri As String, pairs As System.Collections.Specialized.NameValueCollection, cred As NetworkCredential, Optional throwErrors As Boolean = False) As [Byte]()
             Dim OldSecurity = System.Net.ServicePointManager.SecurityProtocol
             ' ServicePointManager.SecurityProtocol is process-wide. TLS 1.1 and 1.2 are OR'd into
             ' what is already enabled, so protocols that were on stay on.
@@ -437,6 +431,9 @@ Public Module B2B2CConnect
                 End Using
                 System.Net.ServicePointManager.SecurityProtocol = OldSecurity
 
+            Catch ex As Exception When throwErrors
+                System.Net.ServicePointManager.SecurityProtocol = OldSecurity
+                Throw
             Catch ex As WebException
                 If ex.Response IsNot Nothing Then
                     Using errResponse As WebResponse = ex.Response

@@ -441,10 +441,7 @@ Partial Public Module ModuleDownload
                         NewDRVyg("DlRmk") = drNew("DlRmk")
                         ListDtDeclarationFederales(eHabiTable.HabiAvenants).Rows.Add(NewDRVyg)
 
-                    Case "SURAA" To "SURZZ"
-                        AjouterHabiRabMaj(ListDtDeclarationFederales(eHabiTable.HabiRabMaj), drNew, False, udCov, userOuvert)
-
-                    Case "ZAGBA"
+                    Case "SURAA" To "SURZZ", "ZAGBA"
                         AjouterHabiRabMaj(ListDtDeclarationFederales(eHabiTable.HabiRabMaj), drNew, False, udCov, userOuvert)
 
 
