@@ -41,7 +41,7 @@ Partial Public Class cDownload
 
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(21) = Value
             End Set
         End Property
         Public Property WALCD() As Svar
@@ -53,7 +53,7 @@ Partial Public Class cDownload
 
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(21) = Value
             End Set
         End Property
         'LOC
@@ -62,7 +62,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(22)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(22) = Value
             End Set
         End Property
         Public Property WILOC() As Svar
@@ -70,7 +70,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(22)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(22) = Value
             End Set
         End Property
         'MOY
@@ -79,7 +79,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(23)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(23) = Value
             End Set
         End Property
         Public Property WALCD_1() As Svar
@@ -87,7 +87,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(23)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(23) = Value
             End Set
         End Property
         'AGT
@@ -96,7 +96,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(24)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(24) = Value
             End Set
         End Property
         Public Property MOLOC() As Svar
@@ -104,7 +104,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(24)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(24) = Value
             End Set
         End Property
         'NSGR
@@ -115,7 +115,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(25)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(25) = Value
             End Set
         End Property
         Public Property FXID4_1() As N0
@@ -123,7 +123,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(25)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(25) = Value
             End Set
         End Property
         'LARO
@@ -132,7 +132,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(26)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(26) = Value
             End Set
         End Property
         Public Property FXID4_2() As N0
@@ -140,7 +140,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(26)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(26) = Value
             End Set
         End Property
         'laernumero
@@ -149,7 +149,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(27)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(27) = Value
             End Set
         End Property
         Public Property FXID4_3() As N0
@@ -157,7 +157,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(27)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(27) = Value
             End Set
         End Property
         'NSCL
@@ -166,7 +166,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(28)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(28) = Value
             End Set
         End Property
         Public Property MODEL() As Svar
@@ -174,7 +174,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(28)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(28) = Value
             End Set
         End Property
         'DATEDMP
@@ -184,7 +184,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(29)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(29) = Value
             End Set
         End Property
         Public Property DATEP() As DT8
@@ -192,7 +192,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(29)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(29) = Value
             End Set
         End Property
         'NEWCAR
@@ -202,7 +202,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(30)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(30) = Value
             End Set
         End Property
         Public Property PNIND() As YN
@@ -210,7 +210,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(30)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(30) = Value
             End Set
         End Property
         'LAUSE
@@ -219,7 +219,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(31)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(31) = Value
             End Set
         End Property
         Public Property VACON() As N0
@@ -227,7 +227,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(31)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(31) = Value
             End Set
         End Property
         'NSE
@@ -236,7 +236,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(32)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(32) = Value
             End Set
         End Property
         Public Property WSTCD() As Svar
@@ -244,7 +244,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(32)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(32) = Value
             End Set
         End Property
         'NSGE
@@ -253,7 +253,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(33)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(33) = Value
             End Set
         End Property
         Public Property WSDCD() As Svar
@@ -261,7 +261,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(33)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(33) = Value
             End Set
         End Property
         'LAUHT
@@ -270,7 +270,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(34)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(34) = Value
             End Set
         End Property
         Public Property VAEQU() As N0
@@ -278,7 +278,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(34)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(34) = Value
             End Set
         End Property
         'DOLMP
@@ -287,7 +287,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(35)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(35) = Value
             End Set
         End Property
         Public Property PLANO() As Svar
@@ -295,7 +295,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(35)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(35) = Value
             End Set
         End Property
         'RGNO
@@ -304,7 +304,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(36)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(36) = Value
             End Set
         End Property
         Public Property REGNO() As Svar
@@ -312,7 +312,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(36)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(36) = Value
             End Set
         End Property
         'USE
@@ -321,7 +321,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(37)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(37) = Value
             End Set
         End Property
         Public Property USDAY() As N0
@@ -329,7 +329,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(37)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(37) = Value
             End Set
         End Property
         'NEWPPI
@@ -338,7 +338,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(38)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(38) = Value
             End Set
         End Property
         Public Property PPIND() As YN
@@ -346,7 +346,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(38)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(38) = Value
             End Set
         End Property
         'NEWOC
@@ -355,7 +355,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(39)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(39) = Value
             End Set
         End Property
         Public Property OCIND() As YN
@@ -363,7 +363,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(39)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(39) = Value
             End Set
         End Property
         'NEWTL
@@ -372,7 +372,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(40)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(40) = Value
             End Set
         End Property
         Public Property TTLIN() As YN
@@ -380,7 +380,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(40)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(40) = Value
             End Set
         End Property
         'PRON
@@ -389,7 +389,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(41)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(41) = Value
             End Set
         End Property
         Public Property PROV() As Svar
@@ -397,7 +397,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(41)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(41) = Value
             End Set
         End Property
         'NEWCSAI
@@ -406,7 +406,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(42)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(42) = Value
             End Set
         End Property
         Public Property CSAIN() As YN
@@ -414,7 +414,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(42)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(42) = Value
             End Set
         End Property
         'Revalo %
@@ -425,7 +425,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(43)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(43) = Value
             End Set
         End Property
         Public Property DWRTO() As N0
@@ -433,7 +433,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(43)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(43) = Value
             End Set
         End Property
     End Class
@@ -536,7 +536,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal Value As NM)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
         Public Property DRVNM() As NM
@@ -544,7 +544,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal Value As NM)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
         'DATPER
@@ -553,7 +553,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
         Public Property BIRDT() As DT8
@@ -561,7 +561,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
         'INPNO1
@@ -570,7 +570,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(3) = Value
             End Set
         End Property
         Public Property LICNO() As Svar
@@ -578,7 +578,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(3) = Value
             End Set
         End Property
         'PRONO
@@ -587,7 +587,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(4) = Value
             End Set
         End Property
         Public Property PROV() As Svar
@@ -595,7 +595,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(4) = Value
             End Set
         End Property
         'CERNO
@@ -604,7 +604,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(5) = Value
             End Set
         End Property
         Public Property CERNO() As Svar
@@ -612,7 +612,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(5) = Value
             End Set
         End Property
         'NEWPOI
@@ -621,7 +621,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(6) = Value
             End Set
         End Property
         Public Property POIND() As YN
@@ -629,7 +629,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(6) = Value
             End Set
         End Property
         'NEWSAI
@@ -638,7 +638,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(7) = Value
             End Set
         End Property
         Public Property SAIND() As YN
@@ -646,7 +646,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(7) = Value
             End Set
         End Property
         'MOUVDAT
@@ -655,7 +655,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(8) = Value
             End Set
         End Property
         Public Property MVRDT() As DT8
@@ -663,7 +663,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(8) = Value
             End Set
         End Property
         'NCC
@@ -672,7 +672,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(9) = Value
             End Set
         End Property
         Public Property CCGIN() As YN
@@ -680,7 +680,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(9) = Value
             End Set
         End Property
         'LICE
@@ -689,7 +689,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(10) = Value
             End Set
         End Property
         Public Property LICCD() As Svar
@@ -697,7 +697,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(10) = Value
             End Set
         End Property
         'DATLIC
@@ -706,7 +706,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(11)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(11) = Value
             End Set
         End Property
         Public Property LICDT() As DT8
@@ -714,7 +714,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(11)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(11) = Value
             End Set
         End Property
 
@@ -790,7 +790,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
         Public Property WCCD() As Svar
@@ -798,7 +798,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
         'INSSEQ
@@ -807,7 +807,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
         Public Property TIPC() As N0
@@ -815,7 +815,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
         'VALUE
@@ -825,7 +825,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal Value As S0)
-                m_lstChamp(0) = Value
+                m_lstChamp(3) = Value
             End Set
         End Property
         Public Property TVPC() As S0
@@ -833,7 +833,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal Value As S0)
-                m_lstChamp(0) = Value
+                m_lstChamp(3) = Value
             End Set
         End Property
     End Class
