@@ -157,7 +157,7 @@ Partial Public Class cDownload
                     ' conversion error. Example: "X2013" becomes "XB3", "X1987" becomes "X87".
                     If Mid(vValue, 2, 4) < 2000 Then
                         ' On mets les deux chiffres
-                        Me.m_Valeur = Me.m_Valeur & Mid(vValue, 3, 2)
+                        Me.m_Valeur = Me.m_Valeur & Mid(vValue, 4, 2)
                     Else
                         ' On convertie
                         Me.m_Valeur = Me.m_Valeur & Chr(Int((Mid(vValue, 2, 4) - 2000) / 10) + 65) & CInt(Mid(vValue, 5, 1))
