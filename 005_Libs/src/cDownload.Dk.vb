@@ -16,7 +16,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(32), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(32) = Value
             End Set
         End Property
         ''' <summary>
@@ -28,7 +28,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(33), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(33) = Value
             End Set
         End Property
 
@@ -37,7 +37,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(33), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(33) = Value
             End Set
         End Property
         Public Property IDA35() As YN
@@ -45,7 +45,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(34), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(34) = Value
             End Set
         End Property
 
@@ -54,7 +54,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(34), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(34) = Value
             End Set
         End Property
         Public Property IDA36() As YN
@@ -62,7 +62,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(35), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(35) = Value
             End Set
         End Property
 
@@ -71,7 +71,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(35), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(35) = Value
             End Set
         End Property
         Public Property IDA37() As YN
@@ -79,7 +79,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(36), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(36) = Value
             End Set
         End Property
 
@@ -88,7 +88,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(36), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(36) = Value
             End Set
         End Property
         Public Property IDA38() As YN
@@ -96,7 +96,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(37), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(37) = Value
             End Set
         End Property
 
@@ -105,7 +105,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(37), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(37) = Value
             End Set
         End Property
         Public Property IDA39() As YN
@@ -113,7 +113,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(38), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(38) = Value
             End Set
         End Property
 
@@ -122,7 +122,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(38), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(38) = Value
             End Set
         End Property
         Public Property IDA40() As YN
@@ -130,7 +130,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(39), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(39) = Value
             End Set
         End Property
 
@@ -139,7 +139,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(39), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(39) = Value
             End Set
         End Property
         Public Property IDA41() As YN
@@ -147,7 +147,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(40), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(40) = Value
             End Set
         End Property
 
@@ -156,7 +156,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(40), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(40) = Value
             End Set
         End Property
         Public Property IDA42() As YN
@@ -164,7 +164,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(41), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(41) = Value
             End Set
         End Property
 
@@ -173,7 +173,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(41), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(41) = Value
             End Set
         End Property
         Public Property IDA43() As YN
@@ -181,7 +181,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(42), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(42) = Value
             End Set
         End Property
 
@@ -190,7 +190,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(42), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(42) = Value
             End Set
         End Property
         Public Property IDA44() As YN
@@ -198,7 +198,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(43), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(43) = Value
             End Set
         End Property
 
@@ -207,7 +207,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(43), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(43) = Value
             End Set
         End Property
         Public Property IDA45() As YN
@@ -215,7 +215,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(44), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(44) = Value
             End Set
         End Property
 
@@ -224,7 +224,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(44), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(44) = Value
             End Set
         End Property
         Public Property IDA46() As YN
@@ -232,7 +232,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(45), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(45) = Value
             End Set
         End Property
 
@@ -241,7 +241,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(45), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(45) = Value
             End Set
         End Property
         Public Property IDA47() As YN
@@ -249,7 +249,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(46), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(46) = Value
             End Set
         End Property
 
@@ -258,7 +258,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(46), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(46) = Value
             End Set
         End Property
         Public Property IDA48() As YN
@@ -266,7 +266,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(47), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(47) = Value
             End Set
         End Property
 
@@ -275,7 +275,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(47), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(47) = Value
             End Set
         End Property
         Public Property IDA49() As YN
@@ -283,7 +283,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(48), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(48) = Value
             End Set
         End Property
 
@@ -292,7 +292,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(48), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(48) = Value
             End Set
         End Property
         Public Property IDA50() As YN
@@ -300,7 +300,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(49), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(49) = Value
             End Set
         End Property
 
@@ -309,7 +309,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(49), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(49) = Value
             End Set
         End Property
         Public Property IDA51() As YN
@@ -317,7 +317,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(50), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(50) = Value
             End Set
         End Property
 
@@ -326,7 +326,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(50), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(50) = Value
             End Set
         End Property
         Public Property IDA52() As YN
@@ -334,7 +334,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(51), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(51) = Value
             End Set
         End Property
 
@@ -343,7 +343,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(51), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(51) = Value
             End Set
         End Property
         Public Property IDA53() As YN
@@ -351,7 +351,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(52), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(52) = Value
             End Set
         End Property
 
@@ -360,7 +360,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(52), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(52) = Value
             End Set
         End Property
         Public Property IDA54() As YN
@@ -368,7 +368,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(53), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(53) = Value
             End Set
         End Property
 
@@ -377,7 +377,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(53), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(53) = Value
             End Set
         End Property
         Public Property IDA55() As YN
@@ -385,7 +385,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(54), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(54) = Value
             End Set
         End Property
 
@@ -394,7 +394,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(54), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(54) = Value
             End Set
         End Property
         Public Property IDA56() As YN
@@ -402,7 +402,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(55), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(55) = Value
             End Set
         End Property
 
@@ -415,7 +415,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(55), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(55) = Value
             End Set
         End Property
     End Class
@@ -528,7 +528,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(1), N0)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
         Public Property AREA() As N0
@@ -536,7 +536,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(1), N0)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
 
@@ -548,7 +548,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(2), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
         Public Property INRCD() As Svar
@@ -556,7 +556,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(2), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
 
@@ -565,7 +565,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(3), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(3) = Value
             End Set
         End Property
         Public Property PHIND() As YN
@@ -573,7 +573,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(3), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(3) = Value
             End Set
         End Property
 
@@ -586,7 +586,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(4), S0)
             End Get
             Set(ByVal Value As S0)
-                m_lstChamp(0) = Value
+                m_lstChamp(4) = Value
             End Set
         End Property
         Public Property MKTVL() As S0
@@ -594,7 +594,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(4), S0)
             End Get
             Set(ByVal Value As S0)
-                m_lstChamp(0) = Value
+                m_lstChamp(4) = Value
             End Set
         End Property
 
@@ -603,7 +603,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(5), DT6)
             End Get
             Set(ByVal Value As DT6)
-                m_lstChamp(0) = Value
+                m_lstChamp(5) = Value
             End Set
         End Property
         Public Property MKVDT() As DT6
@@ -611,7 +611,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(5), DT6)
             End Get
             Set(ByVal Value As DT6)
-                m_lstChamp(0) = Value
+                m_lstChamp(5) = Value
             End Set
         End Property
 
@@ -620,7 +620,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(6), S0)
             End Get
             Set(ByVal Value As S0)
-                m_lstChamp(0) = Value
+                m_lstChamp(6) = Value
             End Set
         End Property
         Public Property HPURP() As S0
@@ -628,7 +628,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(6), S0)
             End Get
             Set(ByVal Value As S0)
-                m_lstChamp(0) = Value
+                m_lstChamp(6) = Value
             End Set
         End Property
 
@@ -637,7 +637,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(7), DT6)
             End Get
             Set(ByVal Value As DT6)
-                m_lstChamp(0) = Value
+                m_lstChamp(7) = Value
             End Set
         End Property
         Public Property PURDT() As DT6
@@ -645,7 +645,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(7), DT6)
             End Get
             Set(ByVal Value As DT6)
-                m_lstChamp(0) = Value
+                m_lstChamp(7) = Value
             End Set
         End Property
 
@@ -654,7 +654,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(8), S0)
             End Get
             Set(ByVal Value As S0)
-                m_lstChamp(0) = Value
+                m_lstChamp(8) = Value
             End Set
         End Property
         Public Property RCOST() As S0
@@ -662,7 +662,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(8), S0)
             End Get
             Set(ByVal Value As S0)
-                m_lstChamp(0) = Value
+                m_lstChamp(8) = Value
             End Set
         End Property
 
@@ -671,7 +671,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(9), DT6)
             End Get
             Set(ByVal Value As DT6)
-                m_lstChamp(0) = Value
+                m_lstChamp(9) = Value
             End Set
         End Property
         Public Property RCDT() As DT6
@@ -679,7 +679,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(9), DT6)
             End Get
             Set(ByVal Value As DT6)
-                m_lstChamp(0) = Value
+                m_lstChamp(9) = Value
             End Set
         End Property
 
@@ -688,7 +688,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(10), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(10) = Value
             End Set
         End Property
         Public Property CCONC() As Svar
@@ -696,7 +696,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(10), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(10) = Value
             End Set
         End Property
 
@@ -708,7 +708,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(11), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(11) = Value
             End Set
         End Property
         Public Property INSOR() As Svar
@@ -716,7 +716,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(11), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(11) = Value
             End Set
         End Property
 
@@ -725,7 +725,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(12), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(12) = Value
             End Set
         End Property
         Public Property ECPCD() As Svar
@@ -733,7 +733,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(12), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(12) = Value
             End Set
         End Property
 
@@ -742,7 +742,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(13), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(13) = Value
             End Set
         End Property
         Public Property EVAVR() As Svar
@@ -750,7 +750,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(13), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(13) = Value
             End Set
         End Property
     End Class
@@ -854,7 +854,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(1), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
         Public Property INVOL() As Svar
@@ -862,7 +862,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(1), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
 
@@ -871,7 +871,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(2), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
         Public Property CLAID() As YN
@@ -879,7 +879,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(2), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
 
@@ -888,7 +888,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(3), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(3) = Value
             End Set
         End Property
         Public Property CLANO() As Svar
@@ -896,7 +896,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(3), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(3) = Value
             End Set
         End Property
 
@@ -905,7 +905,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(4), NM)
             End Get
             Set(ByVal Value As NM)
-                m_lstChamp(0) = Value
+                m_lstChamp(4) = Value
             End Set
         End Property
         Public Property NAME() As NM
@@ -913,7 +913,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(4), NM)
             End Get
             Set(ByVal Value As NM)
-                m_lstChamp(0) = Value
+                m_lstChamp(4) = Value
             End Set
         End Property
 
@@ -922,7 +922,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(5), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(5) = Value
             End Set
         End Property
         Public Property ADLN1() As Svar
@@ -930,7 +930,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(5), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(5) = Value
             End Set
         End Property
 
@@ -939,7 +939,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(6), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(6) = Value
             End Set
         End Property
         Public Property ADLN2() As Svar
@@ -947,7 +947,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(6), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(6) = Value
             End Set
         End Property
 
@@ -956,7 +956,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(7), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(7) = Value
             End Set
         End Property
         Public Property CITY() As Svar
@@ -964,7 +964,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(7), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(7) = Value
             End Set
         End Property
 
@@ -973,7 +973,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(8), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(8) = Value
             End Set
         End Property
         Public Property PROV() As Svar
@@ -981,7 +981,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(8), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(8) = Value
             End Set
         End Property
 
@@ -990,7 +990,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(9), SvarPOSCD)
             End Get
             Set(ByVal Value As SvarPOSCD)
-                m_lstChamp(0) = Value
+                m_lstChamp(9) = Value
             End Set
         End Property
         Public Property POSCD() As SvarPOSCD
@@ -998,7 +998,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(9), SvarPOSCD)
             End Get
             Set(ByVal Value As SvarPOSCD)
-                m_lstChamp(0) = Value
+                m_lstChamp(9) = Value
             End Set
         End Property
 
@@ -1007,7 +1007,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(10), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(10) = Value
             End Set
         End Property
         Public Property PHONE() As Svar
@@ -1015,7 +1015,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(10), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(10) = Value
             End Set
         End Property
 
@@ -1024,7 +1024,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(11), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(11) = Value
             End Set
         End Property
         Public Property PHONE_1() As Svar
@@ -1032,7 +1032,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(11), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(11) = Value
             End Set
         End Property
 
@@ -1041,7 +1041,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(12), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(12) = Value
             End Set
         End Property
         Public Property WHRCN() As Svar
@@ -1049,7 +1049,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(12), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(12) = Value
             End Set
         End Property
 
@@ -1058,7 +1058,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(13), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(13) = Value
             End Set
         End Property
         Public Property WHNCN() As Svar
@@ -1066,7 +1066,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(13), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(13) = Value
             End Set
         End Property
 
@@ -1075,7 +1075,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(14), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(14) = Value
             End Set
         End Property
         Public Property CNTRY() As Svar
@@ -1083,7 +1083,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(14), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(14) = Value
             End Set
         End Property
 
@@ -1092,7 +1092,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(15), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(15) = Value
             End Set
         End Property
         Public Property CHIND() As YN
@@ -1100,7 +1100,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(15), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(15) = Value
             End Set
         End Property
     End Class
