@@ -89,7 +89,7 @@ Partial Class frmB2B2CGetMissingCall
         Me.lblFrom.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!)
         Me.lblFrom.ForeColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
         Me.lblFrom.ForeColorString = "255,0,0,0,0"
-        Me.lblFrom.Location = New System.Drawing.Point(129, 9)
+        Me.lblFrom.Location = New System.Drawing.Point(9, 9)
         Me.lblFrom.Name = "lblFrom"
         Me.lblFrom.Size = New System.Drawing.Size(97, 13)
         Me.lblFrom.TabIndex = 3
@@ -103,7 +103,7 @@ Partial Class frmB2B2CGetMissingCall
         Me.lblTo.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!)
         Me.lblTo.ForeColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
         Me.lblTo.ForeColorString = "255,0,0,0,0"
-        Me.lblTo.Location = New System.Drawing.Point(9, 9)
+        Me.lblTo.Location = New System.Drawing.Point(129, 9)
         Me.lblTo.Name = "lblTo"
         Me.lblTo.Size = New System.Drawing.Size(97, 13)
         Me.lblTo.TabIndex = 4
