@@ -135,6 +135,7 @@ Public Class frmPopup
         Dim SizeButtonCancel = btnCancel.Width
         Dim g As System.Drawing.Graphics
         g = BtnOK.CreateGraphics()
+        g.Dispose()
 
         ' Add any initialization after the 'InitializeComponent()' call.
         lblMessage.Text = Message
@@ -248,7 +249,7 @@ Public Class frmPopup
     Private Sub frmPopup_Load(sender As Object, e As EventArgs) Handles Me.Load
         ' Each opening is logged. m_FKClient stays 0 unless the constructor taking it was used,
         ' and EventID stays available to the caller.
-        EventID = EvenementTemporel.CreeNouvelEvenement(mDeltek.G_DBConnection, "NULL", m_user.ID,
+        EventID = EvenementTemporel.CreeNouvelEvenement(mDeltek.G_DBConnection, "NULL", If(m_user Is Nothing, 0, m_user.ID),
                                                    "NULL", m_FKClient.ToString(), "NULL", "NULL", "NULL", "NULL", "NULL",
                                                    Me.Name)
 
