@@ -86,7 +86,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(2), DT8)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
         Public Property BIRDT() As DT8 'DT8
@@ -94,7 +94,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(2), DT8)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
         Public Property CIE04() As Svar 'CHAR
@@ -102,7 +102,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(3), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(3) = Value
             End Set
         End Property
         Public Property SEXCD() As Svar 'CHAR
@@ -110,7 +110,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(3), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(3) = Value
             End Set
         End Property
         Public Property CIE05() As N2 'N2
@@ -118,7 +118,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(4), N2)
             End Get
             Set(ByVal Value As N2)
-                m_lstChamp(0) = Value
+                m_lstChamp(4) = Value
             End Set
         End Property
         Public Property WKAMT() As N2 'N2
@@ -126,7 +126,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(4), N2)
             End Get
             Set(ByVal Value As N2)
-                m_lstChamp(0) = Value
+                m_lstChamp(4) = Value
             End Set
         End Property
         Public Property CIE06() As DT8 'DT8
@@ -134,7 +134,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(5), DT8)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(5) = Value
             End Set
         End Property
         Public Property PYPST() As DT8 'DT8
@@ -142,7 +142,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(5), DT8)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(5) = Value
             End Set
         End Property
         Public Property CIE07() As DT8 'DT8
@@ -150,7 +150,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(6), DT8)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(6) = Value
             End Set
         End Property
         Public Property PYPED() As DT8 'DT8
@@ -158,7 +158,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(6), DT8)
             End Get
             Set(ByVal Value As DT8)
-                m_lstChamp(0) = Value
+                m_lstChamp(6) = Value
             End Set
         End Property
         Public Property CIE08() As Svar 'CHAR
@@ -166,7 +166,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(7), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(7) = Value
             End Set
         End Property
         Public Property NLSCD() As Svar 'CHAR
@@ -174,7 +174,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(7), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(7) = Value
             End Set
         End Property
         Public Property CIE09() As N0 'N0
@@ -182,7 +182,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(8), N0)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(8) = Value
             End Set
         End Property
         Public Property NBDEP() As N0 'N0
@@ -190,7 +190,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(8), N0)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(8) = Value
             End Set
         End Property
         Public Property CIE10() As Svar 'CHAR
@@ -198,7 +198,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(9), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(9) = Value
             End Set
         End Property
         Public Property MARST() As Svar 'CHAR
@@ -206,7 +206,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(9), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(9) = Value
             End Set
         End Property
         Public Property CIE11() As Svar 'CHAR
@@ -214,7 +214,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(10), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(10) = Value
             End Set
         End Property
         Public Property CLMST() As Svar 'CHAR
@@ -222,7 +222,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(10), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(10) = Value
             End Set
         End Property
         Public Property CIE12() As Svar 'CHAR
@@ -230,7 +230,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(11), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(11) = Value
             End Set
         End Property
         Public Property EMPCD() As Svar 'CHAR
@@ -238,7 +238,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(11), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(11) = Value
             End Set
         End Property
         Public Property CIE13() As Svar 'CHAR
@@ -246,7 +246,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(12), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(12) = Value
             End Set
         End Property
         Public Property GRINC() As Svar 'CHAR
@@ -254,7 +254,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(12), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(12) = Value
             End Set
         End Property
         Public Property CIE14() As Svar 'CHAR
@@ -262,7 +262,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(13), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(13) = Value
             End Set
         End Property
         Public Property TPINJ() As Svar 'CHAR
@@ -270,7 +270,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(13), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(13) = Value
             End Set
         End Property
         Public Property CIE15() As Svar 'CHAR
@@ -278,7 +278,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(14), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(14) = Value
             End Set
         End Property
         Public Property TPINJ_1() As Svar 'CHAR
@@ -286,7 +286,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(14), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(14) = Value
             End Set
         End Property
         Public Property CIE16() As Svar 'CHAR
@@ -294,7 +294,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(15), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(15) = Value
             End Set
         End Property
         Public Property TPINJ_2() As Svar 'CHAR
@@ -302,7 +302,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(15), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(15) = Value
             End Set
         End Property
         Public Property CIE17() As Svar 'CHAR
@@ -310,7 +310,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(16), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(16) = Value
             End Set
         End Property
         Public Property NTINV() As Svar 'CHAR
@@ -318,7 +318,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(16), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(16) = Value
             End Set
         End Property
         Public Property CIE18() As Svar 'CHAR
@@ -326,7 +326,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(17), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(17) = Value
             End Set
         End Property
         Public Property RSTIN() As Svar 'CHAR
@@ -334,7 +334,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(17), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(17) = Value
             End Set
         End Property
         Public Property CIE19() As Svar 'CHAR
@@ -342,7 +342,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(18), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(18) = Value
             End Set
         End Property
         Public Property CLSRC() As Svar 'CHAR
@@ -350,7 +350,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(18), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(18) = Value
             End Set
         End Property
         Public Property CIE20() As YN 'YN
@@ -358,7 +358,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(19), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(19) = Value
             End Set
         End Property
         Public Property WKCMP() As YN 'YN
@@ -366,7 +366,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(19), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(19) = Value
             End Set
         End Property
         Public Property CIE21() As YN 'YN
@@ -374,7 +374,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(20), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(20) = Value
             End Set
         End Property
         Public Property LGPRE() As YN 'YN
@@ -382,7 +382,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(20), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(20) = Value
             End Set
         End Property
         Public Property CIE22() As Svar 'CHAR
@@ -390,7 +390,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(21), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(21) = Value
             End Set
         End Property
         Public Property DEASC() As Svar 'CHAR
@@ -398,7 +398,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(21), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(21) = Value
             End Set
         End Property
         Public Property CIE23() As Svar 'CHAR
@@ -406,7 +406,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(22), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(22) = Value
             End Set
         End Property
         Public Property VHINJ() As Svar 'CHAR
@@ -414,7 +414,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(22), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(22) = Value
             End Set
         End Property
         Public Property CIE24() As Svar 'CHAR
@@ -422,7 +422,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(23), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(23) = Value
             End Set
         End Property
         Public Property CCLCD() As Svar 'CHAR
@@ -430,7 +430,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(23), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(23) = Value
             End Set
         End Property
         Public Property CIE25() As Svar 'CHAR
@@ -438,7 +438,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(24), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(24) = Value
             End Set
         End Property
         Public Property LANCD() As Svar 'CHAR
@@ -446,7 +446,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(24), Svar)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(24) = Value
             End Set
         End Property
         Public Property CIE26() As YN 'YN
@@ -454,7 +454,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(25), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(25) = Value
             End Set
         End Property
         Public Property IHIND() As YN 'YN
@@ -462,7 +462,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(25), YN)
             End Get
             Set(ByVal Value As YN)
-                m_lstChamp(0) = Value
+                m_lstChamp(25) = Value
             End Set
         End Property
     End Class

@@ -38,7 +38,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(17)
             End Get
             Set(value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(17) = value
             End Set
         End Property
 		Public Property JRACC As YN							'Accident sportif/
@@ -46,7 +46,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(17)
             End Get
             Set(value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(17) = value
             End Set
         End Property
 
@@ -58,7 +58,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(18)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(18) = value
             End Set
         End Property
 		Public Property DRACD As Svar							'Réclamation référence/
@@ -66,7 +66,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(18)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(18) = value
             End Set
         End Property
 
@@ -513,7 +513,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 		Public Property CONME As Svar							'Name/
@@ -521,7 +521,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -530,7 +530,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 		Public Property POLNO As Svar
@@ -538,7 +538,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -547,7 +547,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 		Public Property COVCD As Svar							'Sous-code/
@@ -555,7 +555,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -706,7 +706,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 		Public Property CHNCD As Svar							'Code_langue/
@@ -714,7 +714,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -743,7 +743,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 		Public Property LANCD As Svar							'Code_langue/
@@ -751,7 +751,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -865,7 +865,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 		Public Property CITY As Svar							'City/
@@ -873,7 +873,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -882,7 +882,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 		Public Property PROV As Svar							'Province/
@@ -890,7 +890,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -922,7 +922,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 		Public Property FXID4_1 As N0							'FXID4 AD=001 POS=O/
@@ -930,7 +930,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 
@@ -939,7 +939,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
 		Public Property CNTRY As Svar							'Country/
@@ -947,7 +947,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
 

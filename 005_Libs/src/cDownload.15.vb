@@ -12,7 +12,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(26)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(26) = value
             End Set
         End Property
 
@@ -21,7 +21,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(27)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(27) = value
             End Set
         End Property
 
@@ -30,7 +30,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(27)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(27) = value
             End Set
         End Property
 
@@ -39,7 +39,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(28)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(28) = value
             End Set
         End Property
 
@@ -48,7 +48,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(28)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(28) = value
             End Set
         End Property
 
@@ -57,7 +57,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(29)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(29) = value
             End Set
         End Property
 
@@ -70,7 +70,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(29)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(29) = value
             End Set
         End Property
 
@@ -83,7 +83,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(30)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(30) = value
             End Set
         End Property
 
@@ -92,7 +92,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(30)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(30) = value
             End Set
         End Property
 
@@ -101,7 +101,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(31)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(31) = value
             End Set
         End Property
 
@@ -110,7 +110,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(31)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(31) = value
             End Set
         End Property
 
@@ -119,7 +119,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(32)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(32) = value
             End Set
         End Property
 
@@ -128,7 +128,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(32)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(32) = value
             End Set
         End Property
 
@@ -141,7 +141,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(33)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(33) = value
             End Set
         End Property
 
@@ -150,7 +150,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(33)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(33) = value
             End Set
         End Property
 
@@ -159,7 +159,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(34)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(34) = value
             End Set
         End Property
 
@@ -168,7 +168,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(34)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(34) = value
             End Set
         End Property
 
@@ -298,7 +298,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
         Public Property OTHUS As Svar
@@ -306,7 +306,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -315,7 +315,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
         Public Property MONTH As N0
@@ -323,7 +323,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -332,7 +332,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
         Public Property LIANO As YN
@@ -340,7 +340,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -349,7 +349,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
         Public Property LIACO As Svar
@@ -357,7 +357,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -366,7 +366,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
         Public Property BODCT As Svar
@@ -374,7 +374,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -383,7 +383,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
         Public Property MAXPA As N0
@@ -391,7 +391,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 
@@ -400,7 +400,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
         Public Property MAXST As N0
@@ -408,7 +408,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
 
@@ -417,7 +417,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
         Public Property ANCLO As N0
@@ -425,7 +425,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
 
@@ -434,7 +434,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
         Public Property ARTPL As YN
@@ -442,7 +442,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
 
@@ -451,7 +451,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
         Public Property SADUA As YN
@@ -459,7 +459,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
 
@@ -468,7 +468,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(11)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(11) = value
             End Set
         End Property
         Public Property TYPDS As Svar
@@ -476,7 +476,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(11)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(11) = value
             End Set
         End Property
 
@@ -485,7 +485,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(12)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(12) = value
             End Set
         End Property
         Public Property DSAIN As Svar
@@ -493,7 +493,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(12)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(12) = value
             End Set
         End Property
 
@@ -502,7 +502,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(13)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(13) = value
             End Set
         End Property
         Public Property EMERG As Svar
@@ -510,7 +510,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(13)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(13) = value
             End Set
         End Property
 
@@ -519,7 +519,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(14)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(14) = value
             End Set
         End Property
         Public Property RECCO As YN
@@ -527,7 +527,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(14)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(14) = value
             End Set
         End Property
 
@@ -536,7 +536,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(15)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(15) = value
             End Set
         End Property
         Public Property TYBUS As Svar
@@ -544,7 +544,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(15)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(15) = value
             End Set
         End Property
 
@@ -553,7 +553,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(16)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(16) = value
             End Set
         End Property
         Public Property ROUTE As N0
@@ -561,7 +561,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(16)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(16) = value
             End Set
         End Property
 
@@ -570,7 +570,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(17)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(17) = value
             End Set
         End Property
         Public Property BETWE As N0
@@ -578,7 +578,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(17)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(17) = value
             End Set
         End Property
 
@@ -587,7 +587,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(18)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(18) = value
             End Set
         End Property
         Public Property CHART As N0
@@ -595,7 +595,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(18)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(18) = value
             End Set
         End Property
 
@@ -604,7 +604,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(19)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(19) = value
             End Set
         End Property
         ''' <summary>
@@ -617,7 +617,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(19)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(19) = value
             End Set
         End Property
 
@@ -626,7 +626,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(20)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(20) = value
             End Set
         End Property
         Public Property CHART_1 As YN
@@ -634,7 +634,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(20)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(20) = value
             End Set
         End Property
 
@@ -643,7 +643,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(21)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(21) = value
             End Set
         End Property
         Public Property TRIPS As N0
@@ -651,7 +651,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(21)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(21) = value
             End Set
         End Property
 
@@ -660,7 +660,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(22)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(22) = value
             End Set
         End Property
         Public Property SBCHS As YN
@@ -668,7 +668,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(22)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(22) = value
             End Set
         End Property
 
@@ -677,7 +677,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(23)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(23) = value
             End Set
         End Property
         Public Property SBNTR As N0
@@ -685,7 +685,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(23)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(23) = value
             End Set
         End Property
 
@@ -694,7 +694,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(24)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(24) = value
             End Set
         End Property
         Public Property PVBUS As Svar
@@ -702,7 +702,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(24)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(24) = value
             End Set
         End Property
 
@@ -711,7 +711,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(25)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(25) = value
             End Set
         End Property
         Public Property TXPLA As Svar
@@ -719,7 +719,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(25)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(25) = value
             End Set
         End Property
 
@@ -728,7 +728,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(26)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(26) = value
             End Set
         End Property
         Public Property TXPLA_1 As Svar
@@ -736,7 +736,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(26)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(26) = value
             End Set
         End Property
 
@@ -745,7 +745,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(27)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(27) = value
             End Set
         End Property
         Public Property BROKE As YN
@@ -753,7 +753,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(27)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(27) = value
             End Set
         End Property
 
@@ -762,7 +762,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(28)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(28) = value
             End Set
         End Property
         Public Property DISPA As YN
@@ -770,7 +770,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(28)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(28) = value
             End Set
         End Property
 
@@ -779,7 +779,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(29)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(29) = value
             End Set
         End Property
         Public Property VHLEA As YN
@@ -787,7 +787,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(29)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(29) = value
             End Set
         End Property
 
@@ -796,7 +796,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(30)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(30) = value
             End Set
         End Property
         Public Property PLLEA As YN
@@ -804,7 +804,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(30)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(30) = value
             End Set
         End Property
 
@@ -813,7 +813,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(31)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(31) = value
             End Set
         End Property
         Public Property OTSER As YN
@@ -821,7 +821,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(31)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(31) = value
             End Set
         End Property
 
@@ -830,7 +830,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(32)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(32) = value
             End Set
         End Property
         Public Property TYPLI As Svar
@@ -838,7 +838,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(32)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(32) = value
             End Set
         End Property
 
@@ -847,7 +847,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(33)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(33) = value
             End Set
         End Property
         Public Property OWNOP As YN
@@ -855,7 +855,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(33)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(33) = value
             End Set
         End Property
 
@@ -864,7 +864,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(34)
             End Get
             Set(ByVal value As N1)
-                m_lstChamp(0) = value
+                m_lstChamp(34) = value
             End Set
         End Property
         Public Property TONCA As N1
@@ -872,7 +872,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(34)
             End Get
             Set(ByVal value As N1)
-                m_lstChamp(0) = value
+                m_lstChamp(34) = value
             End Set
         End Property
 
@@ -881,7 +881,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(35)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(35) = value
             End Set
         End Property
         Public Property RINID As Svar
@@ -889,7 +889,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(35)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(35) = value
             End Set
         End Property
 
@@ -898,7 +898,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(36)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(36) = value
             End Set
         End Property
         Public Property CVOR As Svar
@@ -906,7 +906,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(36)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(36) = value
             End Set
         End Property
 
@@ -915,7 +915,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(37)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(37) = value
             End Set
         End Property
         Public Property ORIND As YN
@@ -923,7 +923,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(37)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(37) = value
             End Set
         End Property
     End Class
@@ -1002,7 +1002,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
         Public Property POLNO As Svar
@@ -1010,7 +1010,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -1019,7 +1019,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
         Public Property LOBCD As Svar
@@ -1027,7 +1027,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -1036,7 +1036,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
         Public Property CNTNO As Svar
@@ -1044,7 +1044,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -1053,7 +1053,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
         Public Property IIDCO As Svar
@@ -1061,7 +1061,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -1070,7 +1070,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
         Public Property BACNO As Svar
@@ -1078,7 +1078,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
     End Class

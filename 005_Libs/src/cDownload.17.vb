@@ -22,7 +22,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(21), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(21) = value
             End Set
         End Property
 
@@ -33,7 +33,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(22), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(22) = value
             End Set
         End Property
 
@@ -43,7 +43,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(22), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(22) = value
             End Set
         End Property
 
@@ -53,7 +53,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(23), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(23) = value
             End Set
         End Property
 
@@ -63,7 +63,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(23), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(23) = value
             End Set
         End Property
 
@@ -73,7 +73,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(24), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(24) = value
             End Set
         End Property
 
@@ -83,7 +83,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(24), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(24) = value
             End Set
         End Property
 
@@ -93,7 +93,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(25), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(25) = value
             End Set
         End Property
 
@@ -103,7 +103,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(25), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(25) = value
             End Set
         End Property
 
@@ -113,7 +113,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(26), N1)
             End Get
             Set(ByVal value As N1)
-                m_lstChamp(0) = value
+                m_lstChamp(26) = value
             End Set
         End Property
 
@@ -123,7 +123,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(26), N1)
             End Get
             Set(ByVal value As N1)
-                m_lstChamp(0) = value
+                m_lstChamp(26) = value
             End Set
         End Property
 
@@ -137,7 +137,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(27), CDYR)
             End Get
             Set(ByVal value As CDYR)
-                m_lstChamp(0) = value
+                m_lstChamp(27) = value
             End Set
         End Property
 
@@ -147,7 +147,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(27), CDYR)
             End Get
             Set(ByVal value As CDYR)
-                m_lstChamp(0) = value
+                m_lstChamp(27) = value
             End Set
         End Property
 
@@ -157,7 +157,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(28), CDYR)
             End Get
             Set(ByVal value As CDYR)
-                m_lstChamp(0) = value
+                m_lstChamp(28) = value
             End Set
         End Property
 
@@ -167,7 +167,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(28), CDYR)
             End Get
             Set(ByVal value As CDYR)
-                m_lstChamp(0) = value
+                m_lstChamp(28) = value
             End Set
         End Property
 
@@ -177,7 +177,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(29), CDYR)
             End Get
             Set(ByVal value As CDYR)
-                m_lstChamp(0) = value
+                m_lstChamp(29) = value
             End Set
         End Property
 
@@ -187,7 +187,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(29), CDYR)
             End Get
             Set(ByVal value As CDYR)
-                m_lstChamp(0) = value
+                m_lstChamp(29) = value
             End Set
         End Property
 
@@ -197,7 +197,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(30), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(30) = value
             End Set
         End Property
 
@@ -207,7 +207,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(30), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(30) = value
             End Set
         End Property
 
@@ -217,7 +217,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(31), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(31) = value
             End Set
         End Property
 
@@ -227,7 +227,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(31), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(31) = value
             End Set
         End Property
 
@@ -237,7 +237,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(32), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(32) = value
             End Set
         End Property
 
@@ -247,7 +247,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(32), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(32) = value
             End Set
         End Property
 
@@ -257,7 +257,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(33), CDYR)
             End Get
             Set(ByVal value As CDYR)
-                m_lstChamp(0) = value
+                m_lstChamp(33) = value
             End Set
         End Property
 
@@ -267,7 +267,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(33), CDYR)
             End Get
             Set(ByVal value As CDYR)
-                m_lstChamp(0) = value
+                m_lstChamp(33) = value
             End Set
         End Property
 
@@ -277,7 +277,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(34), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(34) = value
             End Set
         End Property
 
@@ -287,7 +287,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(34), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(34) = value
             End Set
         End Property
 
@@ -297,7 +297,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(35), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(35) = value
             End Set
         End Property
 
@@ -307,7 +307,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(35), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(35) = value
             End Set
         End Property
 
@@ -317,7 +317,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(36), N0)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(36) = value
             End Set
         End Property
 
@@ -327,7 +327,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(36), N0)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(36) = value
             End Set
         End Property
 
@@ -337,7 +337,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(37), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(37) = value
             End Set
         End Property
 
@@ -347,7 +347,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(37), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(37) = value
             End Set
         End Property
 
@@ -357,7 +357,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(38), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(38) = value
             End Set
         End Property
 
@@ -367,7 +367,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(38), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(38) = value
             End Set
         End Property
 
@@ -377,7 +377,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(39), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(39) = value
             End Set
         End Property
 
@@ -387,7 +387,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(39), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(39) = value
             End Set
         End Property
 
@@ -397,7 +397,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(40), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(40) = value
             End Set
         End Property
 
@@ -407,7 +407,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(40), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(40) = value
             End Set
         End Property
 
@@ -417,7 +417,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(41), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(41) = value
             End Set
         End Property
 
@@ -427,7 +427,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(41), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(41) = value
             End Set
         End Property
 
@@ -437,7 +437,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(42), N0)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(42) = value
             End Set
         End Property
 
@@ -447,7 +447,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(42), N0)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(42) = value
             End Set
         End Property
 
@@ -457,7 +457,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(43), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(43) = value
             End Set
         End Property
 
@@ -467,7 +467,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(43), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(43) = value
             End Set
         End Property
 
@@ -477,7 +477,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(44), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(44) = value
             End Set
         End Property
 
@@ -487,7 +487,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(44), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(44) = value
             End Set
         End Property
 
@@ -497,7 +497,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(45), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(45) = value
             End Set
         End Property
 
@@ -507,7 +507,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(45), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(45) = value
             End Set
         End Property
 
@@ -517,7 +517,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(46), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(46) = value
             End Set
         End Property
 
@@ -527,7 +527,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(46), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(46) = value
             End Set
         End Property
 
@@ -537,7 +537,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(47), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(47) = value
             End Set
         End Property
 
@@ -547,7 +547,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(47), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(47) = value
             End Set
         End Property
 
@@ -557,7 +557,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(48), CDYR)
             End Get
             Set(ByVal value As CDYR)
-                m_lstChamp(0) = value
+                m_lstChamp(48) = value
             End Set
         End Property
 
@@ -567,7 +567,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(48), CDYR)
             End Get
             Set(ByVal value As CDYR)
-                m_lstChamp(0) = value
+                m_lstChamp(48) = value
             End Set
         End Property
 
@@ -577,7 +577,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(49), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(49) = value
             End Set
         End Property
 
@@ -587,7 +587,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(49), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(49) = value
             End Set
         End Property
 
@@ -597,7 +597,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(50), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(50) = value
             End Set
         End Property
 
@@ -607,7 +607,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(50), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(50) = value
             End Set
         End Property
 
@@ -617,7 +617,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(51), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(51) = value
             End Set
         End Property
 
@@ -627,7 +627,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(51), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(51) = value
             End Set
         End Property
 
@@ -637,7 +637,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(52), N0)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(52) = value
             End Set
         End Property
 
@@ -647,7 +647,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(52), N0)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(52) = value
             End Set
         End Property
 
@@ -657,7 +657,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(53), N0)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(53) = value
             End Set
         End Property
 
@@ -667,7 +667,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(53), N0)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(53) = value
             End Set
         End Property
 
@@ -677,7 +677,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(54), N0)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(54) = value
             End Set
         End Property
 
@@ -687,7 +687,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(54), N0)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(54) = value
             End Set
         End Property
 
@@ -697,7 +697,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(55), N0)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(55) = value
             End Set
         End Property
 
@@ -707,7 +707,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(55), N0)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(55) = value
             End Set
         End Property
 
@@ -717,7 +717,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(56), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(56) = value
             End Set
         End Property
 
@@ -727,7 +727,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(56), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(56) = value
             End Set
         End Property
 
@@ -737,7 +737,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(57), DTCY)
             End Get
             Set(ByVal value As DTCY)
-                m_lstChamp(0) = value
+                m_lstChamp(57) = value
             End Set
         End Property
 
@@ -747,7 +747,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(57), DTCY)
             End Get
             Set(ByVal value As DTCY)
-                m_lstChamp(0) = value
+                m_lstChamp(57) = value
             End Set
         End Property
 
@@ -757,7 +757,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(58), N0)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(58) = value
             End Set
         End Property
 
@@ -767,7 +767,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(58), N0)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(58) = value
             End Set
         End Property
 
@@ -777,7 +777,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(59), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(59) = value
             End Set
         End Property
 
@@ -787,7 +787,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(59), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(59) = value
             End Set
         End Property
 
@@ -797,7 +797,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(60), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(60) = value
             End Set
         End Property
 
@@ -807,7 +807,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(60), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(60) = value
             End Set
         End Property
 
@@ -817,7 +817,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(61), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(61) = value
             End Set
         End Property
 
@@ -827,7 +827,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(61), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(61) = value
             End Set
         End Property
 
@@ -837,7 +837,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(62), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(62) = value
             End Set
         End Property
 
@@ -847,7 +847,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(62), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(62) = value
             End Set
         End Property
 
@@ -857,7 +857,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(63), S0)
             End Get
             Set(ByVal value As S0)
-                m_lstChamp(0) = value
+                m_lstChamp(63) = value
             End Set
         End Property
 
@@ -867,7 +867,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(63), S0)
             End Get
             Set(ByVal value As S0)
-                m_lstChamp(0) = value
+                m_lstChamp(63) = value
             End Set
         End Property
 
@@ -877,7 +877,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(64), DT8)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(64) = value
             End Set
         End Property
 
@@ -887,7 +887,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(64), DT8)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(64) = value
             End Set
         End Property
 
@@ -897,7 +897,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(65), N0)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(65) = value
             End Set
         End Property
 
@@ -907,7 +907,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(65), N0)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(65) = value
             End Set
         End Property
 
@@ -917,7 +917,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(66), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(66) = value
             End Set
         End Property
 
@@ -927,7 +927,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(66), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(66) = value
             End Set
         End Property
 
@@ -937,7 +937,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(67), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(67) = value
             End Set
         End Property
 
@@ -947,7 +947,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(67), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(67) = value
             End Set
         End Property
 
@@ -957,7 +957,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(68), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(68) = value
             End Set
         End Property
 
@@ -967,7 +967,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(68), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(68) = value
             End Set
         End Property
 
@@ -977,7 +977,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(69), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(69) = value
             End Set
         End Property
 
@@ -987,7 +987,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(69), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(69) = value
             End Set
         End Property
 
@@ -997,7 +997,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(70), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(70) = value
             End Set
         End Property
 
@@ -1007,7 +1007,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(70), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(70) = value
             End Set
         End Property
 
@@ -1017,7 +1017,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(71), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(71) = value
             End Set
         End Property
 
@@ -1027,7 +1027,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(71), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(71) = value
             End Set
         End Property
 
@@ -1037,7 +1037,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(72), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(72) = value
             End Set
         End Property
 
@@ -1047,7 +1047,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(72), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(72) = value
             End Set
         End Property
 
@@ -1057,7 +1057,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(73), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(73) = value
             End Set
         End Property
 
@@ -1067,7 +1067,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(73), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(73) = value
             End Set
         End Property
 
@@ -1077,7 +1077,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(74), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(74) = value
             End Set
         End Property
 
@@ -1087,7 +1087,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(74), YN)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(74) = value
             End Set
         End Property
 
@@ -1097,7 +1097,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(75), N0)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(75) = value
             End Set
         End Property
 
@@ -1107,7 +1107,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(75), N0)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(75) = value
             End Set
         End Property
 
@@ -1117,7 +1117,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(76), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(76) = value
             End Set
         End Property
 
@@ -1127,7 +1127,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(76), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(76) = value
             End Set
         End Property
 
@@ -1137,7 +1137,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(77), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(77) = value
             End Set
         End Property
 
@@ -1147,7 +1147,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(77), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(77) = value
             End Set
         End Property
 
@@ -1157,7 +1157,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(78), DTCY)
             End Get
             Set(ByVal value As DTCY)
-                m_lstChamp(0) = value
+                m_lstChamp(78) = value
             End Set
         End Property
 
@@ -1167,7 +1167,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(78), DTCY)
             End Get
             Set(ByVal value As DTCY)
-                m_lstChamp(0) = value
+                m_lstChamp(78) = value
             End Set
         End Property
 
@@ -1177,7 +1177,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(79), DT8)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(79) = value
             End Set
         End Property
 
@@ -1187,7 +1187,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(79), DT8)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(79) = value
             End Set
         End Property
 
@@ -1197,7 +1197,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(80), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(80) = value
             End Set
         End Property
 
@@ -1207,7 +1207,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(80), Svar)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(80) = value
             End Set
         End Property
 
@@ -1217,7 +1217,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(81), DT8)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(81) = value
             End Set
         End Property
 
@@ -1231,7 +1231,7 @@ Partial Public Class cDownload
                 Return CType(m_lstChamp(81), DT8)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(81) = value
             End Set
         End Property
 

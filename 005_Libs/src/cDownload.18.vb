@@ -12,7 +12,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
         Public Property HRU108() As Svar
@@ -20,7 +20,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
         Public Property HALCD() As Svar
@@ -28,7 +28,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
         Public Property HRU109() As Svar
@@ -36,7 +36,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
         Public Property HALCD_1() As Svar
@@ -44,7 +44,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
         Public Property HRU110() As Svar
@@ -52,7 +52,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
         Public Property SDTYP() As Svar
@@ -60,7 +60,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
 
@@ -175,7 +175,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
         Public Property COCD() As Svar
@@ -183,7 +183,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
         ''' <summary>
@@ -194,7 +194,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
         Public Property POLNO() As Svar
@@ -202,7 +202,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
         ''' <summary>
@@ -213,7 +213,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As S0)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
         Public Property MERVL() As S0
@@ -221,7 +221,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As S0)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
         ''' <summary>
@@ -232,7 +232,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As S0)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
         Public Property AMTIN() As S0
@@ -240,7 +240,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As S0)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
         ''' <summary>
@@ -251,7 +251,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
         Public Property DEAMT() As N0
@@ -259,7 +259,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
         ''' <summary>
@@ -270,7 +270,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
         Public Property CONME() As Svar
@@ -278,7 +278,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
         ''' <summary>
@@ -289,7 +289,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
         Public Property CPEXD() As DT8
@@ -297,7 +297,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
         ''' <summary>
@@ -308,7 +308,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
         Public Property PARTI() As Svar
@@ -316,7 +316,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
     End Class
@@ -459,7 +459,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
         Public Property GSIND_1() As YN
@@ -467,7 +467,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
         Public Property IDA03() As YN
@@ -475,7 +475,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
         Public Property GSIND_2() As YN
@@ -483,7 +483,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
         Public Property IDA04() As YN
@@ -491,7 +491,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
         Public Property GSIND_3() As YN
@@ -499,7 +499,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
         Public Property IDA05() As YN
@@ -507,7 +507,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
         Public Property GSIND_4() As YN
@@ -515,7 +515,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
         Public Property IDA06() As YN
@@ -523,7 +523,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
         Public Property GSIND_5() As YN
@@ -531,7 +531,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
         ''' <summary>
@@ -542,7 +542,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
         Public Property ZZDEL() As Svar
@@ -550,7 +550,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
         ''' <summary>
@@ -561,7 +561,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
         Public Property ZZDEL_1() As Svar
@@ -569,7 +569,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
         ''' <summary>
@@ -581,7 +581,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
         Public Property GSIND_6() As YN
@@ -589,7 +589,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
         Public Property IDA10() As YN
@@ -597,7 +597,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
         Public Property GSIND_7() As YN
@@ -605,7 +605,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
         Public Property IDA11() As YN
@@ -613,7 +613,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
         Public Property GSIND_8() As YN
@@ -621,7 +621,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
         Public Property IDA12() As YN
@@ -629,7 +629,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(11)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(11) = value
             End Set
         End Property
         Public Property GSIND_9() As YN
@@ -637,7 +637,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(11)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(11) = value
             End Set
         End Property
         Public Property IDA13() As YN
@@ -645,7 +645,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(12)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(12) = value
             End Set
         End Property
         Public Property GSIND_10() As YN
@@ -653,7 +653,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(12)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(12) = value
             End Set
         End Property
         Public Property IDA14() As YN
@@ -661,7 +661,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(13)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(13) = value
             End Set
         End Property
         Public Property GSIND_11() As YN
@@ -669,7 +669,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(13)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(13) = value
             End Set
         End Property
         Public Property IDA15() As YN
@@ -677,7 +677,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(14)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(14) = value
             End Set
         End Property
         Public Property GSIND_12() As YN
@@ -685,7 +685,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(14)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(14) = value
             End Set
         End Property
         Public Property IDA16() As YN
@@ -693,7 +693,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(15)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(15) = value
             End Set
         End Property
         Public Property GSIND_13() As YN
@@ -701,7 +701,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(15)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(15) = value
             End Set
         End Property
         Public Property IDA17() As YN
@@ -709,7 +709,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(16)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(16) = value
             End Set
         End Property
         Public Property GSIND_14() As YN
@@ -717,7 +717,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(16)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(16) = value
             End Set
         End Property
         Public Property IDA18() As YN
@@ -725,7 +725,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(17)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(17) = value
             End Set
         End Property
         Public Property GSIND_15() As YN
@@ -733,7 +733,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(17)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(17) = value
             End Set
         End Property
         Public Property IDA19() As YN
@@ -741,7 +741,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(18)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(18) = value
             End Set
         End Property
         Public Property GSIND_16() As YN
@@ -749,7 +749,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(18)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(18) = value
             End Set
         End Property
         Public Property IDA20() As YN
@@ -757,7 +757,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(19)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(19) = value
             End Set
         End Property
         Public Property GSIND_17() As YN
@@ -765,7 +765,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(19)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(19) = value
             End Set
         End Property
         Public Property IDA21() As YN
@@ -773,7 +773,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(20)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(20) = value
             End Set
         End Property
         Public Property GSIND_18() As YN
@@ -781,7 +781,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(20)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(20) = value
             End Set
         End Property
         Public Property IDA22() As YN
@@ -789,7 +789,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(21)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(21) = value
             End Set
         End Property
         Public Property GSIND_19() As YN
@@ -797,7 +797,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(21)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(21) = value
             End Set
         End Property
         Public Property IDA23() As YN
@@ -805,7 +805,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(22)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(22) = value
             End Set
         End Property
         Public Property GSIND_20() As YN
@@ -813,7 +813,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(22)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(22) = value
             End Set
         End Property
         Public Property IDA24() As YN
@@ -821,7 +821,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(23)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(23) = value
             End Set
         End Property
         Public Property GSIND_21() As YN
@@ -829,7 +829,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(23)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(23) = value
             End Set
         End Property
         Public Property IDA25() As YN
@@ -837,7 +837,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(24)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(24) = value
             End Set
         End Property
         Public Property GSIND_22() As YN
@@ -845,7 +845,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(24)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(24) = value
             End Set
         End Property
         Public Property IDA26() As YN
@@ -853,7 +853,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(25)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(25) = value
             End Set
         End Property
         Public Property GSIND_23() As YN
@@ -861,7 +861,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(25)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(25) = value
             End Set
         End Property
         Public Property IDA27() As YN
@@ -869,7 +869,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(26)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(26) = value
             End Set
         End Property
         Public Property GSIND_24() As YN
@@ -877,7 +877,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(26)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(26) = value
             End Set
         End Property
         Public Property IDA28() As YN
@@ -885,7 +885,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(27)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(27) = value
             End Set
         End Property
         Public Property GSIND_25() As YN
@@ -893,7 +893,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(27)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(27) = value
             End Set
         End Property
         Public Property IDA29() As YN
@@ -901,7 +901,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(28)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(28) = value
             End Set
         End Property
         Public Property GSIND_26() As YN
@@ -909,7 +909,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(28)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(28) = value
             End Set
         End Property
         Public Property IDA30() As YN
@@ -917,7 +917,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(29)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(29) = value
             End Set
         End Property
         Public Property GSIND_27() As YN
@@ -925,7 +925,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(29)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(29) = value
             End Set
         End Property
         Public Property IDA31() As YN
@@ -933,7 +933,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(30)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(30) = value
             End Set
         End Property
         Public Property GSIND_28() As YN
@@ -941,7 +941,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(30)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(30) = value
             End Set
         End Property
         Public Property IDA32() As YN
@@ -949,7 +949,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(31)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(31) = value
             End Set
         End Property
         Public Property GSIND_29() As YN
@@ -957,7 +957,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(31)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(31) = value
             End Set
         End Property
         ''' <summary>
@@ -968,7 +968,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(32)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(32) = value
             End Set
         End Property
 

@@ -19,7 +19,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(22)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(22) = value
             End Set
         End Property
 
@@ -28,7 +28,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(22)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(22) = value
             End Set
         End Property
 
@@ -37,7 +37,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(23)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(23) = value
             End Set
         End Property
 
@@ -46,7 +46,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(23)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(23) = value
             End Set
         End Property
 
@@ -55,7 +55,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(24)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(24) = value
             End Set
         End Property
 
@@ -64,7 +64,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(24)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(24) = value
             End Set
         End Property
 
@@ -73,7 +73,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(25)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(25) = value
             End Set
         End Property
 
@@ -82,7 +82,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(25)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(25) = value
             End Set
         End Property
 
@@ -91,7 +91,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(26)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(26) = value
             End Set
         End Property
 
@@ -100,7 +100,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(26)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(26) = value
             End Set
         End Property
 
@@ -109,7 +109,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(27)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(27) = value
             End Set
         End Property
 
@@ -118,7 +118,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(27)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(27) = value
             End Set
         End Property
 
@@ -127,7 +127,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(28)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(28) = value
             End Set
         End Property
 
@@ -136,7 +136,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(28)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(28) = value
             End Set
         End Property
 
@@ -149,7 +149,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(29)
             End Get
             Set(ByVal value As S0)
-                m_lstChamp(0) = value
+                m_lstChamp(29) = value
             End Set
         End Property
 
@@ -158,7 +158,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(29)
             End Get
             Set(ByVal value As S0)
-                m_lstChamp(0) = value
+                m_lstChamp(29) = value
             End Set
         End Property
 
@@ -171,7 +171,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(30)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(30) = value
             End Set
         End Property
 
@@ -180,7 +180,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(30)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(30) = value
             End Set
         End Property
 
@@ -189,7 +189,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(31)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(31) = value
             End Set
         End Property
 
@@ -198,7 +198,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(31)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(31) = value
             End Set
         End Property
 
@@ -207,7 +207,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(32)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(32) = value
             End Set
         End Property
 
@@ -216,7 +216,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(32)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(32) = value
             End Set
         End Property
 
@@ -225,7 +225,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(33)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(33) = value
             End Set
         End Property
 
@@ -234,7 +234,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(33)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(33) = value
             End Set
         End Property
 
@@ -243,7 +243,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(34)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(34) = value
             End Set
         End Property
 
@@ -252,7 +252,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(34)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(34) = value
             End Set
         End Property
 
@@ -374,7 +374,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -383,7 +383,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -392,7 +392,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -401,7 +401,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -410,7 +410,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -419,7 +419,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -428,7 +428,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -437,7 +437,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -446,7 +446,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As DTCY)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -455,7 +455,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As DTCY)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -464,7 +464,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 
@@ -473,7 +473,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 
@@ -482,7 +482,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
 
@@ -491,7 +491,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
 
@@ -500,7 +500,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
 
@@ -509,7 +509,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
 
@@ -518,7 +518,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
 
@@ -527,7 +527,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
 
@@ -536,7 +536,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal value As NM)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
 
@@ -545,7 +545,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal value As NM)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
 
@@ -554,7 +554,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(11)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(11) = value
             End Set
         End Property
 
@@ -563,7 +563,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(11)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(11) = value
             End Set
         End Property
 
@@ -572,7 +572,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(12)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(12) = value
             End Set
         End Property
 
@@ -585,7 +585,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(12)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(12) = value
             End Set
         End Property
 
@@ -594,7 +594,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(13)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(13) = value
             End Set
         End Property
 
@@ -603,7 +603,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(13)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(13) = value
             End Set
         End Property
 
@@ -612,7 +612,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(14)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(14) = value
             End Set
         End Property
 
@@ -621,7 +621,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(14)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(14) = value
             End Set
         End Property
 
@@ -630,7 +630,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(15)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(15) = value
             End Set
         End Property
 
@@ -639,7 +639,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(15)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(15) = value
             End Set
         End Property
 
@@ -741,7 +741,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
         Public Property ADLN1() As Svar
@@ -749,7 +749,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -758,7 +758,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
         Public Property ADLN2() As Svar
@@ -766,7 +766,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -775,7 +775,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
         Public Property CITY() As Svar
@@ -783,7 +783,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -792,7 +792,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
         Public Property PROV() As Svar
@@ -800,7 +800,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -809,7 +809,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As SvarPOSCD)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
         Public Property POSCD() As SvarPOSCD
@@ -817,7 +817,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As SvarPOSCD)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -826,7 +826,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
         Public Property CNTYN() As Svar
@@ -834,7 +834,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 
@@ -843,7 +843,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
         Public Property TAXCD() As N0
@@ -851,7 +851,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
 
@@ -860,7 +860,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
         Public Property TWNCD() As Svar
@@ -868,7 +868,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
 
@@ -877,7 +877,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
         Public Property COMNO() As N0
@@ -885,7 +885,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
 
@@ -894,7 +894,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
         Public Property CNTRY() As Svar
@@ -902,7 +902,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
 

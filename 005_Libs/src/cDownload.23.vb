@@ -26,7 +26,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(12)
             End Get
             Set(ByVal value As Libs.cDownload.DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(12) = value
             End Set
         End Property
 
@@ -35,7 +35,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(12)
             End Get
             Set(ByVal value As Libs.cDownload.DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(12) = value
             End Set
         End Property
 
@@ -47,7 +47,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(13)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(13) = value
             End Set
         End Property
 
@@ -56,7 +56,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(13)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(13) = value
             End Set
         End Property
 
@@ -189,7 +189,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Libs.cDownload.N0)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -198,7 +198,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Libs.cDownload.N0)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -207,7 +207,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Libs.cDownload.N1)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -216,7 +216,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Libs.cDownload.N1)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -225,7 +225,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As Libs.cDownload.N1)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -234,7 +234,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As Libs.cDownload.N1)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -243,7 +243,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Libs.cDownload.N1)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -252,7 +252,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Libs.cDownload.N1)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -261,7 +261,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As Libs.cDownload.DTCY)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -270,7 +270,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As Libs.cDownload.DTCY)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -279,7 +279,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 
@@ -288,7 +288,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 
@@ -297,7 +297,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
 
@@ -306,7 +306,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
 
@@ -315,7 +315,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
 
@@ -324,7 +324,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
 
@@ -333,7 +333,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
 
@@ -342,7 +342,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
 
@@ -351,7 +351,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal value As Libs.cDownload.N0)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
 
@@ -369,7 +369,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(11)
             End Get
             Set(ByVal value As Libs.cDownload.YN)
-                m_lstChamp(0) = value
+                m_lstChamp(11) = value
             End Set
         End Property
 
@@ -378,7 +378,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(11)
             End Get
             Set(ByVal value As Libs.cDownload.YN)
-                m_lstChamp(0) = value
+                m_lstChamp(11) = value
             End Set
         End Property
 
@@ -387,7 +387,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(12)
             End Get
             Set(ByVal value As Libs.cDownload.YN)
-                m_lstChamp(0) = value
+                m_lstChamp(12) = value
             End Set
         End Property
 
@@ -396,7 +396,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(12)
             End Get
             Set(ByVal value As Libs.cDownload.YN)
-                m_lstChamp(0) = value
+                m_lstChamp(12) = value
             End Set
         End Property
 
@@ -502,7 +502,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Libs.cDownload.N0)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -511,7 +511,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Libs.cDownload.N0)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -520,7 +520,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -529,7 +529,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -538,7 +538,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -547,7 +547,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -556,7 +556,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -565,7 +565,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -574,7 +574,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As Libs.cDownload.N0)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -583,7 +583,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As Libs.cDownload.N0)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -592,7 +592,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 
@@ -601,7 +601,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 
@@ -610,7 +610,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
 
@@ -619,7 +619,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
 
@@ -628,7 +628,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As Libs.cDownload.N0)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
 
@@ -637,7 +637,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As Libs.cDownload.N0)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
 
@@ -739,7 +739,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -748,7 +748,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -757,7 +757,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -766,7 +766,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -775,7 +775,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -784,7 +784,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -793,7 +793,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Libs.cDownload.DT6)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -802,7 +802,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Libs.cDownload.DT6)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -811,7 +811,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As Libs.cDownload.DT6)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -820,7 +820,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As Libs.cDownload.DT6)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -917,7 +917,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -926,7 +926,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -1038,7 +1038,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -1047,7 +1047,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
 
@@ -1056,7 +1056,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -1065,7 +1065,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
 
@@ -1074,7 +1074,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -1083,7 +1083,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
 
@@ -1092,7 +1092,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -1101,7 +1101,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
 
@@ -1110,7 +1110,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As Libs.cDownload.DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -1119,7 +1119,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As Libs.cDownload.DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -1128,7 +1128,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 
@@ -1137,7 +1137,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 
@@ -1150,7 +1150,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As Libs.cDownload.S2)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
 
@@ -1168,7 +1168,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As Libs.cDownload.N4)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
 
@@ -1177,7 +1177,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As Libs.cDownload.N4)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
 
@@ -1186,7 +1186,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As Libs.cDownload.S2)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
 
@@ -1195,7 +1195,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As Libs.cDownload.S2)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
 
@@ -1204,7 +1204,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal value As Libs.cDownload.DT4)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
 
@@ -1213,7 +1213,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal value As Libs.cDownload.DT4)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
 
@@ -1225,7 +1225,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(11)
             End Get
             Set(ByVal value As Libs.cDownload.Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(11) = value
             End Set
         End Property
 

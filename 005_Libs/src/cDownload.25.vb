@@ -13,7 +13,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(42)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(42) = value
 		   End Set
 	   End Property
 	   ''' <summary>
@@ -25,7 +25,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(42)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(42) = value
 		   End Set
 	   End Property
 	   Public Property PAH44 As Svar 
@@ -33,7 +33,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(43)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(43) = value
 		   End Set
 	   End Property
 	   Public Property OTSCD As Svar
@@ -41,7 +41,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(43)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(43) = value
 		   End Set
 	   End Property
 	   Public Property PAH45 As Svar 
@@ -49,7 +49,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(44)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(44) = value
 		   End Set
 	   End Property
 	   Public Property LINCD As Svar
@@ -57,7 +57,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(44)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(44) = value
 		   End Set
 	   End Property
 	   ''' <summary>
@@ -70,7 +70,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(45)
 		   End Get 
 		   Set(ByVal value As DTCY) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(45) = value
 		   End Set
 	   End Property
 	   Public Property CHIDT As DTCY
@@ -78,7 +78,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(45)
 		   End Get 
 		   Set(ByVal value As DTCY) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(45) = value
 		   End Set
 	   End Property
 	   Public Property PAH47 As Svar 
@@ -86,7 +86,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(46)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(46) = value
 		   End Set
 	   End Property
 	   Public Property CILCD As Svar
@@ -94,7 +94,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(46)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(46) = value
 		   End Set
 	   End Property
 	   Public Property PAH48 As DT8 
@@ -102,7 +102,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(47)
 		   End Get 
 		   Set(ByVal value As DT8) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(47) = value
 		   End Set
 	   End Property
 	   Public Property CLNDT As DT8
@@ -110,7 +110,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(47)
 		   End Get 
 		   Set(ByVal value As DT8) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(47) = value
 		   End Set
 	   End Property
 	   Public Property PAH49 As Svar 
@@ -118,7 +118,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(48)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(48) = value
 		   End Set
 	   End Property
 	   Public Property CLECD As Svar
@@ -126,7 +126,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(48)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(48) = value
 		   End Set
 	   End Property
 	   Public Property PAH50 As N0 
@@ -134,7 +134,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(49)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(49) = value
 		   End Set
 	   End Property
 	   Public Property HRSDA As N0
@@ -142,7 +142,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(49)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(49) = value
 		   End Set
 	   End Property
 	   Public Property PAH51 As N0 
@@ -150,7 +150,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(50)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(50) = value
 		   End Set
 	   End Property
 	   Public Property DAYYR As N0
@@ -158,7 +158,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(50)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(50) = value
 		   End Set
 	   End Property
 	   Public Property PAH52 As N0 
@@ -166,7 +166,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(51)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(51) = value
 		   End Set
 	   End Property
 	   Public Property FUEUS As N0
@@ -174,7 +174,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(51)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(51) = value
 		   End Set
 	   End Property
 	   Public Property PAH53 As Svar 
@@ -182,7 +182,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(52)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(52) = value
 		   End Set
 	   End Property
 	   Public Property FULCD As Svar
@@ -190,7 +190,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(52)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(52) = value
 		   End Set
 	   End Property
 	   Public Property PAH54 As DTCY 
@@ -198,7 +198,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(53)
 		   End Get 
 		   Set(ByVal value As DTCY) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(53) = value
 		   End Set
 	   End Property
 	   Public Property YRMAN As DTCY
@@ -206,7 +206,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(53)
 		   End Get 
 		   Set(ByVal value As DTCY) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(53) = value
 		   End Set
 	   End Property
 	   Public Property PAH55 As YN 
@@ -214,7 +214,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(54)
 		   End Get 
 		   Set(ByVal value As YN) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(54) = value
 		   End Set
 	   End Property
 	   Public Property RATIN As YN
@@ -222,7 +222,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(54)
 		   End Get 
 		   Set(ByVal value As YN) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(54) = value
 		   End Set
 	   End Property
 	   Public Property PAH56 As N0 
@@ -230,7 +230,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(55)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(55) = value
 		   End Set
 	   End Property
 	   Public Property SDISC As N0
@@ -238,7 +238,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(55)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(55) = value
 		   End Set
 	   End Property
 	   Public Property PAH57 As N0 
@@ -246,7 +246,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(56)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(56) = value
 		   End Set
 	   End Property
 	   Public Property SDISB As N0
@@ -254,7 +254,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(56)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(56) = value
 		   End Set
 	   End Property
 	   Public Property PAH58 As Svar 
@@ -262,7 +262,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(57)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(57) = value
 		   End Set
 	   End Property
 	   Public Property SPCCD As Svar
@@ -270,7 +270,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(57)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(57) = value
 		   End Set
 	   End Property
 	   Public Property PAH59 As N0 
@@ -278,7 +278,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(58)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(58) = value
 		   End Set
 	   End Property
 	   Public Property NOELB As N0
@@ -286,7 +286,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(58)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(58) = value
 		   End Set
 	   End Property
 	   Public Property PAH60 As Svar 
@@ -294,7 +294,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(59)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(59) = value
 		   End Set
 	   End Property
 	   Public Property SCSCD As Svar
@@ -302,7 +302,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(59)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(59) = value
 		   End Set
 	   End Property
 	   Public Property PAH61 As Svar 
@@ -310,7 +310,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(60)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(60) = value
 		   End Set
 	   End Property
 	   ''' <summary>
@@ -322,7 +322,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(60)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(60) = value
 		   End Set
 	   End Property
 	   Public Property PAH62 As Svar 
@@ -330,7 +330,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(61)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(61) = value
 		   End Set
 	   End Property
 	   Public Property SCSCD_2 As Svar
@@ -338,7 +338,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(61)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(61) = value
 		   End Set
 	   End Property
 	   Public Property PAH63 As YN 
@@ -346,7 +346,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(62)
 		   End Get 
 		   Set(ByVal value As YN) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(62) = value
 		   End Set
 	   End Property
 	   Public Property WETID As YN
@@ -354,7 +354,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(62)
 		   End Get 
 		   Set(ByVal value As YN) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(62) = value
 		   End Set
 	   End Property
 	   Public Property PAH64 As YN 
@@ -362,7 +362,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(63)
 		   End Get 
 		   Set(ByVal value As YN) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(63) = value
 		   End Set
 	   End Property
 	   Public Property SPCIN As YN
@@ -370,7 +370,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(63)
 		   End Get 
 		   Set(ByVal value As YN) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(63) = value
 		   End Set
 	   End Property
 	   Public Property PAH65 As YN 
@@ -378,7 +378,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(64)
 		   End Get 
 		   Set(ByVal value As YN) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(64) = value
 		   End Set
 	   End Property
 	   Public Property NCPIN As YN
@@ -386,7 +386,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(64)
 		   End Get 
 		   Set(ByVal value As YN) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(64) = value
 		   End Set
 	   End Property
 	   Public Property PAH66 As Svar 
@@ -394,7 +394,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(65)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(65) = value
 		   End Set
 	   End Property
 	   Public Property SCSCD_3 As Svar
@@ -402,7 +402,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(65)
 		   End Get 
 		   Set(ByVal value As Svar) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(65) = value
 		   End Set
 	   End Property
 	   Public Property PAH67 As YN 
@@ -410,7 +410,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(66)
 		   End Get 
 		   Set(ByVal value As YN) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(66) = value
 		   End Set
 	   End Property
 	   Public Property SPEIN As YN
@@ -418,7 +418,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(66)
 		   End Get 
 		   Set(ByVal value As YN) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(66) = value
 		   End Set
 	   End Property
 	   Public Property PAH68 As N0 
@@ -426,7 +426,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(67)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(67) = value
 		   End Set
 	   End Property
 	   Public Property SDTWL As N0
@@ -434,7 +434,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(67)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(67) = value
 		   End Set
 	   End Property
 	   Public Property PAH69 As N0 
@@ -442,7 +442,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(68)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(68) = value
 		   End Set
 	   End Property
 	   Public Property SDTOS As N0
@@ -450,7 +450,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(68)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(68) = value
 		   End Set
 	   End Property
 	   Public Property PAH70 As N0 
@@ -458,7 +458,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(69)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(69) = value
 		   End Set
 	   End Property
 	   Public Property SDTFL As N0
@@ -466,7 +466,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(69)
 		   End Get 
 		   Set(ByVal value As N0) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(69) = value
 		   End Set
 	   End Property
 	   Public Property PAH71 As YN 
@@ -474,7 +474,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(70)
 		   End Get 
 		   Set(ByVal value As YN) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(70) = value
 		   End Set
 	   End Property
 	   Public Property SNCIN As YN
@@ -482,7 +482,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(70)
 		   End Get 
 		   Set(ByVal value As YN) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(70) = value
 		   End Set
 	   End Property
 	   Public Property PAH72 As YN 
@@ -490,7 +490,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(71)
 		   End Get 
 		   Set(ByVal value As YN) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(71) = value
 		   End Set
 	   End Property
 	   Public Property SOIIN As YN
@@ -498,7 +498,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(71)
 		   End Get 
 		   Set(ByVal value As YN) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(71) = value
 		   End Set
 	   End Property
 	   Public Property PAH73 As YN 
@@ -506,7 +506,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(72)
 		   End Get 
 		   Set(ByVal value As YN) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(72) = value
 		   End Set
 	   End Property
 	   Public Property AIRIN As YN
@@ -514,7 +514,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(72)
 		   End Get 
 		   Set(ByVal value As YN) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(72) = value
 		   End Set
 	   End Property
 	   Public Property PAH74 As YN 
@@ -522,7 +522,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(73)
 		   End Get 
 		   Set(ByVal value As YN) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(73) = value
 		   End Set
 	   End Property
 	   Public Property MOIIN As YN
@@ -530,7 +530,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(73)
 		   End Get 
 		   Set(ByVal value As YN) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(73) = value
 		   End Set
 	   End Property
 	   Public Property PAH75 As DT8 
@@ -538,7 +538,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(74)
 		   End Get 
 		   Set(ByVal value As DT8) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(74) = value
 		   End Set
 	   End Property
 	   Public Property HUCDT As DT8
@@ -546,7 +546,7 @@ Partial Public Class cDownload
 			   Return m_lstChamp(74)
 		   End Get 
 		   Set(ByVal value As DT8) 
-			   m_lstChamp(0) = value
+			   m_lstChamp(74) = value
 		   End Set
 	   End Property
  End Class 
@@ -674,7 +674,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(1)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(1) = value
 			End Set
 		End Property
 		Public Property OILCT As Svar
@@ -682,7 +682,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(1)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(1) = value
 			End Set
 		End Property
 		Public Property PAH104 As Svar 
@@ -690,7 +690,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(2)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(2) = value
 			End Set
 		End Property
 		Public Property SCST As Svar
@@ -698,7 +698,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(2)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(2) = value
 			End Set
 		End Property
 		Public Property PAH105 As Svar 
@@ -706,7 +706,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(3)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(3) = value
 			End Set
 		End Property
 		Public Property MODEL As Svar
@@ -714,7 +714,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(3)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(3) = value
 			End Set
 		End Property
 		Public Property PAH106 As YN 
@@ -722,7 +722,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(4)
 			End Get 
 			Set(ByVal value As YN) 
-				m_lstChamp(0) = value
+				m_lstChamp(4) = value
 			End Set
 		End Property
 		Public Property UAFMO As YN
@@ -730,7 +730,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(4)
 			End Get 
 			Set(ByVal value As YN) 
-				m_lstChamp(0) = value
+				m_lstChamp(4) = value
 			End Set
 		End Property
 		Public Property PAH107 As YN 
@@ -738,7 +738,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(5)
 			End Get 
 			Set(ByVal value As YN) 
-				m_lstChamp(0) = value
+				m_lstChamp(5) = value
 			End Set
 		End Property
 		Public Property PHOTO As YN
@@ -746,7 +746,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(5)
 			End Get 
 			Set(ByVal value As YN) 
-				m_lstChamp(0) = value
+				m_lstChamp(5) = value
 			End Set
 		End Property
 		Public Property PAH108 As Svar 
@@ -754,7 +754,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(6)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(6) = value
 			End Set
 		End Property
 		Public Property HUTYP As Svar
@@ -762,7 +762,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(6)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(6) = value
 			End Set
 		End Property
 		Public Property PAH109 As N0 
@@ -770,7 +770,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(7)
 			End Get 
 			Set(ByVal value As N0) 
-				m_lstChamp(0) = value
+				m_lstChamp(7) = value
 			End Set
 		End Property
 		Public Property CORD As N0
@@ -778,7 +778,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(7)
 			End Get 
 			Set(ByVal value As N0) 
-				m_lstChamp(0) = value
+				m_lstChamp(7) = value
 			End Set
 		End Property
 		Public Property PAH110 As Svar 
@@ -786,7 +786,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(8)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(8) = value
 			End Set
 		End Property
 		Public Property INSBY As Svar
@@ -794,7 +794,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(8)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(8) = value
 			End Set
 		End Property
 		Public Property PAH111 As YN 
@@ -802,7 +802,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(9)
 			End Get 
 			Set(ByVal value As YN) 
-				m_lstChamp(0) = value
+				m_lstChamp(9) = value
 			End Set
 		End Property
 		Public Property WETTC As YN
@@ -810,7 +810,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(9)
 			End Get 
 			Set(ByVal value As YN) 
-				m_lstChamp(0) = value
+				m_lstChamp(9) = value
 			End Set
 		End Property
 		Public Property PAH112 As Svar 
@@ -818,7 +818,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(10)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(10) = value
 			End Set
 		End Property
 		''' <summary>
@@ -830,7 +830,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(10)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(10) = value
 			End Set
 		End Property
 		Public Property PAH113 As Svar 
@@ -838,7 +838,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(11)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(11) = value
 			End Set
 		End Property
 		Public Property CHBUF As Svar
@@ -846,7 +846,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(11)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(11) = value
 			End Set
 		End Property
 		Public Property PAH114 As Svar 
@@ -854,7 +854,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(12)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(12) = value
 			End Set
 		End Property
 		Public Property MANNM As Svar
@@ -862,7 +862,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(12)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(12) = value
 			End Set
 		End Property
 		Public Property PAH115 As Svar 
@@ -870,7 +870,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(13)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(13) = value
 			End Set
 		End Property
 		Public Property WETTN_1 As Svar
@@ -878,7 +878,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(13)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(13) = value
 			End Set
 		End Property
 		Public Property PAH116 As Svar 
@@ -886,7 +886,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(14)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(14) = value
 			End Set
 		End Property
 		Public Property CERCD As Svar
@@ -894,7 +894,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(14)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(14) = value
 			End Set
 		End Property
 		Public Property PAH117 As N0 
@@ -902,7 +902,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(15)
 			End Get 
 			Set(ByVal value As N0) 
-				m_lstChamp(0) = value
+				m_lstChamp(15) = value
 			End Set
 		End Property
 		Public Property SDISS As N0
@@ -910,7 +910,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(15)
 			End Get 
 			Set(ByVal value As N0) 
-				m_lstChamp(0) = value
+				m_lstChamp(15) = value
 			End Set
 		End Property
 		Public Property PAH118 As Svar 
@@ -918,7 +918,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(16)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(16) = value
 			End Set
 		End Property
 		Public Property METST As Svar
@@ -926,7 +926,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(16)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(16) = value
 			End Set
 		End Property
 		Public Property PAH119 As YN 
@@ -934,7 +934,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(17)
 			End Get 
 			Set(ByVal value As YN) 
-				m_lstChamp(0) = value
+				m_lstChamp(17) = value
 			End Set
 		End Property
 		Public Property WCINS As YN
@@ -942,7 +942,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(17)
 			End Get 
 			Set(ByVal value As YN) 
-				m_lstChamp(0) = value
+				m_lstChamp(17) = value
 			End Set
 		End Property
 		Public Property PAH120 As Svar 
@@ -950,7 +950,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(18)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(18) = value
 			End Set
 		End Property
 		Public Property WETTN_2 As Svar
@@ -958,7 +958,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(18)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(18) = value
 			End Set
 		End Property
 		Public Property PAH121 As N1 
@@ -966,7 +966,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(19)
 			End Get 
 			Set(ByVal value As N1) 
-				m_lstChamp(0) = value
+				m_lstChamp(19) = value
 			End Set
 		End Property
 		Public Property DFSFU As N1
@@ -974,7 +974,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(19)
 			End Get 
 			Set(ByVal value As N1) 
-				m_lstChamp(0) = value
+				m_lstChamp(19) = value
 			End Set
 		End Property
 		Public Property PAH122 As YN 
@@ -982,7 +982,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(20)
 			End Get 
 			Set(ByVal value As YN) 
-				m_lstChamp(0) = value
+				m_lstChamp(20) = value
 			End Set
 		End Property
 		Public Property SDSFU As YN
@@ -990,7 +990,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(20)
 			End Get 
 			Set(ByVal value As YN) 
-				m_lstChamp(0) = value
+				m_lstChamp(20) = value
 			End Set
 		End Property
 		Public Property PAH123 As YN 
@@ -998,7 +998,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(21)
 			End Get 
 			Set(ByVal value As YN) 
-				m_lstChamp(0) = value
+				m_lstChamp(21) = value
 			End Set
 		End Property
 		Public Property FESAU As YN
@@ -1006,7 +1006,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(21)
 			End Get 
 			Set(ByVal value As YN) 
-				m_lstChamp(0) = value
+				m_lstChamp(21) = value
 			End Set
 		End Property
 		Public Property PAH124 As YN 
@@ -1014,7 +1014,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(22)
 			End Get 
 			Set(ByVal value As YN) 
-				m_lstChamp(0) = value
+				m_lstChamp(22) = value
 			End Set
 		End Property
 		Public Property CMDB As YN
@@ -1022,7 +1022,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(22)
 			End Get 
 			Set(ByVal value As YN) 
-				m_lstChamp(0) = value
+				m_lstChamp(22) = value
 			End Set
 		End Property
 		Public Property PAH125 As YN 
@@ -1030,7 +1030,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(23)
 			End Get 
 			Set(ByVal value As YN) 
-				m_lstChamp(0) = value
+				m_lstChamp(23) = value
 			End Set
 		End Property
 		Public Property PRVCF As YN
@@ -1038,7 +1038,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(23)
 			End Get 
 			Set(ByVal value As YN) 
-				m_lstChamp(0) = value
+				m_lstChamp(23) = value
 			End Set
 		End Property
 		Public Property PAH126 As Svar 
@@ -1046,7 +1046,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(24)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(24) = value
 			End Set
 		End Property
 		Public Property PRVFC As Svar
@@ -1054,7 +1054,7 @@ Partial Public Class cDownload
 				Return m_lstChamp(24)
 			End Get 
 			Set(ByVal value As Svar) 
-				m_lstChamp(0) = value
+				m_lstChamp(24) = value
 			End Set
 		End Property
  End Class 

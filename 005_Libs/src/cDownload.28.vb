@@ -79,7 +79,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAA02 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
             Get
                 ' Index 1 is the second Add in SetData, positions 14 and 15.
@@ -94,7 +94,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAPLI As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
             Get
                 Return m_lstChamp(1)
@@ -108,7 +108,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAA03 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
             Get
                 Return m_lstChamp(2)
@@ -122,7 +122,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property AUCOV As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
             Get
                 Return m_lstChamp(2)
@@ -136,7 +136,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAA04 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
             Get
                 Return m_lstChamp(3)
@@ -150,7 +150,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property CLASSR As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
             Get
                 Return m_lstChamp(3)
@@ -164,7 +164,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAA05 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
             Get
                 Return m_lstChamp(4)
@@ -178,7 +178,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property SUBCL As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
             Get
                 Return m_lstChamp(4)
@@ -192,7 +192,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAA06 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
             Get
                 Return m_lstChamp(5)
@@ -206,7 +206,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RECOR As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
             Get
                 Return m_lstChamp(5)
@@ -220,7 +220,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAA07 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
             Get
                 Return m_lstChamp(6)
@@ -234,7 +234,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RATEG As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
             Get
                 Return m_lstChamp(6)
@@ -248,7 +248,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAA08 As N0
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
             Get
                 Return m_lstChamp(7)
@@ -262,7 +262,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property LIMIT As N0
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
             Get
                 Return m_lstChamp(7)
@@ -276,7 +276,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAA09 As N0
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
             Get
                 Return m_lstChamp(8)
@@ -290,7 +290,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property DEDUC As N0
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
             Get
                 Return m_lstChamp(8)
@@ -304,7 +304,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAA10 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
             Get
                 Return m_lstChamp(9)
@@ -318,7 +318,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property AUCOV_1 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
             Get
                 Return m_lstChamp(9)
@@ -332,7 +332,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAA11 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
             Get
                 Return m_lstChamp(10)
@@ -346,7 +346,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property CLASSR_1 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
             Get
                 Return m_lstChamp(10)
@@ -360,7 +360,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAA12 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(11) = value
             End Set
             Get
                 Return m_lstChamp(11)
@@ -374,7 +374,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property SUBCL_1 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(11) = value
             End Set
             Get
                 Return m_lstChamp(11)
@@ -388,7 +388,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAA13 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(12) = value
             End Set
             Get
                 Return m_lstChamp(12)
@@ -402,7 +402,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RECOR_1 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(12) = value
             End Set
             Get
                 Return m_lstChamp(12)
@@ -416,7 +416,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAA14 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(13) = value
             End Set
             Get
                 Return m_lstChamp(13)
@@ -430,7 +430,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RATEG_1 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(13) = value
             End Set
             Get
                 Return m_lstChamp(13)
@@ -444,7 +444,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAA15 As N0
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(14) = value
             End Set
             Get
                 Return m_lstChamp(14)
@@ -458,7 +458,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property LIMIT_1 As N0
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(14) = value
             End Set
             Get
                 Return m_lstChamp(14)
@@ -472,7 +472,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAA16 As N0
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(15) = value
             End Set
             Get
                 Return m_lstChamp(15)
@@ -486,7 +486,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property DEDUC_1 As N0
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(15) = value
             End Set
             Get
                 Return m_lstChamp(15)
@@ -500,7 +500,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAA17 As N5
             Set(value As N5)
-                m_lstChamp(0) = value
+                m_lstChamp(16) = value
             End Set
             Get
                 Return m_lstChamp(16)
@@ -514,7 +514,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property MODFA As N5
             Set(value As N5)
-                m_lstChamp(0) = value
+                m_lstChamp(16) = value
             End Set
             Get
                 Return m_lstChamp(16)
@@ -528,7 +528,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAA18 As N0
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(17) = value
             End Set
             Get
                 Return m_lstChamp(17)
@@ -542,7 +542,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property BSRAT As N0
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(17) = value
             End Set
             Get
                 Return m_lstChamp(17)
@@ -662,7 +662,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAG02 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
             Get
                 Return m_lstChamp(1)
@@ -676,7 +676,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property SUBCO As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
             Get
                 Return m_lstChamp(1)
@@ -690,7 +690,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAG03 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
             Get
                 Return m_lstChamp(2)
@@ -704,7 +704,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RFLAG As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
             Get
                 Return m_lstChamp(2)
@@ -718,7 +718,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAG04 As DTCY
             Set(value As DTCY)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
             Get
                 ' RAG04 and YEAR read index 3, declared as DTCY to match the fourth Add in
@@ -734,7 +734,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property YEAR As DTCY
             Set(value As DTCY)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
             Get
                 Return m_lstChamp(3)
@@ -748,7 +748,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAG05 As N5
             Set(value As N5)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
             Get
                 ' This MODFA is index 4 of this record, not the MODFA at index 16 of ld_6RAA. The
@@ -764,7 +764,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property MODFA As N5
             Set(value As N5)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
             Get
                 Return m_lstChamp(4)
@@ -778,7 +778,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAG06 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
             Get
                 Return m_lstChamp(5)
@@ -792,7 +792,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property ACCBN As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
             Get
                 Return m_lstChamp(5)
@@ -806,7 +806,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAG07 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
             Get
                 Return m_lstChamp(6)
@@ -820,7 +820,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property COLLI As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
             Get
                 Return m_lstChamp(6)
@@ -834,7 +834,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAG08 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
             Get
                 Return m_lstChamp(7)
@@ -848,7 +848,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property COMPR As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
             Get
                 Return m_lstChamp(7)
@@ -862,7 +862,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAG09 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
             Get
                 Return m_lstChamp(8)
@@ -876,7 +876,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property CDRAT As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
             Get
                 Return m_lstChamp(8)
@@ -975,7 +975,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAH02 As DT2
             Set(value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
             Get
                 ' RAH02 and STVER are declared as DT2 to match the second Add in SetData.
@@ -990,7 +990,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property STVER As DT2
             Set(value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
             Get
                 Return m_lstChamp(1)
@@ -1004,7 +1004,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAH03 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
             Get
                 Return m_lstChamp(2)
@@ -1018,7 +1018,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property COCD As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
             Get
                 Return m_lstChamp(2)
@@ -1032,7 +1032,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAH04 As DT8
             Set(value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
             Get
                 Return m_lstChamp(3)
@@ -1046,7 +1046,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property NWRDT As DT8
             Set(value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
             Get
                 Return m_lstChamp(3)
@@ -1060,7 +1060,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAH05 As DT8
             Set(value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
             Get
                 Return m_lstChamp(4)
@@ -1074,7 +1074,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RNRDT As DT8
             Set(value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
             Get
                 Return m_lstChamp(4)
@@ -1088,7 +1088,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAH06 As DT8
             Set(value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
             Get
                 Return m_lstChamp(5)
@@ -1102,7 +1102,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property FILCR As DT8
             Set(value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
             Get
                 Return m_lstChamp(5)
@@ -1116,7 +1116,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAH07 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
             Get
                 Return m_lstChamp(6)
@@ -1130,7 +1130,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property PROV As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
             Get
                 Return m_lstChamp(6)
@@ -1234,7 +1234,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAP02 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
             Get
                 Return m_lstChamp(1)
@@ -1248,7 +1248,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAPLI As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
             Get
                 Return m_lstChamp(1)
@@ -1262,7 +1262,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAP03 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
             Get
                 Return m_lstChamp(2)
@@ -1276,7 +1276,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property AUCOV As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
             Get
                 Return m_lstChamp(2)
@@ -1290,7 +1290,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAP04 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
             Get
                 Return m_lstChamp(3)
@@ -1304,7 +1304,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property CLASSR As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
             Get
                 Return m_lstChamp(3)
@@ -1318,7 +1318,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAP05 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
             Get
                 Return m_lstChamp(4)
@@ -1332,7 +1332,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property SUBCL As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
             Get
                 Return m_lstChamp(4)
@@ -1346,7 +1346,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAP06 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
             Get
                 Return m_lstChamp(5)
@@ -1360,7 +1360,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RECOR As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
             Get
                 Return m_lstChamp(5)
@@ -1374,7 +1374,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAP07 As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
             Get
                 Return m_lstChamp(6)
@@ -1388,7 +1388,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RATEG As Svar
             Set(value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
             Get
                 Return m_lstChamp(6)
@@ -1403,7 +1403,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAP08 As N0
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
             Get
                 Return m_lstChamp(7)
@@ -1418,7 +1418,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property LIMIT As N0
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
             Get
                 Return m_lstChamp(7)
@@ -1432,7 +1432,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAP09 As N0
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
             Get
                 Return m_lstChamp(8)
@@ -1446,7 +1446,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property DEDUC As N0
             Set(value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
             Get
                 Return m_lstChamp(8)
@@ -1460,7 +1460,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property RAP10 As S2
             Set(value As S2)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
             Get
                 ' PREMI and RAP10 read index 9, the S2 added last in SetData.
@@ -1475,7 +1475,7 @@ Partial Public Class cDownload
         ''' <remarks>Appel√© en get/set.</remarks>
         Public Property PREMI As S2
             Set(value As S2)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
             Get
                 Return m_lstChamp(9)

@@ -510,7 +510,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(2)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
 
@@ -519,7 +519,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(2)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
 
@@ -607,7 +607,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(1)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
 
@@ -616,7 +616,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(1)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
 
@@ -646,7 +646,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(3)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(3) = Value
             End Set
         End Property
 
@@ -657,7 +657,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(3)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(3) = Value
             End Set
         End Property
 
@@ -668,7 +668,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(4)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(4) = Value
             End Set
         End Property
 
@@ -677,7 +677,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(4)
             End Get
             Set(ByVal Value As N0)
-                m_lstChamp(0) = Value
+                m_lstChamp(4) = Value
             End Set
         End Property
 
@@ -707,7 +707,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(6)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(6) = Value
             End Set
         End Property
 
@@ -716,7 +716,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(6)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(6) = Value
             End Set
         End Property
 
@@ -726,7 +726,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(7)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(7) = Value
             End Set
         End Property
 
@@ -735,7 +735,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(7)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(7) = Value
             End Set
         End Property
 
@@ -746,7 +746,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(8)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(8) = Value
             End Set
         End Property
 
@@ -755,7 +755,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(8)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(8) = Value
             End Set
         End Property
 
@@ -834,7 +834,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(1)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
 
@@ -843,7 +843,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(1)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(1) = Value
             End Set
         End Property
 
@@ -853,7 +853,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(2)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
 
@@ -862,7 +862,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(2)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
 
@@ -872,7 +872,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(3)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(3) = Value
             End Set
         End Property
 
@@ -881,7 +881,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(3)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(3) = Value
             End Set
         End Property
 
@@ -1075,7 +1075,7 @@ Partial Public Class cDownload
                 Return Me.m_lstChamp(2)
             End Get
             Set(ByVal Value As Svar)
-                m_lstChamp(0) = Value
+                m_lstChamp(2) = Value
             End Set
         End Property
 

@@ -15,7 +15,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
         ''' <summary>
@@ -27,7 +27,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
         Public Property VERNO_1 As DT2
@@ -35,7 +35,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
         Public Property TCG05 As Svar
@@ -43,7 +43,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
         ''' <summary>
@@ -54,7 +54,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
         Public Property TCG06 As DT2
@@ -62,7 +62,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
         ''' <summary>
@@ -73,7 +73,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
         Public Property TCG07 As Svar
@@ -81,7 +81,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
         Public Property STVNO_3 As Svar
@@ -89,7 +89,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
         Public Property TCG08 As DT2
@@ -97,7 +97,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
         Public Property VERNO_3 As DT2
@@ -105,7 +105,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
         Public Property TCG09 As Svar
@@ -113,7 +113,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
         Public Property STVNO_4 As Svar
@@ -121,7 +121,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
         Public Property TCG10 As DT2
@@ -129,7 +129,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
         Public Property VERNO_4 As DT2
@@ -137,7 +137,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
         Public Property TCG11 As Svar
@@ -145,7 +145,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
         Public Property STVNO_5 As Svar
@@ -153,7 +153,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
         Public Property TCG12 As DT2
@@ -161,7 +161,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(11)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(11) = value
             End Set
         End Property
         Public Property VERNO_5 As DT2
@@ -169,7 +169,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(11)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(11) = value
             End Set
         End Property
         Public Property TCG13 As Svar
@@ -177,7 +177,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(12)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(12) = value
             End Set
         End Property
         Public Property STVNO_6 As Svar
@@ -185,7 +185,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(12)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(12) = value
             End Set
         End Property
         Public Property TCG14 As DT2
@@ -193,7 +193,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(13)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(13) = value
             End Set
         End Property
         Public Property VERNO_6 As DT2
@@ -201,7 +201,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(13)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(13) = value
             End Set
         End Property
         Public Property TCG15 As Svar
@@ -209,7 +209,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(14)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(14) = value
             End Set
         End Property
         Public Property STVNO_7 As Svar
@@ -217,7 +217,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(14)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(14) = value
             End Set
         End Property
         Public Property TCG16 As DT2
@@ -225,7 +225,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(15)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(15) = value
             End Set
         End Property
         Public Property VERNO_7 As DT2
@@ -233,7 +233,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(15)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(15) = value
             End Set
         End Property
         Public Property TCG17 As Svar
@@ -241,7 +241,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(16)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(16) = value
             End Set
         End Property
         Public Property STVNO_8 As Svar
@@ -249,7 +249,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(16)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(16) = value
             End Set
         End Property
         Public Property TCG18 As DT2
@@ -257,7 +257,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(17)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(17) = value
             End Set
         End Property
         Public Property VERNO_8 As DT2
@@ -265,7 +265,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(17)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(17) = value
             End Set
         End Property
         Public Property TCG19 As Svar
@@ -273,7 +273,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(18)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(18) = value
             End Set
         End Property
         Public Property STVNO_9 As Svar
@@ -281,7 +281,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(18)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(18) = value
             End Set
         End Property
         Public Property TCG20 As DT2
@@ -289,7 +289,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(19)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(19) = value
             End Set
         End Property
         Public Property VERNO_9 As DT2
@@ -297,7 +297,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(19)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(19) = value
             End Set
         End Property
         Public Property TCG21 As Svar
@@ -305,7 +305,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(20)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(20) = value
             End Set
         End Property
         Public Property STVNO_10 As Svar
@@ -313,7 +313,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(20)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(20) = value
             End Set
         End Property
         Public Property TCG22 As DT2
@@ -321,7 +321,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(21)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(21) = value
             End Set
         End Property
         Public Property VERNO_10 As DT2
@@ -329,7 +329,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(21)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(21) = value
             End Set
         End Property
         Public Property TCG23 As Svar
@@ -337,7 +337,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(22)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(22) = value
             End Set
         End Property
         Public Property STVNO_11 As Svar
@@ -345,7 +345,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(22)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(22) = value
             End Set
         End Property
         Public Property TCG24 As DT2
@@ -353,7 +353,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(23)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(23) = value
             End Set
         End Property
         Public Property VERNO_11 As DT2
@@ -361,7 +361,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(23)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(23) = value
             End Set
         End Property
         Public Property TCG25 As Svar
@@ -369,7 +369,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(24)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(24) = value
             End Set
         End Property
         Public Property STVNO_12 As Svar
@@ -377,7 +377,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(24)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(24) = value
             End Set
         End Property
         Public Property TCG26 As DT2
@@ -385,7 +385,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(25)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(25) = value
             End Set
         End Property
         Public Property VERNO_12 As DT2
@@ -393,7 +393,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(25)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(25) = value
             End Set
         End Property
         Public Property TCG27 As Svar
@@ -401,7 +401,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(26)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(26) = value
             End Set
         End Property
         Public Property STVNO_13 As Svar
@@ -409,7 +409,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(26)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(26) = value
             End Set
         End Property
         Public Property TCG28 As DT2
@@ -417,7 +417,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(27)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(27) = value
             End Set
         End Property
         Public Property VERNO_13 As DT2
@@ -425,7 +425,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(27)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(27) = value
             End Set
         End Property
         Public Property TCG29 As Svar
@@ -433,7 +433,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(28)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(28) = value
             End Set
         End Property
         Public Property STVNO_14 As Svar
@@ -441,7 +441,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(28)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(28) = value
             End Set
         End Property
         Public Property TCG30 As DT2
@@ -449,7 +449,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(29)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(29) = value
             End Set
         End Property
         Public Property VERNO_14 As DT2
@@ -457,7 +457,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(29)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(29) = value
             End Set
         End Property
         Public Property TCG31 As Svar
@@ -465,7 +465,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(30)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(30) = value
             End Set
         End Property
         Public Property STVNO_15 As Svar
@@ -473,7 +473,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(30)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(30) = value
             End Set
         End Property
         Public Property TCG32 As DT2
@@ -481,7 +481,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(31)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(31) = value
             End Set
         End Property
         Public Property VERNO_15 As DT2
@@ -489,7 +489,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(31)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(31) = value
             End Set
         End Property
         Public Property TCG33 As Svar
@@ -497,7 +497,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(32)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(32) = value
             End Set
         End Property
         Public Property STVNO_16 As Svar
@@ -505,7 +505,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(32)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(32) = value
             End Set
         End Property
         Public Property TCG34 As DT2
@@ -513,7 +513,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(33)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(33) = value
             End Set
         End Property
         Public Property VERNO_16 As DT2
@@ -521,7 +521,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(33)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(33) = value
             End Set
         End Property
         Public Property TCG35 As Svar
@@ -529,7 +529,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(34)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(34) = value
             End Set
         End Property
         Public Property STVNO_17 As Svar
@@ -537,7 +537,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(34)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(34) = value
             End Set
         End Property
         Public Property TCG36 As DT2
@@ -545,7 +545,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(35)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(35) = value
             End Set
         End Property
         Public Property VERNO_17 As DT2
@@ -553,7 +553,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(35)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(35) = value
             End Set
         End Property
         Public Property TCG37 As Svar
@@ -561,7 +561,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(36)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(36) = value
             End Set
         End Property
         Public Property STVNO_18 As Svar
@@ -569,7 +569,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(36)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(36) = value
             End Set
         End Property
         Public Property TCG38 As DT2
@@ -577,7 +577,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(37)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(37) = value
             End Set
         End Property
         Public Property VERNO_18 As DT2
@@ -585,7 +585,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(37)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(37) = value
             End Set
         End Property
         Public Property TCG39 As Svar
@@ -593,7 +593,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(38)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(38) = value
             End Set
         End Property
         Public Property STVNO_19 As Svar
@@ -601,7 +601,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(38)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(38) = value
             End Set
         End Property
         ''' <summary>
@@ -613,7 +613,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(39)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(39) = value
             End Set
         End Property
         Public Property VERNO_19 As DT2
@@ -621,7 +621,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(39)
             End Get
             Set(ByVal value As DT2)
-                m_lstChamp(0) = value
+                m_lstChamp(39) = value
             End Set
         End Property
     End Class
@@ -765,7 +765,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
         Public Property SFTLV As Svar
@@ -773,7 +773,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
         Public Property TRG03 As Svar
@@ -781,7 +781,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
         Public Property TRIMG As Svar
@@ -789,7 +789,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
         Public Property TRG04 As Svar
@@ -797,7 +797,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
         Public Property ATMLV As Svar
@@ -805,7 +805,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
         Public Property TRG05 As Svar
@@ -813,7 +813,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
         Public Property TRCAT As Svar
@@ -821,7 +821,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
         Public Property TRG06 As Svar
@@ -829,7 +829,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
         Public Property RTGCD As Svar
@@ -837,7 +837,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
         ''' <summary>
@@ -848,7 +848,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As SvarLOBRC)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
         Public Property LOBRC As SvarLOBRC
@@ -856,7 +856,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As SvarLOBRC)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
         Public Property TRG08 As Svar
@@ -864,7 +864,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
         Public Property TRFNC As Svar
@@ -872,7 +872,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
         Public Property TRG09 As Svar
@@ -880,7 +880,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
         Public Property PCYCL As Svar
@@ -888,7 +888,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
         Public Property TRG10 As Svar
@@ -896,7 +896,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
         Public Property IMODE As Svar
@@ -904,7 +904,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
         Public Property TRG11 As Svar
@@ -912,7 +912,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
         Public Property SPLRO As Svar
@@ -920,7 +920,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
         Public Property TRG12 As Svar
@@ -928,7 +928,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(11)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(11) = value
             End Set
         End Property
         Public Property ERPOP As Svar
@@ -936,7 +936,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(11)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(11) = value
             End Set
         End Property
         Public Property TRG13 As Svar
@@ -944,7 +944,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(12)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(12) = value
             End Set
         End Property
         Public Property FTADD As Svar
@@ -952,7 +952,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(12)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(12) = value
             End Set
         End Property
         Public Property TRG14 As Svar
@@ -960,7 +960,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(13)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(13) = value
             End Set
         End Property
         Public Property ITADD As Svar
@@ -968,7 +968,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(13)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(13) = value
             End Set
         End Property
         Public Property TRG15 As Svar
@@ -976,7 +976,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(14)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(14) = value
             End Set
         End Property
         ''' <summary>
@@ -988,7 +988,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(14)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(14) = value
             End Set
         End Property
         Public Property TRG16 As Svar
@@ -996,7 +996,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(15)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(15) = value
             End Set
         End Property
         ''' <summary>
@@ -1007,7 +1007,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(15)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(15) = value
             End Set
         End Property
         Public Property TRG17 As Svar
@@ -1015,7 +1015,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(16)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(16) = value
             End Set
         End Property
         Public Property SPHDL As Svar
@@ -1023,7 +1023,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(16)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(16) = value
             End Set
         End Property
         Public Property TRG18 As Svar
@@ -1031,7 +1031,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(17)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(17) = value
             End Set
         End Property
         Public Property ORGRF As Svar
@@ -1039,7 +1039,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(17)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(17) = value
             End Set
         End Property
         ''' <summary>
@@ -1050,7 +1050,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(18)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(18) = value
             End Set
         End Property
         Public Property TRSEQ As N0
@@ -1058,7 +1058,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(18)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(18) = value
             End Set
         End Property
         ''' <summary>
@@ -1069,7 +1069,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(19)
             End Get
             Set(ByVal value As DT6)
-                m_lstChamp(0) = value
+                m_lstChamp(19) = value
             End Set
         End Property
         Public Property TRDTE As DT6
@@ -1077,7 +1077,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(19)
             End Get
             Set(ByVal value As DT6)
-                m_lstChamp(0) = value
+                m_lstChamp(19) = value
             End Set
         End Property
         Public Property TRG21 As N0
@@ -1085,7 +1085,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(20)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(20) = value
             End Set
         End Property
         ''' <summary>
@@ -1097,7 +1097,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(20)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(20) = value
             End Set
         End Property
     End Class

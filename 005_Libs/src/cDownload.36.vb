@@ -36,7 +36,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(22)
             End Get
             Set(ByVal value As DT6)
-                m_lstChamp(0) = value
+                m_lstChamp(22) = value
             End Set
         End Property
         Property EFFDT() As DT6
@@ -44,7 +44,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(22)
             End Get
             Set(ByVal value As DT6)
-                m_lstChamp(0) = value
+                m_lstChamp(22) = value
             End Set
         End Property
         ''' <summary>
@@ -55,7 +55,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(23)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(23) = value
             End Set
         End Property
         Property RESAL() As N0
@@ -63,7 +63,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(23)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(23) = value
             End Set
         End Property
         Property TRG25() As Svar
@@ -71,7 +71,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(24)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(24) = value
             End Set
         End Property
         Property CBPUR() As Svar
@@ -79,7 +79,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(24)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(24) = value
             End Set
         End Property
         Property TRG26() As Svar
@@ -87,7 +87,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(25)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(25) = value
             End Set
         End Property
         Property TSYNC() As Svar
@@ -95,7 +95,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(25)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(25) = value
             End Set
         End Property
         Property TRG27() As Svar
@@ -103,7 +103,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(26)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(26) = value
             End Set
         End Property
         Property FTADS() As Svar
@@ -111,7 +111,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(26)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(26) = value
             End Set
         End Property
         Property TRG28() As Svar
@@ -119,7 +119,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(27)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(27) = value
             End Set
         End Property
         Property FTADS_1() As Svar
@@ -127,7 +127,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(27)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(27) = value
             End Set
         End Property
         Property TRG29() As Svar
@@ -135,7 +135,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(28)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(28) = value
             End Set
         End Property
         Property PROV() As Svar
@@ -143,7 +143,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(28)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(28) = value
             End Set
         End Property
         Property TRG30() As Svar
@@ -151,7 +151,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(29)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(29) = value
             End Set
         End Property
         Property RAMCD() As Svar
@@ -159,7 +159,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(29)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(29) = value
             End Set
         End Property
         ''' <summary>
@@ -171,7 +171,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(30)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(30) = value
             End Set
         End Property
         Property IBFLG() As YN
@@ -179,7 +179,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(30)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(30) = value
             End Set
         End Property
     End Class
@@ -307,7 +307,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
         Property MAKE() As Svar
@@ -315,7 +315,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
         ''' <summary>
@@ -326,7 +326,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
         Property MODEL() As Svar
@@ -334,7 +334,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
         ''' <summary>
@@ -345,7 +345,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As N2)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
         ''' <summary>
@@ -357,7 +357,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As N2)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
         ''' <summary>
@@ -368,7 +368,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
         Property TTID() As Svar
@@ -376,7 +376,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
         ''' <summary>
@@ -387,7 +387,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
         ''' <summary>
@@ -398,7 +398,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
         ''' <summary>
@@ -409,7 +409,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
         Property PNIND() As YN
@@ -417,7 +417,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
         ''' <summary>
@@ -428,7 +428,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
         Property PURPR() As N0
@@ -436,7 +436,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(7)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(7) = value
             End Set
         End Property
         ''' <summary>
@@ -447,7 +447,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
         Property CSAIN() As YN
@@ -455,7 +455,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(8)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(8) = value
             End Set
         End Property
         ''' <summary>
@@ -466,7 +466,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
         Property TTLCD() As Svar
@@ -474,7 +474,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(9)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(9) = value
             End Set
         End Property
         ''' <summary>
@@ -485,7 +485,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
         Property TTLIN() As YN
@@ -493,7 +493,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(10)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(10) = value
             End Set
         End Property
         ''' <summary>
@@ -504,7 +504,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(11)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(11) = value
             End Set
         End Property
         Property PLANO() As Svar
@@ -512,7 +512,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(11)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(11) = value
             End Set
         End Property
         ''' <summary>
@@ -523,7 +523,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(12)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(12) = value
             End Set
         End Property
         Property PROV() As Svar
@@ -531,7 +531,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(12)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(12) = value
             End Set
         End Property
         ''' <summary>
@@ -542,7 +542,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(13)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(13) = value
             End Set
         End Property
         Property FXID4() As N0
@@ -550,7 +550,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(13)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(13) = value
             End Set
         End Property
         ''' <summary>
@@ -561,7 +561,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(14)
             End Get
             Set(ByVal value As NM)
-                m_lstChamp(0) = value
+                m_lstChamp(14) = value
             End Set
         End Property
         ''' <summary>
@@ -572,7 +572,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(14)
             End Get
             Set(ByVal value As NM)
-                m_lstChamp(0) = value
+                m_lstChamp(14) = value
             End Set
         End Property
         ''' <summary>
@@ -583,7 +583,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(15)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(15) = value
             End Set
         End Property
         Property USDAY() As N0
@@ -591,7 +591,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(15)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(15) = value
             End Set
         End Property
         ''' <summary>
@@ -602,7 +602,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(16)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(16) = value
             End Set
         End Property
         Property PPIND() As YN
@@ -610,7 +610,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(16)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(16) = value
             End Set
         End Property
         ''' <summary>
@@ -621,7 +621,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(17)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(17) = value
             End Set
         End Property
         Property OCIND() As YN
@@ -629,7 +629,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(17)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(17) = value
             End Set
         End Property
         ''' <summary>
@@ -640,7 +640,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(18)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(18) = value
             End Set
         End Property
         Property WSTCD() As Svar
@@ -648,7 +648,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(18)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(18) = value
             End Set
         End Property
         ''' <summary>
@@ -659,7 +659,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(19)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(19) = value
             End Set
         End Property
         Property SKRTC() As Svar
@@ -667,7 +667,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(19)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(19) = value
             End Set
         End Property
         ''' <summary>
@@ -678,7 +678,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(20)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(20) = value
             End Set
         End Property
         ''' <summary>
@@ -690,7 +690,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(20)
             End Get
             Set(ByVal value As YN)
-                m_lstChamp(0) = value
+                m_lstChamp(20) = value
             End Set
         End Property
     End Class
@@ -787,7 +787,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
         Property COCD() As Svar
@@ -795,7 +795,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(1)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(1) = value
             End Set
         End Property
         ''' <summary>
@@ -806,7 +806,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
         ''' <summary>
@@ -818,7 +818,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(2)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(2) = value
             End Set
         End Property
         ''' <summary>
@@ -829,7 +829,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
         Property UEXDT() As DT8
@@ -837,7 +837,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(3)
             End Get
             Set(ByVal value As DT8)
-                m_lstChamp(0) = value
+                m_lstChamp(3) = value
             End Set
         End Property
         ''' <summary>
@@ -848,7 +848,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
         Property UPLOB() As Svar
@@ -856,7 +856,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(4)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(4) = value
             End Set
         End Property
         ''' <summary>
@@ -867,7 +867,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -880,7 +880,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(5)
             End Get
             Set(ByVal value As N0)
-                m_lstChamp(0) = value
+                m_lstChamp(5) = value
             End Set
         End Property
 
@@ -892,7 +892,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
         ''' <summary>
@@ -903,7 +903,7 @@ Partial Public Class cDownload
                 Return m_lstChamp(6)
             End Get
             Set(ByVal value As Svar)
-                m_lstChamp(0) = value
+                m_lstChamp(6) = value
             End Set
         End Property
 
