@@ -2302,7 +2302,7 @@ LIMIT 1;", ld_6HRU.HACFC.Value)
                 If NoAnnee < 2000 Then
                     Annee = NoAnnee.ToString.Substring(2)
                 Else
-                    Dim lIndice As Int16 = (NoAnnee - 2000) / 10
+                    Dim lIndice As Int16 = Int((NoAnnee - 2000) / 10)
                     Annee = Chr(lIndice + 65) + NoAnnee.ToString.Substring(3)
                 End If
 
