@@ -203,9 +203,11 @@ Public Class LibsTests
             mEvroren.G_DBConnection.ExecuteNonQueryDistant("UPDATE HabiProp SET Naissance1 = " & Naissance)
             Assert.Matches("5VELVOVO240   B200015BISB10001    700512.{122}\?\?\?", Libs.ModuleUpload.GenererUploadHabi(1, 1, 0, Libs.TypeTransaction.RSA, True))
         Next
-        mEvroren.G_DBConnection.ExecuteNonQueryDistant("UPDATE HabiProp SET Naissance1 = '1970-05-12'")
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("UPDATE HabiProp SET Naissance1 = '1970-05-12'; INSERT INTO HabiEmplacements (FKFicheClient, NoPolice, DlSequence, RenovToiture) VALUES (1, 1, 0, 'X2016')")
         Dim Texte = Libs.ModuleUpload.GenererUploadHabi(1, 1, 0, Libs.TypeTransaction.C, True)
         Dim Relu As New Libs.cDownload(Texte)
+        ' A roof renovated in 2016 is sent as X plus decade B and digit 6 (HRU32, positions 124-126).
+        Assert.Matches("6HRU240.{116}XB6", Texte)
         Assert.Equal("H-100", Relu.Get_5BPI.POLNO.Value.Trim)
         Assert.Equal("P", Relu.Get_2TRG.LOBRC.ValueAPC)
         Assert.Equal(#2026-01-01#, Relu.Get_2TRG.EFFDT.Value)

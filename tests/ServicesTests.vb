@@ -303,6 +303,17 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
+    Public Sub L12_frmB2B2CGetMissingCall_EachDateLabelOverItsPicker()
+        mEvroren.G_DBConnection = SchemaDb.Create("t_svc_miss")
+        Using f As New frmB2B2CGetMissingCall(New cEmployee With {.ID = 1})
+            f.Show()
+            Dim Left = Function(Name As String) f.Controls.Find(Name, True)(0).Left
+            ' "Date de" stands over the start date and "Date a" over the end date.
+            Assert.Equal(Left("ddStartTime") < Left("ddEndTime"), Left("lblFrom") < Left("lblTo"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub L19_Transfert_DumpRestores()
         Dim db = SchemaDb.Create("t_svc_dump")
         mEvroren.G_DBConnection = db
