@@ -4,11 +4,11 @@ Partial Public Module Changement_1_10
 #End Region
 #Region "Methodes Generales"
     Public Sub Changement(ByRef DicRout As Dictionary(Of String, mEvroren.Routine))
-        ' This must be set before n() runs, since AddToDictio writes into it. The caller's
+        ' This must be set before AppliquerChangements() runs, since AddToDictio writes into it. The caller's
         ' dictionary itself is kept, not a copy.
         dictioRoutine = DicRout
         ' Execution de la routine 
-        n()
+        AppliquerChangements()
     End Sub
     ''' <summary>
     ''' An existing key is overwritten instead of added, because Dictionary.Add throws on a
@@ -26,7 +26,7 @@ Partial Public Module Changement_1_10
     ''' <summary>
     ''' Keep the calls in ascending version order.
     ''' </summary>
-    Private Sub n()
+    Private Sub AppliquerChangements()
         ' Appels des routines selon les versions
         Changement_1_10_0() 'OK
         Changement_1_10_3() 'OK

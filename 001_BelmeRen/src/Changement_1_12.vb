@@ -8,7 +8,7 @@ Partial Public Module Changement_1_12
   Public Sub Changement(ByRef dictRout As Dictionary(Of String, Routine))
     dictioRoutine = dictRout
 
-    r()
+    AppliquerChangements()
 
   End Sub
 
@@ -27,7 +27,7 @@ Partial Public Module Changement_1_12
   ''' Steps run in this order. 1_12_1 must add EntreeJournal before the journal report queries that
   ''' read it are used.
   ''' </summary>
-  Private Sub r()
+  Private Sub AppliquerChangements()
 
     Changement_1_12_1()
 

@@ -7,7 +7,7 @@ Partial Public Module Changement_1_13
 
     Public Sub Changement(ByRef dictRout As Dictionary(Of String, mEvroren.Routine))
         dictioRoutine = dictRout
-        t()
+        AppliquerChangements()
     End Sub
     Private Sub AddToDictio(ByRef KeyItem As String, ByRef ValueItem As Routine)
         ' A routine with the same key replaces the earlier one, so the last definition registered
@@ -17,7 +17,7 @@ Partial Public Module Changement_1_13
     ''' <summary>
     ''' The version steps run in this fixed order, one after another.
     ''' </summary>
-    Private Sub t()
+    Private Sub AppliquerChangements()
         Changement_1_13_1()
         Changement_1_13_5()
         Changement_1_13_9()

@@ -5,7 +5,7 @@ Partial Module Changement_1_17
         ' The module keeps this same dictionary instance, so routines added later through
         ' AddToDictio reach the caller's dictionary.
         dictioRoutine = dictRout
-        Call x()
+        Call AppliquerChangements()
     End Sub
 
     Private Sub AddToDictio(ByRef KeyItem As String, ByRef ValueItem As mEvroren.Routine)
@@ -18,7 +18,7 @@ Partial Module Changement_1_17
         End If
     End Sub
 
-    Private Sub x()
+    Private Sub AppliquerChangements()
 
         ' Each step runs while the stored marker is at or below its threshold. A marker of 1,
         ' written after step 0, skips step 0 and runs every later step.
