@@ -27,7 +27,7 @@ Public Class CardDb
     End Function
 End Class
 
-''' <summary>B8-B12: the client card (person, company), its addresses, e-mails and phones, and sending an e-mail.</summary>
+''' <summary>The client card (person, company), its addresses, e-mails and phones, and sending an e-mail.</summary>
 Public Class CardTests
     Implements IClassFixture(Of CardDb)
 
@@ -59,7 +59,7 @@ Public Class CardTests
     End Function
 
     <Fact>
-    Public Sub B8_PersonCardLoadsChangesAndSavesWithLog()
+    Public Sub PersonCardLoadsChangesAndSavesWithLog()
         Dim Fiche As Integer
         Dim Pk = Db.Client("Personnel", Fiche)
         Dim Card As New ucPersonne(Db.User, "frmClientPersonnel", "ucPersonne1")
@@ -121,7 +121,7 @@ Public Class CardTests
     End Function
 
     <Fact>
-    Public Sub B8_B9_CompanyCardRelationChangeAndSecondAddress()
+    Public Sub CompanyCardRelationChangeAndSecondAddress()
         Dim Fiche As Integer
         Dim Pk = Db.Client("Commercial", Fiche)
         G_DBConnection.ExecuteNonQueryDistant("UPDATE Clients SET FKRelIndividu = 2 WHERE PKClient = " & Pk)
@@ -143,7 +143,7 @@ Public Class CardTests
             End Using
             Assert.Equal({"Enfant"}, Offered)
             Assert.Equal("Enfant", Card.Title)
-            ' B9: a second address added and used for invoices.
+            ' A second address added and used for invoices.
             Dim Sec = Find(Of ucAddresse)(Card, "txtAdressSec")
             Sec.Rue = "12 rue du Port" : Sec.Ville = "Lévis" : Sec.Province = "QC" : Sec.CPPostal = "G6V 1A1"
             Find(Of TextBox)(Card, "txtPrenom").Text = "Acme inc."
@@ -163,7 +163,7 @@ Public Class CardTests
     End Sub
 
     <Fact>
-    Public Sub B10_B11_EmailsAndPhonesAddedMadeMainRemoved()
+    Public Sub EmailsAndPhonesAddedMadeMainRemoved()
         Dim Fiche As Integer
         Dim Pk = Db.Client("Personnel", Fiche)
         Dim Card As New ucPersonne(Db.User, "frmClientPersonnel", "ucPersonne1")
@@ -208,7 +208,7 @@ Public Class CardTests
     End Sub
 
     <Fact>
-    Public Sub B8_CompanyNeedsAnEmailWhenTheCabinetRequiresOne()
+    Public Sub CompanyNeedsAnEmailWhenTheCabinetRequiresOne()
         Dim Fiche As Integer
         Dim Pk = Db.Client("Commercial", Fiche)
         Dim Card As New ucCompagnie(Db.User, "frmClientCommercial", "ucCompagnie1") With {.User = Db.User}
@@ -230,7 +230,7 @@ Public Class CardTests
     End Sub
 
     <Fact>
-    Public Sub B8_CompanyAgeOnTheBirthdayOfOneBornInALeapYear()
+    Public Sub CompanyAgeOnTheBirthdayOfOneBornInALeapYear()
         Dim Card As New ucCompagnie(Db.User, "frmClientCommercial", "ucCompagnie1") With {.User = Db.User}
         Using frm = Host(Card)
             ' Born in 2000 on today's month and day: the birthday has come, so the years are whole.
@@ -242,7 +242,7 @@ Public Class CardTests
     End Sub
 
     <Fact>
-    Public Sub B11_PhoneWithExtensionDigitsSavedOnce()
+    Public Sub PhoneWithExtensionDigitsSavedOnce()
         Dim Fiche As Integer
         Dim Pk = Db.Client("Personnel", Fiche)
         Dim Card As New ucPersonne(Db.User, "frmClientPersonnel", "ucPersonne1")
@@ -263,7 +263,7 @@ Public Class CardTests
     End Sub
 
     <Fact>
-    Public Sub B12_EmailWithPaperlessAttachmentReachesSmtpServer()
+    Public Sub EmailWithPaperlessAttachmentReachesSmtpServer()
         Dim Fiche As Integer
         Db.Client("Personnel", Fiche)
         Dim Smtp As New SmtpServer
@@ -327,7 +327,7 @@ Public Class CardTests
     End Sub
 
     <Fact>
-    Public Sub B10_OldEmailListAddedRemovedMadeMain()
+    Public Sub OldEmailListAddedRemovedMadeMain()
         ' A third type (a data row), so that each address has a type of its own.
         G_DBConnection.ExecuteNonQueryDistant("DELETE FROM EvrorenPublic.CodeNonCSIO WHERE Groupe = 'TypeEmail' AND Code = 'A'; INSERT INTO EvrorenPublic.CodeNonCSIO (Groupe, Code, DescFR, DescEN) VALUES ('TypeEmail', 'A', 'Autre', 'Other')")
         Dim List As New ucEmails

@@ -2,7 +2,7 @@ Imports System.Data.SqlServerCe
 Imports System.Drawing
 Imports System.Windows.Forms
 
-''' <summary>B4 log in, B5 base window, B6 translate, B7 search, B17 pickers: the real forms on a 1.09 database.</summary>
+''' <summary>Log in, the base window, translation, search and pickers: the real forms on a 1.09 database.</summary>
 Public Class ControlsTests
 
     ''' <summary>A database made the README's way as the global connection, with the local cache in a file of its own.</summary>
@@ -76,7 +76,7 @@ Public Class ControlsTests
     End Function
 
     <Fact>
-    Public Sub B4_WrongPasswordRefusedThenUserLogsIn()
+    Public Sub WrongPasswordRefusedThenUserLogsIn()
         Dim cn = Open("t_ctl_login")
         Dim Cabinets As cEvrorenDataTable = cn.GetDataTable("SELECT DISTINCT(Cabinets.ID), Cabinets.NomCourtFR FROM Licences, Cabinets WHERE Licences.FKCabinet = Cabinets.ID", False)
         Dim Seen As New List(Of String)
@@ -117,7 +117,7 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
-    Public Sub B5_BaseWindowSwitchesLanguageZoomsAndShowsMessage()
+    Public Sub BaseWindowSwitchesLanguageZoomsAndShowsMessage()
         Dim cn = Open("t_ctl_base")
         Using frm = BaseWindow(cn)
             Assert.Equal("Fenêtre", frm.Text)
@@ -145,7 +145,7 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
-    Public Sub B6_LabelsTranslatedAndSaved()
+    Public Sub LabelsTranslatedAndSaved()
         Dim cn = Open("t_ctl_trad")
         Using frm = BaseWindow(cn), trad As New frmTraduction(frm)
             trad.Show()
@@ -162,7 +162,7 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
-    Public Sub B7_SearchFindsClientByNameAndByPhone()
+    Public Sub SearchFindsClientByNameAndByPhone()
         Dim cn = Open("t_ctl_search")
         InsertRow(cn, "DroitUtilisateurs", New Dictionary(Of String, Object) From {{"FKEmployer", 2}, {"FKModule", 1}, {"FkSuccursale", 1}, {"D_Client_Consultation", 1}})
         InsertRow(cn, "EmployesPreference", New Dictionary(Of String, Object) From {{"FKEmploye", 2}, {"SearchShowCancelPolicies", 1}})
@@ -206,7 +206,7 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
-    Public Sub B17_PickersReturnWhatWasPicked()
+    Public Sub PickersReturnWhatWasPicked()
         Open("t_ctl_pick")
         Using host As New Form
             Dim dateBox As New ucDropDownCalandar

@@ -1,8 +1,8 @@
-''' <summary>B1 database access and B3 settings, through the library's own calls.</summary>
+''' <summary>Database access and settings, through the library's own calls.</summary>
 Public Class CoreTests
 
     <Fact>
-    Public Sub B1_InsertReadUpdateScalar()
+    Public Sub InsertReadUpdateScalar()
         Dim cn = TestDb.Connect(TestDb.Create("t_core"))
         cn.ExecuteNonQueryDistant("CREATE TABLE Essai (PKEssai INT AUTO_INCREMENT PRIMARY KEY, Nom VARCHAR(50), Montant DECIMAL(10,2))")
         Dim first = cn.Insert("Essai", New Dictionary(Of String, String) From {{"Nom", "Tremblay"}, {"Montant", "12.50"}})
@@ -18,13 +18,13 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub B1_FailedQueryReturnsMinusTwo()
+    Public Sub FailedQueryReturnsMinusTwo()
         Dim cn = TestDb.Connect(TestDb.Create("t_core_err"))
         Assert.Equal(-2, cn.ExecuteNonQueryDistant("UPDATE TableAbsente SET x = 1"))
     End Sub
 
     <Fact>
-    Public Sub B3_SettingsSavedAndLoadedBack()
+    Public Sub SettingsSavedAndLoadedBack()
         Dim Saved = mEvroren.g_SettingsFilePath
         mEvroren.g_SettingsFilePath = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString, "Settings.ini")
         Try

@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports CydeVan
 
-''' <summary>P3: 004's settings form, on a settings file of its own, as Main starts it.</summary>
+''' <summary>004's settings form, on a settings file of its own, as Main starts it.</summary>
 Public Class CydeVanTests
 
     ''' <summary>Starts the form the way Main does, on the given settings file lines (Nothing: no file).</summary>
@@ -66,7 +66,7 @@ Public Class CydeVanTests
     End Sub
 
     <Fact>
-    Public Sub P3_FirstRunWritesTheSettingsFile()
+    Public Sub FirstRunWritesTheSettingsFile()
         Dim frm = Start(Nothing)
         Assert.False(frm.btVELVOVOOk.Enabled)
         FillRequired(frm)
@@ -81,7 +81,7 @@ Public Class CydeVanTests
     End Sub
 
     <Fact>
-    Public Sub P3_SecondStartShowsAndSavesAnEdit()
+    Public Sub SecondStartShowsAndSavesAnEdit()
         ' An older file: no ScanStoragePath, no CQ keys.
         Dim frm = Start({"IP=127.0.0.1;port=3308", "DBUserName=evroren", "DBUserPass=evroren", "DBName=t_cydevan", "NormalVelvovoIsLocal=True",
                          "ClientUpdatePublicIP=127.0.0.1;port=3308", "ClientUpdatePublicUserName=evroren", "ClientUpdatePublicPass=evroren",
@@ -99,7 +99,7 @@ Public Class CydeVanTests
     End Sub
 
     <Fact>
-    Public Sub P3_PickersFillTheirFields()
+    Public Sub PickersFillTheirFields()
         Dim frm = Start(Nothing)
         ' Each program in a folder of its own, so the dialog has one file to show.
         Dim Editor = Path.Combine(Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName, "editeur.exe")
@@ -119,7 +119,7 @@ Public Class CydeVanTests
     End Sub
 
     <Fact>
-    Public Sub P3_CloseRefusedWithFocusOnEmptyRequiredField()
+    Public Sub CloseRefusedWithFocusOnEmptyRequiredField()
         Dim frm = Start(Nothing)
         FillRequired(frm)
         frm.txtUpdateIP.Text = ""

@@ -3,7 +3,7 @@ Imports DocumentFormat.OpenXml.Packaging
 Imports MySql.Data.MySqlClient
 Imports W = DocumentFormat.OpenXml.Wordprocessing
 
-''' <summary>B18-B22: document merge, Word and Excel export, SimplePIN, dates.</summary>
+''' <summary>Document merge, Word and Excel export, SimplePIN, dates.</summary>
 Public Class DocumentsTests
 
     Private Shared Sub Rien(Args As Object)
@@ -32,7 +32,7 @@ Public Class DocumentsTests
     End Function
 
     <Fact>
-    Public Sub B18_MergeRtfFodtOdtDocxWithClientValues()
+    Public Sub MergeRtfFodtOdtDocxWithClientValues()
         Dim Fiche = ClientDb("t_doc_fusion")
         Dim User = Utilisateur()
         Dim Polices As New List(Of Integer) From {0}
@@ -43,17 +43,17 @@ Public Class DocumentsTests
 
         Dim Fodt = "<office:document xmlns:office=""urn:oasis:names:tc:opendocument:xmlns:office:1.0"" xmlns:text=""urn:oasis:names:tc:opendocument:xmlns:text:1.0""><office:body><office:text><text:p>@NOMCLIENT@</text:p></office:text></office:body></office:document>"
         cFusion.FusionRTF(Fodt, Fiche, Polices, 0, 0, "FR", User, e_FusionType.FicheClient, AddressOf Rien, True, "", False, False)
-        Dim Xml As New Xml.XmlDocument
-        Xml.LoadXml(Fodt)
-        Assert.Equal("Côté & {Fils}", Xml.DocumentElement.InnerText)
+        Dim Content As New Xml.XmlDocument
+        Content.LoadXml(Fodt)
+        Assert.Equal("Côté & {Fils}", Content.DocumentElement.InnerText)
 
         Dim Odt = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString & ".odt")
-        Using Zip = ZipFile.Open(Odt, ZipArchiveMode.Create), W = New StreamWriter(Zip.CreateEntry("content.xml").Open())
-            W.Write("<office:document-content><text:p>@PRENOMCLIENT@ de @VILLECLIENT@</text:p></office:document-content>")
+        Using Zip = ZipFile.Open(Odt, ZipArchiveMode.Create), Writer = New StreamWriter(Zip.CreateEntry("content.xml").Open())
+            Writer.Write("<office:document-content><text:p>@PRENOMCLIENT@ de @VILLECLIENT@</text:p></office:document-content>")
         End Using
         FusionODT.Replace(G_DBConnection, Odt, cFusion.GetChampFusion(Fiche, Polices, 0, 0, "FR", e_FusionType.FicheClient, Nothing, Nothing, Nothing, Nothing, User, "", False))
-        Using Zip = ZipFile.OpenRead(Odt), R = New StreamReader(Zip.GetEntry("content.xml").Open())
-            Assert.Contains("<text:p>Émilie de Montréal</text:p>", R.ReadToEnd)
+        Using Zip = ZipFile.OpenRead(Odt), Reader = New StreamReader(Zip.GetEntry("content.xml").Open())
+            Assert.Contains("<text:p>Émilie de Montréal</text:p>", Reader.ReadToEnd)
         End Using
 
         Dim Docx As Stream = New MemoryStream
@@ -68,7 +68,7 @@ Public Class DocumentsTests
     End Sub
 
     <Fact>
-    Public Sub B18_FieldsUsedByStoredDocxIndexed()
+    Public Sub FieldsUsedByStoredDocxIndexed()
         ClientDb("t_doc_champs")
         Dim Docx As New MemoryStream
         Using Doc = WordprocessingDocument.Create(Docx, DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
@@ -82,7 +82,7 @@ Public Class DocumentsTests
     End Sub
 
     <Fact>
-    Public Sub B19_TableExportsToDocxAndXls()
+    Public Sub TableExportsToDocxAndXls()
         Dim Table As New cEvrorenDataTable With {.TableName = "Clients"}
         Table.Columns.Add("Nom")
         Table.Columns.Add("Ville")
@@ -106,7 +106,7 @@ Public Class DocumentsTests
     End Sub
 
     <Fact>
-    Public Sub B22_DateTextInFrenchAndEnglish()
+    Public Sub DateTextInFrenchAndEnglish()
         Dim D As New clsDate With {.System = New Date(2024, 8, 5, 9, 5, 7)}
         Assert.Equal("05-AOÛ-2024 9:05:07", D.TextDateHeure)
         D.Langue = clsDate.Lang_Date.dt_Anglais
@@ -120,7 +120,7 @@ Public Class DocumentsTests
     End Sub
 
     <Fact>
-    Public Sub B22_DateValidityEdges()
+    Public Sub DateValidityEdges()
         Dim D As New clsDate
         Assert.True(D.EstValideDate(2024, 2, 29))
         Assert.False(D.EstValideDate(1900, 2, 29))
@@ -129,7 +129,7 @@ Public Class DocumentsTests
     End Sub
 
     <Fact>
-    Public Sub B19_XlsSplitsSheetsAt35000Rows()
+    Public Sub XlsSplitsSheetsAt35000Rows()
         Dim Table As New cEvrorenDataTable
         Table.Columns.Add("No", GetType(Integer))
         For i = 1 To 35001
@@ -146,7 +146,7 @@ Public Class DocumentsTests
     End Sub
 
     <Fact>
-    Public Sub B21_SimplePinInvoiceSentAndStored()
+    Public Sub SimplePinInvoiceSentAndStored()
         Dim Fiche = ClientDb("t_doc_simplepin")
         Dim Client = G_DBConnection.GetDataScalar("SELECT FKClient FROM FicheClient WHERE PKFicheClient = " & Fiche)
         Using Service As New SimplePinService(Port.GetAvailablePort(), "Basic ZXZyb3Jlbg==", "jeton")

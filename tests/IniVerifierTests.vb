@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports IniVerifierUpdater
 
-''' <summary>P1 frmNewIni and P2 IniVerifier.UpdateIni over EvrorenPublic.ChangementIni.</summary>
+''' <summary>frmNewIni and IniVerifier.UpdateIni over EvrorenPublic.ChangementIni.</summary>
 Public Class IniVerifierTests
     Implements IDisposable
     Private ReadOnly SavedPath As String = mEvroren.g_SettingsFilePath
@@ -33,7 +33,7 @@ Public Class IniVerifierTests
     End Function
 
     <Fact>
-    Public Sub P1_NewEntrySavedReopenedDecryptedChanged()
+    Public Sub NewEntrySavedReopenedDecryptedChanged()
         Dim cn = Prepare("t_ini_p1")
         Dim frm As New frmNewIni
         frm.Show()
@@ -62,7 +62,7 @@ Public Class IniVerifierTests
     End Sub
 
     <Fact>
-    Public Sub P2_UpdateIniMovesSettingsToSavedDetails_NullLeavesValue()
+    Public Sub UpdateIniMovesSettingsToSavedDetails_NullLeavesValue()
         Dim cn = Prepare("t_ini_p2")
         Dim ID = cn.Insert("EvrorenPublic.ChangementIni", New Dictionary(Of String, String) From {{"BDName", "t_ini_p2"}, {"BDIP", "localhost;port=3308"}})
         cn.ExecuteNonQueryDistant(String.Format("UPDATE EvrorenPublic.ChangementIni SET BDUser = AES_ENCRYPT('nouveau',SHA2('{0}',512)) WHERE PKChangementIni = {1}",
@@ -81,7 +81,7 @@ Public Class IniVerifierTests
     End Sub
 
     <Fact>
-    Public Sub P2_NoRowOrNoServerLeavesSettings()
+    Public Sub NoRowOrNoServerLeavesSettings()
         Prepare("t_ini_norow")
         IniVerifier.UpdateIni()
         mEvroren.g_Settings("CurrentIP") = "127.0.0.1;port=1"

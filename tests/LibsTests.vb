@@ -1,4 +1,4 @@
-''' <summary>005_Libs joined to the build: the download import (L2) through the library's own calls.</summary>
+''' <summary>005_Libs' downloads, uploads, accounting and policy operations, through the library's own calls.</summary>
 Public Class LibsTests
 
     ''' <summary>A 240-character CSIO record: the tag and length, then text at 1-based columns.</summary>
@@ -20,7 +20,7 @@ Public Class LibsTests
     End Function
 
     <Fact>
-    Public Sub L2_ImporterDossier_PlainAndPackedFilesGiveDownloadsRows()
+    Public Sub ImporterDossier_PlainAndPackedFilesGiveDownloadsRows()
         mEvroren.G_DBConnection = SchemaDb.Create("t_libs_dl")
         Dim Folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))
         Dim Cie = Directory.CreateDirectory(Path.Combine(Folder, "Cie")).FullName
@@ -68,7 +68,7 @@ Public Class LibsTests
     End Sub
 
     <Fact>
-    Public Sub L1_L3_MessageFromMailboxIsImportedAndApplied()
+    Public Sub MessageFromMailboxIsImportedAndApplied()
         mEvroren.G_DBConnection = SchemaDb.Create("t_libs_csio")
         Assureur()
         Dim Url = "http://127.0.0.1:18731/v1/MessageServices.aspx"
@@ -86,10 +86,10 @@ Public Class LibsTests
                     Assert.True(Cie.Connect())
                     Assert.True(Cie.SendTestEmail("BROKER1", New List(Of FileInfo) From {New FileInfo(Fichier)}))
                 End Using
-                Using Boreal As New Libs.CSIOConnection("BROKER1", "courtier", Entrepot, Journal, Nothing, Nothing)
-                    Assert.True(Boreal.Connect())
-                    Assert.Single(Boreal.GetListEmail(True))
-                    Assert.Empty(Boreal.GetListEmail(True))
+                Using Broker As New Libs.CSIOConnection("BROKER1", "courtier", Entrepot, Journal, Nothing, Nothing)
+                    Assert.True(Broker.Connect())
+                    Assert.Single(Broker.GetListEmail(True))
+                    Assert.Empty(Broker.GetListEmail(True))
                 End Using
                 Assert.True(Libs.DownloadImportFichier.ImporterDossier(Entrepot))
                 Assert.Equal(1, Libs.Download.ModuleDownload.TraiterDownloads(Courtier, True))
@@ -117,7 +117,7 @@ Public Class LibsTests
     End Function
 
     <Fact>
-    Public Sub L9_EntrySavedInJournalAndBalanceSheetThenReversed()
+    Public Sub EntrySavedInJournalAndBalanceSheetThenReversed()
         Dim Cn = Comptabilite("t_libs_gl")
         Cn.ExecuteNonQueryDistant("INSERT INTO GLCode (PKGLCode, FKGLGestion, Code, Name, FKTypeCode, IsBankAccount) VALUES (1, 1, 1010, 'Fournitures', 4, 0), (2, 1, 2010, 'Fournisseurs', 4, 0), (3, 1, 1020, 'Banque', 4, 1);" &
                                   "INSERT INTO GLCodeGroupTotal VALUES (1, 1), (2, 2); INSERT INTO GLInvoice (PKGLInvoice) VALUES (1);")
@@ -159,7 +159,7 @@ Public Class LibsTests
     End Function
 
     <Fact>
-    Public Sub L10_CancellationInvoiceReceiptAndReversal()
+    Public Sub CancellationInvoiceReceiptAndReversal()
         Dim User = PoliceTelechargee("t_libs_pol")
         Dim Db = mEvroren.G_DBConnection
         Dim NumOper = Libs.Police.AnnulationEnPlein("X", "Annulation", 1, 1, #2026-01-01#, #2027-01-01#, User, New List(Of Integer))
@@ -193,7 +193,7 @@ Public Class LibsTests
     End Sub
 
     <Fact>
-    Public Sub L5_HomeUploadFromPolicyParsesBack()
+    Public Sub HomeUploadFromPolicyParsesBack()
         PoliceTelechargee("t_libs_up")
         ' The download gave no birth date (Naissance1 holds the null date): the field stays unknown.
         Assert.Contains("5VELVOVO240   B200015BISB10001    ??????", Libs.ModuleUpload.GenererUploadHabi(1, 1, 0, Libs.TypeTransaction.N, True))
@@ -216,7 +216,7 @@ Public Class LibsTests
     End Sub
 
     <Fact>
-    Public Sub L4_DownloadsSentBySmtpThroughVpn()
+    Public Sub DownloadsSentBySmtpThroughVpn()
         mEvroren.G_DBConnection = SchemaDb.Create("t_libs_envoi")
         Dim Db = mEvroren.G_DBConnection
         Db.ExecuteNonQueryDistant("INSERT INTO Downloads (Contenue, NoPolice, Statut, EnvoyerStatus, EnvoyerNbrFois) VALUES ('CSIO-1', 'P-1', 2, 'A_Envoyer', 0), ('CSIO-2', 'P-2', 2, 'A_Envoyer', 0), ('CSIO-3', 'P-3', 2, 'A_Envoyer', 0), ('CSIO-4', 'P-4', 2, 'A_Envoyer', 0);")
@@ -265,7 +265,7 @@ Public Class LibsTests
     End Function
 
     <Fact>
-    Public Sub L6_QuoteSentToCompuQuoteAndReturnApplied()
+    Public Sub QuoteSentToCompuQuoteAndReturnApplied()
         Dim User = PoliceTelechargee("t_libs_cq")
         Assert.StartsWith("C1P1_Habi", CompuQuoteAllerRetour("H", Libs.TypePoliceCQ.Habit, User, e_Classes.Habitation))
         Dim Db = mEvroren.G_DBConnection
@@ -274,7 +274,7 @@ Public Class LibsTests
     End Sub
 
     <Fact>
-    Public Sub L7_BrovadaDocumentsFiledFromManifest()
+    Public Sub BrovadaDocumentsFiledFromManifest()
         PoliceTelechargee("t_libs_bro")
         Dim Db = mEvroren.G_DBConnection
         mEvroren.g_FolderIntermediaireLocalApp = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName & "/"
@@ -313,7 +313,7 @@ Public Class LibsTests
     End Sub
 
     <Fact>
-    Public Sub L3_DownloadsNotAppliedOrBilledTwice()
+    Public Sub DownloadsNotAppliedOrBilledTwice()
         Dim User = PoliceTelechargee("t_libs_regles")
         Dim Db = mEvroren.G_DBConnection
         ' The same new business again, a policy of an unknown insurer, and agency billing refused by the insurer's settings.
@@ -337,7 +337,7 @@ Public Class LibsTests
     End Sub
 
     <Fact>
-    Public Sub L9_AccountPickerReturnsThePickedBankAccount()
+    Public Sub AccountPickerReturnsThePickedBankAccount()
         Dim Cn = Comptabilite("t_libs_glpick")
         Cn.ExecuteNonQueryDistant("INSERT INTO GLCode (PKGLCode, FKGLGestion, Code, Name, IsBankAccount) VALUES (1, 1, 1010, 'Caisse', 0), (2, 1, 1020, 'Banque', 1), (3, 1, 1030, 'Epargne', 1), (4, 2, 1040, 'Autre', 1);")
         Using frm As New Libs.frmSelectionCompte(1, New cEmployee With {.ID = 2}, True)
@@ -353,7 +353,7 @@ Public Class LibsTests
     End Sub
 
     <Fact>
-    Public Sub L3_L6_AutoDownloadGivesTheAutoFaceAndCompuQuoteReturnKeepsTheDriver()
+    Public Sub AutoDownloadGivesTheAutoFaceAndCompuQuoteReturnKeepsTheDriver()
         mEvroren.G_DBConnection = SchemaDb.Create("t_libs_auto")
         Assureur()
         mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO Genres (PKGenre, FKCabinet, Classe, CodeCSIO, TauxTaxe, CustomOrder, Active) VALUES (2, 1, 'A', '', 9, 1, 1);")
@@ -383,7 +383,7 @@ Public Class LibsTests
     End Sub
 
     <Fact>
-    Public Sub L9_AccountingErrorPaths()
+    Public Sub AccountingErrorPaths()
         Dim Cn = Comptabilite("t_libs_glerr")
         Dim User As New cEmployee With {.ID = 2}
         ' An entry needs its transaction and its employee; an entity without a key cannot be updated.
@@ -397,7 +397,7 @@ Public Class LibsTests
     End Sub
 
     <Fact>
-    Public Sub L10_DepositDistributedOverThePolicy()
+    Public Sub DepositDistributedOverThePolicy()
         Dim User = PoliceTelechargee("t_libs_acp")
         Dim Db = mEvroren.G_DBConnection
         ' A deposit of 500 received on the policy (code ACP, sub-code CS).

@@ -1,8 +1,8 @@
-''' <summary>B20: a dump on the loopback SSH server (tests/entrepot-start.sh) restored into a database.</summary>
+''' <summary>A dump on the loopback SSH server (tests/entrepot-start.sh) restored into a database.</summary>
 Public Class RemoteDownloadTests
 
     <Fact>
-    Public Sub B20_DumpOnSshServerRestored()
+    Public Sub DumpOnSshServerRestored()
         TestDb.Create("t_doc_restore")
         Dim Admin = TestDb.Connect("t_doc_restore")
         Admin.ExecuteNonQueryDistant("CREATE USER IF NOT EXISTS 'doc_restore'@'127.0.0.1' IDENTIFIED BY 'doc'; GRANT ALL ON t_doc_restore.* TO 'doc_restore'@'127.0.0.1'")

@@ -40,7 +40,7 @@ Public Class SansPapierDb
     End Sub
 End Class
 
-''' <summary>U1-U13: 003's start and jobs, behind the licence check as the start would run them.</summary>
+''' <summary>003's start and what it files, behind the licence check as the start would run them.</summary>
 Public Class SansPapierTests
     Implements IClassFixture(Of SansPapierDb)
 
@@ -131,7 +131,7 @@ Public Class SansPapierTests
     End Function
 
     <Fact>
-    Public Sub U3_TwoDroppedFilesFiledToClientAndTwoPoliciesWithTask()
+    Public Sub TwoDroppedFilesFiledToClientAndTwoPoliciesWithTask()
         Dim Files = {NewFile("lettre.pdf"), NewFile("photo.jpg")}
         Dim Before = CInt(Scalar("SELECT COUNT(*) FROM FilesSansPapier"))
         Using frm As New frmTransfertSansPapier(User, Nothing, False), t = Answer()
@@ -160,7 +160,7 @@ Public Class SansPapierTests
     End Sub
 
     <Fact>
-    Public Sub U1_StartStopsAtLicenceCheck()
+    Public Sub StartStopsAtLicenceCheck()
         mEvroren.g_Settings_Save()
         Dim Main = GetType(frmTransfertSansPapier).Assembly.GetType("UtilitaireSansPapier.Main")
         Using t = Answer()
@@ -171,7 +171,7 @@ Public Class SansPapierTests
     End Sub
 
     <Fact>
-    Public Sub U2_SelfUpdateTakesOnlyANewerVersion()
+    Public Sub SelfUpdateTakesOnlyANewerVersion()
         Dim Update = GetType(frmTransfertSansPapier).Assembly.GetType("UtilitaireSansPapier.Main").GetMethod("UpdateApplication", BindingFlags.NonPublic Or BindingFlags.Static)
         Dim Zip As New MemoryStream
         Using a As New Compression.ZipArchive(Zip, Compression.ZipArchiveMode.Create, True)
@@ -197,7 +197,7 @@ Public Class SansPapierTests
     End Sub
 
     <Fact>
-    Public Sub U4_FileNamedFicheAndPoliceFilesItself()
+    Public Sub FileNamedFicheAndPoliceFilesItself()
         Dim f = NewFile("10_1_x.pdf")
         Using t = Answer(), frm As New frmTransfertSansPapier(User, New List(Of String) From {f}, False)
             frm.Show()
@@ -212,7 +212,7 @@ Public Class SansPapierTests
 
     ''' <summary>Name parsing: policy 0 files to the client; unknown policy, client or a name without numbers stays in the list.</summary>
     <Fact>
-    Public Sub U4_NameParsingRules()
+    Public Sub NameParsingRules()
         Dim Files = {NewFile("10-0-client.pdf"), NewFile("10_9_inconnue.pdf"), NewFile("99_1_autre.pdf"), NewFile("lettre_10_1.pdf"), NewFile("10_1")}
         Using t = Answer(), frm As New frmTransfertSansPapier(User, Files.ToList, False)
             frm.Show()
@@ -226,7 +226,7 @@ Public Class SansPapierTests
 
     ''' <summary>Rights check: a client outside the user's modules, or none, is refused and nothing is filed.</summary>
     <Fact>
-    Public Sub U3_RightsCheckRefusesClientOutsideUserModules()
+    Public Sub RightsCheckRefusesClientOutsideUserModules()
         Dim f = NewFile("refus.pdf")
         Using t = Answer(), frm As New frmTransfertSansPapier(User, New List(Of String) From {f}, False)
             frm.Show()
@@ -243,7 +243,7 @@ Public Class SansPapierTests
     End Sub
 
     <Fact>
-    Public Sub U5_EmailCallFilesItsMessage()
+    Public Sub EmailCallFilesItsMessage()
         Dim Msg = NewFile("message.msg")
         ' As the start opens it: modal, it closes itself once the message is filed.
         Using t = Answer(), frm As New frmTransfertSansPapier(User, "client@example.invalid", "bureau@example.invalid", "RE: 10-2-Renouvellement", Msg)
@@ -256,7 +256,7 @@ Public Class SansPapierTests
     End Sub
 
     <Fact>
-    Public Sub U6_FolderModePicksUpNewScan()
+    Public Sub FolderModePicksUpNewScan()
         Dim Scan = Path.Combine(Db.Folder, "scan")
         Directory.CreateDirectory(Scan)
         mEvroren.g_Settings("ScanStoragePath") = Scan
@@ -277,7 +277,7 @@ Public Class SansPapierTests
 
     ''' <summary>-AutoInsertTache: the start logs in as T4CH3 and hands the file over.</summary>
     <Fact>
-    Public Sub U7_AutoInsertTacheFilesAsTaskUser()
+    Public Sub AutoInsertTacheFilesAsTaskUser()
         Dim f = NewFile("10_2_auto.pdf")
         Using t = Answer(), frm As New frmTransfertSansPapier(User("T4CH3"), New List(Of String) From {f}, False)
             frm.Show()
@@ -288,7 +288,7 @@ Public Class SansPapierTests
     End Sub
 
     <Fact>
-    Public Sub U8_StoredDocumentsListSortOpen()
+    Public Sub StoredDocumentsListSortOpen()
         Using t = Answer(), frm As New frmTransfertSansPapier(User, New List(Of String) From {NewFile("10_0_b-doc.txt"), NewFile("10_0_a-doc.txt")}, False)
             frm.Show()
             Application.DoEvents()
@@ -309,7 +309,7 @@ Public Class SansPapierTests
 
     ''' <summary>Refresh finds a new client; search mode Boutton shows the refresh button, Automatique loads the policies as the number is typed.</summary>
     <Fact>
-    Public Sub U9_RefreshAndSearchModes()
+    Public Sub RefreshAndSearchModes()
         Using t = Answer(), frm As New frmTransfertSansPapier(User, Nothing, False)
             frm.Show()
             Application.DoEvents()
@@ -344,7 +344,7 @@ Public Class SansPapierTests
     End Sub
 
     <Fact>
-    Public Sub U10_RemoveRenameDescribeThenFile()
+    Public Sub RemoveRenameDescribeThenFile()
         Using t = Answer("Contrat signé", "Signé le 3 mars"), frm As New frmTransfertSansPapier(User, New List(Of String) From {NewFile("brouillon.pdf"), NewFile("scan.pdf")}, False)
             frm.Show()
             Application.DoEvents()
@@ -363,7 +363,7 @@ Public Class SansPapierTests
     End Sub
 
     <Fact>
-    Public Sub U11_InsurerSpreadsheetImported()
+    Public Sub InsurerSpreadsheetImported()
         Dim cn = mEvroren.G_DBConnection
         ' The user has the right but the licence lacks the feature: the button stays hidden, and the
         ' import is driven from behind that check.
@@ -440,7 +440,7 @@ Public Class SansPapierTests
     End Sub
 
     <Fact>
-    Public Sub U12_ExportWritesDocumentsAndOpenTasksToFolder()
+    Public Sub ExportWritesDocumentsAndOpenTasksToFolder()
         Dim Export = Path.Combine(Db.Folder, "export")
         Directory.CreateDirectory(Export)
         mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO Clients (PKClient, FKFicheClient, Prenom, Nom) VALUES (4, 15, 'Luc', 'Suivi'); INSERT INTO FicheClient (PKFicheClient, FKClient, FKCabinet, FKModule, FKSucc) VALUES (15, 4, 1, 1, 1)")

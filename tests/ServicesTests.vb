@@ -1,6 +1,6 @@
 Imports Libs
 
-''' <summary>005_Libs services (L8, L11-L20), each against its loopback stand-in in stubs/Servers.</summary>
+''' <summary>005_Libs services, each against its loopback stand-in in stubs/Servers.</summary>
 Public Class ServicesTests
 
     Private Shared Function User(ByVal Code As String) As cEmployee
@@ -20,7 +20,7 @@ Public Class ServicesTests
     End Function
 
     <Fact>
-    Public Sub L13_TextSender_SmsAcceptedByTheGateway_RefusedToken()
+    Public Sub TextSender_SmsAcceptedByTheGateway_RefusedToken()
         Using Serveur = Serveurs("AC1:tok")
             Assert.True(TextSender.Send("AC1", "tok", "5145550000", "5145551234", "Votre police est prête"))
             Assert.False(TextSender.Send("AC1", "bad", "5145550000", "5145551234", "x"))
@@ -30,7 +30,7 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
-    Public Sub L8_CSIOeDelivery_SlipSentAfterLogin_RefusedLogin()
+    Public Sub CSIOeDelivery_SlipSentAfterLogin_RefusedLogin()
         Dim db = SchemaDb.Create("t_svc_eslip")
         ' A pink card saved for a policy numbered with letters, read back as the slip reads it.
         db.ExecuteNonQueryDistant("INSERT INTO Cies (PKCie, Code) VALUES (1, 'C01'); INSERT INTO CieDetails (PKCieDetail, FKCie, Rue, Ville, Province, CPPostal) VALUES (1, 1, '3 rue C', 'Québec', 'QC', 'G1A1A1');" &
@@ -54,7 +54,7 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
-    Public Sub L11_Financement_PaymentsFetchedAndApplied_RefusedLoginUnknownPolicy()
+    Public Sub Financement_PaymentsFetchedAndApplied_RefusedLoginUnknownPolicy()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_fin")
         Dim db = mEvroren.G_DBConnection
         mEvroren.g_Settings("PublicKey") = "pk"
@@ -85,7 +85,7 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
-    Public Sub L11_FinancedOperationCreatedWithoutFeeTypes()
+    Public Sub FinancedOperationCreatedWithoutFeeTypes()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_finop")
         Dim db = mEvroren.G_DBConnection
         ' No FraisDivers row: the operation is still created, with no fee line.
@@ -95,7 +95,7 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
-    Public Sub L12_B2B2C_CallPlacedAndRecordingFiled_UnknownCallNotFiled()
+    Public Sub B2B2C_CallPlacedAndRecordingFiled_UnknownCallNotFiled()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_tel")
         Dim db = mEvroren.G_DBConnection
         db.ExecuteNonQueryDistant("UPDATE Succursales SET B2B2CUser = 'succ1', B2B2CPwd = 'pw1', B2B2CAddressIP = 'branch1' WHERE ID = 1;" &
@@ -123,7 +123,7 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
-    Public Sub L14_MailHandedOverAndOutlookDropSaved_EmptySelectionRefused()
+    Public Sub MailHandedOverAndOutlookDropSaved_EmptySelectionRefused()
         mEvroren.g_FolderIntermediaireUser = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName & "/"
         NotifyEvroren.SendMail("Erreur 42", "Détails")
         Dim Mails = mEvroren.g_FolderIntermediaireUser & "outlookMail"
@@ -146,7 +146,7 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
-    Public Sub L15_Excel_ImportedAsClientFileAndExported_RequiredCellRefused()
+    Public Sub Excel_ImportedAsClientFileAndExported_RequiredCellRefused()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_xls")
         Dim db = mEvroren.G_DBConnection
         db.ExecuteNonQueryDistant("INSERT INTO ExcelModel VALUES (1);" &
@@ -180,7 +180,7 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
-    Public Sub L16_EtiquettePDF_LabelsWithTheClientsAddresses()
+    Public Sub EtiquettePDF_LabelsWithTheClientsAddresses()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_pdf")
         Dim db = mEvroren.G_DBConnection
         db.ExecuteNonQueryDistant("INSERT INTO EtiquetteEvroren VALUES (1, 2, 0.2, 0.2, 0.5, 1, 4);" &
@@ -202,7 +202,7 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
-    Public Sub L20_ExceptionAndReportLogged()
+    Public Sub ExceptionAndReportLogged()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_log")
         Dim db = mEvroren.G_DBConnection
         Dim Who = "user-" & Guid.NewGuid.ToString("N")
@@ -218,7 +218,7 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
-    Public Sub L18_FodtTemplateMergedToPdf_LogoStoredAndRead()
+    Public Sub FodtTemplateMergedToPdf_LogoStoredAndRead()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_fus")
         Dim db = mEvroren.G_DBConnection
         db.ExecuteNonQueryDistant("INSERT INTO Clients (PKClient, Nom) VALUES (1, 'Roy'); INSERT INTO FicheClient (PKFicheClient, FKClient, FKModule, FKSucc, FKLangue) VALUES (1, 1, 1, 1, 0)")
@@ -239,7 +239,7 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
-    Public Sub L17_FilePrintedOnTheNamedPrinter_PreferenceSaved()
+    Public Sub FilePrintedOnTheNamedPrinter_PreferenceSaved()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_prt")
         Dim Spool = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))
         Environment.SetEnvironmentVariable("PRINTER_SPOOL", Spool)
@@ -254,7 +254,7 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
-    Public Sub L20_frmPopup_ClientFileOpenedForTheUser_UnknownFileRefused()
+    Public Sub frmPopup_ClientFileOpenedForTheUser_UnknownFileRefused()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_pop")
         Dim db = mEvroren.G_DBConnection
         db.ExecuteNonQueryDistant("INSERT INTO FicheClient (PKFicheClient, FKEmployerOuvertPar) VALUES (1, 0)")
@@ -272,9 +272,9 @@ Public Class ServicesTests
         Assert.Equal(4, CInt(db.GetDataScalar("SELECT FKEmployerOuvertPar FROM FicheClient WHERE PKFicheClient = 1")))
     End Sub
 
-    ''' <summary>Needs EvrorenForm's resources and its SaveMemory off Windows (on main, not on this branch).</summary>
+    ''' <summary>Needs EvrorenForm's resources and its SaveMemory off Windows.</summary>
     <Fact>
-    Public Sub L20_frmSelectionSuccursale_ChosenBranchReturned()
+    Public Sub frmSelectionSuccursale_ChosenBranchReturned()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_succ")
         mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO Succursales (ID, NomLongFR) VALUES (2, 'Laval'); INSERT INTO DroitUtilisateurs (FKEmployer, FKSuccursale) VALUES (7, 1), (7, 2)")
         Using f As New frmSelectionSuccursale(New cEmployee With {.ID = 7})
@@ -286,9 +286,9 @@ Public Class ServicesTests
         End Using
     End Sub
 
-    ''' <summary>Needs EvrorenForm's resources and its SaveMemory off Windows (on main, not on this branch).</summary>
+    ''' <summary>Needs EvrorenForm's resources and its SaveMemory off Windows.</summary>
     <Fact>
-    Public Sub L12_frmB2B2CGestionPoste_ExtensionAdded_DuplicateRefused()
+    Public Sub frmB2B2CGestionPoste_ExtensionAdded_DuplicateRefused()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_poste")
         Using f As New frmB2B2CGestionPoste(New cEmployee With {.ID = 1})
             f.Show()
@@ -303,7 +303,7 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
-    Public Sub L12_frmB2B2CGetMissingCall_EachDateLabelOverItsPicker()
+    Public Sub frmB2B2CGetMissingCall_EachDateLabelOverItsPicker()
         mEvroren.G_DBConnection = SchemaDb.Create("t_svc_miss")
         Using f As New frmB2B2CGetMissingCall(New cEmployee With {.ID = 1})
             f.Show()
@@ -314,7 +314,7 @@ Public Class ServicesTests
     End Sub
 
     <Fact>
-    Public Sub L19_Transfert_DumpRestores()
+    Public Sub Transfert_DumpRestores()
         Dim db = SchemaDb.Create("t_svc_dump")
         mEvroren.G_DBConnection = db
         db.ExecuteNonQueryDistant("INSERT INTO Financiers (PKFinancier, NomLongFR, Actif) VALUES (7, 'L''Union', 1)")

@@ -42,7 +42,7 @@ Public Class UpgradedDb
     End Function
 End Class
 
-''' <summary>B2: the database upgrade from 1.09 and its schema helpers.</summary>
+''' <summary>The database upgrade from 1.09 and its schema helpers.</summary>
 Public Class UpgradeTests
     Implements IClassFixture(Of UpgradedDb)
 
@@ -54,7 +54,7 @@ Public Class UpgradeTests
     End Sub
 
     <Fact>
-    Public Sub B2_UpgradeBringsFreshDatabaseUp()
+    Public Sub UpgradeBringsFreshDatabaseUp()
         ' Tables from 1.10, 1.17, 1.19 and the SMS changes; columns from 1.15 and 1.19; routines from
         ' 1.10, 1.19 and the SMS changes, created with the Licences definer.
         For Each Table In {"DistributionVolume", "DroitUserRapport", "TAF", "SMSConvo", "ClientChangementAdresseFuture"}
@@ -78,14 +78,14 @@ Public Class UpgradeTests
     End Sub
 
     <Fact>
-    Public Sub B2_SecondRunLeavesSchemaAsItWas()
+    Public Sub SecondRunLeavesSchemaAsItWas()
         ChangementBD.ChangementBDAll()
         ChangementBD.UpdateSMS()
         Assert.Equal(Db.FirstRun, Db.Snapshot())
     End Sub
 
     <Fact>
-    Public Sub B2_DueAddressChangeAppliedToClientAndCoClients()
+    Public Sub DueAddressChangeAppliedToClientAndCoClients()
         Dim cn = mEvroren.G_DBConnection
         Dim Old As New Dictionary(Of String, String) From {{"FKFicheClient", "900"}, {"Rue", "1 rue Ancienne"}, {"App", "3"}, {"Ville", "Québec"}, {"Province", "QC"}, {"CodePostal", "G1A 1A1"}}
         Old("FKRelIndividu") = "1" : Old("SameAsPrinc") = "0"
@@ -108,7 +108,7 @@ Public Class UpgradeTests
     End Sub
 
     <Fact>
-    Public Sub B2_AddColumnAndCreateTableRunOnlyOnce()
+    Public Sub AddColumnAndCreateTableRunOnlyOnce()
         Dim cn = SchemaDb.Create109("t_chg_helpers")
         mEvroren.G_DBConnection = cn
         Assert.True(cn.CreateTableWhitSql("Essai", "CREATE TABLE Essai (PKEssai INT AUTO_INCREMENT PRIMARY KEY)"))
@@ -123,7 +123,7 @@ Public Class UpgradeTests
     End Sub
 
     <Fact>
-    Public Sub B2_GenerateRoutineDictioCreatesThenReplaces()
+    Public Sub GenerateRoutineDictioCreatesThenReplaces()
         Dim cn = SchemaDb.Create109("t_chg_routines")
         mEvroren.G_DBConnection = cn
         Dim r As mEvroren.Routine
