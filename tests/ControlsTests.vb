@@ -122,7 +122,7 @@ Public Class ControlsTests
         Using frm = BaseWindow(cn)
             Assert.Equal("Fenêtre", frm.Text)
             Assert.Equal({"Français", "English"}, frm.tsdbLangues.ComboBox.Items.Cast(Of DataRowView).Select(Function(r) r("Nom").ToString))
-            frm.tsdbLangues.ComboBox.SelectedValue = 1
+            frm.tsdbLangues.ComboBox.SelectedValue = CInt(e_Langue.English)
             Assert.Equal("Window", frm.Text)
             Assert.Equal(e_Langue.English, frm.m_LangueCourrante)
 

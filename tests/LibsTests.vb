@@ -39,7 +39,7 @@ Public Class LibsTests
         Assert.Equal("POL-2", dt(1)("NoPolice"))
         Assert.Equal("Roy Marie", dt(1)("NomClient"))
         For Each Row As DataRow In dt.Rows
-            Assert.Equal(1, CInt(Row("Statut")))
+            Assert.Equal(CInt(Libs.cDownload.eDownloadStatus.JamaisTraitee), CInt(Row("Statut")))
             Assert.Equal("A_Envoyer", Row("EnvoyerStatus"))
             Assert.Equal("IBM519ECMU01", Row("AddrOrigin"))
             Assert.Equal("APV", Row("LOBCode"))
@@ -323,9 +323,9 @@ Public Class LibsTests
         Libs.DownloadImportFichier.ImporterDossier(Path.GetDirectoryName(Dossier))
         Assert.Equal(1, Libs.Download.ModuleDownload.TraiterDownloads(User, True))
         Dim Rows = Db.GetDataTable("SELECT NoPolice, Statut, Avertissement FROM Downloads WHERE PKDownload > 1 ORDER BY NoPolice").Rows
-        Assert.Equal(2, CInt(Rows(0)("Statut")))
+        Assert.Equal(CInt(Libs.cDownload.eDownloadStatus.TraiteeOK), CInt(Rows(0)("Statut")))
         Assert.Contains("Transaction déjà facturée", Rows(0)("Avertissement").ToString)
-        Assert.Equal(4, CInt(Rows(1)("Statut")))
+        Assert.Equal(CInt(Libs.cDownload.eDownloadStatus.ErronneAVerifier), CInt(Rows(1)("Statut")))
         Assert.Contains("Assureur non configuré: AVIV", Rows(1)("Avertissement").ToString)
         Assert.Equal(1, CInt(Db.GetDataScalar("SELECT COUNT(*) FROM Operation WHERE Code='N'")))
 
