@@ -32,12 +32,12 @@ Public Class EvrorenGroupRadioBox
             Dim hadSelection As Boolean = Not IsNothing(m_SelectedRadionButton)
             For i As Integer = 0 To Me.Controls.Count - 1
                 If TypeOf (Me.Controls.Item(i)) Is EvrorenRadioButton Then
-                    Dim toto = DirectCast(Me.Controls.Item(i), EvrorenRadioButton)
+                    Dim childRadio = DirectCast(Me.Controls.Item(i), EvrorenRadioButton)
                     If value = -1 Then
                         m_SelectedRadionButton = Nothing
-                        toto.Checked = False
-                    ElseIf toto.NumValue = value Then
-                        m_SelectedRadionButton = toto
+                        childRadio.Checked = False
+                    ElseIf childRadio.NumValue = value Then
+                        m_SelectedRadionButton = childRadio
                         m_SelectedRadionButton.Checked = True
                         Exit For
                     End If
@@ -63,9 +63,9 @@ Public Class EvrorenGroupRadioBox
             ' setter, there is no value that clears it.
             For i As Integer = 0 To Me.Controls.Count - 1
                 If TypeOf (Me.Controls.Item(i)) Is EvrorenRadioButton Then
-                    Dim toto = DirectCast(Me.Controls.Item(i), EvrorenRadioButton)
-                    If toto.StringValue = value Then
-                        m_SelectedRadionButton = toto
+                    Dim childRadio = DirectCast(Me.Controls.Item(i), EvrorenRadioButton)
+                    If childRadio.StringValue = value Then
+                        m_SelectedRadionButton = childRadio
                         m_SelectedRadionButton.Checked = True
                         Exit For
                     End If
