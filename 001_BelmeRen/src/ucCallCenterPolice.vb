@@ -104,19 +104,19 @@ ORDER BY P.FKStatusPolice, P.PoliceNum DESC;"
             ' width changes.
             Dim NewWidth As Integer = pnlPolices.Width - pnlPolices.AutoScrollMargin.Width
             For Each Curdr As DataRow In CurDT.Rows
-                Dim Cucuc As New ucInfoPolices
-                Cucuc.SetPoliceInfo(Curdr, Langue)
-                Cucuc.Width = NewWidth
-                Cucuc.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right
-                Cucuc.Location = New Point(0, CurHeight)
-                Me.pnlPolices.Controls.Add(Cucuc)
+                Dim infoPolice As New ucInfoPolices
+                infoPolice.SetPoliceInfo(Curdr, Langue)
+                infoPolice.Width = NewWidth
+                infoPolice.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right
+                infoPolice.Location = New Point(0, CurHeight)
+                Me.pnlPolices.Controls.Add(infoPolice)
 
                 ' Unhooked by handlerRemover before the panel is cleared.
-                AddHandler Cucuc.PoliceSelected, AddressOf PoliceSelected
+                AddHandler infoPolice.PoliceSelected, AddressOf PoliceSelected
 
                 ' Boxes are stacked with a 1 pixel gap; heights of 40 and 40 give tops of 0 and
                 ' 41.
-                CurHeight += Cucuc.Height + 1
+                CurHeight += infoPolice.Height + 1
             Next
         End If
     End Sub
@@ -151,9 +151,9 @@ ORDER BY P.FKStatusPolice, P.PoliceNum DESC;"
     ''' </summary>
     Private Sub handlerRemover()
         'Enleve les evenmentHandlers alloués au aux différents Infopolice
-        For Each Cucuc As ucInfoPolices In Me.pnlPolices.Controls
+        For Each infoPolice As ucInfoPolices In Me.pnlPolices.Controls
             ' Every control in pnlPolices must be a ucInfoPolices, or the cast in this loop fails.
-            RemoveHandler Cucuc.PoliceSelected, AddressOf PoliceSelected
+            RemoveHandler infoPolice.PoliceSelected, AddressOf PoliceSelected
         Next
     End Sub
 
