@@ -636,20 +636,20 @@ fin:
 
                     ElseIf InStr(item.Code, ".") > 0 Then
                         myobjet = Me
-                        Dim tamere() As String = Split(item.Code, ".")
-                        For Each temere As String In tamere
+                        Dim codeParts() As String = Split(item.Code, ".")
+                        For Each codePart As String In codeParts
                             If IsNothing(myobjet) Then
                                 Exit For
                             End If
 
                             If TypeOf (myobjet) Is MenuStrip And IsNothing(menuitem) Then
-                                menuitem = CType(myobjet, MenuStrip).Items(temere)
+                                menuitem = CType(myobjet, MenuStrip).Items(codePart)
 
                             ElseIf TypeOf (myobjet) Is MenuStrip Then
-                                menuitem = menuitem.DropDownItems(temere)
+                                menuitem = menuitem.DropDownItems(codePart)
 
                             Else
-                                myobjet = myobjet.Controls(temere)
+                                myobjet = myobjet.Controls(codePart)
 
                             End If
                         Next
