@@ -286,7 +286,7 @@ Public Class ucDropDownCalandar
 
         Dim SearchJours As String, SearchMois As String
         Dim SelectionLength = mskCalandarText.SelectionLength
-        Dim ToChardino As String = String.Empty
+        Dim fieldLetter As String = String.Empty
         Dim Pos As Integer = mskCalandarText.SelectionStart
         Dim SearchJ As String = String.Empty
         Dim SearchM As String = String.Empty
@@ -311,7 +311,7 @@ Public Class ucDropDownCalandar
         If Pos < text.Length Then
             ' The template letter under the cursor decides which field is being typed: J, m, M or
             ' A.
-            ToChardino = ToTest.Substring(Pos, 1)
+            fieldLetter = ToTest.Substring(Pos, 1)
         End If
 
 
@@ -332,7 +332,7 @@ Public Class ucDropDownCalandar
         ' Guards the text writes made while completing a field.
         TextChangedinternal = True
         Try
-            If ToChardino = "J" Then
+            If fieldLetter = "J" Then
                 ' DataTable.Select uses "*" as its LIKE wildcard, so unfilled places match
                 ' anything. One match completes the field and jumps the cursor two places. Several
                 ' matches advance it by one. No match retries with a leading zero, so "4" becomes
@@ -356,7 +356,7 @@ Public Class ucDropDownCalandar
                     retour = True
                 End If
 
-            ElseIf ToChardino = "m" Then
+            ElseIf fieldLetter = "m" Then
 
                 Dim found As DataRow() = g_DateData.mData.Tables("Month").Select("Value like '" & SearchMois.Replace("_", "*") & "'")
                 If found.Length = 1 Then
@@ -375,7 +375,7 @@ Public Class ucDropDownCalandar
                     retour = True
                 End If
 
-            ElseIf ToChardino = "M" Then
+            ElseIf fieldLetter = "M" Then
                 ' Month names are looked up in the column for the current language code, for
                 ' example DescFR.
                 Dim found As DataRow() = g_DateData.mData.Tables("Month").Select("Desc" & CurrentLangCode & " like '" & SearchMois.Replace("_", "*") & "'")
@@ -395,7 +395,7 @@ Public Class ucDropDownCalandar
                     retour = True
                 End If
 
-            ElseIf ToChardino = "A" Then
+            ElseIf fieldLetter = "A" Then
                 Dim found As DataRow() = g_DateData.mData.Tables("Year").Select("Value like '" & SearchA.Replace("_", "*") & "'")
                 If found.Length = 1 Then
                     ' Afficher la valeur et se mettre à la fin de la valeur
