@@ -369,12 +369,12 @@ Public Class ucPoliceAddEditMaster
 
                                 Dim Patern As String = Rw("Patern").ToString
                                 Dim Compteur As Integer = CInt(Rw("Compteur")) + 1
-                                Dim Padempt As String = String.Empty
+                                Dim zeroFormat As String = String.Empty
                                 Dim Index As Integer
                                 For Index = 0 To CInt(Rw("CompteurLength")) - 1
-                                    Padempt = String.Concat(Padempt, "0")
+                                    zeroFormat = String.Concat(zeroFormat, "0")
                                 Next
-                                Dim NewNoPolice As String = Patern & Compteur.ToString(Padempt)
+                                Dim NewNoPolice As String = Patern & Compteur.ToString(zeroFormat)
                                 Me.txtNoPol.Text = NewNoPolice
                                 G_DBConnection.Update("EmetteurGroupe", New Dictionary(Of String, String) From {{"Compteur", Compteur.ToString}}, "PKEmetteurGroupe = " & Rw("PKEmetteurGroupe").ToString, False)
                                 Exit For
