@@ -1076,8 +1076,8 @@ ORDER BY isFavori DESC, LastOpen DESC"
             Dim i As Integer = 0
             Do
                 myToReturn &= ChrW(NextSecureRandom(myRo, 65, 123))
-                Dim sDumb As String = DateTime.Now.Ticks.ToString
-                myToReturn &= sDumb.ToCharArray()(NextSecureRandom(myRo, 0, sDumb.Length - 1)).ToString
+                Dim ticks As String = DateTime.Now.Ticks.ToString
+                myToReturn &= ticks.ToCharArray()(NextSecureRandom(myRo, 0, ticks.Length - 1)).ToString
                 i += 1
             Loop Until i = 5
         End Using
