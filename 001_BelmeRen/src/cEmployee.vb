@@ -893,8 +893,7 @@ WHERE FKEmploye = {2};"
     End Sub
 
     Public Function GetChoixOuvrirCQSuNouveauClientEtQuotation() As e_HasPopup
-        Dim MySavedPref As Object = PreferenceObject("PartirCQSurNouveauClientEtQuotation", e_HasPopup.Ask)
-        Return MySavedPref
+        Return PreferenceObject("PartirCQSurNouveauClientEtQuotation", e_HasPopup.Ask)
     End Function
 
     Public Sub SaveChoixOuvrirCQSuNouveauClientEtQuotation(ByVal prefered As e_HasPopup)
@@ -902,8 +901,7 @@ WHERE FKEmploye = {2};"
     End Sub
 
     Public Function GetPDFMarge() As Marge
-        Dim MyByteArray As Object = PreferenceObject("", New Marge)
-        Return MyByteArray
+        Return PreferenceObject("", New Marge)
     End Function
 
     Public Sub SaveLineNumberShowed(ByVal ShowLineNumber As Boolean)
@@ -1042,8 +1040,7 @@ WHERE A.FKEmployerID = {0}
 ORDER BY isFavori DESC, LastOpen DESC"
 
     Public Function GetFicheClientOpenLog() As DataTable
-        Dim table As DataTable = G_DBConnection.GetDataTable(String.Format(SelectNewFicheClientOpenLogQuery, ID.ToString), False)
-        Return table
+        Return G_DBConnection.GetDataTable(String.Format(SelectNewFicheClientOpenLogQuery, ID.ToString), False)
     End Function
 
     Public Sub InsertFicheClientOpenLog(ByVal PkFicheClient As Integer)
