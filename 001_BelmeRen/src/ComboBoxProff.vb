@@ -850,8 +850,8 @@ Public Class EvrorenDataGridViewNumbox
 
         ' Any value that EvrorenCDec turns into a number below zero gets a red outline. Zero and
         ' positive values are painted normally.
-        Dim Vx As Decimal = mEvroren.EvrorenCDec(value)
-        If Vx < 0 Then
+        Dim cellValue As Decimal = mEvroren.EvrorenCDec(value)
+        If cellValue < 0 Then
 
             Dim pen As Pen = New Pen(Color.Red, 1.0F)
 
