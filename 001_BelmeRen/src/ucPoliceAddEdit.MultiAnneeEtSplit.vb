@@ -253,7 +253,7 @@ Partial Public Class ucPoliceAddEdit
 
     Private Sub SplitPolicReversed()
         'Cette fonction sert à diviser les polices en plusieurs à rebours.
-        Dim pset As Integer = 1
+        Dim annee As Integer = 1
         Dim DateDebut, DateFin As Date
         Dim LabelX As Integer = Me.Width
 
@@ -296,10 +296,10 @@ Partial Public Class ucPoliceAddEdit
                 ' ParentForm.
                 If TypeOf Me.Parent Is Form Then
                     Dim frm As Form = DirectCast(Me.Parent, Form)
-                    ucpol = New ucPoliceMultiAnnee(frm, m_user, pset, GetTraduction(Me.ParentForm.Name, m_CustomString, "CustomStringTitrePlusDunAns", m_user.GetLangueCode), DateDebut, DateIntermediaire, m_RowFicheClient("FKCabinet"), m_RowFicheClient("FKSucc"), m_Mode, m_RowFicheClient("HonProf").ToString() = "Y")
+                    ucpol = New ucPoliceMultiAnnee(frm, m_user, annee, GetTraduction(Me.ParentForm.Name, m_CustomString, "CustomStringTitrePlusDunAns", m_user.GetLangueCode), DateDebut, DateIntermediaire, m_RowFicheClient("FKCabinet"), m_RowFicheClient("FKSucc"), m_Mode, m_RowFicheClient("HonProf").ToString() = "Y")
                 Else
                     Dim frm As Form = Me.ParentForm
-                    ucpol = New ucPoliceMultiAnnee(frm, m_user, pset, GetTraduction(Me.ParentForm.Name, m_CustomString, "CustomStringTitrePlusDunAns", m_user.GetLangueCode), DateDebut, DateIntermediaire, m_RowFicheClient("FKCabinet"), m_RowFicheClient("FKSucc"), m_Mode, m_RowFicheClient("HonProf").ToString() = "Y")
+                    ucpol = New ucPoliceMultiAnnee(frm, m_user, annee, GetTraduction(Me.ParentForm.Name, m_CustomString, "CustomStringTitrePlusDunAns", m_user.GetLangueCode), DateDebut, DateIntermediaire, m_RowFicheClient("FKCabinet"), m_RowFicheClient("FKSucc"), m_Mode, m_RowFicheClient("HonProf").ToString() = "Y")
                 End If
 
                 DateDebut = DateIntermediaire
@@ -328,7 +328,7 @@ Partial Public Class ucPoliceAddEdit
 
                 listeMultiAnnee.Add(ucpol)
                 ucpol.BringToFront()
-                pset += 1
+                annee += 1
             Loop
 
             ' With panels present, fees and honoraria are entered per panel. The shared chargers
