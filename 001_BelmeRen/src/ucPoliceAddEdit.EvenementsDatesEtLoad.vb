@@ -89,7 +89,7 @@ Partial Public Class ucPoliceAddEdit
             txtCommissionProd.Visible = True
         End If
 
-        Dim st As Integer
+        Dim nbQuoteOrProposition As Integer
         If (m_Mode = e_Mode.Quote_Prop Or m_Mode = e_Mode.Proposition) And StringExtension.IsNullOrEmpty(txtNoPol.Text.Trim) Then
             txtNoPol.Text = mEvroren.GetTraduction(ParentForm.Name, m_CustomString, "CustomStringPolNumProp", m_user.GetLangueCode)
         End If
@@ -105,7 +105,7 @@ Partial Public Class ucPoliceAddEdit
             ucddcDateDebut.Enabled = False
             ucddcDateFin.Enabled = False
         ElseIf m_Mode = e_Mode.Consultation Then
-            st = Integer.Parse(mEvroren.G_DBConnection.GetDataScalar("SELECT COUNT(*) FROM Polices JOIN lstStatusPolice ON Polices.FKStatusPolice = lstStatusPolice.PKStatusPolice WHERE PoliceNum = " & m_PoliceNum.ToString() & " AND FKFicheClient = " & m_RowFicheClient("PKFicheClient").ToString() & " AND lstStatusPolice.Code IN ('Q', 'P', 'X') AND lstStatusPolice.Active = 1").ToString())
+            nbQuoteOrProposition = Integer.Parse(mEvroren.G_DBConnection.GetDataScalar("SELECT COUNT(*) FROM Polices JOIN lstStatusPolice ON Polices.FKStatusPolice = lstStatusPolice.PKStatusPolice WHERE PoliceNum = " & m_PoliceNum.ToString() & " AND FKFicheClient = " & m_RowFicheClient("PKFicheClient").ToString() & " AND lstStatusPolice.Code IN ('Q', 'P', 'X') AND lstStatusPolice.Active = 1").ToString())
 
             If (IsQuotationOrProposition() = True Or m_user.DoesHeHasThisAdminRights("D_Gestion--ModifierDateContratEnConsultation", -1, -1)) Then
                 ucddcDateDebut.Enabled = True
