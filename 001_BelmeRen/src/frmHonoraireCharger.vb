@@ -112,12 +112,12 @@ Public Class frmHonoraireCharger
     ''' </summary>
     Private Function getMontants() As List(Of Decimal)
         Dim tmp As New List(Of Decimal)
-        Dim CTemp As Decimal = 0
+        Dim total As Decimal = 0
         For Each c As KeyValuePair(Of Integer, HonChargerStruct) In m_ControlsData
-            CTemp = CTemp + c.Value.MontantControl.Value()
+            total = total + c.Value.MontantControl.Value()
             tmp.Add(c.Value.MontantControl.Value())
         Next
-        tmp.Add(CTemp)
+        tmp.Add(total)
         Return tmp
     End Function
     Private Function getPourcent() As List(Of Decimal)
