@@ -138,11 +138,11 @@ Partial Public Class ucPoliceAddEdit
 
         If m_Mode.In(e_Mode.Fact_Proposition, e_Mode.Integration, e_Mode.Ajout, e_Mode.AjoutPW, e_Mode.Proposition, e_Mode.Quote_Prop, e_Mode.Quotation) Then
             If UpdateList.ContainsKey("DateFinTauxNouvelle") = False Then
-                Dim iPMPADA As e_PolicePlusDunAn = mEvroren.G_DBConnection.GetDataScalar("SELECT NouvelPolPlusDunAnTousPareil FROM Cabinets")
+                Dim polPlusDunAnTousPareil As e_PolicePlusDunAn = mEvroren.G_DBConnection.GetDataScalar("SELECT NouvelPolPlusDunAnTousPareil FROM Cabinets")
                 ' With PremiereSeulement the new-business rate ends one year after the start date,
                 ' and AddYears maps 29 February to 28 February. Otherwise it runs to the policy
                 ' end date.
-                If iPMPADA = e_PolicePlusDunAn.PremiereSeulement Then '1re annee seulement
+                If polPlusDunAnTousPareil = e_PolicePlusDunAn.PremiereSeulement Then '1re annee seulement
                     UpdateList.Add("DateFinTauxNouvelle", ucddcDateDebut.Value.AddYears(1).ToMysqlDateString)
                 Else
                     UpdateList.Add("DateFinTauxNouvelle", ucddcDateFin.Value.ToMysqlDateString)
