@@ -273,7 +273,7 @@ WHERE C.PKClient = {0}) AS C"
         Dim ArrEmail As String()
         Dim TypeDestin As Integer
         Dim EmailOnly As String
-        Dim tableptrThereAnd As String()
+        Dim typeAndAddress As String()
         For Each RowParameter As DataRow In tableInfo.Rows
             Email = RowParameter("Email").ToString().Trim()
             If Email = "" Then
@@ -290,9 +290,9 @@ WHERE C.PKClient = {0}) AS C"
                     Continue For
                 End If
 
-                tableptrThereAnd = Split(mail, "\\\\\")
-                If tableptrThereAnd.Count > 1 Then
-                    Select Case tableptrThereAnd(0)
+                typeAndAddress = Split(mail, "\\\\\")
+                If typeAndAddress.Count > 1 Then
+                    Select Case typeAndAddress(0)
                         Case "Per"
                             TypeDestin = TypePer
                         Case "Bur", "Off"
@@ -300,10 +300,10 @@ WHERE C.PKClient = {0}) AS C"
                         Case Else
                             TypeDestin = TypeAutre
                     End Select
-                    EmailOnly = tableptrThereAnd(1)
+                    EmailOnly = typeAndAddress(1)
                 Else
                     TypeDestin = TypeAutre
-                    EmailOnly = tableptrThereAnd(0)
+                    EmailOnly = typeAndAddress(0)
                 End If
 
                 G_DBConnection.Insert("eMail", New Dictionary(Of String, String) From {{"FKClient", RowParameter("FKClient")}, {"FaceType", RowParameter("FaceType")}, {"FKProp", RowParameter("FKProp")}, {"eMail", EmailOnly}, {"FKeMailType", TypeDestin}})
