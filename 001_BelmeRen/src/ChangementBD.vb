@@ -314,8 +314,8 @@ WHERE C.PKClient = {0}) AS C"
     End Sub
 
     Private Sub updateEmailInTables()
-        ' The FaceType numbers 0, 1 and 2 must match the values of FaceType.AppliesToClient,
-        ' AppliesToAuto and AppliesToHabi used when the rows were inserted. MIN(PKeMail) makes the
+        ' The FaceType numbers 0, 1 and 2 must match the values of e_TypeFace.Aucun, Auto and
+        ' Habi used when the rows were inserted. MIN(PKeMail) makes the
         ' first address inserted for each owner the main one.
         Dim tableFillFKMail As cEvrorenDataTable = G_DBConnection.GetDataTable("SELECT MIN(PKeMail) AS FKEmail, FKClient, FKProp FROM eMail WHERE FaceType = 0 AND FKProp = 0 GROUP BY FKClient, FaceType, FKProp;", False)
         Dim tableFillFKMailAuto As cEvrorenDataTable = G_DBConnection.GetDataTable("SELECT MIN(PKeMail) AS FKEmail, FKClient, FKProp FROM eMail WHERE FaceType = 1 AND FKProp <> 0 GROUP BY FKClient, FaceType, FKProp;", False)
