@@ -408,11 +408,11 @@ Public Class cFirstInsurance
     ''' are encoded as well.
     ''' </summary>
     Private Function GetValue(ByVal myColumn As String, ByVal SafeValue As Boolean) As String
-        Dim TEST As String = Convert.ToString(RowInfo.Item(myColumn), System.Globalization.CultureInfo.InvariantCulture)
+        Dim value As String = Convert.ToString(RowInfo.Item(myColumn), System.Globalization.CultureInfo.InvariantCulture)
         If SafeValue Then
-            TEST = Uri.EscapeDataString(TEST.Replace("#", "Numéro"))
+            value = Uri.EscapeDataString(value.Replace("#", "Numéro"))
         End If
-        Return TEST
+        Return value
     End Function
     ''' <summary>
     ''' Selects which getter fills a parameter. The dictionaries decide which members are actually
@@ -442,111 +442,111 @@ Public Class cFirstInsurance
     ''' URLs.
     ''' </summary>
     Public Function GetFormatedURLClient() As String
-        Dim TEST As List(Of String)
-        TEST = New List(Of String)
-        BuildStatic(TEST)
+        Dim parameters As List(Of String)
+        parameters = New List(Of String)
+        BuildStatic(parameters)
         For Each KVP As KeyValuePair(Of String, ChampList) In DictionUrlBuild
             Select Case KVP.Value
                 Case ChampList.FicheClient
-                    TEST.Add(KVP.Key & "=" & Me.GetFicheClient(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetFicheClient(True))
                 Case ChampList.Mail
-                    TEST.Add(KVP.Key & "=" & Me.GetCourielClient(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetCourielClient(True))
                 Case ChampList.Nom
-                    TEST.Add(KVP.Key & "=" & Me.GetNomClient(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetNomClient(True))
                 Case ChampList.Prenom
-                    TEST.Add(KVP.Key & "=" & Me.GetPrenomClient(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetPrenomClient(True))
                 Case ChampList.NomComplet
-                    TEST.Add(KVP.Key & "=" & Me.GetNomCompletClient(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetNomCompletClient(True))
                 Case ChampList.Rue
-                    TEST.Add(KVP.Key & "=" & Me.GetRueClient(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetRueClient(True))
                 Case ChampList.Ville
-                    TEST.Add(KVP.Key & "=" & Me.GetVilleClient(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetVilleClient(True))
                 Case ChampList.Province
-                    TEST.Add(KVP.Key & "=" & Me.GetProvinceClient(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetProvinceClient(True))
                 Case ChampList.CodePostal
-                    TEST.Add(KVP.Key & "=" & Me.GetCodePostalClient(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetCodePostalClient(True))
                 Case ChampList.Telephone
-                    TEST.Add(KVP.Key & "=" & Me.GetTelephoneClient(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetTelephoneClient(True))
                 Case ChampList.TelCell
-                    TEST.Add(KVP.Key & "=" & Me.GetCellClient(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetCellClient(True))
             End Select
         Next
-        BuildMontant(TEST)
+        BuildMontant(parameters)
         ' Parameter order follows dictionary enumeration: static values, then contact fields, then
         ' amounts.
-        Return Join(TEST.ToArray, "&")
+        Return Join(parameters.ToArray, "&")
     End Function
     ''' <summary>
     ''' Every contact field comes from the insured party.
     ''' </summary>
     Public Function GetFormatedURLAssureur() As String
-        Dim TEST As List(Of String)
-        TEST = New List(Of String)
-        BuildStatic(TEST)
+        Dim parameters As List(Of String)
+        parameters = New List(Of String)
+        BuildStatic(parameters)
         For Each KVP As KeyValuePair(Of String, ChampList) In DictionUrlBuild
             Select Case KVP.Value
                 Case ChampList.FicheClient
-                    TEST.Add(KVP.Key & "=" & Me.GetFicheClient(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetFicheClient(True))
                 Case ChampList.Mail
-                    TEST.Add(KVP.Key & "=" & Me.GetCourielAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetCourielAssureur(True))
                 Case ChampList.Nom
-                    TEST.Add(KVP.Key & "=" & Me.GetNomAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetNomAssureur(True))
                 Case ChampList.Prenom
-                    TEST.Add(KVP.Key & "=" & Me.GetPrenomAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetPrenomAssureur(True))
                 Case ChampList.NomComplet
-                    TEST.Add(KVP.Key & "=" & Me.GetNomCompletAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetNomCompletAssureur(True))
                 Case ChampList.Rue
-                    TEST.Add(KVP.Key & "=" & Me.GetRueAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetRueAssureur(True))
                 Case ChampList.Ville
-                    TEST.Add(KVP.Key & "=" & Me.GetVilleAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetVilleAssureur(True))
                 Case ChampList.Province
-                    TEST.Add(KVP.Key & "=" & Me.GetProvinceAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetProvinceAssureur(True))
                 Case ChampList.CodePostal
-                    TEST.Add(KVP.Key & "=" & Me.GetCodePostalAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetCodePostalAssureur(True))
                 Case ChampList.Telephone
-                    TEST.Add(KVP.Key & "=" & Me.GetTelephoneAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetTelephoneAssureur(True))
                 Case ChampList.TelCell
-                    TEST.Add(KVP.Key & "=" & Me.GetCellAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetCellAssureur(True))
             End Select
         Next
-        BuildMontant(TEST)
-        Return Join(TEST.ToArray, "&")
+        BuildMontant(parameters)
+        Return Join(parameters.ToArray, "&")
     End Function
     ''' <summary>
     ''' Same fields as the insured URL except cn, which carries the client's full name.
     ''' </summary>
     Public Function GetFormatedURLBusiness() As String
-        Dim TEST As List(Of String)
-        TEST = New List(Of String)
-        BuildStatic(TEST)
+        Dim parameters As List(Of String)
+        parameters = New List(Of String)
+        BuildStatic(parameters)
         For Each KVP As KeyValuePair(Of String, ChampList) In DictionUrlBuild
             Select Case KVP.Value
                 Case ChampList.FicheClient
-                    TEST.Add(KVP.Key & "=" & Me.GetFicheClient(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetFicheClient(True))
                 Case ChampList.Mail
-                    TEST.Add(KVP.Key & "=" & Me.GetCourielAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetCourielAssureur(True))
                 Case ChampList.Nom
-                    TEST.Add(KVP.Key & "=" & Me.GetNomAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetNomAssureur(True))
                 Case ChampList.Prenom
-                    TEST.Add(KVP.Key & "=" & Me.GetPrenomAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetPrenomAssureur(True))
                 Case ChampList.NomComplet
-                    TEST.Add(KVP.Key & "=" & Me.GetNomCompletClient(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetNomCompletClient(True))
                 Case ChampList.Rue
-                    TEST.Add(KVP.Key & "=" & Me.GetRueAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetRueAssureur(True))
                 Case ChampList.Ville
-                    TEST.Add(KVP.Key & "=" & Me.GetVilleAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetVilleAssureur(True))
                 Case ChampList.Province
-                    TEST.Add(KVP.Key & "=" & Me.GetProvinceAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetProvinceAssureur(True))
                 Case ChampList.CodePostal
-                    TEST.Add(KVP.Key & "=" & Me.GetCodePostalAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetCodePostalAssureur(True))
                 Case ChampList.Telephone
-                    TEST.Add(KVP.Key & "=" & Me.GetTelephoneAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetTelephoneAssureur(True))
                 Case ChampList.TelCell
-                    TEST.Add(KVP.Key & "=" & Me.GetCellAssureur(True))
+                    parameters.Add(KVP.Key & "=" & Me.GetCellAssureur(True))
             End Select
         Next
-        BuildMontant(TEST)
-        Return Join(TEST.ToArray, "&")
+        BuildMontant(parameters)
+        Return Join(parameters.ToArray, "&")
     End Function
     ''' <summary>
     ''' Requires an empty list to get the console prefix. With a non-empty list, the address would
