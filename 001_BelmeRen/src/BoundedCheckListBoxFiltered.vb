@@ -114,13 +114,13 @@ Public Class BoundedCheckListBoxFiltered
     ''' <remarks></remarks>
     Public ReadOnly Property FormatedConditionTextual(Optional ByVal langue As e_Langue = e_Langue.English) As String
         Get
-            Dim test As String = "In"
-            Dim test2 As String = "Like"
+            Dim inKeyword As String = "In"
+            Dim likeKeyword As String = "Like"
             Dim listOfItemsChecked As New List(Of String)
             ' Only Français gets French keywords. Every other language gets the English ones.
             If langue = e_Langue.Français Then
-                test = "Dans"
-                test2 = "Comme"
+                inKeyword = "Dans"
+                likeKeyword = "Comme"
             End If
             For Each drv As DataRowView In cblList.CheckedItems
                 listOfItemsChecked.Add(drv(cblList.DisplayMember).ToString)
@@ -144,12 +144,12 @@ Public Class BoundedCheckListBoxFiltered
                 Next
                 formatText = formatText + ")"
                 ' Replaces the {0} placeholder with "In" or "Dans".
-                formatText = String.Format(formatText, test)
+                formatText = String.Format(formatText, inKeyword)
             End If
             ' Unlike FormatedCondition, the filter text is added here even when nothing is ticked.
             ' It is inserted as typed, not escaped.
             If CountTheTextBoxContainAsWhere AndAlso Not String.IsNullOrEmpty(Me.txtFilter.Text) Then
-                formatText = formatText + String.Format(" {0} {1} '{2}'", WhereColumnConditionForTextualFormat, test2, Me.txtFilter.Text)
+                formatText = formatText + String.Format(" {0} {1} '{2}'", WhereColumnConditionForTextualFormat, likeKeyword, Me.txtFilter.Text)
             End If
             formatText = formatText + ")"
 
@@ -219,8 +219,8 @@ Public Class BoundedCheckListBoxFiltered
     ''' replaces any filter set through FilterBox.
     ''' </summary>
     Private Sub txtFilter_TextChanged(sender As Object, e As System.EventArgs) Handles txtFilter.TextChanged
-        Dim test = CType(cblList.DataSource, DataView)
-        test.RowFilter = String.Format("{0} LIKE '%{1}%'", cblList.DisplayMember, txtFilter.Text.MySQLEscape)
+        Dim sourceView = CType(cblList.DataSource, DataView)
+        sourceView.RowFilter = String.Format("{0} LIKE '%{1}%'", cblList.DisplayMember, txtFilter.Text.MySQLEscape)
     End Sub
 
     ''' <summary>
@@ -228,8 +228,8 @@ Public Class BoundedCheckListBoxFiltered
     ''' syntax.
     ''' </summary>
     Public Sub FilterBox(ByRef Filter As String)
-        Dim test = CType(cblList.DataSource, DataView)
-        test.RowFilter = Filter
+        Dim sourceView = CType(cblList.DataSource, DataView)
+        sourceView.RowFilter = Filter
     End Sub
 
 
