@@ -20,13 +20,13 @@ Public Class DataToExcell
     End Property
 
     Public Function GridView2Excell(ByVal FileName As String, ByVal tableList As List(Of DataGridView), Optional ByRef createUniqueName As Boolean = False) As String
-        Dim bOnOff As Boolean = False
+        Dim anySheetAdded As Boolean = False
         For Each obj As DataGridView In tableList
             ' Sheet numbering restarts for each grid.
             iSheetCount = 0
             ' Uses Or rather than OrElse, so every grid is added even after one has already
             ' returned True.
-            bOnOff = bOnOff Or AddGrid(obj)
+            anySheetAdded = anySheetAdded Or AddGrid(obj)
 
         Next
         If createUniqueName Then
@@ -34,7 +34,7 @@ Public Class DataToExcell
             ' returned.
             FileName = GetFileNameUnsed(FileName, g_FolderIntermediaireLocalApp, ".xls", True)
         End If
-        If bOnOff Then saveFile(FileName)
+        If anySheetAdded Then saveFile(FileName)
         Return FileName
     End Function
 
@@ -69,7 +69,7 @@ Public Class DataToExcell
 
     End Sub
     Private Function AddTable(ByVal table As DataTable) As Boolean
-        Dim bOnOff As Boolean = False
+        Dim sheetAdded As Boolean = False
         If table.Rows.Count > 0 Then
 
             AddPage(table)
@@ -95,11 +95,11 @@ Public Class DataToExcell
             Next
 
             workbook.Worksheets.Add(worksheet)
-            bOnOff = True
+            sheetAdded = True
             iTotalRows = iTotalRows + iRow
         End If
 
-        Return bOnOff
+        Return sheetAdded
     End Function
 
     Private Sub PutRightSize()
@@ -224,7 +224,7 @@ Public Class DataToExcell
     End Sub
 
     Private Function AddGrid(ByVal table As DataGridView) As Boolean
-        Dim bOnOff As Boolean = False
+        Dim sheetAdded As Boolean = False
         Dim bUseBunch As Boolean = False
         If table.Columns.Contains("PutInOne") Then
             bUseBunch = True
@@ -331,11 +331,11 @@ Public Class DataToExcell
             Next
 
             workbook.Worksheets.Add(worksheet)
-            bOnOff = True
+            sheetAdded = True
 
             iTotalRows = iTotalRows + iRow
         End If
 
-        Return bOnOff
+        Return sheetAdded
     End Function
 End Class
