@@ -159,7 +159,6 @@ Public Class clsDate
             Dim s_Mois As String
             Dim s_Jour As String
             Dim i As Integer
-            Dim s_Case As String
 
             s_Mois = " ELSE '---' "
             ' Each WHEN is prepended, so the clauses run from 12 down to 1 before the ELSE. A
@@ -169,11 +168,10 @@ Public Class clsDate
             Next i
             s_Mois = "CASE month(" & s_Champ & ") " & s_Mois & " END"
 
-            ' s_Case holds the zero-padded day and s_Jour the year, despite its name.
-            s_Case = "if(day(" & s_Champ & ")<10, CONCAT('0' , day(" & s_Champ & ")),day(" & s_Champ & ") )"
-            s_Jour = "right(year(" & s_Champ & "), " & CType(m_LenYear, Integer) & ")"
+            s_Jour = "if(day(" & s_Champ & ")<10, CONCAT('0' , day(" & s_Champ & ")),day(" & s_Champ & ") )"
+            s_Annee = "right(year(" & s_Champ & "), " & CType(m_LenYear, Integer) & ")"
 
-            Return "CAST(CONCAT(" & s_Case & " , '" & m_DateSeparateur & "' , " & s_Mois & " , '" & m_DateSeparateur & "' , " & s_Jour & ") AS CHAR)"
+            Return "CAST(CONCAT(" & s_Jour & " , '" & m_DateSeparateur & "' , " & s_Mois & " , '" & m_DateSeparateur & "' , " & s_Annee & ") AS CHAR)"
 
         End Function
         Public Overrides Function DateToString(ByVal dt_Date As Date, ByVal e_Lang As Lang_Date, ByVal e_Case As Case_Date) As String
@@ -1021,15 +1019,14 @@ Public Class clsDate
             Dim s_Annee As String
             Dim s_Mois As String
             Dim s_Jour As String
-            Dim s_Case As String
 
-            ' s_Case is the zero-padded day and s_Jour the year; month and day are padded the same
+            ' s_Jour is the zero-padded day and s_Annee the year; month and day are padded the same
             ' way.
-            s_Case = "if(day(" & s_Champ & ")<10, CONCAT('0' , day(" & s_Champ & ")),day(" & s_Champ & ") )"
-            s_Jour = "right(year(" & s_Champ & "), " & CType(m_LenYear, Integer) & ")"
+            s_Jour = "if(day(" & s_Champ & ")<10, CONCAT('0' , day(" & s_Champ & ")),day(" & s_Champ & ") )"
+            s_Annee = "right(year(" & s_Champ & "), " & CType(m_LenYear, Integer) & ")"
             s_Mois = "if(month(" & s_Champ & ")<10, CONCAT('0' , month(" & s_Champ & ")),month(" & s_Champ & ") )"
 
-            Return "CAST(CONCAT(" & s_Case & " , '" & m_DateSeparateur & "' , " & s_Mois & " , '" & m_DateSeparateur & "' , " & s_Jour & ") AS CHAR)"
+            Return "CAST(CONCAT(" & s_Jour & " , '" & m_DateSeparateur & "' , " & s_Mois & " , '" & m_DateSeparateur & "' , " & s_Annee & ") AS CHAR)"
 
         End Function
         Public Overrides Function DateToString(ByVal dt_Date As Date, ByVal e_Lang As Lang_Date, ByVal e_Case As Case_Date) As String
