@@ -352,7 +352,7 @@ Public Class clsDate
 
             ' Only the year keys at positions 7 and 8 differ between the two branches below. The
             ' day and month handling is the same for two- and four-digit years.
-            If m_LenYear <= 2 Then
+            If m_LenYear <= LenAnnee_Date.AA Then
                 typeControl = BelmeRen.clsDate.Type_Date.JJMMMAA
             Else
                 typeControl = BelmeRen.clsDate.Type_Date.JJMMMAAAA
@@ -992,12 +992,12 @@ Public Class clsDate
         Default Public Overrides ReadOnly Property [DateType](ByVal e_Lang As Lang_Date) As String
             Get
                 If e_Lang = Lang_Date.dt_Anglais Then
-                    If m_LenYear <= 2 Then
+                    If m_LenYear <= LenAnnee_Date.AA Then
                         Return "DD-MMM-YY"
                     End If
                     Return "DD-MMM-YYYY"
                 End If
-                If m_LenYear <= 2 Then
+                If m_LenYear <= LenAnnee_Date.AA Then
                     Return "JJ-MMM-AA"
                 End If
                 Return "JJ-MMM-AAAA"
@@ -1005,7 +1005,7 @@ Public Class clsDate
         End Property
         Public Overrides ReadOnly Property DateMask As String
             Get
-                If m_LenYear <= 2 Then
+                If m_LenYear <= LenAnnee_Date.AA Then
                     Return "##-???-##"
                 End If
                 Return "##-???-####"
@@ -1169,12 +1169,12 @@ Public Class clsDate
         Default Public Overrides ReadOnly Property [DateType](ByVal e_Lang As Lang_Date) As String
             Get
                 If e_Lang = Lang_Date.dt_Anglais Then
-                    If m_LenYear <= 2 Then
+                    If m_LenYear <= LenAnnee_Date.AA Then
                         Return "DD-MM-YY"
                     End If
                     Return "DD-MM-YYYY"
                 End If
-                If m_LenYear <= 2 Then
+                If m_LenYear <= LenAnnee_Date.AA Then
                     Return "JJ-MM-AA"
                 End If
                 Return "JJ-MM-AAAA"
@@ -1183,7 +1183,7 @@ Public Class clsDate
 
         Public Overrides ReadOnly Property DateMask As String
             Get
-                If m_LenYear <= 2 Then
+                If m_LenYear <= LenAnnee_Date.AA Then
                     Return "##-##-##"
                 End If
                 Return "##-##-####"
@@ -1345,12 +1345,12 @@ Public Class clsDate
         Default Public Overrides ReadOnly Property [DateType](ByVal e_Lang As Lang_Date) As String
             Get
                 If e_Lang = Lang_Date.dt_Anglais Then
-                    If m_LenYear <= 2 Then
+                    If m_LenYear <= LenAnnee_Date.AA Then
                         Return "YY-MM-DD"
                     End If
                     Return "YYYY-MM-DD"
                 End If
-                If m_LenYear <= 2 Then
+                If m_LenYear <= LenAnnee_Date.AA Then
                     Return "AA-MM-JJ"
                 End If
                 Return "AAAA-MM-JJ"
@@ -1359,7 +1359,7 @@ Public Class clsDate
 
         Public Overrides ReadOnly Property DateMask As String
             Get
-                If m_LenYear <= 2 Then
+                If m_LenYear <= LenAnnee_Date.AA Then
                     Return "##-##-##"
                 End If
                 Return "####-##-##"
@@ -1516,7 +1516,7 @@ Public Class clsDate
 
         Public Overrides ReadOnly Property DateMask As String
             Get
-                If m_LenYear <= 2 Then
+                If m_LenYear <= LenAnnee_Date.AA Then
                     Return "##-##-##"
                 End If
                 Return "##-##-####"
@@ -1525,12 +1525,12 @@ Public Class clsDate
         Default Public Overrides ReadOnly Property [DateType](ByVal e_Lang As Lang_Date) As String
             Get
                 If e_Lang = Lang_Date.dt_Anglais Then
-                    If m_LenYear <= 2 Then
+                    If m_LenYear <= LenAnnee_Date.AA Then
                         Return "MM-DD-YY"
                     End If
                     Return "MM-DD-YYYY"
                 End If
-                If m_LenYear <= 2 Then
+                If m_LenYear <= LenAnnee_Date.AA Then
                     Return "MM-JJ-AA"
                 End If
                 Return "MM-JJ-AAAA"
