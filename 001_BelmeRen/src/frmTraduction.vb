@@ -122,7 +122,7 @@ Public Class frmTraduction
         End If
 
         ' Only the EvrorenForm constructor sets this. The other constructor gets no language
-        ' refresh and Ping does nothing.
+        ' refresh and ShowControl does nothing.
         If Not IsNothing(m_EvrorenForm) Then
             m_EvrorenForm.SurChargeLangue()
             m_EvrorenForm.ChangerLangue(m_EvrorenForm.m_LangueCourrante)
@@ -136,15 +136,15 @@ Public Class frmTraduction
     Private Sub EvrorenButton3_Click(sender As Object, e As EventArgs) Handles EvrorenButton3.Click
         ' The binding position is used as the row index, which holds only while grid rows follow
         ' table order.
-        Ping(dgvData.Rows(BindingContext(m_Data).Position).Cells("NomControl").Value.ToString)
+        ShowControl(dgvData.Rows(BindingContext(m_Data).Position).Cells("NomControl").Value.ToString)
     End Sub
 
     Private Sub dgvData_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvData.CellDoubleClick
         If e.RowIndex < 0 Then Return
-        Ping(dgvData.Rows(e.RowIndex).Cells("NomControl").Value.ToString)
+        ShowControl(dgvData.Rows(e.RowIndex).Cells("NomControl").Value.ToString)
     End Sub
 
-    Private Sub Ping(Name As String)
+    Private Sub ShowControl(Name As String)
         ' Names containing "CustomString" have no control to show. Any error from ShowMe is
         ' reported as a hidden control.
         If Not Name.Contains("CustomString") And Not IsNothing(m_EvrorenForm) Then
