@@ -362,7 +362,7 @@ Partial Public Class ucCompagnie
     End Sub
 #End Region
 
-    Private Sub CanChangeRel()
+    Private Sub ShowRelationButtons()
         ' Only records that already exist (not Ajout or Duplicata) and users holding the admin
         ' right get the buttons. Whatever PKRelIndividus holds at call time decides btChangRel.
         If Not (m_Mode = e_Mode.Ajout Or m_Mode = e_Mode.Duplicata) _
@@ -664,7 +664,7 @@ Partial Public Class ucCompagnie
         m_data = mEvroren.G_DBConnection.GetDataTable("SELECT * FROM Clients WHERE PKClient = " & PkPersonne.ToString, False)
         m_disableAll = True
         m_Mode = Mode
-        CanChangeRel()
+        ShowRelationButtons()
         ' Fields are locked before they are filled; the values are then written into read-only
         ' controls.
         If Mode = e_Mode.Consultation Then EnableAll(False)
