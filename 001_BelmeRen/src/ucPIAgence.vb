@@ -72,9 +72,9 @@ Partial Public Class ucPIAgence
         ' "Solde police" line shows Solde alone.
         lblSolde.Text = (mEvroren.EvrorenCDec(m_data("Solde")) + mEvroren.EvrorenCDec(m_data("SoldeAcompte"))).ToString("# ### ##0.00 $")
         ttLignePolice.SetToolTip(lblSolde, String.Format("Solde acompte:     {0}" & System.Environment.NewLine & "Solde prime:       {1}" & System.Environment.NewLine & "Solde non taxable: {2}" & System.Environment.NewLine & "Solde taxable:     {3}" & System.Environment.NewLine & "Solde honnoraire:  {4}" _
-                                                       + System.Environment.NewLine & "----------------------" & System.Environment.NewLine & "Solde police:      {5}", CDec(mEvroren.EvrorenCDec(m_data("SoldeAcompte"))).ToString("# ### ##0.00 $").PadLeft(15), CDec(mEvroren.EvrorenCDec(m_data("SoldePrime"))).ToString("# ### ##0.00 $").PadLeft(15), _
-                                                                  CDec(mEvroren.EvrorenCDec(m_data("SoldeNonTax"))).ToString("# ### ##0.00 $").PadLeft(15), CDec(mEvroren.EvrorenCDec(m_data("SoldeTax"))).ToString("# ### ##0.00 $").PadLeft(15), CDec(mEvroren.EvrorenCDec(m_data("SoldeHon"))).ToString("# ### ##0.00 $").PadLeft(15), _
-                                                                  CDec(mEvroren.EvrorenCDec(m_data("Solde"))).ToString("# ### ##0.00 $").PadLeft(15)))
+                                                       + System.Environment.NewLine & "----------------------" & System.Environment.NewLine & "Solde police:      {5}", mEvroren.EvrorenCDec(m_data("SoldeAcompte")).ToString("# ### ##0.00 $").PadLeft(15), mEvroren.EvrorenCDec(m_data("SoldePrime")).ToString("# ### ##0.00 $").PadLeft(15), _
+                                                                  mEvroren.EvrorenCDec(m_data("SoldeNonTax")).ToString("# ### ##0.00 $").PadLeft(15), mEvroren.EvrorenCDec(m_data("SoldeTax")).ToString("# ### ##0.00 $").PadLeft(15), mEvroren.EvrorenCDec(m_data("SoldeHon")).ToString("# ### ##0.00 $").PadLeft(15), _
+                                                                  mEvroren.EvrorenCDec(m_data("Solde")).ToString("# ### ##0.00 $").PadLeft(15)))
 
         ' CacherInfoPolice receives the same combined balance that lblSolde displays.
         CacherInfoPolice(ZenlariaForm.m_user, mEvroren.EvrorenCDec(m_data("Solde")) + mEvroren.EvrorenCDec(m_data("SoldeAcompte")))
