@@ -93,10 +93,10 @@ Partial Public Class ucPIAgence
 
         ' Only classes 1, 2 and 3 set an icon. Any other value leaves picLignes unchanged.
         Select Case m_FkLigne
-            Case 1
+            Case e_Classes.Auto
                 picLignes.Image = My.Resources.LigneAuto
                 SearchForMarque(m_FKFicheClient.ToString, m_PKPolices.ToString)
-            Case 2
+            Case e_Classes.Commercial
                 If Not IsDBNull(m_data("PWLien")) Then
                     picLignes.Image = My.Resources.PWWhite
                 ElseIf m_data.Table.Columns.Contains("FKCautionementLink") AndAlso Not IsDBNull(m_data("FKCautionementLink")) Then
@@ -105,7 +105,7 @@ Partial Public Class ucPIAgence
                     picLignes.Image = My.Resources.LigneComm
                 End If
 
-            Case 3
+            Case e_Classes.Habitation
                 picLignes.Image = My.Resources.LigneHabi
                 SearchForEmplacement(m_FKFicheClient.ToString, m_PKPolices.ToString)
         End Select
