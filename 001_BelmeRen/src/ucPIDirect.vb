@@ -110,10 +110,10 @@ Partial Public Class ucPIDirect
         ' FKClasse 1, 2 and 3 choose the line icon. Any other value leaves picLignes without
         ' an image set here.
         Select Case m_FkLigne
-            Case 1
+            Case e_Classes.Auto
                 picLignes.Image = My.Resources.LigneAuto
                 SearchForMarque(m_FKFicheClient.ToString(), m_PKPolices.ToString())
-            Case 2
+            Case e_Classes.Commercial
                 ' PWLien takes precedence over the bond link. The column check is needed
                 ' because not every source table has FKCautionementLink.
                 If Not IsDBNull(m_data("PWLien")) Then
@@ -123,7 +123,7 @@ Partial Public Class ucPIDirect
                 Else
                     picLignes.Image = My.Resources.LigneComm
                 End If
-            Case 3
+            Case e_Classes.Habitation
                 picLignes.Image = My.Resources.LigneHabi
                 SearchForEmplacement(m_FKFicheClient.ToString(), m_PKPolices.ToString())
         End Select
