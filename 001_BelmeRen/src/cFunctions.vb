@@ -116,11 +116,11 @@ Public Class cFunctions
             ' Without a genre/mode rate, the policy class picks the rate: 1 TauxAuto, 2 TauxCom, 3
             ' TauxHabit. Any other class returns 0.
             Select Case CInt(rowPolice("FKClasse"))
-                Case 1
+                Case e_Classes.Auto
                     GetTauxCie = rowCieTauxs("TauxAuto")
-                Case 2
+                Case e_Classes.Commercial
                     GetTauxCie = rowCieTauxs("TauxCom")
-                Case 3
+                Case e_Classes.Habitation
                     GetTauxCie = rowCieTauxs("TauxHabit")
             End Select
         End If
