@@ -10,10 +10,10 @@ Public Module TacheModule
         Dim swap As String
 
         Select Case ResponsableTache
-            Case 0
+            Case e_ResponsableTache.Producteur
                 ' Producteur
                 result.Add(PoliceInfo("FKEmployer").ToString)
-            Case 1
+            Case e_ResponsableTache.ResponsableModule
                 ' Autre...
                 swap = G_DBConnection.GetDataScalar("SELECT FKListResponsable FROM Modules WHERE PkModule = " & PoliceInfo("FKModule").ToString).ToString
                 ' Split keeps empty entries, so an empty column gives a list with one empty
@@ -44,10 +44,10 @@ Public Module TacheModule
             ' ResponsableTache must not be null; a client with no matching branch gives DBNull
             ' here, and CInt throws on it.
             Select Case CInt(swap.Rows(0)("ResponsableTache"))
-                Case 0
+                Case e_ResponsableTache.Producteur
                     ' Producteur
                     Result.Add(swap.Rows(0)("FKProdPol").ToString)
-                Case 1
+                Case e_ResponsableTache.ResponsableModule
                     ' AutreModule
                     SwapList = swap.Rows(0)("FKListResponsable").ToString
                     Result = New List(Of String)(SwapList.Split(","c))
@@ -73,10 +73,10 @@ Public Module TacheModule
                                                     "WHERE FC.PKFicheClient= {0} ;", FKFicheClient), False)
         If swap.Rows.Count > 0 Then
             Select Case CInt(swap.Rows(0)("ResponsableTache"))
-                Case 0
+                Case e_ResponsableTache.Producteur
                     ' Producteur
                     Result.Add(swap.Rows(0)("FKProdFC").ToString)
-                Case 1
+                Case e_ResponsableTache.ResponsableModule
                     ' AutreModule
                     SwapList = swap.Rows(0)("FKListResponsable").ToString
                     Result = New List(Of String)(SwapList.Split(","c))
