@@ -451,8 +451,8 @@ Public Class ucTextboxChoix
             ' The flag suppresses the TextChanged filter while the chosen item's text is written.
             mSelectingFromList = True
             'Affichage de la value et recupération du display dans le textbox
-            Me.Value = CStr(mLst.SelectedValue.ToString)
-            Me.Text = CStr(mLst.GetItemText(mLst.SelectedItem))
+            Me.Value = mLst.SelectedValue.ToString
+            Me.Text = mLst.GetItemText(mLst.SelectedItem)
             mSelectingFromList = False
         End If
     End Sub
