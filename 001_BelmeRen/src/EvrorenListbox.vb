@@ -109,7 +109,7 @@ Public Class EvrorenListbox
         If IsNothing(m_ImageList) Then m_ImageList = New ImageList
         If Not IsNothing(m_ImageList) And File.Exists(FileName) Then
             Dim info As New FileInfo(FileName)
-            Dim extention As String = info.Extension.ToString
+            Dim extention As String = info.Extension
             AddIconInList(extention)
         End If
 
