@@ -8,12 +8,9 @@ Public Class CodeSousCode
     ''' <returns>code sous code pk.</returns>
     ''' -------------------------------------------------------------------------------------------------
     Public Shared Function GetCodeSousCodePK(ByRef code As String, ByRef sousCode As String) As Integer
-        Dim pk As Integer
         ' Both values go into the SQL text after escaping. Integer.Parse throws unless the
         ' scalar's text is an integer.
-        pk = Integer.Parse(G_DBConnection.GetDataScalar("SELECT PKCodeSousCode FROM LstCodeSousCodes WHERE Code = '" & EscapeSqlValue(code) & "' AND SousCode = '" & EscapeSqlValue(sousCode) & "'").ToString)
-
-        Return pk
+        Return Integer.Parse(G_DBConnection.GetDataScalar("SELECT PKCodeSousCode FROM LstCodeSousCodes WHERE Code = '" & EscapeSqlValue(code) & "' AND SousCode = '" & EscapeSqlValue(sousCode) & "'").ToString)
     End Function
 
     Private Shared Function EscapeSqlValue(value As String) As String
