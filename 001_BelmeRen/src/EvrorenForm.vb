@@ -1423,10 +1423,9 @@ fin:
     End Sub
 
     Protected Sub SetDataBinding(list As List(Of Control), propriete As String)
-        Dim crs As String = propriete
         For Each crt As Control In list
-            If Not crt.DataBindings.Cast(Of Binding).ToList.Any(Function(i) i.PropertyName = crs) Then
-                crt.DataBindings.Add(crs, Me, crs)
+            If Not crt.DataBindings.Cast(Of Binding).ToList.Any(Function(i) i.PropertyName = propriete) Then
+                crt.DataBindings.Add(propriete, Me, propriete)
             End If
         Next
 
