@@ -636,20 +636,20 @@ fin:
 
                     ElseIf InStr(item.Code, ".") > 0 Then
                         myobjet = Me
-                        Dim tamere() As String = Split(item.Code, ".")
-                        For Each temere As String In tamere
+                        Dim codeParts() As String = Split(item.Code, ".")
+                        For Each codePart As String In codeParts
                             If IsNothing(myobjet) Then
                                 Exit For
                             End If
 
                             If TypeOf (myobjet) Is MenuStrip And IsNothing(menuitem) Then
-                                menuitem = CType(myobjet, MenuStrip).Items(temere)
+                                menuitem = CType(myobjet, MenuStrip).Items(codePart)
 
                             ElseIf TypeOf (myobjet) Is MenuStrip Then
-                                menuitem = menuitem.DropDownItems(temere)
+                                menuitem = menuitem.DropDownItems(codePart)
 
                             Else
-                                myobjet = myobjet.Controls(temere)
+                                myobjet = myobjet.Controls(codePart)
 
                             End If
                         Next
@@ -1423,10 +1423,9 @@ fin:
     End Sub
 
     Protected Sub SetDataBinding(list As List(Of Control), propriete As String)
-        Dim crs As String = propriete
         For Each crt As Control In list
-            If Not crt.DataBindings.Cast(Of Binding).ToList.Any(Function(i) i.PropertyName = crs) Then
-                crt.DataBindings.Add(crs, Me, crs)
+            If Not crt.DataBindings.Cast(Of Binding).ToList.Any(Function(i) i.PropertyName = propriete) Then
+                crt.DataBindings.Add(propriete, Me, propriete)
             End If
         Next
 

@@ -159,7 +159,6 @@ Public Class clsDate
             Dim s_Mois As String
             Dim s_Jour As String
             Dim i As Integer
-            Dim s_Case As String
 
             s_Mois = " ELSE '---' "
             ' Each WHEN is prepended, so the clauses run from 12 down to 1 before the ELSE. A
@@ -169,11 +168,10 @@ Public Class clsDate
             Next i
             s_Mois = "CASE month(" & s_Champ & ") " & s_Mois & " END"
 
-            ' s_Case holds the zero-padded day and s_Jour the year, despite its name.
-            s_Case = "if(day(" & s_Champ & ")<10, CONCAT('0' , day(" & s_Champ & ")),day(" & s_Champ & ") )"
-            s_Jour = "right(year(" & s_Champ & "), " & CType(m_LenYear, Integer) & ")"
+            s_Jour = "if(day(" & s_Champ & ")<10, CONCAT('0' , day(" & s_Champ & ")),day(" & s_Champ & ") )"
+            s_Annee = "right(year(" & s_Champ & "), " & CType(m_LenYear, Integer) & ")"
 
-            Return "CAST(CONCAT(" & s_Case & " , '" & m_DateSeparateur & "' , " & s_Mois & " , '" & m_DateSeparateur & "' , " & s_Jour & ") AS CHAR)"
+            Return "CAST(CONCAT(" & s_Jour & " , '" & m_DateSeparateur & "' , " & s_Mois & " , '" & m_DateSeparateur & "' , " & s_Annee & ") AS CHAR)"
 
         End Function
         Public Overrides Function DateToString(ByVal dt_Date As Date, ByVal e_Lang As Lang_Date, ByVal e_Case As Case_Date) As String
@@ -354,7 +352,7 @@ Public Class clsDate
 
             ' Only the year keys at positions 7 and 8 differ between the two branches below. The
             ' day and month handling is the same for two- and four-digit years.
-            If m_LenYear <= 2 Then
+            If m_LenYear <= LenAnnee_Date.AA Then
                 typeControl = BelmeRen.clsDate.Type_Date.JJMMMAA
             Else
                 typeControl = BelmeRen.clsDate.Type_Date.JJMMMAAAA
@@ -994,12 +992,12 @@ Public Class clsDate
         Default Public Overrides ReadOnly Property [DateType](ByVal e_Lang As Lang_Date) As String
             Get
                 If e_Lang = Lang_Date.dt_Anglais Then
-                    If m_LenYear <= 2 Then
+                    If m_LenYear <= LenAnnee_Date.AA Then
                         Return "DD-MMM-YY"
                     End If
                     Return "DD-MMM-YYYY"
                 End If
-                If m_LenYear <= 2 Then
+                If m_LenYear <= LenAnnee_Date.AA Then
                     Return "JJ-MMM-AA"
                 End If
                 Return "JJ-MMM-AAAA"
@@ -1007,7 +1005,7 @@ Public Class clsDate
         End Property
         Public Overrides ReadOnly Property DateMask As String
             Get
-                If m_LenYear <= 2 Then
+                If m_LenYear <= LenAnnee_Date.AA Then
                     Return "##-???-##"
                 End If
                 Return "##-???-####"
@@ -1021,15 +1019,14 @@ Public Class clsDate
             Dim s_Annee As String
             Dim s_Mois As String
             Dim s_Jour As String
-            Dim s_Case As String
 
-            ' s_Case is the zero-padded day and s_Jour the year; month and day are padded the same
+            ' s_Jour is the zero-padded day and s_Annee the year; month and day are padded the same
             ' way.
-            s_Case = "if(day(" & s_Champ & ")<10, CONCAT('0' , day(" & s_Champ & ")),day(" & s_Champ & ") )"
-            s_Jour = "right(year(" & s_Champ & "), " & CType(m_LenYear, Integer) & ")"
+            s_Jour = "if(day(" & s_Champ & ")<10, CONCAT('0' , day(" & s_Champ & ")),day(" & s_Champ & ") )"
+            s_Annee = "right(year(" & s_Champ & "), " & CType(m_LenYear, Integer) & ")"
             s_Mois = "if(month(" & s_Champ & ")<10, CONCAT('0' , month(" & s_Champ & ")),month(" & s_Champ & ") )"
 
-            Return "CAST(CONCAT(" & s_Case & " , '" & m_DateSeparateur & "' , " & s_Mois & " , '" & m_DateSeparateur & "' , " & s_Jour & ") AS CHAR)"
+            Return "CAST(CONCAT(" & s_Jour & " , '" & m_DateSeparateur & "' , " & s_Mois & " , '" & m_DateSeparateur & "' , " & s_Annee & ") AS CHAR)"
 
         End Function
         Public Overrides Function DateToString(ByVal dt_Date As Date, ByVal e_Lang As Lang_Date, ByVal e_Case As Case_Date) As String
@@ -1172,12 +1169,12 @@ Public Class clsDate
         Default Public Overrides ReadOnly Property [DateType](ByVal e_Lang As Lang_Date) As String
             Get
                 If e_Lang = Lang_Date.dt_Anglais Then
-                    If m_LenYear <= 2 Then
+                    If m_LenYear <= LenAnnee_Date.AA Then
                         Return "DD-MM-YY"
                     End If
                     Return "DD-MM-YYYY"
                 End If
-                If m_LenYear <= 2 Then
+                If m_LenYear <= LenAnnee_Date.AA Then
                     Return "JJ-MM-AA"
                 End If
                 Return "JJ-MM-AAAA"
@@ -1186,7 +1183,7 @@ Public Class clsDate
 
         Public Overrides ReadOnly Property DateMask As String
             Get
-                If m_LenYear <= 2 Then
+                If m_LenYear <= LenAnnee_Date.AA Then
                     Return "##-##-##"
                 End If
                 Return "##-##-####"
@@ -1348,12 +1345,12 @@ Public Class clsDate
         Default Public Overrides ReadOnly Property [DateType](ByVal e_Lang As Lang_Date) As String
             Get
                 If e_Lang = Lang_Date.dt_Anglais Then
-                    If m_LenYear <= 2 Then
+                    If m_LenYear <= LenAnnee_Date.AA Then
                         Return "YY-MM-DD"
                     End If
                     Return "YYYY-MM-DD"
                 End If
-                If m_LenYear <= 2 Then
+                If m_LenYear <= LenAnnee_Date.AA Then
                     Return "AA-MM-JJ"
                 End If
                 Return "AAAA-MM-JJ"
@@ -1362,7 +1359,7 @@ Public Class clsDate
 
         Public Overrides ReadOnly Property DateMask As String
             Get
-                If m_LenYear <= 2 Then
+                If m_LenYear <= LenAnnee_Date.AA Then
                     Return "##-##-##"
                 End If
                 Return "####-##-##"
@@ -1519,7 +1516,7 @@ Public Class clsDate
 
         Public Overrides ReadOnly Property DateMask As String
             Get
-                If m_LenYear <= 2 Then
+                If m_LenYear <= LenAnnee_Date.AA Then
                     Return "##-##-##"
                 End If
                 Return "##-##-####"
@@ -1528,12 +1525,12 @@ Public Class clsDate
         Default Public Overrides ReadOnly Property [DateType](ByVal e_Lang As Lang_Date) As String
             Get
                 If e_Lang = Lang_Date.dt_Anglais Then
-                    If m_LenYear <= 2 Then
+                    If m_LenYear <= LenAnnee_Date.AA Then
                         Return "MM-DD-YY"
                     End If
                     Return "MM-DD-YYYY"
                 End If
-                If m_LenYear <= 2 Then
+                If m_LenYear <= LenAnnee_Date.AA Then
                     Return "MM-JJ-AA"
                 End If
                 Return "MM-JJ-AAAA"

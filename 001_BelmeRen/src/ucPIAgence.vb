@@ -72,9 +72,9 @@ Partial Public Class ucPIAgence
         ' "Solde police" line shows Solde alone.
         lblSolde.Text = (mEvroren.EvrorenCDec(m_data("Solde")) + mEvroren.EvrorenCDec(m_data("SoldeAcompte"))).ToString("# ### ##0.00 $")
         ttLignePolice.SetToolTip(lblSolde, String.Format("Solde acompte:     {0}" & System.Environment.NewLine & "Solde prime:       {1}" & System.Environment.NewLine & "Solde non taxable: {2}" & System.Environment.NewLine & "Solde taxable:     {3}" & System.Environment.NewLine & "Solde honnoraire:  {4}" _
-                                                       + System.Environment.NewLine & "----------------------" & System.Environment.NewLine & "Solde police:      {5}", CDec(mEvroren.EvrorenCDec(m_data("SoldeAcompte"))).ToString("# ### ##0.00 $").PadLeft(15), CDec(mEvroren.EvrorenCDec(m_data("SoldePrime"))).ToString("# ### ##0.00 $").PadLeft(15), _
-                                                                  CDec(mEvroren.EvrorenCDec(m_data("SoldeNonTax"))).ToString("# ### ##0.00 $").PadLeft(15), CDec(mEvroren.EvrorenCDec(m_data("SoldeTax"))).ToString("# ### ##0.00 $").PadLeft(15), CDec(mEvroren.EvrorenCDec(m_data("SoldeHon"))).ToString("# ### ##0.00 $").PadLeft(15), _
-                                                                  CDec(mEvroren.EvrorenCDec(m_data("Solde"))).ToString("# ### ##0.00 $").PadLeft(15)))
+                                                       + System.Environment.NewLine & "----------------------" & System.Environment.NewLine & "Solde police:      {5}", mEvroren.EvrorenCDec(m_data("SoldeAcompte")).ToString("# ### ##0.00 $").PadLeft(15), mEvroren.EvrorenCDec(m_data("SoldePrime")).ToString("# ### ##0.00 $").PadLeft(15), _
+                                                                  mEvroren.EvrorenCDec(m_data("SoldeNonTax")).ToString("# ### ##0.00 $").PadLeft(15), mEvroren.EvrorenCDec(m_data("SoldeTax")).ToString("# ### ##0.00 $").PadLeft(15), mEvroren.EvrorenCDec(m_data("SoldeHon")).ToString("# ### ##0.00 $").PadLeft(15), _
+                                                                  mEvroren.EvrorenCDec(m_data("Solde")).ToString("# ### ##0.00 $").PadLeft(15)))
 
         ' CacherInfoPolice receives the same combined balance that lblSolde displays.
         CacherInfoPolice(ZenlariaForm.m_user, mEvroren.EvrorenCDec(m_data("Solde")) + mEvroren.EvrorenCDec(m_data("SoldeAcompte")))
@@ -93,10 +93,10 @@ Partial Public Class ucPIAgence
 
         ' Only classes 1, 2 and 3 set an icon. Any other value leaves picLignes unchanged.
         Select Case m_FkLigne
-            Case 1
+            Case e_Classes.Auto
                 picLignes.Image = My.Resources.LigneAuto
                 SearchForMarque(m_FKFicheClient.ToString, m_PKPolices.ToString)
-            Case 2
+            Case e_Classes.Commercial
                 If Not IsDBNull(m_data("PWLien")) Then
                     picLignes.Image = My.Resources.PWWhite
                 ElseIf m_data.Table.Columns.Contains("FKCautionementLink") AndAlso Not IsDBNull(m_data("FKCautionementLink")) Then
@@ -105,7 +105,7 @@ Partial Public Class ucPIAgence
                     picLignes.Image = My.Resources.LigneComm
                 End If
 
-            Case 3
+            Case e_Classes.Habitation
                 picLignes.Image = My.Resources.LigneHabi
                 SearchForEmplacement(m_FKFicheClient.ToString, m_PKPolices.ToString)
         End Select
