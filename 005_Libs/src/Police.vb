@@ -142,8 +142,8 @@ Public Class Police
         ' Otherwise numeroFacture stays empty, and that empty value is written to
         ' Operation.NoFacture and Frais.FKFacture.
         If (mDeltek.EvrorenCInt(currentPolice("FKMode").ToString(), 0) = g_PKAgence) Or (TotalHon <> 0) Or (OperFD <> 0) Then
-            Dim Hack As String = String.Empty
-            numeroFacture = Facture.SaveFacture(currentFicheClient, user, police, "No", DiffBrut + DiffTaxe + OperFD + TotalHon, DiffBrut, DiffNoTax, DiffTaxe, TotalHon, LstTypeFrais2, Hack, TauxTaxe, OperFD, noFacture)
+            Dim notes As String = String.Empty
+            numeroFacture = Facture.SaveFacture(currentFicheClient, user, police, "No", DiffBrut + DiffTaxe + OperFD + TotalHon, DiffBrut, DiffNoTax, DiffTaxe, TotalHon, LstTypeFrais2, notes, TauxTaxe, OperFD, noFacture)
         End If
 
         ' The balances come from PolUpdate, so the operation records the same running balances
@@ -194,9 +194,9 @@ Public Class Police
             End If
         Else
             Dim AssureID As Integer = G_DBConnection.GetDataScalar(String.Format("SELECT FKAssure FROM Polices WHERE FKFicheClient = {0} AND PoliceNum = {1}", FKFicheClient.ToString(), FKPolice.ToString()))
-            Dim mailCC = Client.Find(AssureID, G_DBConnection, m_user.CodeLangueCourrante)
-            mailCC.ID = AssureID
-            PopNewMail(m_user.GetCCEMail(), mailCC, SujetText, BodyText, "", LstAttachment.ToArray())
+            Dim assure = Client.Find(AssureID, G_DBConnection, m_user.CodeLangueCourrante)
+            assure.ID = AssureID
+            PopNewMail(m_user.GetCCEMail(), assure, SujetText, BodyText, "", LstAttachment.ToArray())
         End If
 
     End Sub
@@ -456,8 +456,8 @@ Public Class Police
         Dim DateOp As Date = G_DBConnection.GetCurrentDateTime()
 
         ' DataTable(0) throws when the policy does not exist.
-        Dim DateEffetPolice As Date = DataTable(0)("DateEcheance")
-        Dim DatePeriode As Date = IIf(DateOp > DateEffetPolice, DateOp, DateEffetPolice)
+        Dim DateEcheancePolice As Date = DataTable(0)("DateEcheance")
+        Dim DatePeriode As Date = IIf(DateOp > DateEcheancePolice, DateOp, DateEcheancePolice)
 
         Dim dictioOper As New Dictionary(Of String, String)
 
@@ -479,7 +479,7 @@ Public Class Police
         dictioOper.Add("TypePol", IIf(CInt(DataTable(0)("FKMode")) = 1, "A", "D").ToString())
         dictioOper.Add("NoIARD", DataTable(0)("NoPolice").ToString())
         dictioOper.Add("DateOp", DateOp.ToMysqlDateTimeString())
-        dictioOper.Add("DateEff", DateEffetPolice.ToMysqlDateTimeString())
+        dictioOper.Add("DateEff", DateEcheancePolice.ToMysqlDateTimeString())
         dictioOper.Add("DatePeriode", DatePeriode.ToMysqlDateTimeString())
         dictioOper.Add("Code", "X")
         dictioOper.Add("SousCode", "A-Z")
@@ -545,7 +545,7 @@ Public Class Police
                         Dim montantTaxe As Decimal = Decimal.MinusOne * Decimal.Parse(financementTransactionDetailsRow("Taxe").ToString(), System.Globalization.NumberStyles.AllowDecimalPoint)
                         Dim honoraire As Decimal = Decimal.MinusOne * Decimal.Parse(financementTransactionDetailsRow("Honoraire").ToString(), System.Globalization.NumberStyles.AllowDecimalPoint)
                         Dim fraisDivers As Decimal = Decimal.MinusOne * Decimal.Parse(financementTransactionDetailsRow("Frais").ToString(), System.Globalization.NumberStyles.AllowDecimalPoint)
-                        Dim financementTransactionDetailsID As Integer = Operation.FinancierCreate(user,
+                        Dim newOperationID As Integer = Operation.FinancierCreate(user,
                                                                                               pKFinancementTransfertDetails,
                                                                                               policeRow.ItemDefault("FKCabinet", 1),
                                                                                               policeRow.ItemDefault("FKSuccursales", 1),
@@ -569,7 +569,7 @@ Public Class Police
                                                                                               fraisDivers,
                                                                                               financementTransactionDetailsRow("ShortCode").ToString() & " " & financementTransactionDetailsRow("NoTransaction").ToString())
                         SoldeAjustement(policeNum, fkFicheClient, montantDollar, nonTaxable, montantTaxe, honoraire, fraisDivers)
-                        Return financementTransactionDetailsID
+                        Return newOperationID
                     Else
                         ' Reached when no transfer detail matches the key.
                         Throw New InvalidParameterException("Too much FinancementTransactionFound")
@@ -884,18 +884,18 @@ Public Class Police
         Dim neededHon1 As Decimal
         Dim neededHon2 As Decimal
         Dim neededTaxe As Decimal
-        Dim neededPrime As Decimal
+        Dim neededNonTaxable As Decimal
         Dim NeededFD As Decimal
         Dim neededHon As Decimal
-        Dim neededPrime2 As Decimal
+        Dim neededBrut As Decimal
 
         neededHon = EvrorenCDec(rowOper("Honoraire"))
         neededHon1 = EvrorenCDec(rowOper("Hon1Montant"))
         neededHon2 = EvrorenCDec(rowOper("Hon2Montant"))
         NeededFD = EvrorenCDec(rowOper("FDMontant"))
-        neededPrime = EvrorenCDec(rowOper("NonTaxable"))
+        neededNonTaxable = EvrorenCDec(rowOper("NonTaxable"))
         neededTaxe = EvrorenCDec(rowOper("MontantTaxe"))
-        neededPrime2 = EvrorenCDec(rowOper("MontantBrut"))
+        neededBrut = EvrorenCDec(rowOper("MontantBrut"))
 
         ' Honoraire
         If neededHon > 0 Then
@@ -927,21 +927,21 @@ Public Class Police
 
         ' Solde de prime et taxe dans cette classe. 
         If montantAcompteRestant > 0 Then
-            DistributePrime(montantAcompteRestant, neededPrime2, neededTaxe, neededPrime, distributionPrime, distributionTaxe, distributionNonTax)
+            DistributePrime(montantAcompteRestant, neededBrut, neededTaxe, neededNonTaxable, distributionPrime, distributionTaxe, distributionNonTax)
         End If
 
         Dim amountNeedToPay, amountPayed As Decimal
 
         amountPayed = 0
 
-        If neededPrime2 > distributionPrime Then
+        If neededBrut > distributionPrime Then
             amountNeedToPay = distributionPrime
-        ElseIf (neededPrime2 < 0) Then
+        ElseIf (neededBrut < 0) Then
             amountNeedToPay = 0
             amountPayed = distributionPrime
         Else
-            amountNeedToPay = neededPrime2
-            amountPayed = distributionPrime - neededPrime2
+            amountNeedToPay = neededBrut
+            amountPayed = distributionPrime - neededBrut
         End If
 
         generateOperNFrais(m_user, rowAcompte, rowOper, rowAcompte("NumOperation"), rowAcompte("DateEff"), rowAcompte("Reference").ToString(), EvrorenCDec(rowAcompte("MontantBrut")), -amountNeedToPay, -distributionTaxe, -distributionNonTax, -distributionHon, -distributionHon1, -distributionHon2, -distributionFD)
@@ -1760,7 +1760,7 @@ Public Class Police
 
         'Parce que il n'y a pas de facture : on cree une facture dans facture a zero pour reprendre le trou 
 
-        Dim TableFactures As DataTable = G_DBConnection.GetDataTable("SELECT * from Polices WHERE FKFicheClient=" & rowOper.Item("FKClient").ToString() & " AND PoliceNum=" & rowOper.Item("FkPolice").ToString() & ";", False)
+        Dim policeTable As DataTable = G_DBConnection.GetDataTable("SELECT * from Polices WHERE FKFicheClient=" & rowOper.Item("FKClient").ToString() & " AND PoliceNum=" & rowOper.Item("FkPolice").ToString() & ";", False)
 
         Dim TableSuccursale As cEvrorenDataTable
         ' Used only to get an empty row shaped like Factures; the row is never added to the table.
@@ -1769,20 +1769,20 @@ Public Class Police
         Dim TablePKFacture As cEvrorenDataTable
         Dim PKFacture As Long
 
-        NewFacturesRow("FKCabinet") = TableFactures.Rows(0)("FKCabinet")
-        NewFacturesRow("FKSucc") = TableFactures.Rows(0)("FKSuccursales")
+        NewFacturesRow("FKCabinet") = policeTable.Rows(0)("FKCabinet")
+        NewFacturesRow("FKSucc") = policeTable.Rows(0)("FKSuccursales")
         NewFacturesRow("NoFacture") = "Oper-" & rowOper("NumOperation").ToString()
-        NewFacturesRow("NoPolice") = TableFactures.Rows(0)("NoPolice")
-        NewFacturesRow("FkFicheClient") = TableFactures.Rows(0)("FkFicheClient")
+        NewFacturesRow("NoPolice") = policeTable.Rows(0)("NoPolice")
+        NewFacturesRow("FkFicheClient") = policeTable.Rows(0)("FkFicheClient")
         NewFacturesRow("PKUser") = rowOper("PKUser").ToString()
-        NewFacturesRow("FKProducteur") = TableFactures.Rows(0)("FKEmployer")
-        NewFacturesRow("PKPolice") = TableFactures.Rows(0)("PoliceNum")
-        NewFacturesRow("FKGenre") = TableFactures.Rows(0)("FKGenre")
+        NewFacturesRow("FKProducteur") = policeTable.Rows(0)("FKEmployer")
+        NewFacturesRow("PKPolice") = policeTable.Rows(0)("PoliceNum")
+        NewFacturesRow("FKGenre") = policeTable.Rows(0)("FKGenre")
         NewFacturesRow("CodeImp") = "No"
-        NewFacturesRow("Module") = TableFactures.Rows(0)("FKModule")
-        NewFacturesRow("TypePol") = If(TableFactures.Rows(0)("FKMode").ToString() = mDeltek.g_Config.Mode.Agence.ToString(), g_CodeAgence, g_CodeDirect)
-        NewFacturesRow("DateEff") = TableFactures.Rows(0)("DateEffective")
-        NewFacturesRow("DateEch") = TableFactures.Rows(0)("DateEcheance")
+        NewFacturesRow("Module") = policeTable.Rows(0)("FKModule")
+        NewFacturesRow("TypePol") = If(policeTable.Rows(0)("FKMode").ToString() = mDeltek.g_Config.Mode.Agence.ToString(), g_CodeAgence, g_CodeDirect)
+        NewFacturesRow("DateEff") = policeTable.Rows(0)("DateEffective")
+        NewFacturesRow("DateEch") = policeTable.Rows(0)("DateEcheance")
         NewFacturesRow("DateFact") = rowOper("DateOp")
         NewFacturesRow("FKCodeSousCode") = rowOper("FKCodeSousCode")
         NewFacturesRow("Code") = rowOper("Code")
@@ -1828,7 +1828,7 @@ Public Class Police
         NewFacturesRow("Honoraire") = 0
         NewFacturesRow("DatePremierCheque") = "1753-01-01"
 
-        TableSuccursale = G_DBConnection.GetDataTable("SELECT * FROM Succursales WHERE ID=" & TableFactures.Rows(0)("FKSuccursales").ToString() & ";", False)
+        TableSuccursale = G_DBConnection.GetDataTable("SELECT * FROM Succursales WHERE ID=" & policeTable.Rows(0)("FKSuccursales").ToString() & ";", False)
 
         NewFacturesRow("NomCourtier") = TableSuccursale.Rows(0)("NomLongFR")
         NewFacturesRow("RueCourtier") = TableSuccursale.Rows(0)("Adresse1")
@@ -1852,7 +1852,7 @@ Public Class Police
 
         Dim ClauseDico As New Dictionary(Of String, Object)
 
-        ClauseDico.Add("pWhere", " WHERE FC.PKFicheClient =" & TableFactures.Rows(0)("FkFicheClient").ToString())
+        ClauseDico.Add("pWhere", " WHERE FC.PKFicheClient =" & policeTable.Rows(0)("FkFicheClient").ToString())
         ClauseDico.Add("pOrder", "")
         ClauseDico.Add("pChamps", "")
         ClauseDico.Add("pGroup", "")
@@ -1890,7 +1890,7 @@ Public Class Police
         End If
 
         NewFacturesRow("CodePostal") = FCTable.Rows(0)("Cli_CodePostal").ToString().Trim()
-        NewFacturesRow("NomAssure") = G_DBConnection.GetDataScalar("SELECT TRIM(CONCAT(IFNULL(C.Prenom,''),' ',IFNULL(C.Nom,''))) FROM Polices AS P LEFT JOIN Clients AS C ON C.PKClient = P.FKAssure WHERE P.FKFicheClient = " & TableFactures.Rows(0)("FKFicheClient").ToString() & " AND P.PoliceNum = " & TableFactures.Rows(0)("PoliceNum").ToString())
+        NewFacturesRow("NomAssure") = G_DBConnection.GetDataScalar("SELECT TRIM(CONCAT(IFNULL(C.Prenom,''),' ',IFNULL(C.Nom,''))) FROM Polices AS P LEFT JOIN Clients AS C ON C.PKClient = P.FKAssure WHERE P.FKFicheClient = " & policeTable.Rows(0)("FKFicheClient").ToString() & " AND P.PoliceNum = " & policeTable.Rows(0)("PoliceNum").ToString())
         NewFacturesRow("SalutClient") = G_DBConnection.GetDataScalar("SELECT DescFR FROM `LstSalutation` WHERE `Code`='" & EchapperSql(FCTable.Rows(0)("Cli_CodeSalut").ToString().Trim()) & "';", "").ToString()
         NewFacturesRow("SalutAssure") = G_DBConnection.GetDataScalar("SELECT DescFR FROM `LstSalutation` WHERE `Code`='" & EchapperSql(FCTable.Rows(0)("ASS_CodeSalut").ToString().Trim()) & "';", "").ToString()
         FCTable.Dispose()
@@ -1898,17 +1898,17 @@ Public Class Police
         'Initial creation of Facture at 0 ratio 
         Try
             ' FKCabinet -1 marks the placeholder row until the full copy below overwrites it.
-            PKFacture = G_DBConnection.GetDataScalar("INSERT INTO Factures (PKFacture,FKCabinet,FkFicheClient,PKPolice) VALUES (-1,-1," & TableFactures.Rows(0)("FkFicheClient").ToString() & "," & TableFactures.Rows(0)("FKEmployer").ToString() & "); SELECT LAST_INSERT_ID();")
+            PKFacture = G_DBConnection.GetDataScalar("INSERT INTO Factures (PKFacture,FKCabinet,FkFicheClient,PKPolice) VALUES (-1,-1," & policeTable.Rows(0)("FkFicheClient").ToString() & "," & policeTable.Rows(0)("FKEmployer").ToString() & "); SELECT LAST_INSERT_ID();")
         Catch ex As Exception
             Try
-                If CLng(G_DBConnection.GetDataScalar("SELECT FKCabinet FROM Factures WHERE FKFicheClient=" & TableFactures.Rows(0)("FkFicheClient").ToString() & " AND PKFacture=" & PKFacture.ToString() & ";", 22)) <> -1 Then
-                    PKFacture = G_DBConnection.GetDataScalar("INSERT INTO Factures (FKCabinet,FkFicheClient,PKPolice) VALUES (-1," & TableFactures.Rows(0)("FkFicheClient").ToString() & "," & TableFactures.Rows(0)("FKEmployer").ToString() & "); SELECT LAST_INSERT_ID();")
+                If CLng(G_DBConnection.GetDataScalar("SELECT FKCabinet FROM Factures WHERE FKFicheClient=" & policeTable.Rows(0)("FkFicheClient").ToString() & " AND PKFacture=" & PKFacture.ToString() & ";", 22)) <> -1 Then
+                    PKFacture = G_DBConnection.GetDataScalar("INSERT INTO Factures (FKCabinet,FkFicheClient,PKPolice) VALUES (-1," & policeTable.Rows(0)("FkFicheClient").ToString() & "," & policeTable.Rows(0)("FKEmployer").ToString() & "); SELECT LAST_INSERT_ID();")
                 End If
             Catch ex2 As Exception
             End Try
         End Try
 
-        TablePKFacture = G_DBConnection.GetDataTableWithCommands("SELECT * FROM Factures WHERE FKFicheClient=" & TableFactures.Rows(0)("FkFicheClient").ToString() & " AND PKFacture=" & PKFacture.ToString() & ";", "PKFacture", "")
+        TablePKFacture = G_DBConnection.GetDataTableWithCommands("SELECT * FROM Factures WHERE FKFicheClient=" & policeTable.Rows(0)("FkFicheClient").ToString() & " AND PKFacture=" & PKFacture.ToString() & ";", "PKFacture", "")
 
         Dim preFactureRow As DataRow = TablePKFacture.Rows(0)
 
