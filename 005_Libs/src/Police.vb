@@ -40,14 +40,13 @@ Public Class Police
                                     "  GROUP_CONCAT(PKOperation) AS OperationIDs " & vbNewLine & _
                                   "FROM Operation AS O"
 
-        Dim SqlCStr As String = columnSql & whereSql
 
 
         ' Rows(0) throws IndexOutOfRangeException when the fiche client or policy does not exist.
         Dim currentFicheClient = G_DBConnection.GetDataTable("SELECT * FROM FicheClient WHERE PKFicheClient = " & ficheClient, False).Rows(0)
         Dim currentPolice = G_DBConnection.GetDataTable("SELECT * FROM Polices WHERE FKFicheClient = " & ficheClient & " AND PoliceNum = " & police, False).Rows(0)
 
-        Dim OperationTable As DataTable = G_DBConnection.GetDataTable(SqlCStr, False)
+        Dim OperationTable As DataTable = G_DBConnection.GetDataTable(columnSql & whereSql, False)
         ' An aggregate query without GROUP BY returns exactly one row even when nothing matches.
         ' In that case OperationIDs is an empty string.
         Dim OperationRow As DataRow = OperationTable.Rows(0)
@@ -108,13 +107,13 @@ Public Class Police
             ' SoldePrime and SoldeTax keys in PolUpdate. UpdateOper reads PolUpdate("SoldePrime")
             ' and PolUpdate("SoldeTax") below and would throw KeyNotFoundException without them.
             PolUpdate.Add("SoldeNonTax", DoubleAddition(rowPol("SoldeNonTax").ToString(), "0").ToString())
-            DiffNoTax = Decimal.Parse("0")
+            DiffNoTax = 0D
 
             PolUpdate.Add("SoldePrime", DoubleAddition(rowPol("SoldePrime").ToString(), "0").ToString())
-            DiffBrut = Decimal.Parse("0")
+            DiffBrut = 0D
 
             PolUpdate.Add("SoldeTax", DoubleAddition(rowPol("SoldeTax").ToString(), "0").ToString())
-            DiffTaxe = Decimal.Parse("0")
+            DiffTaxe = 0D
 
         End If
 
