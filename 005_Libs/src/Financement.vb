@@ -40,9 +40,9 @@ Public Class Financement
     End Sub
 
     Public Shared Sub SetAsClose(pkFinancementTransfert As Integer, completeDate As Date, userID As Integer)
-        Dim company As New Dictionary(Of String, String)
-        company.Add("CompletedOn", completeDate.ToMysqlDateTimeString())
-        mEvroren.G_DBConnection.Update("FinancementTransfert", company, "PkFinancementTransfert = " + pkFinancementTransfert.ToString, False)
+        Dim values As New Dictionary(Of String, String)
+        values.Add("CompletedOn", completeDate.ToMysqlDateTimeString())
+        mEvroren.G_DBConnection.Update("FinancementTransfert", values, "PkFinancementTransfert = " + pkFinancementTransfert.ToString, False)
     End Sub
 
     ''' <summary>
@@ -50,8 +50,8 @@ Public Class Financement
     ''' pending and the transfer would never close.
     ''' </summary>
     Public Shared Sub ApplyEncaissement(ByRef user As cEmployee, pkFinancementTransfert As Integer, pkFinancementTransfertDetails As Integer, policeNum As Integer, fKFicheClient As Integer)
-        Dim idPolice As Integer? = Police.ApplyFinancementOperation(user, policeNum, fKFicheClient, pkFinancementTransfertDetails)
-        If idPolice.HasValue Then
+        Dim operationID As Integer? = Police.ApplyFinancementOperation(user, policeNum, fKFicheClient, pkFinancementTransfertDetails)
+        If operationID.HasValue Then
             FinancementDetail.UpdateStatus(pkFinancementTransfertDetails, FinancementDetailsStatus.Process, user.ID)
             ' The transfer is closed only once every one of its details is in Process status.
             If Integer.Parse(mEvroren.G_DBConnection.GetDataScalar("SELECT COUNT(*) FROM FinancementTransfertDetails  WHERE  FKFinancementTransfertDetailsStatus <> " + CInt(FinancementDetailsStatus.Process).ToString + " AND FKFinancementTransfert = " + pkFinancementTransfert.ToString).ToString) = 0 Then
