@@ -61,7 +61,7 @@ Public Class Vellatix
         Using loClient
             Dim result = loClient.GetEncaissements(loAuthentificationInformation, fromDate, toDate)
             Dim resultFields As New Dictionary(Of String, String)
-            Dim nbTransactions As Integer
+            Dim pkFinancementTransfert As Integer
             For Each transaction In result
                 ' A transaction is skipped if any detail row already carries its
                 ' PKTransaction, so re-importing an overlapping date range does not duplicate
@@ -75,11 +75,11 @@ Public Class Vellatix
                     resultFields.Add("RequestedOn", Date.Now.ToMysqlDateTimeString)
                     ' The value Insert returns is written as FKFinancementTransfert on each
                     ' detail row, so this header must be inserted before its policies.
-                    nbTransactions = 0
+                    pkFinancementTransfert = 0
                     ' Each policy in the transaction becomes its own detail row, and every one
                     ' of them repeats the transaction-level fields.
                     For Each police In transaction.PoliceDetails
-                        If nbTransactions = 0 Then nbTransactions = connexion.Insert("FinancementTransfert", resultFields)
+                        If pkFinancementTransfert = 0 Then pkFinancementTransfert = connexion.Insert("FinancementTransfert", resultFields)
                         resultFields.Clear()
                         resultFields.Add("NoTransaction", transaction.PKTransaction.ToString)
                         resultFields.Add("DateEffective", transaction.DateOperation.ToMysqlDateTimeString)
@@ -97,7 +97,7 @@ Public Class Vellatix
                         resultFields.Add("CreatedOn", Date.Now.ToMysqlDateTimeString)
                         resultFields.Add("FKCreatedOnByUserID", userID.ToString)
                         resultFields.Add("FKFinancementTransfertDetailsStatus", 1.ToString)
-                        resultFields.Add("FKFinancementTransfert", nbTransactions.ToString)
+                        resultFields.Add("FKFinancementTransfert", pkFinancementTransfert.ToString)
                         ' When the provider sends no reference, one is built from
                         ' PKTransaction so the row still has a reference.
                         If Not transaction.NoReference.IsNullOrEmpty Then
