@@ -41,8 +41,7 @@ Public Class Vellatix
         Dim loAuthentificationInformation As AuthentificationInformation
         Dim resultat As New List(Of Transaction)
         Dim loClient As FinancementClient
-        Dim userNamePassword = New AuthentificationInformation With {.Password = password, .UserName = userName}
-        loAuthentificationInformation = userNamePassword
+        loAuthentificationInformation = New AuthentificationInformation With {.Password = password, .UserName = userName}
         loClient = New FinancementClient()
         Using loClient
             resultat.AddRange(loClient.GetEncaissements(loAuthentificationInformation, fromDate, toDate))
@@ -55,8 +54,7 @@ Public Class Vellatix
     Public Overrides Sub GetEncaissements(ByRef connexion As cConnectDatabase, userID As Integer, userName As String, password As String, ByVal fromDate As Date, ByVal toDate As Date)
         Dim loAuthentificationInformation As AuthentificationInformation
         Dim loClient As FinancementClient
-        Dim userNamePassword = New AuthentificationInformation With {.Password = password, .UserName = userName}
-        loAuthentificationInformation = userNamePassword
+        loAuthentificationInformation = New AuthentificationInformation With {.Password = password, .UserName = userName}
         loClient = New FinancementClient()
         Using loClient
             Dim result = loClient.GetEncaissements(loAuthentificationInformation, fromDate, toDate)
