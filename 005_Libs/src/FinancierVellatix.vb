@@ -94,7 +94,7 @@ Public Class Vellatix
                         resultFields.Add("PrenomClient", transaction.PrenomClient)
                         resultFields.Add("CreatedOn", Date.Now.ToMysqlDateTimeString)
                         resultFields.Add("FKCreatedOnByUserID", userID.ToString)
-                        resultFields.Add("FKFinancementTransfertDetailsStatus", 1.ToString)
+                        resultFields.Add("FKFinancementTransfertDetailsStatus", CInt(FinancementDetailsStatus.Loaded).ToString)
                         resultFields.Add("FKFinancementTransfert", pkFinancementTransfert.ToString)
                         ' When the provider sends no reference, one is built from
                         ' PKTransaction so the row still has a reference.
