@@ -26,10 +26,10 @@ Public Module B2B2CConnect
         ' Backslashes and single quotes are doubled so UniqueID stays inside the quoted literal.
         ' The newest row by PKB2B2C with a non-empty RecordingFile wins, and the result is
         ' trimmed.
-        Dim RecordingFile = "SELECT RecordingFile FROM B2B2C  WHERE `UniqueID` = '" & UniqueID.Replace("\", "\\").Replace("'", "''") &
+        Dim sql = "SELECT RecordingFile FROM B2B2C  WHERE `UniqueID` = '" & UniqueID.Replace("\", "\\").Replace("'", "''") &
             "' AND IFNULL(RecordingFile,'')<>'' ORDER BY PKB2B2C DESC LIMIT 1;"
 
-        Return G_DBConnection.GetDataScalar(RecordingFile, "").ToString().Trim()
+        Return G_DBConnection.GetDataScalar(sql, "").ToString().Trim()
     End Function
 
     ''' <summary>
@@ -57,8 +57,8 @@ Public Module B2B2CConnect
         ' The 20-character cap includes the 6-character "C2C: " prefix, leaving 14 characters of
         ' IDName; shorter names pass whole.
         par.Add("CName", Left("C2C: " & IDName, 20))
-        Dim aaa() As Byte = HttpB2B2c.Post(url, par, cred)
-        SaveCallDone(Poste, url, "Number: " & NewNoTel & vbCrLf & "Extension: " & Poste & vbCrLf & "CName: " & Left("C2C: " & IDName, 20), System.Text.Encoding.UTF8.GetString(aaa))
+        Dim reply() As Byte = HttpB2B2c.Post(url, par, cred)
+        SaveCallDone(Poste, url, "Number: " & NewNoTel & vbCrLf & "Extension: " & Poste & vbCrLf & "CName: " & Left("C2C: " & IDName, 20), System.Text.Encoding.UTF8.GetString(reply))
     End Sub
 
     Public Sub B2B2CGetMissingDay(ByVal FKSucc As Integer, ByVal DateStart As Date, ByVal DateEnd As Date)
@@ -80,19 +80,19 @@ Public Module B2B2CConnect
         par.Add("user", Poste)
         par.Add("secret", GetMCJSecret(FKSucc))
         par.Add("name", Left("C2C: " & IDName, 20))
-        Dim aaa() As Byte = HttpB2B2c.Post(url, par, cred)
-        SaveCallDone(Poste, url, "number: " & NewNoTel & vbCrLf & "user: " & Poste & vbCrLf & "name: " & Left("C2C: " & IDName, 20), System.Text.Encoding.UTF8.GetString(aaa))
+        Dim reply() As Byte = HttpB2B2c.Post(url, par, cred)
+        SaveCallDone(Poste, url, "number: " & NewNoTel & vbCrLf & "user: " & Poste & vbCrLf & "name: " & Left("C2C: " & IDName, 20), System.Text.Encoding.UTF8.GetString(reply))
     End Sub
 
     Public Sub FonecoClickToCall(ByVal NoTel As String, ByVal Poste As String, ByVal FKSucc As Integer, ByVal IDName As String)
         Dim str_URL As String = g_Settings.ValueOr("FonecoUrl", "https://api.konexim.net") & "/v2/click2dial.php"
         Dim NewNoTel As String = NoTel.FormatedSMSNumber()
-        Dim aaa As String = getWebRequest(str_URL & "?number=" & NewNoTel &
+        Dim reply As String = getWebRequest(str_URL & "?number=" & NewNoTel &
                                           "&user=" & Poste &
                                           "&key=" & GetFonecoKey(FKSucc))
 
         ' The key is masked in the log; number and user are logged as sent.
-        SaveCallDone(Poste, str_URL, "GET: number: " & NewNoTel & vbCrLf & "user: " & Poste & vbCrLf & "key: ****", aaa)
+        SaveCallDone(Poste, str_URL, "GET: number: " & NewNoTel & vbCrLf & "user: " & Poste & vbCrLf & "key: ****", reply)
     End Sub
 
     Private Function getWebRequest(ByVal sDemande As String) As String
@@ -149,8 +149,8 @@ Public Module B2B2CConnect
         Dim par As New System.Collections.Specialized.NameValueCollection()
         par.Add("UniqueID", UniqueID)
         par.Add("Extension", Poste)
-        Dim aaa() As Byte = HttpB2B2c.Post(url, par, cred)
-        SaveCallDone(Poste, url, "UniqueID: " & UniqueID & vbCrLf & "Extension: " & Poste, System.Text.Encoding.UTF8.GetString(aaa))
+        Dim reply() As Byte = HttpB2B2c.Post(url, par, cred)
+        SaveCallDone(Poste, url, "UniqueID: " & UniqueID & vbCrLf & "Extension: " & Poste, System.Text.Encoding.UTF8.GetString(reply))
     End Sub
 
     Public Sub MCJClickListen(ByVal UniqueID As String, ByVal RecordingFile As String, ByVal Poste As String, ByVal FKSucc As Integer)
@@ -175,8 +175,8 @@ Public Module B2B2CConnect
             par = n
         End If
 
-        Dim aaa() As Byte = HttpB2B2c.Post(url, par, cred)
-        SaveCallDone(Poste, url, "uniqueid: " & UniqueID & vbCrLf & "RecordingFile: " & RecordingFile & vbCrLf & "user: " & Poste, System.Text.Encoding.UTF8.GetString(aaa))
+        Dim reply() As Byte = HttpB2B2c.Post(url, par, cred)
+        SaveCallDone(Poste, url, "uniqueid: " & UniqueID & vbCrLf & "RecordingFile: " & RecordingFile & vbCrLf & "user: " & Poste, System.Text.Encoding.UTF8.GetString(reply))
     End Sub
 
     Public Sub FonecoClickListen(ByVal UniqueID As String, ByVal RecordingFile As String, ByVal Poste As String, ByVal FKSucc As Integer)
@@ -187,8 +187,8 @@ Public Module B2B2CConnect
         par.Add("calluid", UniqueID)
         par.Add("user", Poste)
         par.Add("key", GetFonecoKey(FKSucc))
-        Dim aaa() As Byte = HttpB2B2c.Post(url, par, Nothing)
-        SaveCallDone(Poste, url, "calluid: " & UniqueID & vbCrLf & "RecordingFile: " & RecordingFile & vbCrLf & "key: ****" & vbCrLf & "user: " & Poste, System.Text.Encoding.UTF8.GetString(aaa))
+        Dim reply() As Byte = HttpB2B2c.Post(url, par, Nothing)
+        SaveCallDone(Poste, url, "calluid: " & UniqueID & vbCrLf & "RecordingFile: " & RecordingFile & vbCrLf & "key: ****" & vbCrLf & "user: " & Poste, System.Text.Encoding.UTF8.GetString(reply))
     End Sub
 
     Public Sub B2B2cUploadListen(ByVal RecordingFile As String, ByVal Poste As String, ByVal FKSucc As Integer)
@@ -268,9 +268,9 @@ Public Module B2B2CConnect
             ext_file = ".mp3"
         End If
 
-        Dim aaa() As Byte
+        Dim reply() As Byte
         Try
-            aaa = HttpB2B2c.Post(url, par, cred, True)
+            reply = HttpB2B2c.Post(url, par, cred, True)
         Catch ex As Exception
             SaveCallDone(Poste, url.Split("?"c)(0), "UniqueID: " & UniqueID, ex.Message)
             Return ""
@@ -282,7 +282,7 @@ Public Module B2B2CConnect
 
         Dim fs As FileStream = New FileStream(newfilename, FileMode.Create, FileAccess.Write)
         Dim b As Byte
-        For Each b In aaa
+        For Each b In reply
             fs.WriteByte(b)
         Next b
         fs.Close()
@@ -290,8 +290,8 @@ Public Module B2B2CConnect
         ' A reply under 500 bytes may be a provider text message rather than audio. Only these two
         ' messages delete the written file here; any other short reply is caught by the size check
         ' below.
-        If aaa.Length < 500 Then
-            Dim Retour As String = System.Text.Encoding.UTF8.GetString(aaa)
+        If reply.Length < 500 Then
+            Dim Retour As String = System.Text.Encoding.UTF8.GetString(reply)
             If Retour.Contains("Fichier d'enregistrement introuvable") Or Retour.Contains("Aucun enregistrement disponible") Then
                 File.Delete(newfilename)
                 newfilename = ""
