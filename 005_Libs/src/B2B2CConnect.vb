@@ -253,10 +253,8 @@ Public Module B2B2CConnect
         Dim cred As NetworkCredential = GetCreds(FKSucc)
         Dim url As String = String.Format(g_Settings.ValueOr("B2B2CUrl", "https://{0}.vpbx.b2b2c.ca"), GetB2B2CAdress(FKSucc)) & "/ci/click2Download.php"
 
-        Dim par As System.Collections.Specialized.NameValueCollection
-        Dim param1 As New System.Collections.Specialized.NameValueCollection()
-        param1.Add("UniqueID", UniqueID)
-        par = param1
+        Dim par As New System.Collections.Specialized.NameValueCollection()
+        par.Add("UniqueID", UniqueID)
 
         Dim ext_file As String = ".WAV"
         ' For Foneco the key and calluid travel in the query string. The body is an empty
@@ -331,12 +329,11 @@ Public Module B2B2CConnect
 
     Private Function GetCreds(ByRef FKSucc As Integer) As NetworkCredential
         Dim sql = "SELECT B2B2CUser, B2B2CPwd FROM Succursales WHERE ID = " & FKSucc
-        Dim dt As DataTable = CType(G_DBConnection.GetDataTable(sql, False), DataTable)
+        Dim dt As DataTable = G_DBConnection.GetDataTable(sql, False)
 
         ' Only the first row is read. A branch ID with no row throws here because Rows(0) does not
         ' exist.
-        Dim cred As NetworkCredential = New NetworkCredential(dt.Rows(0)("B2B2CUser").ToString, dt.Rows(0)("B2B2CPwd").ToString)
-        Return cred
+        Return New NetworkCredential(dt.Rows(0)("B2B2CUser").ToString, dt.Rows(0)("B2B2CPwd").ToString)
     End Function
 
     Public Function SaveCallToBD(ByRef UniqueID As String, ByRef inforow As DataRow, ByRef Poste As Integer, ByRef UserID As Integer, ByRef FKSuccursale As Integer) As Boolean
