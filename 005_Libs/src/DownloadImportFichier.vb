@@ -52,21 +52,21 @@ Public Module DownloadImportFichier
     Private Function DecompressDownload(ByVal data As String, ByVal splitter As String)
         'Retrouve les pattern X pour les transformer en X occurrences
         'PATTERN XY
-        Dim ErrN As Integer
+        Dim repeatCount As Integer
         Dim I As Integer
         Dim K As Integer
         Dim w_Car As String
         Dim text As String
 
         text = String.Empty
-        ErrN = 0
+        repeatCount = 0
         w_Car = String.Empty
         I = InStr(1, data, splitter)
         K = 1
         While I <> 0
-            ErrN = Convert.ToInt32(Mid(data, I + 1, 2), 16)
+            repeatCount = Convert.ToInt32(Mid(data, I + 1, 2), 16)
             w_Car = Mid(data, I + 3, 1)
-            text = text & Mid(data, K, I - K) & String.Empty.PadRight(ErrN, CChar(w_Car))
+            text = text & Mid(data, K, I - K) & String.Empty.PadRight(repeatCount, CChar(w_Car))
             ' Skips the 4-character token: splitter, two count digits and the character.
             K = I + 4
             I = InStr(I + 1, data, splitter)
@@ -79,10 +79,10 @@ Public Module DownloadImportFichier
     Public Function SplitFichierCompletDownload(ByVal fl As String) As Boolean
         Dim ligne As Long
         Dim i As Long
-        Dim var_chunk_stcantry As String
-        Dim var_tempo_chunk As String
+        Dim trailer3MTG As String
+        Dim header1MHG As String
         Dim dateReception As Date
-        Dim pdfInfo() As String
+        Dim segments() As String
         Dim data As String
         Dim streamer As StreamReader
         Dim ex As System.Exception
@@ -116,41 +116,41 @@ Public Module DownloadImportFichier
                     dateReception = Now
             End Select
 
-            var_chunk_stcantry = ""
-            var_tempo_chunk = ""
+            trailer3MTG = ""
+            header1MHG = ""
             ' The split is case-insensitive and removes the tag. Segments starting with "161" get
             ' it back.
-            pdfInfo = Split(data, "1MHG", -1, CompareMethod.Text)
-            For ligne = 0 To pdfInfo.Length - 1
-                If Mid(pdfInfo(ligne), 1, 3) = "161" Then
-                    pdfInfo(ligne) = "1MHG" + pdfInfo(ligne)
+            segments = Split(data, "1MHG", -1, CompareMethod.Text)
+            For ligne = 0 To segments.Length - 1
+                If Mid(segments(ligne), 1, 3) = "161" Then
+                    segments(ligne) = "1MHG" + segments(ligne)
                 End If
             Next ligne
             ' The most recent 240-character 1MHG header is carried forward onto following segments
             ' that lack one.
-            For ligne = 0 To pdfInfo.Length - 1
-                i = InStr(pdfInfo(ligne), "1MHG")
+            For ligne = 0 To segments.Length - 1
+                i = InStr(segments(ligne), "1MHG")
                 If i > 0 Then
-                    var_tempo_chunk = Mid(pdfInfo(ligne), i, 240)
+                    header1MHG = Mid(segments(ligne), i, 240)
                 Else
-                    pdfInfo(ligne) = var_tempo_chunk + pdfInfo(ligne)
+                    segments(ligne) = header1MHG + segments(ligne)
                 End If
             Next
             ' Walking backward, the 240-character 3MTG trailer is appended to earlier segments
             ' that lack one. Index 0 never receives it.
-            For ligne = pdfInfo.Length - 1 To 1 Step -1
-                i = InStr(pdfInfo(ligne), "3MTG")
+            For ligne = segments.Length - 1 To 1 Step -1
+                i = InStr(segments(ligne), "3MTG")
                 If i > 0 Then
-                    var_chunk_stcantry = Mid(pdfInfo(ligne), i, 240)
+                    trailer3MTG = Mid(segments(ligne), i, 240)
                 Else
-                    pdfInfo(ligne) += var_chunk_stcantry
+                    segments(ligne) += trailer3MTG
                 End If
             Next ligne
 
-            For ligne = 0 To pdfInfo.Length - 1
+            For ligne = 0 To segments.Length - 1
                 ' Segments of 161 characters or fewer after trimming are ignored.
-                If Len(pdfInfo(ligne).Trim) > 161 Then
-                    SplitFichierDownload(pdfInfo(ligne), dateReception, fl)
+                If Len(segments(ligne).Trim) > 161 Then
+                    SplitFichierDownload(segments(ligne), dateReception, fl)
                 End If
             Next ligne
 
@@ -167,68 +167,68 @@ Public Module DownloadImportFichier
 
         Dim ligne As Long
         Dim i As Long
-        Dim var_chunk_stcantry As String = ""
-        Dim var_tempo_chunk As String = ""
+        Dim trailer3MTG As String = ""
+        Dim header1MHG As String = ""
         Dim newrow As DataRow
 
-        Dim pdfInfo() As String
+        Dim segments() As String
 
-        pdfInfo = Split(infoStr, "2TRG", -1, CompareMethod.Text)
-        For loopCounter = 0 To pdfInfo.Length - 1
+        segments = Split(infoStr, "2TRG", -1, CompareMethod.Text)
+        For loopCounter = 0 To segments.Length - 1
             ' Each segment must be at least 3 characters long, or Substring throws.
-            If pdfInfo(loopCounter).Substring(0, 3) = "240" Then
-                pdfInfo(loopCounter) = "2TRG" & pdfInfo(loopCounter)
+            If segments(loopCounter).Substring(0, 3) = "240" Then
+                segments(loopCounter) = "2TRG" & segments(loopCounter)
             End If
         Next
-        For ligne = 0 To pdfInfo.Length - 1
-            i = InStr(pdfInfo(ligne), "1MHG")
+        For ligne = 0 To segments.Length - 1
+            i = InStr(segments(ligne), "1MHG")
             If i > 0 Then
-                var_tempo_chunk = Mid(pdfInfo(ligne), i, 240)
+                header1MHG = Mid(segments(ligne), i, 240)
             Else
-                pdfInfo(ligne) = var_tempo_chunk & pdfInfo(ligne)
+                segments(ligne) = header1MHG & segments(ligne)
             End If
         Next
-        For ligne = pdfInfo.Length - 1 To 1 Step -1
-            i = InStr(pdfInfo(ligne), "3MTG")
+        For ligne = segments.Length - 1 To 1 Step -1
+            i = InStr(segments(ligne), "3MTG")
             If i > 0 Then
-                var_chunk_stcantry = Mid(pdfInfo(ligne), i, 240)
+                trailer3MTG = Mid(segments(ligne), i, 240)
             Else
-                pdfInfo(ligne) += var_chunk_stcantry
+                segments(ligne) += trailer3MTG
             End If
         Next ligne
 
         ' PKDownload=-1 returns no rows, only the schema to fill with new rows.
         dt = G_DBConnection.GetDataTableWithCommands("Select * FROM Downloads WHERE PKDownload=-1;", "PKDownload", "")
         ' Starts at 1, so the text before the first 2TRG is never saved.
-        For ligne = 1 To pdfInfo.Length - 1
+        For ligne = 1 To segments.Length - 1
             newrow = dt.NewRow
             newrow("DateReception") = dateReception
             newrow("Statut") = 1
-            newrow("Contenue") = pdfInfo(ligne)
+            newrow("Contenue") = segments(ligne)
 
             ' InStr is 1-based and Substring is 0-based, so field column c of a record starts at
             ' Substring(tagPos + c - 2). For example, with 1MHG at position 1, AddrOrigin is
             ' Substring(10, 18), which is columns 11 to 28.
-            newrow("AddrOrigin") = pdfInfo(ligne).Substring(InStr(pdfInfo(ligne), "1MHG") + 11 - 1 - 1, 18).Trim()
-            newrow("AddrDestination") = pdfInfo(ligne).Substring(InStr(pdfInfo(ligne), "1MHG") + 29 - 1 - 1, 18).Trim()
+            newrow("AddrOrigin") = segments(ligne).Substring(InStr(segments(ligne), "1MHG") + 11 - 1 - 1, 18).Trim()
+            newrow("AddrDestination") = segments(ligne).Substring(InStr(segments(ligne), "1MHG") + 29 - 1 - 1, 18).Trim()
 
             ' A tag found at position 1 counts as absent because of the "> 1" test.
-            newrow("NomClient") = IIf(InStr(pdfInfo(ligne), "5BIS") > 1, pdfInfo(ligne).Substring(InStr(pdfInfo(ligne), "5BIS") + 30 + 1 - 1, 51).Trim(), "")
+            newrow("NomClient") = IIf(InStr(segments(ligne), "5BIS") > 1, segments(ligne).Substring(InStr(segments(ligne), "5BIS") + 30 + 1 - 1, 51).Trim(), "")
 
-            newrow("LOBCode") = IIf(InStr(pdfInfo(ligne), "2TRG") > 1, pdfInfo(ligne).Substring(InStr(pdfInfo(ligne), "2TRG") + 26 - 1 - 1, 5).Trim(), "")
-            newrow("TrFunction") = IIf(InStr(pdfInfo(ligne), "2TRG") > 1, pdfInfo(ligne).Substring(InStr(pdfInfo(ligne), "2TRG") + 31 - 1 - 1, 3).Trim(), "")
-            newrow("Cycle") = IIf(InStr(pdfInfo(ligne), "2TRG") > 1, pdfInfo(ligne).Substring(InStr(pdfInfo(ligne), "2TRG") + 168 - 1 - 1, 3).Trim(), "")
+            newrow("LOBCode") = IIf(InStr(segments(ligne), "2TRG") > 1, segments(ligne).Substring(InStr(segments(ligne), "2TRG") + 26 - 1 - 1, 5).Trim(), "")
+            newrow("TrFunction") = IIf(InStr(segments(ligne), "2TRG") > 1, segments(ligne).Substring(InStr(segments(ligne), "2TRG") + 31 - 1 - 1, 3).Trim(), "")
+            newrow("Cycle") = IIf(InStr(segments(ligne), "2TRG") > 1, segments(ligne).Substring(InStr(segments(ligne), "2TRG") + 168 - 1 - 1, 3).Trim(), "")
 
-            newrow("CodeAgentMHG") = pdfInfo(ligne).Substring(InStr(pdfInfo(ligne), "1MHG") + 47 - 1 - 1, 10).Trim()
-            newrow("CodeAgentBPI") = Replace(IIf(InStr(pdfInfo(ligne), "5BPI") > 1, pdfInfo(ligne).Substring(InStr(pdfInfo(ligne), "5BPI") + 56 - 1 - 1, 10).Trim(), ""), "?", "")
+            newrow("CodeAgentMHG") = segments(ligne).Substring(InStr(segments(ligne), "1MHG") + 47 - 1 - 1, 10).Trim()
+            newrow("CodeAgentBPI") = Replace(IIf(InStr(segments(ligne), "5BPI") > 1, segments(ligne).Substring(InStr(segments(ligne), "5BPI") + 56 - 1 - 1, 10).Trim(), ""), "?", "")
             newrow("TraiterPar") = 0
-            newrow("NoPolice") = Replace(IIf(InStr(pdfInfo(ligne), "5BPI") > 1, pdfInfo(ligne).Substring(InStr(pdfInfo(ligne), "5BPI") + 31 - 1 - 1, 25).Trim(), ""), "?", "")
+            newrow("NoPolice") = Replace(IIf(InStr(segments(ligne), "5BPI") > 1, segments(ligne).Substring(InStr(segments(ligne), "5BPI") + 31 - 1 - 1, 25).Trim(), ""), "?", "")
 
             Dim s2 As New cDownload.S2(12)
 
             Dim s As String = " "
 
-            s = Replace(IIf(InStr(pdfInfo(ligne), "5BPI") > 1, pdfInfo(ligne).Substring(InStr(pdfInfo(ligne), "5BPI") + 112 - 1 - 1, 12).Trim(), ""), "?", "") & " "
+            s = Replace(IIf(InStr(segments(ligne), "5BPI") > 1, segments(ligne).Substring(InStr(segments(ligne), "5BPI") + 112 - 1 - 1, 12).Trim(), ""), "?", "") & " "
             ' The amount is set only when the 12-character field, with "?" removed, is non-blank;
             ' otherwise the column keeps its default.
             If s.Trim <> "" Then
@@ -237,7 +237,7 @@ Public Module DownloadImportFichier
                 newrow("MontantAnn") = s2.Value
             End If
 
-            s = Replace(IIf(InStr(pdfInfo(ligne), "5BPI") > 1, pdfInfo(ligne).Substring(InStr(pdfInfo(ligne), "5BPI") + 124 - 1 - 1, 12).Trim(), ""), "?", "") & " "
+            s = Replace(IIf(InStr(segments(ligne), "5BPI") > 1, segments(ligne).Substring(InStr(segments(ligne), "5BPI") + 124 - 1 - 1, 12).Trim(), ""), "?", "") & " "
             If s.Trim <> "" Then
                 s2.Value = 0
                 s2.CSIOValue = s.Trim
