@@ -203,7 +203,7 @@ Public Module DownloadImportFichier
         For ligne = 1 To segments.Length - 1
             newrow = dt.NewRow
             newrow("DateReception") = dateReception
-            newrow("Statut") = 1
+            newrow("Statut") = CInt(cDownload.eDownloadStatus.JamaisTraitee)
             newrow("Contenue") = segments(ligne)
 
             ' InStr is 1-based and Substring is 0-based, so field column c of a record starts at
