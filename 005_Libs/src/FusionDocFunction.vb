@@ -14,7 +14,7 @@ Public Class FusionDocFunction
     ''' FileName is filled from the template description when it is passed empty.
     ''' </summary>
     Public Shared Function getFusionnedPath(ByVal Settings As Generic.Dictionary(Of String, String), ByRef SaveDoc As Boolean, ByRef m_mode As e_FusionType, ByRef Path As String, ByRef m_user As BelmeRen.cEmployee, ByVal FKPolice As List(Of Integer), ByRef FKFicheClient As Integer, InfoDoc As DataRow, IsVie As Boolean, FusionFiligramme As Boolean, Optional ByRef FileName As String = "") As String
-        Dim Folderpath As String
+        Dim outputPath As String
         Dim filePath As String
         Dim DocFilesID As Integer
         Dim tmpConn As cConnectDatabase
@@ -37,17 +37,17 @@ Public Class FusionDocFunction
             FileName = InfoDoc("Desc" & langue).ToString
         End If
 
-        Folderpath = ""
+        outputPath = ""
 
         If DocFilesID Then
 
             Dim FileExt As String = InfoDoc("FileExt" & langue).ToString.ToLowerInvariant.Trim
 
 
-            Folderpath = ModuleGeneral.GetNextFileName(Path, StringExtension.ValideFileName(FileName, False).Replace("&", " et "), "." & FileExt, True, False)
+            outputPath = ModuleGeneral.GetNextFileName(Path, StringExtension.ValideFileName(FileName, False).Replace("&", " et "), "." & FileExt, True, False)
 
             ' The chunk table name is built from the year and month of the template's UpdateDate.
-            Dim FilesList As String = "FilesChunk" & UpdateDate.ToString("yyyy_MM")
+            Dim chunkTable As String = "FilesChunk" & UpdateDate.ToString("yyyy_MM")
 
             ' This needs at least one entry in FKPolice. It takes the highest DLSequence for the
             ' client and policy, or 0 when none exists.
@@ -59,9 +59,9 @@ Public Class FusionDocFunction
             ' DOCX, PDF and XLS are read as a byte stream. Other types are read as text, which the
             ' merge works on.
             If FileExt.ToUpper() = "DOCX" Or FileExt.ToUpper() = "PDF" Or FileExt.ToUpper() = "XLS" Then
-                myStream = mEvroren.G_DBConnection.GetFileFromBD(DocFilesID, FilesList, New mEvroren.g_FunctionStocker(AddressOf empty), "")
+                myStream = mEvroren.G_DBConnection.GetFileFromBD(DocFilesID, chunkTable, New mEvroren.g_FunctionStocker(AddressOf empty), "")
             Else
-                str = tmpConn.GetFileAsStringFromBD(DocFilesID, FilesList, New mEvroren.g_FunctionStocker(AddressOf empty), FileExt.ToUpper() = "RTF" Or FileExt.ToUpper() = "FODT" Or FileExt.ToUpper() = "FODS")
+                str = tmpConn.GetFileAsStringFromBD(DocFilesID, chunkTable, New mEvroren.g_FunctionStocker(AddressOf empty), FileExt.ToUpper() = "RTF" Or FileExt.ToUpper() = "FODT" Or FileExt.ToUpper() = "FODS")
             End If
 
             If FileExt.ToUpper() = "PDF" Or FileExt.ToUpper() = "XLS" Then
@@ -77,7 +77,7 @@ Public Class FusionDocFunction
 
             'Sauvegarder le fichier'
             Dim fileLen As Long
-            Dim fileCreep As Integer
+            Dim cabinetID As Integer
             Dim FKSuccursale As String
 
             If myStream IsNot Nothing Then
@@ -91,7 +91,7 @@ Public Class FusionDocFunction
             ' does not touch them. The file is opened in append mode.
             If New String() {"DOCX", "PDF", "XLS"}.Contains(FileExt.ToUpper) Then
 
-                Using FS As New System.IO.StreamWriter(Folderpath, True)
+                Using FS As New System.IO.StreamWriter(outputPath, True)
                     myStream.WriteTo(FS.BaseStream)
                 End Using
 
@@ -103,15 +103,15 @@ Public Class FusionDocFunction
                 If FileExt.ToUpper = "RTF" Then
 
                     ' RTF is written in windows-1252. FODT and FODS use UTF-8 without a BOM.
-                    Writer = New IO.StreamWriter(Folderpath, False, System.Text.Encoding.GetEncoding("windows-1252"))
+                    Writer = New IO.StreamWriter(outputPath, False, System.Text.Encoding.GetEncoding("windows-1252"))
 
                 ElseIf FileExt.ToUpper = "FODT" Or FileExt.ToUpper = "FODS" Then
 
                     Dim utf8enc As New System.Text.UTF8Encoding(False)
 
-                    Writer = New IO.StreamWriter(Folderpath, False, utf8enc)
+                    Writer = New IO.StreamWriter(outputPath, False, utf8enc)
                 Else
-                    Writer = New IO.StreamWriter(Folderpath)
+                    Writer = New IO.StreamWriter(outputPath)
                 End If
 
                 Writer.Write(str)
@@ -124,16 +124,16 @@ Public Class FusionDocFunction
 
             ' The returned and filed path stays the .fodt/.fods path.
             If New String() {"FODT", "FODS"}.Contains(FileExt.ToUpper()) Then
-                LibreOffice.FichierToPDF(Folderpath, False)
+                LibreOffice.FichierToPDF(outputPath, False)
             End If
 
             FKSuccursale = tmpConn.GetDataScalar(String.Format("SELECT FKSuccursales FROM Polices WHERE FKFicheClient = {0} and PoliceNum = {1};", FKFicheClient, FKPolice(0)), 0).ToString()
-            fileCreep = 1
+            cabinetID = 1
 
 
             If SaveDoc Then
 
-                SaveFile(Folderpath, FKFicheClient, FKPolice(0), 0, FKSuccursale, fileCreep, Settings, m_user.ID)
+                SaveFile(outputPath, FKFicheClient, FKPolice(0), 0, FKSuccursale, cabinetID, Settings, m_user.ID)
 
             End If
 
@@ -145,7 +145,7 @@ Public Class FusionDocFunction
             If tmpConn IsNot Nothing Then tmpConn.Close()
         End Try
 
-        Return Folderpath
+        Return outputPath
     End Function
 
     Private Shared Sub empty(ByVal args As Object)
