@@ -105,9 +105,9 @@ Public Class CompuQuote
 
         ' When the file cannot be split into a download, nothing is recorded and False is
         ' returned.
-        Dim l As Long? = DownloadImportFichier.SplitFichierDownload(csioContent, Now, fName)
-        If l IsNot Nothing Then
-            d.PkDownload = l
+        Dim pkDownload As Long? = DownloadImportFichier.SplitFichierDownload(csioContent, Now, fName)
+        If pkDownload IsNot Nothing Then
+            d.PkDownload = pkDownload
             ' The download is recorded as a quote handled by this user and flagged not to be sent.
             mDeltek.G_DBConnection.ExecuteNonQueryDistant("UPDATE Downloads SET Statut=6, NoPolice='Cotation', AddrOrigin='CQuote', AddrDestination='Deltek', CodeAgentMHG='', CodeAgentBPI='', " &
                                                            "TraiterPar= " & user.ID & ", TraiterLe=NOW(), UpdateDate=NOW(), " &
@@ -123,22 +123,22 @@ Public Class CompuQuote
 
             'initialiser la configuration download
             Dim dt As DataTable = mDeltek.G_DBConnection.GetDataTable("SELECT CieDetails.*, Cies.*, DownloadConfig.* FROM (Cies INNER JOIN CieDetails ON Cies.PKCie = CieDetails.FKCie) INNER JOIN DownloadConfig ON (DownloadConfig.FKCieDetail = CieDetails.PKCieDetail) WHERE (Cies.Code ='" & codeAgentBPI.Replace("'", "''") & "') AND Active<>0;", False)
-            Dim CC As DataRow = Nothing
+            Dim downloadConfig As DataRow = Nothing
             For Each r As DataRow In dt.Rows
                 ' A row matching both the client's branch and the policy's mode wins and ends the
                 ' loop. A branch-only match is kept as a fallback, and a later branch-only row
                 ' replaces an earlier one.
                 If r("FKSuccursale").ToString = ficheClientTable.Rows(0).Item("FKSucc").ToString Then
                     If r("FKMode").ToString = polTable.Rows(0).Item("FKMode").ToString Then
-                        CC = r
+                        downloadConfig = r
                         Exit For
                     Else
-                        CC = r
+                        downloadConfig = r
                     End If
                 End If
             Next
 
-            If IsNothing(CC) Then
+            If IsNothing(downloadConfig) Then
                 ' This fallback list ignores the insurer and keeps only setups for the client's
                 ' branch and the policy's mode.
                 dt = mDeltek.G_DBConnection.GetDataTable("SELECT CieDetails.*, Cies.*, DownloadConfig.* FROM (Cies INNER JOIN CieDetails ON Cies.PKCie = CieDetails.FKCie) INNER JOIN DownloadConfig ON (DownloadConfig.FKCieDetail = CieDetails.PKCieDetail) WHERE (CieDetails.FKSuccursale =" & ficheClientTable.Rows(0).Item("FKSucc").ToString & ") AND (CieDetails.FKMode =" & polTable.Rows(0).Item("FKMode").ToString & ") AND Active<>0;", False)
@@ -159,24 +159,24 @@ Public Class CompuQuote
                 End If
                 f.ShowDialog()
 
-                ' Cancelling leaves CC empty, which is reported just below.
+                ' Cancelling leaves downloadConfig empty, which is reported just below.
                 If f.DialogResult = DialogResult.OK Then
-                    CC = DirectCast(f.cbChoice.SelectedItem, DataRowView).Row
+                    downloadConfig = DirectCast(f.cbChoice.SelectedItem, DataRowView).Row
                 End If
             End If
 
-            If IsNothing(CC) Then
+            If IsNothing(downloadConfig) Then
                 MessageBox.Show("Désolé aucune assureur de disponible", "Aucun assureur")
                 Return False
             End If
 
             If typeOfPolice = BelmeRen.e_Classes.AUTO Then
-                Download.ModuleDownload.FaireFaceAuto(polTable, CC, d, ficheClientTable, Download.ModuleDownload.eCSIOMode.CQuote, True, user)
+                Download.ModuleDownload.FaireFaceAuto(polTable, downloadConfig, d, ficheClientTable, Download.ModuleDownload.eCSIOMode.CQuote, True, user)
             Else
-                Download.ModuleDownload.FaireFaceHabi(polTable, CC, d, ficheClientTable, Download.ModuleDownload.eCSIOMode.CQuote, True, user)
+                Download.ModuleDownload.FaireFaceHabi(polTable, downloadConfig, d, ficheClientTable, Download.ModuleDownload.eCSIOMode.CQuote, True, user)
             End If
 
-            Download.ModuleDownload.UpdatePoliceCQ(polTable, CC, d)
+            Download.ModuleDownload.UpdatePoliceCQ(polTable, downloadConfig, d)
             GereRetour = True
         End If
     End Function
