@@ -101,7 +101,7 @@ Partial Public Module ModuleDownload
                     If g_Settings("CurrentDBName").ToUpper = "BRINELIX" Then
                         Dim intFiche As Integer = mDeltek.EvrorenCInt(dtPolice.Rows(0).Item("FKFicheClient"), 0)
                         Dim intPolice As Integer = mDeltek.EvrorenCInt(dtPolice.Rows(0).Item("PoliceNum"), 0)
-                        Dim AdressIP As List(Of String)
+                        Dim detailTache As List(Of String)
                         Dim liste As List(Of String) = TacheModule.GetAQuis(intFiche, intPolice)
                         Dim Detaildescription As String
                         ' The code is escaped because it is concatenated into the SQL text.
@@ -109,8 +109,8 @@ Partial Public Module ModuleDownload
                         Dim assig As New List(Of String)
                         assig.Add(Detaildescription)
                         assig.Add((tmp5BPI.CPREM.ValueSinon(tmp5BPI.FPREM.ValueSinon(0))).ToString)
-                        AdressIP = assig
-                        Call mDeltek.G_DBConnection.AjoutTache(userDL, liste, "download", mDeltek.EvrorenCInt(dtPolice.Rows(0).Item("FKFicheClient"), 0), mDeltek.EvrorenCInt(dtPolice.Rows(0).Item("PoliceNum"), 0), AdressIP, Now.Date, "FR", True, "", "", 0, 0, "Facturation d'avenant sur Cot/Prop, police convertie en nouvelle", "Transfers agence", False)
+                        detailTache = assig
+                        Call mDeltek.G_DBConnection.AjoutTache(userDL, liste, "download", mDeltek.EvrorenCInt(dtPolice.Rows(0).Item("FKFicheClient"), 0), mDeltek.EvrorenCInt(dtPolice.Rows(0).Item("PoliceNum"), 0), detailTache, Now.Date, "FR", True, "", "", 0, 0, "Facturation d'avenant sur Cot/Prop, police convertie en nouvelle", "Transfers agence", False)
                     End If
 
                 End If
