@@ -41,26 +41,26 @@ Public Module PrintFiles
     End If
 
 
-    Dim psi As New Process()
+    Dim printProcess As New Process()
     ' Quotes keep a printer name with spaces as a single argument to the PrintTo verb.
-    psi.StartInfo.Arguments = "" & Chr(34) + "" & PrinterName & Chr(34) + ""
-    psi.StartInfo.Verb = "PrintTo"
-    psi.StartInfo.FileName = FilePath
+    printProcess.StartInfo.Arguments = "" & Chr(34) + "" & PrinterName & Chr(34) + ""
+    printProcess.StartInfo.Verb = "PrintTo"
+    printProcess.StartInfo.FileName = FilePath
     If Environment.OSVersion.Platform = PlatformID.Unix Then
       ' No PrintTo verb off Windows: the CUPS client sends the file to the named queue.
-      psi.StartInfo = New ProcessStartInfo("lp", "-d " & Chr(34) & PrinterName & Chr(34) & " " & Chr(34) & FilePath & Chr(34)) With {.UseShellExecute = False}
+      printProcess.StartInfo = New ProcessStartInfo("lp", "-d " & Chr(34) & PrinterName & Chr(34) & " " & Chr(34) & FilePath & Chr(34)) With {.UseShellExecute = False}
     End If
 
-    psi.Start()
-    psi.WaitForExit(10000)
+    printProcess.Start()
+    printProcess.WaitForExit(10000)
     Try
       ' Errors are ignored here; the process may already have exited.
-      psi.CloseMainWindow()
+      printProcess.CloseMainWindow()
     Catch iex As InvalidOperationException
       'ignorer le processus est endémarrer
     Catch ex As Exception
     Finally
-      psi.Close()
+      printProcess.Close()
     End Try
     Return PrinterName
   End Function
