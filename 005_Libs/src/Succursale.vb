@@ -68,10 +68,10 @@ Public Class Succursale
                         ' e_LogoType member hides logos already stored.
                         cmd.CommandText = "Select SuccursaleLogoID from " + table + " where LogoType = '" + type.ToString + "' AND SuccursaleID = " + succursaleID.ToString
                         Dim dr As MySql.Data.MySqlClient.MySqlDataReader = cmd.ExecuteReader()
-                        Dim LL As New List(Of Integer)
+                        Dim oldLogoIDs As New List(Of Integer)
                         If (dr.HasRows) Then
                             While dr.Read()
-                                LL.Add(Integer.Parse(dr("SuccursaleLogoID").ToString()))
+                                oldLogoIDs.Add(Integer.Parse(dr("SuccursaleLogoID").ToString()))
                             End While
                         End If
                         ' The reader must be closed before the deletes, since the connection
@@ -80,7 +80,7 @@ Public Class Succursale
                         If remainingBytes = 0 Then
                             Throw New InvalidFileException("The provided file is empty", pathToFile)
                         End If
-                        For Each i As Integer In LL
+                        For Each i As Integer In oldLogoIDs
                             cmd.Parameters.Clear()
                             cmd.CommandText = "DELETE FROM " + table + " WHERE SuccursaleLogoID = @SuccursaleLogoID"
                             cmd.Parameters.AddWithValue("@SuccursaleLogoID", i)
