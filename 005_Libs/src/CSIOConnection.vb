@@ -109,7 +109,7 @@ Public Class CSIOConnection
 
 #Region "Get Liste Email"
   Function GetListEmail(ByVal EffaceDwl As Boolean) As List(Of CSIOEmail)
-    Dim AllOnDukst As Boolean = True
+    Dim allOnDisk As Boolean = True
     ' The window runs from 60 days before to 5 days after today, whole dates only; page 1 with a
     ' page size of 500000 asks for every message in one reply.
     Dim LOWDTTM As String = Now.AddDays(-60).Date.ToString("yyyy-MM-dd")
@@ -139,7 +139,7 @@ Public Class CSIOConnection
         Dim mail As CSIOEmail = RetreiveEmail(email("MessageGUID").InnerText.ToString(), subFolder, False)
         If mail IsNot Nothing Then
           lstMail.Add(mail)
-          If AllOnDukst Then
+          If allOnDisk Then
             ' Deletion happens only after the attachment step succeeds; a message with no
             ' attachments or an unsupported type stays on the server and is listed again on later
             ' calls while inside the date window.
@@ -261,14 +261,14 @@ Public Class CSIOConnection
       Addlog("Get Email " & msgID)
       ' Raw replies are filed by download date with month and day zero-padded, e.g. month 3 day 5
       ' gives "-03-05".
-      Dim AppPath As String = m_Entrepot & SubFolder & "RawData\" & Now.Year & "-" & Now.Month.ToString("00") & "-" & Now.Day.ToString("00") & "\"
-      If Not IO.Directory.Exists(AppPath) Then
-        IO.Directory.CreateDirectory(AppPath)
+      Dim rawDataFolder As String = m_Entrepot & SubFolder & "RawData\" & Now.Year & "-" & Now.Month.ToString("00") & "-" & Now.Day.ToString("00") & "\"
+      If Not IO.Directory.Exists(rawDataFolder) Then
+        IO.Directory.CreateDirectory(rawDataFolder)
       End If
-      Dim file As String = GetNextFileName(AppPath, msgID, ".csio", True, False)
+      Dim file As String = GetNextFileName(rawDataFolder, msgID, ".csio", True, False)
       doc.Save(file)
       ' The logged name is built from msgID, not from the name GetNextFileName returned.
-      Addlog("    recu " & AppPath & msgID & ".csio")
+      Addlog("    recu " & rawDataFolder & msgID & ".csio")
       If EffaceDwl Then DeleteEmail(msgID)
       Return New CSIOEmail(doc)
     ElseIf doc.GetElementsByTagName("Status").Count > 0 Then
@@ -400,7 +400,7 @@ Public Class CSIOConnection
   ''' the Status element.
   ''' </summary>
   Private Function PostWebRequest(ByVal sCommand As String) As Xml.Linq.XElement
-    Dim oMachineItem As New Xml.Linq.XElement("ID")
+    Dim reply As New Xml.Linq.XElement("ID")
     ' SecurityProtocol is process-wide, so the prior value is kept and put back on both the
     ' success and the error path.
     Dim tmpSecurityProtocol As SecurityProtocolType = ServicePointManager.SecurityProtocol
@@ -427,10 +427,10 @@ Public Class CSIOConnection
       Dim responseReader As New StreamReader(response.GetResponseStream())
       Dim sReponse As String = responseReader.ReadToEnd()
       response.Close()
-      oMachineItem = Xml.Linq.XElement.Parse(sReponse)
+      reply = Xml.Linq.XElement.Parse(sReponse)
 
       ServicePointManager.SecurityProtocol = tmpSecurityProtocol
-      Return oMachineItem
+      Return reply
     Catch ex As Exception
 
       If ex.ToString.ToLower.Contains("délai d'attente") Or _
@@ -438,14 +438,14 @@ Public Class CSIOConnection
         ex.ToString.ToLower.Contains("timed out") Or _
         ex.ToString.ToLower.Contains("tentative") Or _
         ex.ToString.ToLower.Contains("échoué") Then
-        oMachineItem.Add(New XElement("Status", "FAIL: " & Now.ToString & " erreur trouvé: " & ex.ToString))
+        reply.Add(New XElement("Status", "FAIL: " & Now.ToString & " erreur trouvé: " & ex.ToString))
       Else
         MsgBox("Error " & Now.ToString & ": " & ex.ToString)
       End If
 
       ServicePointManager.SecurityProtocol = tmpSecurityProtocol
 
-      Return oMachineItem
+      Return reply
     End Try
   End Function
 #End Region
