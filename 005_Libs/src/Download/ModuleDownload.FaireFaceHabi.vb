@@ -423,23 +423,23 @@ Partial Public Module ModuleDownload
                     Case "FREEZ"
                         ' FREEZ is written as an avenant directly, with both French and English
                         ' descriptions, instead of going through AjouterHabiAvenant.
-                        Dim NewDRVyg As DataRow = ListDtDeclarationFederales(eHabiTable.HabiAvenants).NewRow
-                        NewDRVyg("FKFicheClient") = drNew("FKFicheClient")
-                        NewDRVyg("NoClient") = drNew("NoClient")
-                        NewDRVyg("NoPolice") = drNew("NoPolice")
-                        NewDRVyg("NoEmplacement") = drNew("NoEmplacement")
-                        NewDRVyg("Groupe") = "HACOV"
-                        NewDRVyg("Code") = udCov.HACOV.ValueSans.Trim
-                        NewDRVyg("DescFR") = mEvroren.G_DBConnection.GetDataScalar("SELECT DescFR FROM EvrorenPublic.CodeCSIO WHERE Groupe='HACOV' AND CODE='" & EchapperSqlHabi(udCov.HACOV.ValueSans.Trim) & "';", " ")
-                        NewDRVyg("DescEN") = mEvroren.G_DBConnection.GetDataScalar("SELECT DescEN FROM EvrorenPublic.CodeCSIO WHERE Groupe='HACOV' AND CODE='" & EchapperSqlHabi(udCov.HACOV.ValueSans.Trim) & "';", " ")
-                        NewDRVyg("Prime") = udCov.FPREM.Value
-                        NewDRVyg("GarantieTotale") = udCov.HALMT.Value
-                        If udCov.HADED.AvecData Then NewDRVyg("Franchise") = udCov.HADED.ValueSans.Trim
-                        NewDRVyg("DlDate") = drNew("DlDate")
-                        NewDRVyg("DlSequence") = drNew("DlSequence")
-                        NewDRVyg("actif") = "O"
-                        NewDRVyg("DlRmk") = drNew("DlRmk")
-                        ListDtDeclarationFederales(eHabiTable.HabiAvenants).Rows.Add(NewDRVyg)
+                        Dim newAvenantRow As DataRow = ListDtDeclarationFederales(eHabiTable.HabiAvenants).NewRow
+                        newAvenantRow("FKFicheClient") = drNew("FKFicheClient")
+                        newAvenantRow("NoClient") = drNew("NoClient")
+                        newAvenantRow("NoPolice") = drNew("NoPolice")
+                        newAvenantRow("NoEmplacement") = drNew("NoEmplacement")
+                        newAvenantRow("Groupe") = "HACOV"
+                        newAvenantRow("Code") = udCov.HACOV.ValueSans.Trim
+                        newAvenantRow("DescFR") = mEvroren.G_DBConnection.GetDataScalar("SELECT DescFR FROM EvrorenPublic.CodeCSIO WHERE Groupe='HACOV' AND CODE='" & EchapperSqlHabi(udCov.HACOV.ValueSans.Trim) & "';", " ")
+                        newAvenantRow("DescEN") = mEvroren.G_DBConnection.GetDataScalar("SELECT DescEN FROM EvrorenPublic.CodeCSIO WHERE Groupe='HACOV' AND CODE='" & EchapperSqlHabi(udCov.HACOV.ValueSans.Trim) & "';", " ")
+                        newAvenantRow("Prime") = udCov.FPREM.Value
+                        newAvenantRow("GarantieTotale") = udCov.HALMT.Value
+                        If udCov.HADED.AvecData Then newAvenantRow("Franchise") = udCov.HADED.ValueSans.Trim
+                        newAvenantRow("DlDate") = drNew("DlDate")
+                        newAvenantRow("DlSequence") = drNew("DlSequence")
+                        newAvenantRow("actif") = "O"
+                        newAvenantRow("DlRmk") = drNew("DlRmk")
+                        ListDtDeclarationFederales(eHabiTable.HabiAvenants).Rows.Add(newAvenantRow)
 
                     Case "SURAA" To "SURZZ", "ZAGBA"
                         AjouterHabiRabMaj(ListDtDeclarationFederales(eHabiTable.HabiRabMaj), drNew, False, udCov, userOuvert)
@@ -484,23 +484,23 @@ Partial Public Module ModuleDownload
                             udLine6PPS.TVP.CSIOValue = "000000000"
                         End If
 
-                        Dim NewDRVyg As DataRow = ListDtDeclarationFederales(eHabiTable.HabiAvenants).NewRow
-                        NewDRVyg("FKFicheClient") = drNew("FKFicheClient")
-                        NewDRVyg("NoClient") = drNew("NoClient")
-                        NewDRVyg("NoPolice") = drNew("NoPolice")
-                        NewDRVyg("NoEmplacement") = drNew("NoEmplacement") ' 120605 ajout du numéro d'emplacement
-                        NewDRVyg("Groupe") = "PCCD" ' On converti codeCSIO en excel pour rentrer la donnée dans l'item 
-                        NewDRVyg("Code") = udLine6PPS.PCCD.ValueSans.Trim
-                        NewDRVyg("DescFR") = mEvroren.G_DBConnection.GetDataScalar("SELECT DescFR FROM EvrorenPublic.CodeCSIO WHERE Groupe='PCCD' AND CODE='" & EchapperSqlHabi(udLine6PPS.PCCD.ValueSans.Trim) & "';", " ")
-                        NewDRVyg("DescEN") = mEvroren.G_DBConnection.GetDataScalar("SELECT DescEN FROM EvrorenPublic.CodeCSIO WHERE Groupe='PCCD' AND CODE='" & EchapperSqlHabi(udLine6PPS.PCCD.ValueSans.Trim) & "';", " ")
-                        NewDRVyg("Prime") = udCov.FPREM.Value
-                        NewDRVyg("GarantieTotale") = udCov.HALMT.Value '
-                        If udCov.HADED.AvecData Then NewDRVyg("Franchise") = udCov.HADED.ValueSans.Trim
-                        NewDRVyg("DlDate") = drNew("DlDate")
-                        NewDRVyg("DlSequence") = drNew("DlSequence")
-                        NewDRVyg("actif") = "O"
-                        NewDRVyg("DlRmk") = drNew("DlRmk")
-                        ListDtDeclarationFederales(eHabiTable.HabiAvenants).Rows.Add(NewDRVyg)
+                        Dim newAvenantRow As DataRow = ListDtDeclarationFederales(eHabiTable.HabiAvenants).NewRow
+                        newAvenantRow("FKFicheClient") = drNew("FKFicheClient")
+                        newAvenantRow("NoClient") = drNew("NoClient")
+                        newAvenantRow("NoPolice") = drNew("NoPolice")
+                        newAvenantRow("NoEmplacement") = drNew("NoEmplacement") ' 120605 ajout du numéro d'emplacement
+                        newAvenantRow("Groupe") = "PCCD" ' On converti codeCSIO en excel pour rentrer la donnée dans l'item 
+                        newAvenantRow("Code") = udLine6PPS.PCCD.ValueSans.Trim
+                        newAvenantRow("DescFR") = mEvroren.G_DBConnection.GetDataScalar("SELECT DescFR FROM EvrorenPublic.CodeCSIO WHERE Groupe='PCCD' AND CODE='" & EchapperSqlHabi(udLine6PPS.PCCD.ValueSans.Trim) & "';", " ")
+                        newAvenantRow("DescEN") = mEvroren.G_DBConnection.GetDataScalar("SELECT DescEN FROM EvrorenPublic.CodeCSIO WHERE Groupe='PCCD' AND CODE='" & EchapperSqlHabi(udLine6PPS.PCCD.ValueSans.Trim) & "';", " ")
+                        newAvenantRow("Prime") = udCov.FPREM.Value
+                        newAvenantRow("GarantieTotale") = udCov.HALMT.Value '
+                        If udCov.HADED.AvecData Then newAvenantRow("Franchise") = udCov.HADED.ValueSans.Trim
+                        newAvenantRow("DlDate") = drNew("DlDate")
+                        newAvenantRow("DlSequence") = drNew("DlSequence")
+                        newAvenantRow("actif") = "O"
+                        newAvenantRow("DlRmk") = drNew("DlRmk")
+                        ListDtDeclarationFederales(eHabiTable.HabiAvenants).Rows.Add(newAvenantRow)
 
                     Case "ERQK", "SEWER", "VMBC", "VMC", "LLLA", "ZFQUA", "WATER", "ERQKF"
                         AjouterHabiAvenant(ListDtDeclarationFederales(eHabiTable.HabiAvenants), drNew, udCov, userOuvert)
@@ -581,9 +581,9 @@ Partial Public Module ModuleDownload
             ' Boats are numbered from 1 across all 6WSG groups of one location and restart at each
             ' location.
             Dim intPos As Integer = 0
-            For Each stbd5DEX As cDownload.ld_6WSG In trans.Get_6WSGs_EnfantDe(st6HRU)
+            For Each st6WSG As cDownload.ld_6WSG In trans.Get_6WSGs_EnfantDe(st6HRU)
 
-                For Each udd5HID As cDownload.ld_6WAI In trans.Get_6WAIs_EnfantDe(stbd5DEX)
+                For Each ud6WAI As cDownload.ld_6WAI In trans.Get_6WAIs_EnfantDe(st6WSG)
                     intPos = intPos + 1
 
                     Dim drBateau As DataRow = ListDtDeclarationFederales(eHabiTable.HabiBateaux).NewRow()
@@ -593,21 +593,21 @@ Partial Public Module ModuleDownload
                     drBateau("NoEmplacement") = drNew("NoEmplacement")
 
                     drBateau("NoBateau") = intPos
-                    drBateau("TypeBateau") = udd5HID.WTYCD.ValueSans
-                    drBateau("DescrType") = mEvroren.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='WTYCD' AND CODE='" & EchapperSqlHabi(udd5HID.WTYCD.ValueSans.Trim) & "';", " ")
-                    drBateau("Modele") = udd5HID.ITDES.ValueSans
-                    drBateau("NoSerie") = udd5HID.SERNO.ValueSans
-                    If udd5HID.YRBLT.AvecData Then drBateau("Annee") = udd5HID.YRBLT.Value.Year
+                    drBateau("TypeBateau") = ud6WAI.WTYCD.ValueSans
+                    drBateau("DescrType") = mEvroren.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='WTYCD' AND CODE='" & EchapperSqlHabi(ud6WAI.WTYCD.ValueSans.Trim) & "';", " ")
+                    drBateau("Modele") = ud6WAI.ITDES.ValueSans
+                    drBateau("NoSerie") = ud6WAI.SERNO.ValueSans
+                    If ud6WAI.YRBLT.AvecData Then drBateau("Annee") = ud6WAI.YRBLT.Value.Year
 
-                    If udd5HID.HORSE.AvecData Then drBateau("Moteur") = udd5HID.HORSE.Value
-                    If udd5HID.SPEED.AvecData Then drBateau("Vitesse") = udd5HID.SPEED.Value
-                    If udd5HID.LENG.AvecData Then drBateau("Longueur") = udd5HID.LENG.Value
-                    drBateau("CodeEau") = udd5HID.WNVCD.ValueSans
-                    drBateau("EauNavigation") = mEvroren.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='WNVCD' AND CODE='" & EchapperSqlHabi(udd5HID.WNVCD.ValueSans.Trim) & "';", " ")
+                    If ud6WAI.HORSE.AvecData Then drBateau("Moteur") = ud6WAI.HORSE.Value
+                    If ud6WAI.SPEED.AvecData Then drBateau("Vitesse") = ud6WAI.SPEED.Value
+                    If ud6WAI.LENG.AvecData Then drBateau("Longueur") = ud6WAI.LENG.Value
+                    drBateau("CodeEau") = ud6WAI.WNVCD.ValueSans
+                    drBateau("EauNavigation") = mEvroren.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='WNVCD' AND CODE='" & EchapperSqlHabi(ud6WAI.WNVCD.ValueSans.Trim) & "';", " ")
 
-                    If udd5HID.ITVAL.AvecData Then drBateau("PrixAchat") = udd5HID.ITVAL.Value
+                    If ud6WAI.ITVAL.AvecData Then drBateau("PrixAchat") = ud6WAI.ITVAL.Value
                     ' 27/04/2007 il y a potentielement plusieurs 6cvh donc prudence pour les prime et franchise
-                    For Each udd6CVH As cDownload.ld_6CVH In trans.Get_6CVHs_EnfantDe(stbd5DEX)
+                    For Each udd6CVH As cDownload.ld_6CVH In trans.Get_6CVHs_EnfantDe(st6WSG)
 
                         If BelmeRen.StringExtension.IsNullOrEmpty(drBateau("Prime").ToString()) Then drBateau("Prime") = 0
                         drBateau("Prime") += udd6CVH.FPREM.Value
