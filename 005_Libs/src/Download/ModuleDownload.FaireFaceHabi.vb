@@ -258,13 +258,13 @@ Partial Public Module ModuleDownload
                 ' one line per ADI entry, and AssureAdd counts all of them.
                 For Each st5SNG As cDownload.ld_5SNG In trans.Get_5SNGs
                     Dim strCredit As String = ""
-                    Select Case CType(st5SNG.NAMTP.ValueSans.Trim.ToUpper(), String)
+                    Select Case st5SNG.NAMTP.ValueSans.Trim.ToUpper()
                         Case "ADI" 'Desc créances aditionnels 
                             If IsDBNull(drNew("RemTarification")) Then drNew("RemTarification") = ""
                             'cast LECD & NAMTP
 
                             Dim tmpNamtp As Object = String.Concat(st5SNG.INAME.NomComplet.Trim(), " (") & mEvroren.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='NAMTP' AND CODE='" & EchapperSqlHabi(st5SNG.NAMTP.ValueSans.Trim.ToUpper()) & "';", st5SNG.NAMTP.ValueSans.Trim.ToUpper())
-                            Dim tmpNamtpLecd As Object = If(st5SNG.LECD.ValueSans.Trim() = "", "", CType(" - " & mEvroren.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='LECD' AND CODE='" & EchapperSqlHabi(st5SNG.LECD.ValueSans.Trim.ToUpper()) & "';", st5SNG.LECD.ValueSans.Trim.ToUpper()), Object))
+                            Dim tmpNamtpLecd As Object = If(st5SNG.LECD.ValueSans.Trim() = "", "", " - " & mEvroren.G_DBConnection.GetDataScalar("SELECT Desc" & userOuvert.CodeLangueCourrante & " FROM EvrorenPublic.CodeCSIO WHERE Groupe='LECD' AND CODE='" & EchapperSqlHabi(st5SNG.LECD.ValueSans.Trim.ToUpper()) & "';", st5SNG.LECD.ValueSans.Trim.ToUpper()))
 
                             ' Result looks like "Name (type desc - LECD desc)". A code missing
                             ' from CodeCSIO falls back to the raw code, and an empty LECD drops
