@@ -167,13 +167,13 @@ Partial Public Module ModuleDownload
 
                 If (ld_5BPI.BLMCD.ValueAD.ToUpper = "A" AndAlso InfoCie("FactureAgence") <> 0) OrElse (ld_5BPI.BLMCD.ValueAD.ToUpper <> "A" AndAlso InfoCie("FactureDirect") <> 0) Then
 
-                    Dim RowDumbo As DataTable
-                    RowDumbo = G_DBConnection.GetDataTable("SELECT NumOperation FROM Operation WHERE FKClient =" & NumClient & " AND FKPolice=" & NumPolice & " AND DateOp < ADDDATE(NOW(), INTERVAL -2 MINUTE) AND DateEff='" & trans.GET_2TRG.EFFDT(ld_5BPI.EFFDT.Value) & "' AND IF(`Code`='DEP',SousCode,`Code`) IN ('N' , 'R') AND `Renverse`=0 AND MontantBrut<>0;", False)
+                    Dim dtOperationsRII As DataTable
+                    dtOperationsRII = G_DBConnection.GetDataTable("SELECT NumOperation FROM Operation WHERE FKClient =" & NumClient & " AND FKPolice=" & NumPolice & " AND DateOp < ADDDATE(NOW(), INTERVAL -2 MINUTE) AND DateEff='" & trans.GET_2TRG.EFFDT(ld_5BPI.EFFDT.Value) & "' AND IF(`Code`='DEP',SousCode,`Code`) IN ('N' , 'R') AND `Renverse`=0 AND MontantBrut<>0;", False)
 
 
-                    If RowDumbo.Rows.Count >= 1 AndAlso Renversement.bp(userDL, RowDumbo.Rows(0).Item("NumOperation").ToString, NumClient, "Renversement automatique de RII", "") = True Then
+                    If dtOperationsRII.Rows.Count >= 1 AndAlso Renversement.bp(userDL, dtOperationsRII.Rows(0).Item("NumOperation").ToString, NumClient, "Renversement automatique de RII", "") = True Then
 
-                        trans.AjoutWarning = "Renversement automatique de RII, op: " & RowDumbo.Rows(0).Item("NumOperation").ToString
+                        trans.AjoutWarning = "Renversement automatique de RII, op: " & dtOperationsRII.Rows(0).Item("NumOperation").ToString
                     End If
 
                 End If
