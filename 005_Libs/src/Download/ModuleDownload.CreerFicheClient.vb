@@ -156,17 +156,17 @@ Partial Public Module ModuleDownload
             ' Driver records (6SAD) take precedence. Only when there are none are the insured
             ' records (5SNG) used, and those have no birth date.
             If trans.Get_6SADs.Count > 0 Then
-                For Each ufic As cDownload.ld_6SAD In trans.Get_6SADs
+                For Each driver As cDownload.ld_6SAD In trans.Get_6SADs
                     ' The main insured was already created by CreerClient. Matching full names are
                     ' skipped so they are not duplicated.
-                    If trans.Get_5BIS.INAME.NomComplet <> ufic.DRVNM.NomComplet Then
-                        CreerClientSupp(PkFiche, trans, ufic.DRVNM.Nom, ufic.DRVNM.Prenom, ufic.DRACD.ValueSans, ufic.BIRDT(DateNull), userOuvert)
+                    If trans.Get_5BIS.INAME.NomComplet <> driver.DRVNM.NomComplet Then
+                        CreerClientSupp(PkFiche, trans, driver.DRVNM.Nom, driver.DRVNM.Prenom, driver.DRACD.ValueSans, driver.BIRDT(DateNull), userOuvert)
                     End If
                 Next
             Else
-                For Each ufic As cDownload.ld_5SNG In trans.Get_5SNGs
-                    If trans.Get_5BIS.INAME.NomComplet <> ufic.INAME.NomComplet Then
-                        CreerClientSupp(PkFiche, trans, ufic.INAME.Nom, ufic.INAME.Prenom, ufic.DRACD.ValueSans, DateNull, userOuvert)
+                For Each insured As cDownload.ld_5SNG In trans.Get_5SNGs
+                    If trans.Get_5BIS.INAME.NomComplet <> insured.INAME.NomComplet Then
+                        CreerClientSupp(PkFiche, trans, insured.INAME.Nom, insured.INAME.Prenom, insured.DRACD.ValueSans, DateNull, userOuvert)
                     End If
                 Next
             End If
