@@ -515,21 +515,21 @@ Partial Public Module ModuleDownload
         If (CSIOMode <> eCSIOMode.CQuote) Then
 
             'FICCLI-596 31/03/09
-            Dim billBISns9 As Libs.cDownload.ld_9BIS = trans.Get_9BIS
+            Dim bil9BIS As Libs.cDownload.ld_9BIS = trans.Get_9BIS
             '
-            If Not billBISns9 Is Nothing Then
+            If Not bil9BIS Is Nothing Then
                 Dim Adres As String = "" : Dim Ville As String = "" : Dim Province As String = "" : Dim CodPostal As String = ""
 
                 ' The Trim after joining removes the trailing space when ADLN2 is blank.
-                Adres = (billBISns9.ADLN1.ValueSans.Trim & " " & billBISns9.ADLN2.ValueSans.Trim).Trim
-                Ville = billBISns9.CITY.ValueSans.Trim
+                Adres = (bil9BIS.ADLN1.ValueSans.Trim & " " & bil9BIS.ADLN2.ValueSans.Trim).Trim
+                Ville = bil9BIS.CITY.ValueSans.Trim
                 ' QC and PQ are both stored as "QC". Other provinces are kept as sent.
-                If billBISns9.PROV.ValueSans.Trim.ToUpper = "QC" Or billBISns9.PROV.ValueSans.Trim.ToUpper = "PQ" Then
+                If bil9BIS.PROV.ValueSans.Trim.ToUpper = "QC" Or bil9BIS.PROV.ValueSans.Trim.ToUpper = "PQ" Then
                     Province = "QC"
                 Else
-                    Province = billBISns9.PROV.ValueSans.Trim
+                    Province = bil9BIS.PROV.ValueSans.Trim
                 End If
-                CodPostal = Trim(billBISns9.POSCD.ValueFormatterSans.Trim)
+                CodPostal = Trim(bil9BIS.POSCD.ValueFormatterSans.Trim)
 
                 ' When a 9BIS record exists, its address replaces the one copied from the Clients
                 ' row.
