@@ -152,7 +152,7 @@ Public Module Renversement
                     IsLast = False
                 End If
 
-                PoliceRow = CType(mDeltek.G_DBConnection.GetDataTable("Select * From Polices Where PoliceNum = " & OperationRow("FKPolice") & " And FKFicheClient = " & OperationRow("FKClient")), cEvrorenDataTable).Rows(0)
+                PoliceRow = mDeltek.G_DBConnection.GetDataTable("Select * From Polices Where PoliceNum = " & OperationRow("FKPolice") & " And FKFicheClient = " & OperationRow("FKClient")).Rows(0)
                 Dim CommentaireBase As String = ""
                 Codes.Add(OperationRow("Code").ToString())
                 ' A T operation keeps its transfer as E or M, swapping the two. Any other code is
