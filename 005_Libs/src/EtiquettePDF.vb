@@ -35,7 +35,7 @@ Public Module EtiquettePDF
         ' The same key selects both the field rows (EtiquetteModel) and the sheet geometry
         ' (EtiquetteEvroren). If no geometry row exists, Rows(0) throws before any page is added.
         model = mEvroren.G_DBConnection.GetDataTable("Select * From EtiquetteModel Where Model = " & PKEtiquetteModel, False)
-        rowSchema = DirectCast(mEvroren.G_DBConnection.GetDataTable("Select * from EtiquetteEvroren where PKEtiquetteEvroren = " & PKEtiquetteModel, False), DataTable).Rows(0)
+        rowSchema = mEvroren.G_DBConnection.GetDataTable("Select * from EtiquetteEvroren where PKEtiquetteEvroren = " & PKEtiquetteModel, False).Rows(0)
         If PdfSharp.Fonts.GlobalFontSettings.FontResolver Is Nothing AndAlso Environment.OSVersion.Platform = PlatformID.Unix Then PdfSharp.Fonts.GlobalFontSettings.FontResolver = New DebianFontResolver
         'Ajout de propriétés petites typo
         m_user = user

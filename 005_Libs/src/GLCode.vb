@@ -156,7 +156,7 @@ Public Class GLCode
     ''' string.
     ''' </summary>
     Public Shared Function GetIDFromName(name As String, GLID As Integer, connexion As BelmeRen.cConnectDatabase) As String
-        Dim dt As DataTable = CType(connexion.GetDataTable("SELECT PKGLCode FROM GLCode WHERE Name LIKE '" & EscapeSql(name.ToLowerInvariant) & "' AND FKGLGestion = " & GLID & " AND Active = 1", False), DataTable)
+        Dim dt As DataTable = connexion.GetDataTable("SELECT PKGLCode FROM GLCode WHERE Name LIKE '" & EscapeSql(name.ToLowerInvariant) & "' AND FKGLGestion = " & GLID & " AND Active = 1", False)
         Return dt.Rows(0)("PKGLCode").ToString
     End Function
 

@@ -55,7 +55,7 @@ Partial Public Module ModuleDownload
             ' queried or copied.
             Dim listeFKeMail As String = ListeEntiersSql(tmpFKeMail)
             If listeFKeMail <> String.Empty Then
-                For Each dr As DataRow In CType(mdeltek.G_DBConnection.GetDataTable("SELECT * from eMail where PKeMail in (" & listeFKeMail & ");", False), DataTable).Rows
+                For Each dr As DataRow In mdeltek.G_DBConnection.GetDataTable("SELECT * from eMail where PKeMail in (" & listeFKeMail & ");", False).Rows
                     AddUnEmail(RowProp, FaceType, dr("eMail").ToString, CInt(dr("Main")), CInt(dr("FKeMailType")))
                     retour = True
                 Next

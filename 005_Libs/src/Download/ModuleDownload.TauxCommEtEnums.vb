@@ -101,9 +101,9 @@ Partial Public Module ModuleDownload
         ' secondary (E), then principal (P), then occasional (O). For example, a driver who is
         ' secondary on vehicles 1 and 2, principal on 3 and occasional on 4 gets E1, E2, P3, and
         ' vehicle 4 is dropped.
-        For Each cond As DataRow In DirectCast(CondTable, DataTable).Rows
+        For Each cond As DataRow In CondTable.Rows
             position = 1
-            rows = DirectCast(VehTable, DataTable).Select(CStr("NoCondSec=" & cond("NoCond")))
+            rows = VehTable.Select(CStr("NoCondSec=" & cond("NoCond")))
             For Each veh As DataRow In rows
                 If position = 4 Then
                     Exit For
@@ -111,7 +111,7 @@ Partial Public Module ModuleDownload
                 cond("VhPour" & CStr(position)) = "E" & veh("VehNo")
                 position += 1
             Next
-            rows = DirectCast(VehTable, DataTable).Select(CStr("NoCondPrinc=" & cond("NoCond")))
+            rows = VehTable.Select(CStr("NoCondPrinc=" & cond("NoCond")))
             For Each veh As DataRow In rows
                 If position = 4 Then
                     Exit For
@@ -119,7 +119,7 @@ Partial Public Module ModuleDownload
                 cond("VhPour" & CStr(position)) = "P" & veh("VehNo")
                 position += 1
             Next
-            rows = DirectCast(VehTable, DataTable).Select(CStr("NoCondOcc1=" & cond("NoCond")))
+            rows = VehTable.Select(CStr("NoCondOcc1=" & cond("NoCond")))
             For Each veh As DataRow In rows
                 If position = 4 Then
                     Exit For
@@ -127,7 +127,7 @@ Partial Public Module ModuleDownload
                 cond("VhPour" & CStr(position)) = "O" & veh("VehNo")
                 position += 1
             Next
-            rows = DirectCast(VehTable, DataTable).Select(CStr("NoCondOcc2=" & cond("NoCond")))
+            rows = VehTable.Select(CStr("NoCondOcc2=" & cond("NoCond")))
             For Each veh As DataRow In rows
                 If position = 4 Then
                     Exit For
@@ -135,7 +135,7 @@ Partial Public Module ModuleDownload
                 cond("VhPour" & CStr(position)) = "O" & veh("VehNo")
                 position += 1
             Next
-            rows = DirectCast(VehTable, DataTable).Select(CStr("NoCondOcc3=" & cond("NoCond")))
+            rows = VehTable.Select(CStr("NoCondOcc3=" & cond("NoCond")))
             For Each veh As DataRow In rows
                 If position = 4 Then
                     Exit For
@@ -153,9 +153,9 @@ Partial Public Module ModuleDownload
 
         ' This pass matches vehicles by download driver number and writes from slot 1 again. Slots
         ' it does not reach keep what the first pass wrote; none are cleared.
-        For Each cond As DataRow In DirectCast(CondTable, DataTable).Rows
+        For Each cond As DataRow In CondTable.Rows
             position = 1
-            rows = DirectCast(VehTable, DataTable).Select(CStr("NoCondSec=" & cond("NoCondDownload")))
+            rows = VehTable.Select(CStr("NoCondSec=" & cond("NoCondDownload")))
             For Each veh As DataRow In rows
                 If position = 4 Then
                     Exit For
@@ -163,7 +163,7 @@ Partial Public Module ModuleDownload
                 cond("VhPour" & CStr(position)) = "E" & veh("VehNo")
                 position += 1
             Next
-            rows = DirectCast(VehTable, DataTable).Select(CStr("NoCondPrinc=" & cond("NoCondDownload")))
+            rows = VehTable.Select(CStr("NoCondPrinc=" & cond("NoCondDownload")))
             For Each veh As DataRow In rows
                 If position = 4 Then
                     Exit For
@@ -171,7 +171,7 @@ Partial Public Module ModuleDownload
                 cond("VhPour" & CStr(position)) = "P" & veh("VehNo")
                 position += 1
             Next
-            rows = DirectCast(VehTable, DataTable).Select(CStr("NoCondOcc1=" & cond("NoCondDownload")))
+            rows = VehTable.Select(CStr("NoCondOcc1=" & cond("NoCondDownload")))
             For Each veh As DataRow In rows
                 If position = 4 Then
                     Exit For
@@ -179,7 +179,7 @@ Partial Public Module ModuleDownload
                 cond("VhPour" & CStr(position)) = "O" & veh("VehNo")
                 position += 1
             Next
-            rows = DirectCast(VehTable, DataTable).Select(CStr("NoCondOcc2=" & cond("NoCondDownload")))
+            rows = VehTable.Select(CStr("NoCondOcc2=" & cond("NoCondDownload")))
             For Each veh As DataRow In rows
                 If position = 4 Then
                     Exit For
@@ -187,7 +187,7 @@ Partial Public Module ModuleDownload
                 cond("VhPour" & CStr(position)) = "O" & veh("VehNo")
                 position += 1
             Next
-            rows = DirectCast(VehTable, DataTable).Select(CStr("NoCondOcc3=" & cond("NoCondDownload")))
+            rows = VehTable.Select(CStr("NoCondOcc3=" & cond("NoCondDownload")))
             For Each veh As DataRow In rows
                 If position = 4 Then
                     Exit For
@@ -199,8 +199,8 @@ Partial Public Module ModuleDownload
     End Sub
 
     Private Sub ReattribNoCondDansVeh(ByRef VehTable As cEvrorenDataTable, ByRef CondTable As cEvrorenDataTable)
-        For Each veh As DataRow In DirectCast(VehTable, DataTable).Rows
-            For Each cond As DataRow In DirectCast(CondTable, DataTable).Rows
+        For Each veh As DataRow In VehTable.Rows
+            For Each cond As DataRow In CondTable.Rows
                 ' Each later driver row compares against the value already rewritten here, so a
                 ' NoCond equal to another driver's NoCondDownload gets remapped a second time.
                 If cond("NoCondDownload") = mDeltek.EvrorenCDec(veh("NoCondSec")) Then
