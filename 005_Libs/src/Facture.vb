@@ -34,14 +34,12 @@ Public Module Facture
     ''' Insert returns for that row.
     ''' </summary>
     Public Function PrintDemanded(factureID As String, codeImp As CodeImp, UserID As Integer, FormName As String, FKFicheClient As Integer) As Integer
-        Dim printType As Integer
         Dim values As New Dictionary(Of String, String)
         values.Add("FKEmployer", UserID.ToString)
         values.Add("FKFicheClient", FKFicheClient.ToString)
         ' The enum's integer value is what gets stored, so renumbering CodeImp members changes the
         ' meaning of existing FacturePrint rows.
-        printType = CInt(codeImp)
-        values.Add("FKFacturePrintType", printType.ToString)
+        values.Add("FKFacturePrintType", CInt(codeImp).ToString)
         values.Add("NoFacture", factureID)
         values.Add("NomForm", FormName)
         Return mEvroren.G_DBConnection.Insert("FacturePrint", values)
@@ -121,7 +119,7 @@ Public Module Facture
         dico.Add("RueCourtier", succursales.Rows(0)("Adresse1").ToString)
         dico.Add("VilleCourtier", succursales.Rows(0)("Adresse2").ToString)
         dico.Add("MessageEnteteCourtier", succursales.Rows(0)("MsgEnTete" & CType(CInt(rowFicheClient("FKLangue")), e_LangueCode).ToString).ToString)
-        dico.Add("FaxCourtier", succursales.Rows(0)("TelFax").ToString.ToString)
+        dico.Add("FaxCourtier", succursales.Rows(0)("TelFax").ToString)
         dico.Add("TelCourtier", succursales.Rows(0)("TelBurreau").ToString)
         dico.Add("TelSansFraisCourtier", succursales.Rows(0)("TelSansFrais").ToString)
 
