@@ -233,7 +233,7 @@ Partial Public Class cDownload
                     Me.lstTrans.Add(New ld_6WSG(Mid(strCSIO, intPos, CInt(Mid(strCSIO, intPos + 4, 3)))))
                 Case Else
                     If IsNumeric(Mid(strCSIO, intPos + 4, 3)) AndAlso CInt(Mid(strCSIO, intPos + 4, 3)) > 0 Then
-                        intPos = CLng(intPos + CInt(Mid(strCSIO, intPos + 4, 3)))
+                        intPos = intPos + CInt(Mid(strCSIO, intPos + 4, 3))
                     Else
                         Dim intFin As Integer = strCSIO.IndexOfAny(New Char() {ControlChars.Cr, ControlChars.Lf}, CInt(intPos) - 1)
                         If intFin < 0 Then Exit Do
