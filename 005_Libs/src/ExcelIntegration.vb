@@ -738,8 +738,7 @@ Partial Public Class ExcelIntegration
                     Return Date.Now.ToMysqlDateTimeString()
                 ElseIf excelModelColumn.ExcelModelColumnType.DefaultValue.ToUpperInvariant().Trim() = "NOW+1YEAR" Then
                     'Ajout de 1 an à la date actuelle comme par défaut
-                    Dim DatePlusOneYear As Date = Date.Now.AddYears(1)
-                    Return DatePlusOneYear.ToMysqlDateTimeString()
+                    Return Date.Now.AddYears(1).ToMysqlDateTimeString()
                 Else
                     Return Date.Now.ToMysqlDateTimeString
                 End If

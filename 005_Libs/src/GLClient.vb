@@ -14,8 +14,7 @@ Public Class GLClient
     ''' Lists only active clients of the given GLGestion, sorted by Name.
     ''' </summary>
     Public Shared Function GetClientsList(ByVal GLID As Integer, ByRef connexion As BelmeRen.cConnectDatabase) As BelmeRen.cEvrorenDataTable
-        Dim dt As BelmeRen.cEvrorenDataTable = connexion.GetDataTable("SELECT * FROM GLFournisseurClient WHERE IsClient = 1 AND Actif = 1 AND FKGLGestion = " & GLID & " ORDER BY Name", False)
-        Return dt
+        Return connexion.GetDataTable("SELECT * FROM GLFournisseurClient WHERE IsClient = 1 AND Actif = 1 AND FKGLGestion = " & GLID & " ORDER BY Name", False)
     End Function
 
 End Class

@@ -79,8 +79,7 @@ Public Class OutlookIntegration
       Dim explorer = OutlookApp.ActiveExplorer()
       ' Selection is 1-based; an empty selection or a non-mail item throws here and is rethrown
       ' below as OutlookRequestNotFoundException.
-      Dim mailItem As Microsoft.Office.Interop.Outlook.MailItem = explorer.Selection(1)
-      mail = mailItem
+      mail = explorer.Selection(1)
     Catch ex As System.Exception
       Throw New OutlookRequestNotFoundException(ex)
     End Try

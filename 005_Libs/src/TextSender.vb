@@ -12,10 +12,9 @@ Public Class TextSender
         coll.Add("numFrom", NumFrom)
         coll.Add("numTo", NumTo)
         coll.Add("body", msg)
-        Dim data As Collections.Specialized.NameValueCollection = coll  'executing the query and posting to url using post method
         Using client = New Net.WebClient
             Try
-                client.UploadValues(mEvroren.g_Settings.ValueOr("SmsGatewayUrl", "http://sms-gateway.example/caution/sms/test.php"), data)
+                client.UploadValues(mEvroren.g_Settings.ValueOr("SmsGatewayUrl", "http://sms-gateway.example/caution/sms/test.php"), coll)
             Catch ex As Exception
                 res = False
             End Try
