@@ -1073,11 +1073,11 @@ LIMIT 1;", ld_6HRU.HACFC.Value)
                     ld_5OIC.COCD.Value = dr("Code").ToString.Trim
                     ' FKClasse 1, 2 and 3 give AUTO, COMM and HABL. Any other class leaves LOBCD
                     ' at its default.
-                    If dr("FKClasse") = 1 Then
+                    If dr("FKClasse") = CInt(e_Classes.Auto) Then
                         ld_5OIC.LOBCD.Value = "AUTO"
-                    ElseIf dr("FKClasse") = 2 Then
+                    ElseIf dr("FKClasse") = CInt(e_Classes.Commercial) Then
                         ld_5OIC.LOBCD.Value = "COMM"
-                    ElseIf dr("FKClasse") = 3 Then
+                    ElseIf dr("FKClasse") = CInt(e_Classes.Habitation) Then
                         ld_5OIC.LOBCD.Value = "HABL"
                     End If
                     ld_5OIC.EFFDT.Value = CDate(dr("DateEffective"))
