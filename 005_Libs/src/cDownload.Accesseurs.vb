@@ -170,7 +170,7 @@ Partial Public Class cDownload
     End Function
 
     ''' <summary>
-    ''' Returns the position of the first 5BIS line in lstTrans, or -1 through the function-name
+    ''' Returns the position of the first 5BPI line in lstTrans, or -1 through the function-name
     ''' default when there is none. It is not cached, so it always reflects the current list.
     ''' </summary>
     Public Function Get_5BPI_Index() As Integer
