@@ -248,16 +248,16 @@ Public Class frmTransfertSansPapier
                 ' three parts, and the first two must be numeric, before it is filed
                 ' automatically.
                 Dim FileParsed As String() = Replace(mySfile.Name, "-", "_").Split("_")
-                Dim IsPolice As Boolean = False
+                Dim IsFiled As Boolean = False
 
                 If FileParsed.Count > 2 AndAlso IsNumeric(FileParsed(0)) AndAlso IsNumeric(FileParsed(1)) Then
-                    Dim IsFile As Boolean = False
+                    Dim IsForPolice As Boolean = False
                     Dim nQuery As String
                     ' The comparison is numeric, so "0" or "00" both mean a client-level document
                     ' with no policy.
                     If FileParsed(1) <> 0 Then
                         nQuery = "SELECT COUNT(*) FROM Polices WHERE FKFicheClient = " & FileParsed(0) & " AND PoliceNum =" & FileParsed(1)
-                        IsFile = True
+                        IsForPolice = True
                     Else
                         nQuery = "SELECT COUNT(*) FROM FicheClient WHERE PKFicheClient = " & FileParsed(0)
                     End If
@@ -265,20 +265,20 @@ Public Class frmTransfertSansPapier
                     If G_DBConnection.GetDataScalar(nQuery) > 0 Then
                         Dim SuccursaleForClient As Integer = G_DBConnection.GetDataScalar("SELECT FKSucc FROM FicheClient WHERE PKFicheClient = " & FileParsed(0), 0)
                         If SuccursaleForClient > 0 Then
-                            Dim WhereUpdate As String = ""
-                            If IsFile Then
-                                WhereUpdate = "FKPolice = " & FileParsed(1) & ",Assigned = 'FKPolice'"
+                            Dim SetClause As String = ""
+                            If IsForPolice Then
+                                SetClause = "FKPolice = " & FileParsed(1) & ",Assigned = 'FKPolice'"
                             Else
-                                WhereUpdate = "Assigned = 'FKFicheClient'"
+                                SetClause = "Assigned = 'FKFicheClient'"
                             End If
                             ' Dashes were swapped one for one, so the prefix length is the same as
                             ' in the real name. For "123-45-lettre.pdf" the prefix "123_45_" is 7
                             ' characters and the stored name is "lettre.pdf", extension included.
-                            Dim ExtraData As String = mySfile.Name.Substring((FileParsed(0) & "_" & FileParsed(1) & "_").Length)
-                            ' WhereUpdate is passed as InsertFile's ExtraData (the SET fragment),
-                            ' and ExtraData here is passed as the stored FileName. On -2 the file
+                            Dim StoredFileName As String = mySfile.Name.Substring((FileParsed(0) & "_" & FileParsed(1) & "_").Length)
+                            ' SetClause is passed as InsertFile's ExtraData (the SET fragment),
+                            ' and StoredFileName here is passed as the stored FileName. On -2 the file
                             ' is left where it is.
-                            Select Case InsertFile(WhereUpdate, SuccursaleForClient, FileParsed(0), mySfile.FullName.Replace("\", "\\"), ExtraData, mySfile.Extension)
+                            Select Case InsertFile(SetClause, SuccursaleForClient, FileParsed(0), mySfile.FullName.Replace("\", "\\"), StoredFileName, mySfile.Extension)
                                 Case -2 'Le Fichier est cassé ou décompresion du fichier dans le fichier ne peux se faire
                                 Case Else 'Tout est beau au monde
                                     ' MovingFile grows DocumentNonBouge only when File.Move fails.
@@ -294,16 +294,16 @@ Public Class frmTransfertSansPapier
                             End Select
                             ' Once the client exists and has a branch, the file is never queued in
                             ' PathTable, whatever InsertFile returned.
-                            IsPolice = True
+                            IsFiled = True
 
-                            If IsFile Then
+                            If IsForPolice Then
                                 mDeltek.UpdatePoliceSansPapier(FileParsed(0))
                             End If
                         End If
                     End If
                 End If
 
-                If IsPolice = False Then
+                If IsFiled = False Then
                     Dim row As DataRow
                     row = PathTable.NewRow()
                     row("FullPath") = mySfile.FullName
