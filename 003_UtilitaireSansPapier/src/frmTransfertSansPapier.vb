@@ -473,19 +473,19 @@ Public Class frmTransfertSansPapier
             ' exist and its name not to be filed automatically by InsertRows.
             PathTable.Rows(0)("FileName") = newSujet
 
-            Dim ficheClientIsValide As Integer = -1
+            Dim ficheClientID As Integer = -1
 
             If IsNumeric(cbFiche.Text) Then
-                ficheClientIsValide = CInt(cbFiche.Text)
+                ficheClientID = CInt(cbFiche.Text)
             ElseIf cbFiche.SelectedIndex <> -1 Then
-                ficheClientIsValide = CInt(cbFiche.SelectedValue)
+                ficheClientID = CInt(cbFiche.SelectedValue)
             Else
-                ficheClientIsValide = -1
+                ficheClientID = -1
             End If
 
             ' The transfer starts on its own only when a client record and at least one policy are
             ' resolved.
-            If ficheClientIsValide > -1 AndAlso bclbPolice.DataSource IsNot Nothing AndAlso bclbPolice.getLstChecked("PoliceNum").Count > 0 Then
+            If ficheClientID > -1 AndAlso bclbPolice.DataSource IsNot Nothing AndAlso bclbPolice.getLstChecked("PoliceNum").Count > 0 Then
                 btGo_Click(Nothing, Nothing)
             End If
 
@@ -709,26 +709,26 @@ Public Class frmTransfertSansPapier
         End If
 
         ''Detection si fichier est ouvert
-        Dim i As Integer = -1
+        Dim ficheClientID As Integer = -1
         ' Accepts a bare number, or the text before the first space as in the list's "123 - Nom"
         ' format. For "123 - Nom", InStr gives 4 and Substring(0, 4).Trim gives "123". With no
         ' space, InStr is 0, the piece is empty, and the selected value is used instead.
         If IsNumeric(cbFiche.Text) Then
-            i = CInt(cbFiche.Text)
+            ficheClientID = CInt(cbFiche.Text)
         ElseIf IsNumeric(cbFiche.Text.Substring(0, InStr(cbFiche.Text, " ")).Trim) Then
-            i = cbFiche.Text.Substring(0, InStr(cbFiche.Text, " ")).Trim
+            ficheClientID = cbFiche.Text.Substring(0, InStr(cbFiche.Text, " ")).Trim
         ElseIf cbFiche.SelectedIndex <> -1 Then
-            i = CInt(cbFiche.SelectedValue)
+            ficheClientID = CInt(cbFiche.SelectedValue)
         Else
-            i = -1
+            ficheClientID = -1
         End If
 
         'One last check if Fiche client
-        If i > 0 Then
+        If ficheClientID > 0 Then
             ' Besides existing, the client record must belong to one of the user's modules and
             ' branches.
             Dim AutoFilter As String = "(" & m_user.UserAvailableModule("FKModule") & ") AND (" & m_user.UserAvailableSuccursales("FKSucc") & ") "
-            Dim TestTable As cEvrorenDataTable = G_DBConnection.GetDataTable("Select * FROM FicheClient WHERE PKFicheClient = " & i & " AND " & AutoFilter, False)
+            Dim TestTable As cEvrorenDataTable = G_DBConnection.GetDataTable("Select * FROM FicheClient WHERE PKFicheClient = " & ficheClientID & " AND " & AutoFilter, False)
             If Not TestTable Is Nothing Then
                 If TestTable.Rows.Count <= 0 Then
                     MsgBox("Veuilliez choisir une fiche de client existant")
@@ -749,7 +749,7 @@ Public Class frmTransfertSansPapier
             Return
         End If
 
-        If i > 0 Then
+        If ficheClientID > 0 Then
             Me.Cursor = Cursors.WaitCursor
 
             If Boolean.Parse(g_Settings("NormalVelvovoIsLocal")) Then
@@ -771,11 +771,11 @@ Public Class frmTransfertSansPapier
 
             ' UploadFiles must run before Finished, because Finished moves the originals listed in
             ' PathTable and then empties it.
-            Dim ListOfAllFileID As List(Of Integer) = UploadFiles(i)
+            Dim ListOfAllFileID As List(Of Integer) = UploadFiles(ficheClientID)
 
-            Finished(i.ToString)
-            LogInformation.PoliceIDs.Add(Integer.Parse(i.ToString))
-            LogInformation.FicheClientID = Integer.Parse(i)
+            Finished(ficheClientID.ToString)
+            LogInformation.PoliceIDs.Add(Integer.Parse(ficheClientID.ToString))
+            LogInformation.FicheClientID = Integer.Parse(ficheClientID)
 
             ' One task is created per checked policy, or one with policy "0" when none is checked.
             ' Each task gets every uploaded file ID. Row 0 of the list, "no task", has PkSousType
@@ -787,7 +787,7 @@ Public Class frmTransfertSansPapier
                         lstPolices.Add("0") ''pas de police
                     End If
                     For Each nPK_Police As String In lstPolices
-                        Call G_DBConnection.AjoutTache(m_user, New List(Of String) From {m_user.ID}, "", i, nPK_Police, ListOfAllFileID, Nothing, Now, m_user.CodeLangueCourrante, True, "", "", 0, "Nouveau document sanspapier", "SansPapier", .Item("Completer"), .Item("PkSousType"))
+                        Call G_DBConnection.AjoutTache(m_user, New List(Of String) From {m_user.ID}, "", ficheClientID, nPK_Police, ListOfAllFileID, Nothing, Now, m_user.CodeLangueCourrante, True, "", "", 0, "Nouveau document sanspapier", "SansPapier", .Item("Completer"), .Item("PkSousType"))
                     Next
                 End If
             End With
@@ -835,15 +835,15 @@ Public Class frmTransfertSansPapier
     ''' Same parsing as btGo_Click. When nothing parses, the list is cleared.
     ''' </summary>
     Private Sub refreshListPolice()
-        Dim i As Integer = -1
+        Dim ficheClientID As Integer = -1
         If IsNumeric(cbFiche.Text.Trim) Then
-            i = CInt(cbFiche.Text)
+            ficheClientID = CInt(cbFiche.Text)
         ElseIf IsNumeric(cbFiche.Text.Substring(0, InStr(cbFiche.Text, " ")).Trim) Then
-            i = cbFiche.Text.Substring(0, InStr(cbFiche.Text, " ")).Trim
+            ficheClientID = cbFiche.Text.Substring(0, InStr(cbFiche.Text, " ")).Trim
         ElseIf cbFiche.SelectedIndex <> -1 Then
-            i = CInt(cbFiche.SelectedValue)
+            ficheClientID = CInt(cbFiche.SelectedValue)
         Else
-            i = -1
+            ficheClientID = -1
         End If
         Dim WhereIsCanceled As String = String.Empty
         If chkPoliceAnnul.Checked = False Then
@@ -851,9 +851,9 @@ Public Class frmTransfertSansPapier
             WhereIsCanceled = " FKStatusPolice <> 2 AND "
         End If
 
-        If i > 0 Then
-            If CanOpenFC(i) Then 'Check Si la personne a acces au fichier
-                LoadSousDossier(i)
+        If ficheClientID > 0 Then
+            If CanOpenFC(ficheClientID) Then 'Check Si la personne a acces au fichier
+                LoadSousDossier(ficheClientID)
                 ' While m_LoadingState is True, LoadPoliceValues does nothing, so rebinding the
                 ' list doesn't reload documents for each change. The reload happens once at the
                 ' end.
@@ -890,7 +890,7 @@ Public Class frmTransfertSansPapier
 
                 ' WhereIsCanceled ends in "AND ", so it joins the module filter into one
                 ' condition. The same filter is used in both halves of the UNION.
-                Dim FinalQuery As String = String.Format(SQLstr, i, WhereIsCanceled & AutoFilter)
+                Dim FinalQuery As String = String.Format(SQLstr, ficheClientID, WhereIsCanceled & AutoFilter)
                 m_Police = G_DBConnection.GetDataTable(FinalQuery, False)
 
                 bclbPolice.DataSource = m_Police
