@@ -1283,15 +1283,15 @@ Public Class frmTransfertSansPapier
             'get file byte array from db with file id
             Dim myFile As New FileStream(FilePath, FileMode.CreateNew)
 
-            Dim FromportableScreen As MemoryStream
-            FromportableScreen = New cConnectDatabase(g_Settings("CurrentIP"), g_Settings("CurrentDBUserName"), g_Settings("CurrentDBUserPass"),
+            Dim fileData As MemoryStream
+            fileData = New cConnectDatabase(g_Settings("CurrentIP"), g_Settings("CurrentDBUserName"), g_Settings("CurrentDBUserPass"),
                                                       g_Settings("CurrentDBName"), False, 3308).GetFileFromBD(CType(lstDoc.SelectedItem, DataRowView)("FileID"), "FilesSansPapierChunk" & CDate(CType(lstDoc.SelectedItem, DataRowView)("FilesDate")).ToString("yyyy_MM"), New mDeltek.g_FunctionStocker(AddressOf StatusUpload), "")
 
             ''Le fichier vas etre invalide il va donc falloir l'écraser?
-            FromportableScreen.Seek(0, SeekOrigin.Begin)
-            FromportableScreen.WriteTo(myFile)    'writeStream contains complete file
+            fileData.Seek(0, SeekOrigin.Begin)
+            fileData.WriteTo(myFile)    'writeStream contains complete file
 
-            FromportableScreen.Close()
+            fileData.Close()
             myFile.Close()
             LoadedFileName.Add(FilePath)
             Pause.Wait(1)
@@ -1491,15 +1491,15 @@ Public Class frmTransfertSansPapier
             End Try
 
             Try
-                Dim FromportableScreen As System.IO.MemoryStream
-                FromportableScreen = G_DBConnection.GetFileFromBD(owtable("FileID"),
+                Dim fileData As System.IO.MemoryStream
+                fileData = G_DBConnection.GetFileFromBD(owtable("FileID"),
                                                            Extractype & CDate(owtable("FilesDate")).ToString("yyyy_MM"),
                                                           New mDeltek.g_FunctionStocker(AddressOf empty),
                                                           "")
-                FromportableScreen.Seek(0, SeekOrigin.Begin)
-                FromportableScreen.WriteTo(LeFileStream)    'writeStream contains complete file
+                fileData.Seek(0, SeekOrigin.Begin)
+                fileData.WriteTo(LeFileStream)    'writeStream contains complete file
 
-                FromportableScreen.Close()
+                fileData.Close()
                 LeFileStream.Close()
 
             Catch ex As Exception
