@@ -1323,14 +1323,14 @@ Public Class frmTransfertSansPapier
 
     Private Sub TrfInv_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btTrfInv.Click
         btTrfInv.Enabled = False
-        Dim Typefcts As New frmPopupDropDown(m_user, "Quelle Type de Doccument?", getFileType(), "Display", "PKType", "")
+        Dim typeChooser As New frmPopupDropDown(m_user, "Quelle Type de Doccument?", getFileType(), "Display", "PKType", "")
 
-        If Typefcts.ShowDialog = Windows.Forms.DialogResult.OK Then
+        If typeChooser.ShowDialog = Windows.Forms.DialogResult.OK Then
             Dim path As String
             fdbBrowser.ShowDialog()
             path = fdbBrowser.SelectedPath
             If path.Trim <> "" Then
-                PutAllSansPapierInAFolder(path, Typefcts.cboList.SelectedValue)
+                PutAllSansPapierInAFolder(path, typeChooser.cboList.SelectedValue)
             End If
 
 
