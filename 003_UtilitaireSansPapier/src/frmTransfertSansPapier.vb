@@ -1420,11 +1420,11 @@ Public Class frmTransfertSansPapier
             Return
         End If
 
-        For Each owtable As DataRow In OtherTable.Rows
+        For Each exportRow As DataRow In OtherTable.Rows
 
-            UnFilename = CStr(owtable("FileName"))
+            UnFilename = CStr(exportRow("FileName"))
 
-            LeFileType = "." & owtable("FileType")
+            LeFileType = "." & exportRow("FileType")
 
             ' A type containing ":" is written as .pdf.
             If LeFileType.Contains(":") = True Then
@@ -1437,16 +1437,16 @@ Public Class frmTransfertSansPapier
 
 
             If Extractype = "FilesSansPapierChunk" Then
-                Dim Assigned As Object = owtable("Assigned")
+                Dim Assigned As Object = exportRow("Assigned")
                 Select Case Assigned 'Applique l'ordre d'assigné 1)Police 2)Client 3)eclair 
                     Case "FKPolice"
                         If TypeTransfert = 3 Then
                             'Only change the path, no renaming
-                            OtherPath &= owtable("FKFicheClient").ToString & "\" & owtable("FKPolice").ToString
+                            OtherPath &= exportRow("FKFicheClient").ToString & "\" & exportRow("FKPolice").ToString
                         Else
                             ' Skips the prefix when the name already contains it, so exporting
                             ' twice doesn't stack prefixes.
-                            Dim LeCutText As String = "_" & owtable("FKFicheClient") & "_" & owtable("FKPolice") & "_" 'Mot detecte pour eviter le double renommage
+                            Dim LeCutText As String = "_" & exportRow("FKFicheClient") & "_" & exportRow("FKPolice") & "_" 'Mot detecte pour eviter le double renommage
                             If Not UnFilename.Contains(LeCutText) Then
                                 UnFilename = LeCutText & UnFilename
                             End If
@@ -1454,9 +1454,9 @@ Public Class frmTransfertSansPapier
                     Case "FKFicheClient", "FicheClient", "0"
                         If TypeTransfert = 3 Then
                             'Only change the path, no renaming
-                            OtherPath &= owtable("FKFicheClient").ToString
+                            OtherPath &= exportRow("FKFicheClient").ToString
                         Else
-                            Dim LeCutText As String = "_" & owtable("FKFicheClient") & "_0_" 'Mot detecte pour eviter le double renommage
+                            Dim LeCutText As String = "_" & exportRow("FKFicheClient") & "_0_" 'Mot detecte pour eviter le double renommage
                             If Not UnFilename.Contains(LeCutText) Then
                                 UnFilename = LeCutText & UnFilename
                             End If
@@ -1465,13 +1465,13 @@ Public Class frmTransfertSansPapier
                         Dim NoSin As String = ""
                         ' The sinistre folder uses the trimmed CieRef when there is one, otherwise
                         ' PKSinistre.
-                        NoSin = G_DBConnection.GetDataScalar("SELECT IF(TRIM(IFNULL(CieRef,'')) = '',PKSinistre,TRIM(CieRef)) FROM Sinistres WHERE PKSinistre = " & owtable("FKSin").ToString, owtable("FKSin").ToString()).ToString()
+                        NoSin = G_DBConnection.GetDataScalar("SELECT IF(TRIM(IFNULL(CieRef,'')) = '',PKSinistre,TRIM(CieRef)) FROM Sinistres WHERE PKSinistre = " & exportRow("FKSin").ToString, exportRow("FKSin").ToString()).ToString()
 
                         If TypeTransfert = 3 Then
-                            OtherPath &= owtable("FKFicheClient") & "\" & owtable("FKPolice") & "\sinistre\" & NoSin 'Only change the path, no renaming
+                            OtherPath &= exportRow("FKFicheClient") & "\" & exportRow("FKPolice") & "\sinistre\" & NoSin 'Only change the path, no renaming
                         Else
-                            If NoSin = "" Then NoSin = owtable("FKSin").ToString()
-                            OtherPath &= "client" & owtable("FKFicheClient") & "\" & "police" & owtable("FKPolice") & "\sinistre\" & NoSin
+                            If NoSin = "" Then NoSin = exportRow("FKSin").ToString()
+                            OtherPath &= "client" & exportRow("FKFicheClient") & "\" & "police" & exportRow("FKPolice") & "\sinistre\" & NoSin
                             UnFilename = UnFilename
                         End If
                     Case Else 'Dans le deux autre cas ou est null ou mal orthographie, on y va parla police ou de lclient ou bien dans un meme sinistre
@@ -1492,8 +1492,8 @@ Public Class frmTransfertSansPapier
 
             Try
                 Dim fileData As System.IO.MemoryStream
-                fileData = G_DBConnection.GetFileFromBD(owtable("FileID"),
-                                                           Extractype & CDate(owtable("FilesDate")).ToString("yyyy_MM"),
+                fileData = G_DBConnection.GetFileFromBD(exportRow("FileID"),
+                                                           Extractype & CDate(exportRow("FilesDate")).ToString("yyyy_MM"),
                                                           New mDeltek.g_FunctionStocker(AddressOf empty),
                                                           "")
                 fileData.Seek(0, SeekOrigin.Begin)
@@ -1520,13 +1520,13 @@ Public Class frmTransfertSansPapier
     ''' </summary>
     Private Sub ExtractNoteAttentionTache(ByRef dt As DataTable, ByVal fullpath As String)
         Dim UnTextcontenu As String, extention As String, UnFileName As String, FolderPath As String, UnNewPath As String
-        For Each owtable As DataRow In dt.Rows
-            extention = owtable("Extention")
-            UnFileName = owtable("FileName")
-            UnTextcontenu = owtable("Sujet") & vbCrLf & vbCrLf & owtable("Texte") & vbCrLf & vbCrLf & vbCrLf
-            FolderPath = owtable("FKFicheClient").ToString & "\"
-            If Not owtable("FKPolice").ToString = "" And Not owtable("FKPolice").ToString = "0" Then
-                FolderPath &= owtable("FKPolice").ToString & "\"
+        For Each exportRow As DataRow In dt.Rows
+            extention = exportRow("Extention")
+            UnFileName = exportRow("FileName")
+            UnTextcontenu = exportRow("Sujet") & vbCrLf & vbCrLf & exportRow("Texte") & vbCrLf & vbCrLf & vbCrLf
+            FolderPath = exportRow("FKFicheClient").ToString & "\"
+            If Not exportRow("FKPolice").ToString = "" And Not exportRow("FKPolice").ToString = "0" Then
+                FolderPath &= exportRow("FKPolice").ToString & "\"
             End If
 
             UnNewPath = Libs.ModuleGeneral.GetNextFileName(fullpath & FolderPath, StringExtension.ValideFileName(UnFileName, False), extention, True, False)
