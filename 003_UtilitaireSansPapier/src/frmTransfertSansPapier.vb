@@ -1220,7 +1220,7 @@ Public Class frmTransfertSansPapier
     ''' This runs on lblDrag, not the list. The label turns red while the file downloads and green
     ''' when the drag can start. FilesDate must be a date, because it names the chunk table.
     ''' </summary>
-    Private Sub lstDoc_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles _
+    Private Sub lblDrag_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles _
         lblDrag.MouseDown
 
         If CType(lstDoc.DataSource, DataView).Count > 0 AndAlso lstDoc.SelectedIndex > -1 Then
