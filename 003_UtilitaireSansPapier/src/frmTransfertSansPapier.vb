@@ -820,7 +820,7 @@ Public Class frmTransfertSansPapier
 
     End Sub
 
-    Private Sub cbFiche_SelectedValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbFiche.TextChanged
+    Private Sub cbFiche_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbFiche.TextChanged
         If m_LoadingState = False AndAlso m_user.getRechercheSansPapierAPI = SansPapierApiSearch.Normal Then
             refreshListPolice()
         End If
@@ -1787,14 +1787,14 @@ Public Class frmTransfertSansPapier
 
             ' The handlers are detached while the data source is rebound, so binding doesn't
             ' trigger a policy reload. Removing before adding keeps exactly one handler per event.
-            RemoveHandler cbFiche.TextChanged, AddressOf cbFiche_SelectedValueChanged
+            RemoveHandler cbFiche.TextChanged, AddressOf cbFiche_TextChanged
 
             cbFiche.DataSource = m_FicheClient
 
             cbFiche.DisplayMember = "ClientFullName"
             cbFiche.ValueMember = "PKFicheClient"
 
-            AddHandler cbFiche.TextChanged, AddressOf cbFiche_SelectedValueChanged
+            AddHandler cbFiche.TextChanged, AddressOf cbFiche_TextChanged
 
             ' No client is preselected after a refresh.
             cbFiche.SelectedIndex = -1
