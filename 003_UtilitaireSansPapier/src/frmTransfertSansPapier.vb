@@ -797,7 +797,7 @@ Public Class frmTransfertSansPapier
         End If
         btGo.Enabled = True
         ' Reloads the document and sinistre lists so the new uploads appear.
-        cbPolice_SelectedValueChanged(Nothing, Nothing)
+        ReloadPoliceValues(Nothing, Nothing)
 
         ''ici Personne a cin(SINISTRE ETC)
         If m_UnEmail.emailA <> String.Empty Then
@@ -826,7 +826,7 @@ Public Class frmTransfertSansPapier
         End If
     End Sub
 
-    Private Sub cbPolice_SelectedValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ReloadPoliceValues(ByVal sender As System.Object, ByVal e As System.EventArgs)
         LoadPoliceValues()
 
     End Sub
@@ -920,7 +920,7 @@ Public Class frmTransfertSansPapier
             End If
         End If
         m_LoadingState = False
-        cbPolice_SelectedValueChanged(Nothing, Nothing)
+        ReloadPoliceValues(Nothing, Nothing)
     End Sub
 
     ''' <summary>
