@@ -15,7 +15,7 @@ Public Class frmImportExcel
         LogInformation.Initialize()
     End Sub
 
-    Private Sub frmConciliationImport_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmImportExcel_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         LoadAssureur()
     End Sub
 
