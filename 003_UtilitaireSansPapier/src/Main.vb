@@ -22,10 +22,9 @@ Module Main
         mEvroren.g_LoadSettings(False, False)
 
         If args.Contains("-AutoInsertTache") Then
-            Dim t As List(Of String) = args
-            t.Remove("-AutoInsertTache")
-            If t.Count > 0 Then
-                Dim a() As String = Split(t(0).Replace("/", "\"), "\")
+            args.Remove("-AutoInsertTache")
+            If args.Count > 0 Then
+                Dim a() As String = Split(args(0).Replace("/", "\"), "\")
                 mEvroren.g_Settings.Item("CurrentDBName") = a(a.Length - 2)
                 mEvroren.g_Settings.Item("DBName") = a(a.Length - 2)
             Else
