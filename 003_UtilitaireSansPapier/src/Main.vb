@@ -24,9 +24,9 @@ Module Main
         If args.Contains("-AutoInsertTache") Then
             args.Remove("-AutoInsertTache")
             If args.Count > 0 Then
-                Dim a() As String = Split(args(0).Replace("/", "\"), "\")
-                mEvroren.g_Settings.Item("CurrentDBName") = a(a.Length - 2)
-                mEvroren.g_Settings.Item("DBName") = a(a.Length - 2)
+                Dim pathParts() As String = Split(args(0).Replace("/", "\"), "\")
+                mEvroren.g_Settings.Item("CurrentDBName") = pathParts(pathParts.Length - 2)
+                mEvroren.g_Settings.Item("DBName") = pathParts(pathParts.Length - 2)
             Else
                 Exit Sub
             End If
