@@ -66,7 +66,7 @@ Module Main
                             fullArgsString = String.Join(" ", args)
 
                             If fullArgsString.Contains("-email:") Then
-                                Dim lastUser As String = If(CStr(mEvroren.g_Settings.Item("DernierUtilisateur")), "")
+                                Dim lastUser As String = If(mEvroren.g_Settings.Item("DernierUtilisateur"), "")
                                 Dim u = mEvroren.G_DBConnection.GetDataTable("SELECT * FROM Employers WHERE CodeUtil = '" & MySqlHelper.EscapeString(lastUser) & "';", False)
                                 If u.Rows.Count > 0 Then
                                     user = New cEmployee
