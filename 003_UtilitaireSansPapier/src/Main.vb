@@ -122,8 +122,7 @@ Module Main
 
     Private Sub CreateDatabaseConnection()
 
-        Dim c = New cConnectDatabase(mEvroren.g_Settings("CurrentIP"), mEvroren.g_Settings("CurrentDBUserName"), mEvroren.g_Settings("CurrentDBUserPass"), mEvroren.g_Settings("CurrentDBName"), True, 3308)
-        mEvroren.G_DBConnection = c
+        mEvroren.G_DBConnection = New cConnectDatabase(mEvroren.g_Settings("CurrentIP"), mEvroren.g_Settings("CurrentDBUserName"), mEvroren.g_Settings("CurrentDBUserPass"), mEvroren.g_Settings("CurrentDBName"), True, 3308)
 
     End Sub
 
