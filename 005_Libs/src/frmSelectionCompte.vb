@@ -42,7 +42,7 @@ Public Class frmSelectionCompte
         LogInformation.Initialize()
     End Sub
 
-    Private Sub frmGestionCompteSourcePaye_Load(sender As System.Object, e As System.EventArgs) Handles Me.Load
+    Private Sub frmSelectionCompte_Load(sender As System.Object, e As System.EventArgs) Handles Me.Load
         ' When true, only bank-account codes are offered.
         If m_OperationBancaire Then
             cmbSource.DataSource = GLCode.GetFormatedCodeListForBankAccount(m_GLID, G_DBConnection)
