@@ -192,7 +192,7 @@ Public Class frmPopup
     End Sub
 
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnOK.Click
+    Private Sub BtnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnOK.Click
         ' OK is disabled while the lock check runs, so a second click or Enter cannot start it
         ' again. Each early return below turns it back on so the user can try another number.
         BtnOK.Enabled = False
@@ -235,7 +235,7 @@ Public Class frmPopup
         BtnOK.Enabled = True
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 
