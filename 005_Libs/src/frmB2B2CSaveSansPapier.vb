@@ -224,7 +224,7 @@ Public Class frmB2B2CSaveSansPapier
         refreshListPolice()
     End Sub
 
-    Private Sub cbPolice_SelectedValueChanged(sender As Object, e As EventArgs) Handles bclbPolice.SelectedValueChanged
+    Private Sub bclbPolice_SelectedValueChanged(sender As Object, e As EventArgs) Handles bclbPolice.SelectedValueChanged
         GetSousDossierList()
     End Sub
 
