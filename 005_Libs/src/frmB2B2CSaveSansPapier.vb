@@ -108,9 +108,9 @@ Public Class frmB2B2CSaveSansPapier
     End Sub
 
     Private Sub btSearch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btSearch.Click
-        Dim ou As New BelmeRen.frmRecherche(m_user, True, Nothing)
-        AddHandler ou.ReturnPKFicheClient, AddressOf ReturnPKFicheClient
-        mEvroren.GS_OpenForm(ou, "Search", True)
+        Dim frmSearch As New BelmeRen.frmRecherche(m_user, True, Nothing)
+        AddHandler frmSearch.ReturnPKFicheClient, AddressOf ReturnPKFicheClient
+        mEvroren.GS_OpenForm(frmSearch, "Search", True)
     End Sub
 
     Private Sub ReturnPKFicheClient(ByVal PKFicheClient As Integer)
