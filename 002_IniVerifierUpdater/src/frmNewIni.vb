@@ -19,7 +19,7 @@ Public Class frmNewIni
   `BDPwd` varbinary(128) DEFAULT NULL,
   `BDIP` varchar(45) CHARACTER SET utf8 COLLATE utf8_unicode_ci DEFAULT NULL,
   PRIMARY KEY (`PKChangementIni`)
-) ENGINE=InnoDB DEFAULT CHARSET=utf8", CStr(0), "'EvrorenPublic'")
+) ENGINE=InnoDB DEFAULT CHARSET=utf8", "0", "'EvrorenPublic'")
         End If
         Dim sql = "SELECT PKChangementIni, BDName FROM EvrorenPublic.ChangementIni"
         cbName.DisplayMember = "BDName"
