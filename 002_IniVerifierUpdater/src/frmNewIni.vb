@@ -5,12 +5,11 @@ Public Class frmNewIni
 
     Private Sub frmNewIni_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         g_LoadSettings(False, True)
-        Dim mycon = New cConnectDatabase(g_Settings("CurrentIP"),
+        G_DBConnection = New cConnectDatabase(g_Settings("CurrentIP"),
                                               g_Settings("CurrentDBUserName"),
                                               g_Settings("CurrentDBUserPass"),
                                               g_Settings("CurrentDBName"),
                                               False, 3308)
-        G_DBConnection = mycon
         If G_DBConnection.TableExist("ChangementIni", "'EvrorenPublic'") = False Then
             G_DBConnection.CreateTableWhitSql("EvrorenPublic.ChangementIni", "CREATE TABLE EvrorenPublic.`ChangementIni` (
   `PKChangementIni` int(11) NOT NULL AUTO_INCREMENT,
