@@ -22,12 +22,11 @@ Module Main
         mEvroren.g_LoadSettings(False, False)
 
         If args.Contains("-AutoInsertTache") Then
-            Dim t As List(Of String) = args
-            t.Remove("-AutoInsertTache")
-            If t.Count > 0 Then
-                Dim a() As String = Split(t(0).Replace("/", "\"), "\")
-                mEvroren.g_Settings.Item("CurrentDBName") = a(a.Length - 2)
-                mEvroren.g_Settings.Item("DBName") = a(a.Length - 2)
+            args.Remove("-AutoInsertTache")
+            If args.Count > 0 Then
+                Dim pathParts() As String = Split(args(0).Replace("/", "\"), "\")
+                mEvroren.g_Settings.Item("CurrentDBName") = pathParts(pathParts.Length - 2)
+                mEvroren.g_Settings.Item("DBName") = pathParts(pathParts.Length - 2)
             Else
                 Exit Sub
             End If
@@ -67,7 +66,7 @@ Module Main
                             fullArgsString = String.Join(" ", args)
 
                             If fullArgsString.Contains("-email:") Then
-                                Dim lastUser As String = If(CStr(mEvroren.g_Settings.Item("DernierUtilisateur")), "")
+                                Dim lastUser As String = If(mEvroren.g_Settings.Item("DernierUtilisateur"), "")
                                 Dim u = mEvroren.G_DBConnection.GetDataTable("SELECT * FROM Employers WHERE CodeUtil = '" & MySqlHelper.EscapeString(lastUser) & "';", False)
                                 If u.Rows.Count > 0 Then
                                     user = New cEmployee
@@ -123,8 +122,7 @@ Module Main
 
     Private Sub CreateDatabaseConnection()
 
-        Dim c = New cConnectDatabase(mEvroren.g_Settings("CurrentIP"), mEvroren.g_Settings("CurrentDBUserName"), mEvroren.g_Settings("CurrentDBUserPass"), mEvroren.g_Settings("CurrentDBName"), True, 3308)
-        mEvroren.G_DBConnection = c
+        mEvroren.G_DBConnection = New cConnectDatabase(mEvroren.g_Settings("CurrentIP"), mEvroren.g_Settings("CurrentDBUserName"), mEvroren.g_Settings("CurrentDBUserPass"), mEvroren.g_Settings("CurrentDBName"), True, 3308)
 
     End Sub
 

@@ -248,16 +248,16 @@ Public Class frmTransfertSansPapier
                 ' three parts, and the first two must be numeric, before it is filed
                 ' automatically.
                 Dim FileParsed As String() = Replace(mySfile.Name, "-", "_").Split("_")
-                Dim IsPolice As Boolean = False
+                Dim IsFiled As Boolean = False
 
                 If FileParsed.Count > 2 AndAlso IsNumeric(FileParsed(0)) AndAlso IsNumeric(FileParsed(1)) Then
-                    Dim IsFile As Boolean = False
+                    Dim IsForPolice As Boolean = False
                     Dim nQuery As String
                     ' The comparison is numeric, so "0" or "00" both mean a client-level document
                     ' with no policy.
                     If FileParsed(1) <> 0 Then
                         nQuery = "SELECT COUNT(*) FROM Polices WHERE FKFicheClient = " & FileParsed(0) & " AND PoliceNum =" & FileParsed(1)
-                        IsFile = True
+                        IsForPolice = True
                     Else
                         nQuery = "SELECT COUNT(*) FROM FicheClient WHERE PKFicheClient = " & FileParsed(0)
                     End If
@@ -265,20 +265,20 @@ Public Class frmTransfertSansPapier
                     If G_DBConnection.GetDataScalar(nQuery) > 0 Then
                         Dim SuccursaleForClient As Integer = G_DBConnection.GetDataScalar("SELECT FKSucc FROM FicheClient WHERE PKFicheClient = " & FileParsed(0), 0)
                         If SuccursaleForClient > 0 Then
-                            Dim WhereUpdate As String = ""
-                            If IsFile Then
-                                WhereUpdate = "FKPolice = " & FileParsed(1) & ",Assigned = 'FKPolice'"
+                            Dim SetClause As String = ""
+                            If IsForPolice Then
+                                SetClause = "FKPolice = " & FileParsed(1) & ",Assigned = 'FKPolice'"
                             Else
-                                WhereUpdate = "Assigned = 'FKFicheClient'"
+                                SetClause = "Assigned = 'FKFicheClient'"
                             End If
                             ' Dashes were swapped one for one, so the prefix length is the same as
                             ' in the real name. For "123-45-lettre.pdf" the prefix "123_45_" is 7
                             ' characters and the stored name is "lettre.pdf", extension included.
-                            Dim ExtraData As String = mySfile.Name.Substring((FileParsed(0) & "_" & FileParsed(1) & "_").Length)
-                            ' WhereUpdate is passed as InsertFile's ExtraData (the SET fragment),
-                            ' and ExtraData here is passed as the stored FileName. On -2 the file
+                            Dim StoredFileName As String = mySfile.Name.Substring((FileParsed(0) & "_" & FileParsed(1) & "_").Length)
+                            ' SetClause is passed as InsertFile's ExtraData (the SET fragment),
+                            ' and StoredFileName here is passed as the stored FileName. On -2 the file
                             ' is left where it is.
-                            Select Case InsertFile(WhereUpdate, SuccursaleForClient, FileParsed(0), mySfile.FullName.Replace("\", "\\"), ExtraData, mySfile.Extension)
+                            Select Case InsertFile(SetClause, SuccursaleForClient, FileParsed(0), mySfile.FullName.Replace("\", "\\"), StoredFileName, mySfile.Extension)
                                 Case -2 'Le Fichier est cassé ou décompresion du fichier dans le fichier ne peux se faire
                                 Case Else 'Tout est beau au monde
                                     ' MovingFile grows DocumentNonBouge only when File.Move fails.
@@ -294,16 +294,16 @@ Public Class frmTransfertSansPapier
                             End Select
                             ' Once the client exists and has a branch, the file is never queued in
                             ' PathTable, whatever InsertFile returned.
-                            IsPolice = True
+                            IsFiled = True
 
-                            If IsFile Then
+                            If IsForPolice Then
                                 mDeltek.UpdatePoliceSansPapier(FileParsed(0))
                             End If
                         End If
                     End If
                 End If
 
-                If IsPolice = False Then
+                If IsFiled = False Then
                     Dim row As DataRow
                     row = PathTable.NewRow()
                     row("FullPath") = mySfile.FullName
@@ -473,19 +473,19 @@ Public Class frmTransfertSansPapier
             ' exist and its name not to be filed automatically by InsertRows.
             PathTable.Rows(0)("FileName") = newSujet
 
-            Dim ficheClientIsValide As Integer = -1
+            Dim ficheClientID As Integer = -1
 
             If IsNumeric(cbFiche.Text) Then
-                ficheClientIsValide = CInt(cbFiche.Text)
+                ficheClientID = CInt(cbFiche.Text)
             ElseIf cbFiche.SelectedIndex <> -1 Then
-                ficheClientIsValide = CInt(cbFiche.SelectedValue)
+                ficheClientID = CInt(cbFiche.SelectedValue)
             Else
-                ficheClientIsValide = -1
+                ficheClientID = -1
             End If
 
             ' The transfer starts on its own only when a client record and at least one policy are
             ' resolved.
-            If ficheClientIsValide > -1 AndAlso bclbPolice.DataSource IsNot Nothing AndAlso bclbPolice.getLstChecked("PoliceNum").Count > 0 Then
+            If ficheClientID > -1 AndAlso bclbPolice.DataSource IsNot Nothing AndAlso bclbPolice.getLstChecked("PoliceNum").Count > 0 Then
                 btGo_Click(Nothing, Nothing)
             End If
 
@@ -709,26 +709,26 @@ Public Class frmTransfertSansPapier
         End If
 
         ''Detection si fichier est ouvert
-        Dim i As Integer = -1
+        Dim ficheClientID As Integer = -1
         ' Accepts a bare number, or the text before the first space as in the list's "123 - Nom"
         ' format. For "123 - Nom", InStr gives 4 and Substring(0, 4).Trim gives "123". With no
         ' space, InStr is 0, the piece is empty, and the selected value is used instead.
         If IsNumeric(cbFiche.Text) Then
-            i = CInt(cbFiche.Text)
+            ficheClientID = CInt(cbFiche.Text)
         ElseIf IsNumeric(cbFiche.Text.Substring(0, InStr(cbFiche.Text, " ")).Trim) Then
-            i = cbFiche.Text.Substring(0, InStr(cbFiche.Text, " ")).Trim
+            ficheClientID = cbFiche.Text.Substring(0, InStr(cbFiche.Text, " ")).Trim
         ElseIf cbFiche.SelectedIndex <> -1 Then
-            i = CInt(cbFiche.SelectedValue)
+            ficheClientID = CInt(cbFiche.SelectedValue)
         Else
-            i = -1
+            ficheClientID = -1
         End If
 
         'One last check if Fiche client
-        If i > 0 Then
+        If ficheClientID > 0 Then
             ' Besides existing, the client record must belong to one of the user's modules and
             ' branches.
             Dim AutoFilter As String = "(" & m_user.UserAvailableModule("FKModule") & ") AND (" & m_user.UserAvailableSuccursales("FKSucc") & ") "
-            Dim TestTable As cEvrorenDataTable = G_DBConnection.GetDataTable("Select * FROM FicheClient WHERE PKFicheClient = " & i & " AND " & AutoFilter, False)
+            Dim TestTable As cEvrorenDataTable = G_DBConnection.GetDataTable("Select * FROM FicheClient WHERE PKFicheClient = " & ficheClientID & " AND " & AutoFilter, False)
             If Not TestTable Is Nothing Then
                 If TestTable.Rows.Count <= 0 Then
                     MsgBox("Veuilliez choisir une fiche de client existant")
@@ -749,7 +749,7 @@ Public Class frmTransfertSansPapier
             Return
         End If
 
-        If i > 0 Then
+        If ficheClientID > 0 Then
             Me.Cursor = Cursors.WaitCursor
 
             If Boolean.Parse(g_Settings("NormalVelvovoIsLocal")) Then
@@ -771,11 +771,11 @@ Public Class frmTransfertSansPapier
 
             ' UploadFiles must run before Finished, because Finished moves the originals listed in
             ' PathTable and then empties it.
-            Dim ListOfAllFileID As List(Of Integer) = UploadFiles(i)
+            Dim ListOfAllFileID As List(Of Integer) = UploadFiles(ficheClientID)
 
-            Finished(i.ToString)
-            LogInformation.PoliceIDs.Add(Integer.Parse(i.ToString))
-            LogInformation.FicheClientID = Integer.Parse(i)
+            Finished(ficheClientID.ToString)
+            LogInformation.PoliceIDs.Add(Integer.Parse(ficheClientID.ToString))
+            LogInformation.FicheClientID = Integer.Parse(ficheClientID)
 
             ' One task is created per checked policy, or one with policy "0" when none is checked.
             ' Each task gets every uploaded file ID. Row 0 of the list, "no task", has PkSousType
@@ -787,7 +787,7 @@ Public Class frmTransfertSansPapier
                         lstPolices.Add("0") ''pas de police
                     End If
                     For Each nPK_Police As String In lstPolices
-                        Call G_DBConnection.AjoutTache(m_user, New List(Of String) From {m_user.ID}, "", i, nPK_Police, ListOfAllFileID, Nothing, Now, m_user.CodeLangueCourrante, True, "", "", 0, "Nouveau document sanspapier", "SansPapier", .Item("Completer"), .Item("PkSousType"))
+                        Call G_DBConnection.AjoutTache(m_user, New List(Of String) From {m_user.ID}, "", ficheClientID, nPK_Police, ListOfAllFileID, Nothing, Now, m_user.CodeLangueCourrante, True, "", "", 0, "Nouveau document sanspapier", "SansPapier", .Item("Completer"), .Item("PkSousType"))
                     Next
                 End If
             End With
@@ -797,7 +797,7 @@ Public Class frmTransfertSansPapier
         End If
         btGo.Enabled = True
         ' Reloads the document and sinistre lists so the new uploads appear.
-        cbPolice_SelectedValueChanged(Nothing, Nothing)
+        ReloadPoliceValues(Nothing, Nothing)
 
         ''ici Personne a cin(SINISTRE ETC)
         If m_UnEmail.emailA <> String.Empty Then
@@ -820,13 +820,13 @@ Public Class frmTransfertSansPapier
 
     End Sub
 
-    Private Sub cbFiche_SelectedValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbFiche.TextChanged
+    Private Sub cbFiche_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbFiche.TextChanged
         If m_LoadingState = False AndAlso m_user.getRechercheSansPapierAPI = SansPapierApiSearch.Normal Then
             refreshListPolice()
         End If
     End Sub
 
-    Private Sub cbPolice_SelectedValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ReloadPoliceValues(ByVal sender As System.Object, ByVal e As System.EventArgs)
         LoadPoliceValues()
 
     End Sub
@@ -835,15 +835,15 @@ Public Class frmTransfertSansPapier
     ''' Same parsing as btGo_Click. When nothing parses, the list is cleared.
     ''' </summary>
     Private Sub refreshListPolice()
-        Dim i As Integer = -1
+        Dim ficheClientID As Integer = -1
         If IsNumeric(cbFiche.Text.Trim) Then
-            i = CInt(cbFiche.Text)
+            ficheClientID = CInt(cbFiche.Text)
         ElseIf IsNumeric(cbFiche.Text.Substring(0, InStr(cbFiche.Text, " ")).Trim) Then
-            i = cbFiche.Text.Substring(0, InStr(cbFiche.Text, " ")).Trim
+            ficheClientID = cbFiche.Text.Substring(0, InStr(cbFiche.Text, " ")).Trim
         ElseIf cbFiche.SelectedIndex <> -1 Then
-            i = CInt(cbFiche.SelectedValue)
+            ficheClientID = CInt(cbFiche.SelectedValue)
         Else
-            i = -1
+            ficheClientID = -1
         End If
         Dim WhereIsCanceled As String = String.Empty
         If chkPoliceAnnul.Checked = False Then
@@ -851,9 +851,9 @@ Public Class frmTransfertSansPapier
             WhereIsCanceled = " FKStatusPolice <> 2 AND "
         End If
 
-        If i > 0 Then
-            If CanOpenFC(i) Then 'Check Si la personne a acces au fichier
-                LoadSousDossier(i)
+        If ficheClientID > 0 Then
+            If CanOpenFC(ficheClientID) Then 'Check Si la personne a acces au fichier
+                LoadSousDossier(ficheClientID)
                 ' While m_LoadingState is True, LoadPoliceValues does nothing, so rebinding the
                 ' list doesn't reload documents for each change. The reload happens once at the
                 ' end.
@@ -890,7 +890,7 @@ Public Class frmTransfertSansPapier
 
                 ' WhereIsCanceled ends in "AND ", so it joins the module filter into one
                 ' condition. The same filter is used in both halves of the UNION.
-                Dim FinalQuery As String = String.Format(SQLstr, i, WhereIsCanceled & AutoFilter)
+                Dim FinalQuery As String = String.Format(SQLstr, ficheClientID, WhereIsCanceled & AutoFilter)
                 m_Police = G_DBConnection.GetDataTable(FinalQuery, False)
 
                 bclbPolice.DataSource = m_Police
@@ -920,7 +920,7 @@ Public Class frmTransfertSansPapier
             End If
         End If
         m_LoadingState = False
-        cbPolice_SelectedValueChanged(Nothing, Nothing)
+        ReloadPoliceValues(Nothing, Nothing)
     End Sub
 
     ''' <summary>
@@ -1220,7 +1220,7 @@ Public Class frmTransfertSansPapier
     ''' This runs on lblDrag, not the list. The label turns red while the file downloads and green
     ''' when the drag can start. FilesDate must be a date, because it names the chunk table.
     ''' </summary>
-    Private Sub lstDoc_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles _
+    Private Sub lblDrag_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles _
         lblDrag.MouseDown
 
         If CType(lstDoc.DataSource, DataView).Count > 0 AndAlso lstDoc.SelectedIndex > -1 Then
@@ -1283,15 +1283,15 @@ Public Class frmTransfertSansPapier
             'get file byte array from db with file id
             Dim myFile As New FileStream(FilePath, FileMode.CreateNew)
 
-            Dim FromportableScreen As MemoryStream
-            FromportableScreen = New cConnectDatabase(g_Settings("CurrentIP"), g_Settings("CurrentDBUserName"), g_Settings("CurrentDBUserPass"),
+            Dim fileData As MemoryStream
+            fileData = New cConnectDatabase(g_Settings("CurrentIP"), g_Settings("CurrentDBUserName"), g_Settings("CurrentDBUserPass"),
                                                       g_Settings("CurrentDBName"), False, 3308).GetFileFromBD(CType(lstDoc.SelectedItem, DataRowView)("FileID"), "FilesSansPapierChunk" & CDate(CType(lstDoc.SelectedItem, DataRowView)("FilesDate")).ToString("yyyy_MM"), New mDeltek.g_FunctionStocker(AddressOf StatusUpload), "")
 
             ''Le fichier vas etre invalide il va donc falloir l'écraser?
-            FromportableScreen.Seek(0, SeekOrigin.Begin)
-            FromportableScreen.WriteTo(myFile)    'writeStream contains complete file
+            fileData.Seek(0, SeekOrigin.Begin)
+            fileData.WriteTo(myFile)    'writeStream contains complete file
 
-            FromportableScreen.Close()
+            fileData.Close()
             myFile.Close()
             LoadedFileName.Add(FilePath)
             Pause.Wait(1)
@@ -1323,14 +1323,14 @@ Public Class frmTransfertSansPapier
 
     Private Sub TrfInv_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btTrfInv.Click
         btTrfInv.Enabled = False
-        Dim Typefcts As New frmPopupDropDown(m_user, "Quelle Type de Doccument?", getFileType(), "Display", "PKType", "")
+        Dim typeChooser As New frmPopupDropDown(m_user, "Quelle Type de Doccument?", getFileType(), "Display", "PKType", "")
 
-        If Typefcts.ShowDialog = Windows.Forms.DialogResult.OK Then
+        If typeChooser.ShowDialog = Windows.Forms.DialogResult.OK Then
             Dim path As String
             fdbBrowser.ShowDialog()
             path = fdbBrowser.SelectedPath
             If path.Trim <> "" Then
-                PutAllSansPapierInAFolder(path, Typefcts.cboList.SelectedValue)
+                PutAllSansPapierInAFolder(path, typeChooser.cboList.SelectedValue)
             End If
 
 
@@ -1420,11 +1420,11 @@ Public Class frmTransfertSansPapier
             Return
         End If
 
-        For Each owtable As DataRow In OtherTable.Rows
+        For Each exportRow As DataRow In OtherTable.Rows
 
-            UnFilename = CStr(owtable("FileName"))
+            UnFilename = CStr(exportRow("FileName"))
 
-            LeFileType = "." & owtable("FileType")
+            LeFileType = "." & exportRow("FileType")
 
             ' A type containing ":" is written as .pdf.
             If LeFileType.Contains(":") = True Then
@@ -1437,16 +1437,16 @@ Public Class frmTransfertSansPapier
 
 
             If Extractype = "FilesSansPapierChunk" Then
-                Dim Assigned As Object = owtable("Assigned")
+                Dim Assigned As Object = exportRow("Assigned")
                 Select Case Assigned 'Applique l'ordre d'assigné 1)Police 2)Client 3)eclair 
                     Case "FKPolice"
                         If TypeTransfert = 3 Then
                             'Only change the path, no renaming
-                            OtherPath &= owtable("FKFicheClient").ToString & "\" & owtable("FKPolice").ToString
+                            OtherPath &= exportRow("FKFicheClient").ToString & "\" & exportRow("FKPolice").ToString
                         Else
                             ' Skips the prefix when the name already contains it, so exporting
                             ' twice doesn't stack prefixes.
-                            Dim LeCutText As String = "_" & owtable("FKFicheClient") & "_" & owtable("FKPolice") & "_" 'Mot detecte pour eviter le double renommage
+                            Dim LeCutText As String = "_" & exportRow("FKFicheClient") & "_" & exportRow("FKPolice") & "_" 'Mot detecte pour eviter le double renommage
                             If Not UnFilename.Contains(LeCutText) Then
                                 UnFilename = LeCutText & UnFilename
                             End If
@@ -1454,9 +1454,9 @@ Public Class frmTransfertSansPapier
                     Case "FKFicheClient", "FicheClient", "0"
                         If TypeTransfert = 3 Then
                             'Only change the path, no renaming
-                            OtherPath &= owtable("FKFicheClient").ToString
+                            OtherPath &= exportRow("FKFicheClient").ToString
                         Else
-                            Dim LeCutText As String = "_" & owtable("FKFicheClient") & "_0_" 'Mot detecte pour eviter le double renommage
+                            Dim LeCutText As String = "_" & exportRow("FKFicheClient") & "_0_" 'Mot detecte pour eviter le double renommage
                             If Not UnFilename.Contains(LeCutText) Then
                                 UnFilename = LeCutText & UnFilename
                             End If
@@ -1465,13 +1465,13 @@ Public Class frmTransfertSansPapier
                         Dim NoSin As String = ""
                         ' The sinistre folder uses the trimmed CieRef when there is one, otherwise
                         ' PKSinistre.
-                        NoSin = G_DBConnection.GetDataScalar("SELECT IF(TRIM(IFNULL(CieRef,'')) = '',PKSinistre,TRIM(CieRef)) FROM Sinistres WHERE PKSinistre = " & owtable("FKSin").ToString, owtable("FKSin").ToString()).ToString()
+                        NoSin = G_DBConnection.GetDataScalar("SELECT IF(TRIM(IFNULL(CieRef,'')) = '',PKSinistre,TRIM(CieRef)) FROM Sinistres WHERE PKSinistre = " & exportRow("FKSin").ToString, exportRow("FKSin").ToString()).ToString()
 
                         If TypeTransfert = 3 Then
-                            OtherPath &= owtable("FKFicheClient") & "\" & owtable("FKPolice") & "\sinistre\" & NoSin 'Only change the path, no renaming
+                            OtherPath &= exportRow("FKFicheClient") & "\" & exportRow("FKPolice") & "\sinistre\" & NoSin 'Only change the path, no renaming
                         Else
-                            If NoSin = "" Then NoSin = owtable("FKSin").ToString()
-                            OtherPath &= "client" & owtable("FKFicheClient") & "\" & "police" & owtable("FKPolice") & "\sinistre\" & NoSin
+                            If NoSin = "" Then NoSin = exportRow("FKSin").ToString()
+                            OtherPath &= "client" & exportRow("FKFicheClient") & "\" & "police" & exportRow("FKPolice") & "\sinistre\" & NoSin
                             UnFilename = UnFilename
                         End If
                     Case Else 'Dans le deux autre cas ou est null ou mal orthographie, on y va parla police ou de lclient ou bien dans un meme sinistre
@@ -1491,15 +1491,15 @@ Public Class frmTransfertSansPapier
             End Try
 
             Try
-                Dim FromportableScreen As System.IO.MemoryStream
-                FromportableScreen = G_DBConnection.GetFileFromBD(owtable("FileID"),
-                                                           Extractype & CDate(owtable("FilesDate")).ToString("yyyy_MM"),
+                Dim fileData As System.IO.MemoryStream
+                fileData = G_DBConnection.GetFileFromBD(exportRow("FileID"),
+                                                           Extractype & CDate(exportRow("FilesDate")).ToString("yyyy_MM"),
                                                           New mDeltek.g_FunctionStocker(AddressOf empty),
                                                           "")
-                FromportableScreen.Seek(0, SeekOrigin.Begin)
-                FromportableScreen.WriteTo(LeFileStream)    'writeStream contains complete file
+                fileData.Seek(0, SeekOrigin.Begin)
+                fileData.WriteTo(LeFileStream)    'writeStream contains complete file
 
-                FromportableScreen.Close()
+                fileData.Close()
                 LeFileStream.Close()
 
             Catch ex As Exception
@@ -1520,13 +1520,13 @@ Public Class frmTransfertSansPapier
     ''' </summary>
     Private Sub ExtractNoteAttentionTache(ByRef dt As DataTable, ByVal fullpath As String)
         Dim UnTextcontenu As String, extention As String, UnFileName As String, FolderPath As String, UnNewPath As String
-        For Each owtable As DataRow In dt.Rows
-            extention = owtable("Extention")
-            UnFileName = owtable("FileName")
-            UnTextcontenu = owtable("Sujet") & vbCrLf & vbCrLf & owtable("Texte") & vbCrLf & vbCrLf & vbCrLf
-            FolderPath = owtable("FKFicheClient").ToString & "\"
-            If Not owtable("FKPolice").ToString = "" And Not owtable("FKPolice").ToString = "0" Then
-                FolderPath &= owtable("FKPolice").ToString & "\"
+        For Each exportRow As DataRow In dt.Rows
+            extention = exportRow("Extention")
+            UnFileName = exportRow("FileName")
+            UnTextcontenu = exportRow("Sujet") & vbCrLf & vbCrLf & exportRow("Texte") & vbCrLf & vbCrLf & vbCrLf
+            FolderPath = exportRow("FKFicheClient").ToString & "\"
+            If Not exportRow("FKPolice").ToString = "" And Not exportRow("FKPolice").ToString = "0" Then
+                FolderPath &= exportRow("FKPolice").ToString & "\"
             End If
 
             UnNewPath = Libs.ModuleGeneral.GetNextFileName(fullpath & FolderPath, StringExtension.ValideFileName(UnFileName, False), extention, True, False)
@@ -1787,14 +1787,14 @@ Public Class frmTransfertSansPapier
 
             ' The handlers are detached while the data source is rebound, so binding doesn't
             ' trigger a policy reload. Removing before adding keeps exactly one handler per event.
-            RemoveHandler cbFiche.TextChanged, AddressOf cbFiche_SelectedValueChanged
+            RemoveHandler cbFiche.TextChanged, AddressOf cbFiche_TextChanged
 
             cbFiche.DataSource = m_FicheClient
 
             cbFiche.DisplayMember = "ClientFullName"
             cbFiche.ValueMember = "PKFicheClient"
 
-            AddHandler cbFiche.TextChanged, AddressOf cbFiche_SelectedValueChanged
+            AddHandler cbFiche.TextChanged, AddressOf cbFiche_TextChanged
 
             ' No client is preselected after a refresh.
             cbFiche.SelectedIndex = -1
