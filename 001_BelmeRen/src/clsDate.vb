@@ -1198,14 +1198,13 @@ Public Class clsDate
             Dim s_Annee As String
             Dim s_Mois As String
             Dim s_Jour As String
-            Dim s_Case As String
 
-            ' The year leads and the day comes last. s_Case holds the day.
-            s_Case = "if(day(" & s_Champ & ")<10, CONCAT('0' , day(" & s_Champ & ")),day(" & s_Champ & ") )"
+            ' The year leads and the day comes last.
+            s_Jour = "if(day(" & s_Champ & ")<10, CONCAT('0' , day(" & s_Champ & ")),day(" & s_Champ & ") )"
             s_Annee = "right(year(" & s_Champ & "), " & CType(m_LenYear, Integer) & ")"
             s_Mois = "if(month(" & s_Champ & ")<10, CONCAT('0' , month(" & s_Champ & ")),month(" & s_Champ & ") )"
 
-            Return "CAST(CONCAT(" & s_Annee & " , '" & m_DateSeparateur & "' , " & s_Mois & " , '" & m_DateSeparateur & "' , " & s_Case & ") AS CHAR)"
+            Return "CAST(CONCAT(" & s_Annee & " , '" & m_DateSeparateur & "' , " & s_Mois & " , '" & m_DateSeparateur & "' , " & s_Jour & ") AS CHAR)"
 
         End Function
 
@@ -1374,14 +1373,13 @@ Public Class clsDate
             Dim s_Annee As String
             Dim s_Mois As String
             Dim s_Jour As String
-            Dim s_Case As String
 
-            ' The month leads, then the day held in s_Case, then the year.
-            s_Case = "if(day(" & s_Champ & ")<10, CONCAT('0' , day(" & s_Champ & ")),day(" & s_Champ & ") )"
+            ' The month leads, then the day, then the year.
+            s_Jour = "if(day(" & s_Champ & ")<10, CONCAT('0' , day(" & s_Champ & ")),day(" & s_Champ & ") )"
             s_Annee = "right(year(" & s_Champ & "), " & CType(m_LenYear, Integer) & ")"
             s_Mois = "if(month(" & s_Champ & ")<10, CONCAT('0' , month(" & s_Champ & ")),month(" & s_Champ & ") )"
 
-            Return "CAST(CONCAT(" & s_Mois & " , '" & m_DateSeparateur & "' , " & s_Case & " , '" & m_DateSeparateur & "' , " & s_Annee & ") AS CHAR)"
+            Return "CAST(CONCAT(" & s_Mois & " , '" & m_DateSeparateur & "' , " & s_Jour & " , '" & m_DateSeparateur & "' , " & s_Annee & ") AS CHAR)"
 
         End Function
 
@@ -1552,15 +1550,14 @@ Public Class clsDate
             Dim s_Annee As String
             Dim s_Mois As String
             Dim s_Jour As String
-            Dim s_Case As String
 
-            s_Case = "if(day(" & s_Champ & ")<10, CONCAT('0' , day(" & s_Champ & ")),day(" & s_Champ & ") )"
+            s_Jour = "if(day(" & s_Champ & ")<10, CONCAT('0' , day(" & s_Champ & ")),day(" & s_Champ & ") )"
             ' Years before 2000 give their last two digits. Later years give a one-character code
             ' built in SQL, followed by the last digit.
             s_Annee = "if(year(" & s_Champ & ")<2000,right(year(" & s_Champ & "),2),CONCAT(UCase(Chr(65 + Left(year(" & s_Champ & "), 3)) - 200) , Right(year(" & s_Champ & "), 1)) )"
             s_Mois = "if(month(" & s_Champ & ")<10, CONCAT('0' , month(" & s_Champ & ")),month(" & s_Champ & ") )"
 
-            Return "CAST(CONCAT(" & s_Annee & " , '" & m_DateSeparateur & "' , " & s_Mois & " , '" & m_DateSeparateur & "' , " & s_Case & ") AS CHAR)"
+            Return "CAST(CONCAT(" & s_Annee & " , '" & m_DateSeparateur & "' , " & s_Mois & " , '" & m_DateSeparateur & "' , " & s_Jour & ") AS CHAR)"
 
         End Function
         ''' <summary>
