@@ -248,7 +248,7 @@ Public Class frmTransfertSansPapier
                 ' three parts, and the first two must be numeric, before it is filed
                 ' automatically.
                 Dim FileParsed As String() = Replace(mySfile.Name, "-", "_").Split("_")
-                Dim IsFiled As Boolean = False
+                Dim IsHandled As Boolean = False
 
                 If FileParsed.Count > 2 AndAlso IsNumeric(FileParsed(0)) AndAlso IsNumeric(FileParsed(1)) Then
                     Dim IsForPolice As Boolean = False
@@ -294,7 +294,7 @@ Public Class frmTransfertSansPapier
                             End Select
                             ' Once the client exists and has a branch, the file is never queued in
                             ' PathTable, whatever InsertFile returned.
-                            IsFiled = True
+                            IsHandled = True
 
                             If IsForPolice Then
                                 mDeltek.UpdatePoliceSansPapier(FileParsed(0))
@@ -303,7 +303,7 @@ Public Class frmTransfertSansPapier
                     End If
                 End If
 
-                If IsFiled = False Then
+                If IsHandled = False Then
                     Dim row As DataRow
                     row = PathTable.NewRow()
                     row("FullPath") = mySfile.FullName
