@@ -64,8 +64,7 @@ Public Class OutlookIntegration
     Dim count As Integer = 0
     While count < keyNames.Length
         pairs.Add(keyNames(count), values(count))
-        ' Only the increment counts; it advances count by one.
-        Math.Min(System.Threading.Interlocked.Increment(count), count - 1)
+        count += 1
     End While
 
     Return pairs
