@@ -33,7 +33,8 @@ Public Module RemoteDownload
         AddLog("connect ", txtlog)
 
         ' The setting RemoteDownloadHost, when present, names another server holding the same files.
-        Dim entries As IPAddress() = Dns.GetHostAddresses(If(g_Settings.ContainsKey("RemoteDownloadHost"), g_Settings("RemoteDownloadHost"), "updates.example"))
+        Dim l_Host As String = If(g_Settings.ContainsKey("RemoteDownloadHost"), g_Settings("RemoteDownloadHost"), "updates.example")
+        Dim entries As IPAddress() = Dns.GetHostAddresses(l_Host)
         Dim ipaddress As IPAddress = Nothing
         If entries.Count > 0 Then
             For Each item As IPAddress In entries
@@ -44,6 +45,18 @@ Public Module RemoteDownload
         End If
 
         scp = New ScpClient(ipaddress.ToString(), 3322, uName, pass)
+        ' As OpenSSH does for a new host: the server's key is checked against known_hosts beside the
+        ' settings; a server not listed yet is added, a listed one answering with another key is refused.
+        AddHandler scp.HostKeyReceived, Sub(sender, e)
+                                            Dim l_KnownHosts As String = Path.Combine(Path.GetDirectoryName(g_SettingsFilePath), "known_hosts")
+                                            Dim l_Entry As String = "[" & l_Host & "]:3322 " & e.HostKeyName & " "
+                                            Dim l_Known As String = If(System.IO.File.Exists(l_KnownHosts), System.IO.File.ReadAllLines(l_KnownHosts).FirstOrDefault(Function(l) l.StartsWith(l_Entry)), Nothing)
+                                            If l_Known Is Nothing Then
+                                                System.IO.File.AppendAllText(l_KnownHosts, l_Entry & Convert.ToBase64String(e.HostKey) & vbLf)
+                                            Else
+                                                e.CanTrust = (l_Known = l_Entry & Convert.ToBase64String(e.HostKey))
+                                            End If
+                                        End Sub
         scp.Connect()
         AddLog("connect ok", txtlog)
 
