@@ -128,6 +128,16 @@ Public Class DocumentsTests
         Assert.False(D.EstValideDate(2024, 4, 0))
     End Sub
 
+    ''' <summary>The column expression of the one-character year layout gives in MariaDB the text DateToString gives.</summary>
+    <Fact>
+    Public Sub YearCodeColumnMatchesDateToString()
+        Dim D As New clsDate With {.TypeDate = clsDate.Type_Date.YAMMJJ}
+        Dim Db = TestDb.Connect(TestDb.Create("t_date_yammjj"))
+        For Each Jour In {New Date(2000, 1, 1), New Date(2024, 3, 5), New Date(2031, 7, 9)}
+            Assert.Equal(D.ConvertirDateToString(Jour), Db.GetDataScalar("SELECT " & D.ColMySql2Format("d") & " FROM (SELECT DATE '" & Jour.ToString("yyyy-MM-dd") & "' AS d) t").ToString)
+        Next
+    End Sub
+
     <Fact>
     Public Sub XlsSplitsSheetsAt35000Rows()
         Dim Table As New cEvrorenDataTable

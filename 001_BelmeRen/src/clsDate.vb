@@ -1554,7 +1554,7 @@ Public Class clsDate
             s_Jour = "if(day(" & s_Champ & ")<10, CONCAT('0' , day(" & s_Champ & ")),day(" & s_Champ & ") )"
             ' Years before 2000 give their last two digits. Later years give a one-character code
             ' built in SQL, followed by the last digit.
-            s_Annee = "if(year(" & s_Champ & ")<2000,right(year(" & s_Champ & "),2),CONCAT(UCase(Chr(65 + Left(year(" & s_Champ & "), 3)) - 200) , Right(year(" & s_Champ & "), 1)) )"
+            s_Annee = "if(year(" & s_Champ & ")<2000,right(year(" & s_Champ & "),2),CONCAT(UCase(Char(44 + Left(year(" & s_Champ & "), 3) - 200 USING utf8)) , Right(year(" & s_Champ & "), 1)) )"
             s_Mois = "if(month(" & s_Champ & ")<10, CONCAT('0' , month(" & s_Champ & ")),month(" & s_Champ & ") )"
 
             Return "CAST(CONCAT(" & s_Annee & " , '" & m_DateSeparateur & "' , " & s_Mois & " , '" & m_DateSeparateur & "' , " & s_Jour & ") AS CHAR)"
