@@ -108,6 +108,14 @@ Public Class UpgradeTests
     End Sub
 
     <Fact>
+    Public Sub DailyCommissionReportAddedOnce()
+        Dim Count = "SELECT GROUP_CONCAT(CONCAT(Ident, ':', n) ORDER BY Ident) FROM (SELECT Ident, COUNT(*) AS n FROM Rapports WHERE Ident IN ('CommJournalier', 'SomCommJournalier') GROUP BY Ident) AS R"
+        Assert.Equal("CommJournalier:1,SomCommJournalier:1", Db.Scalar(Count))
+        ChangementBD.ChangementBDAll()
+        Assert.Equal("CommJournalier:1,SomCommJournalier:1", Db.Scalar(Count))
+    End Sub
+
+    <Fact>
     Public Sub AddColumnAndCreateTableRunOnlyOnce()
         Dim cn = SchemaDb.Create109("t_chg_helpers")
         mEvroren.G_DBConnection = cn
