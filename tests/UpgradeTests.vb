@@ -116,6 +116,25 @@ Public Class UpgradeTests
     End Sub
 
     <Fact>
+    Public Sub PersonalVsCommercialKeepsOperationsWithoutInsurerOutOfTotal()
+        ' One operation of an insurer in a regroupement, one whose insurer is missing, run as the report runs its Tables.
+        Dim cn = mEvroren.G_DBConnection
+        Dim Code = cn.Insert("LstCodeSousCodes", New Dictionary(Of String, String) From {{"Code", "P"}, {"SousCode", "Z"}, {"GroupFacture", "1"}})
+        Dim Cie = cn.Insert("CieDetails", New Dictionary(Of String, String) From {{"NomLongFR", "Assureur A"}, {"NomLongEN", "Insurer A"}, {"FKRegroupementDeCies", "9017"}})
+        cn.Insert("Operation", New Dictionary(Of String, String) From {{"FKCie", Cie}, {"FKCodeSousCode", Code}, {"MontantBrut", "300"}, {"MontantComiComp", "30"}})
+        cn.Insert("Operation", New Dictionary(Of String, String) From {{"FKCie", "0"}, {"FKCodeSousCode", Code}, {"MontantBrut", "100"}, {"MontantComiComp", "10"}})
+
+        Dim Report = cn.GetDataTable(CStr(Db.Scalar("SELECT Tables FROM Rapports WHERE Ident = 'PersoComm'")).Replace("{0}", "O.FKCodeSousCode = " & Code))
+
+        Assert.Equal(3, Report.Rows.Count)
+        Dim Total = Assert.Single(Report.Select("Ci_NomLongFR = 'Total'"))
+        Assert.Equal(400D, CDec(Total("MontantPrime")))
+        Assert.Equal(100D, CDec(Total("PourcentPrime")))
+        Assert.Equal(75D, CDec(Report.Select("Ci_NomLongFR = 'Assureur A'")(0)("PourcentPrime")))
+        Assert.Equal(25D, CDec(Assert.Single(Report.Select("Ci_NomLongFR IS NULL"))("PourcentComm")))
+    End Sub
+
+    <Fact>
     Public Sub AddColumnAndCreateTableRunOnlyOnce()
         Dim cn = SchemaDb.Create109("t_chg_helpers")
         mEvroren.G_DBConnection = cn
