@@ -197,12 +197,12 @@ Partial Public Module Changement_1_15
             "				CP.`Flex`," & vbNewLine & _
             "				CP.`PrimeAnnuel`," & vbNewLine & _
             "				P.PrimeAnnuel AS AnnuelPolice," & vbNewLine & _
-            "				SUM(O.`MontantBrut`) AS MontantBrut," & vbNewLine & _
-            "				SUM(O.`FDMontant` + O.Honoraire) AS `Frais`," & vbNewLine & _
-            "				SUM(O.`MontantTaxe`) AS MontantTaxe," & vbNewLine & _
-            "				SUM(O.`MontantBrut` + O.`MontantTaxe` + O.`Honoraire` + O.`FDMontant`) AS `Total`," & vbNewLine & _
-            "				SUM(O.`MontantComiComp`) AS MontantComiComp," & vbNewLine & _
-            "				SUM(O.`MontantBrut` - O.`MontantComiComp`) AS `PrimeNette`," & vbNewLine & _
+            "				SUM(O.`MontantBrut`) * COUNT(DISTINCT O.`PkOperation`) / COUNT(*) AS MontantBrut," & vbNewLine & _
+            "				SUM(O.`FDMontant` + O.Honoraire) * COUNT(DISTINCT O.`PkOperation`) / COUNT(*) AS `Frais`," & vbNewLine & _
+            "				SUM(O.`MontantTaxe`) * COUNT(DISTINCT O.`PkOperation`) / COUNT(*) AS MontantTaxe," & vbNewLine & _
+            "				SUM(O.`MontantBrut` + O.`MontantTaxe` + O.`Honoraire` + O.`FDMontant`) * COUNT(DISTINCT O.`PkOperation`) / COUNT(*) AS `Total`," & vbNewLine & _
+            "				SUM(O.`MontantComiComp`) * COUNT(DISTINCT O.`PkOperation`) / COUNT(*) AS MontantComiComp," & vbNewLine & _
+            "				SUM(O.`MontantBrut` - O.`MontantComiComp`) * COUNT(DISTINCT O.`PkOperation`) / COUNT(*) AS `PrimeNette`," & vbNewLine & _
             "				IF(HE.NoEmplacement = 1,HE.Rue,NULL) AS RueEmp1," & vbNewLine & _
             "				IF(HE.NoEmplacement = 1,HE.Ville,NULL) AS VilleEmp1," & vbNewLine & _
             "				IF(HE.NoEmplacement = 1,HE.Province,NULL) AS ProvEmp1," & vbNewLine & _

@@ -240,12 +240,12 @@ Partial Public Module Changement_1_15
 "				CP.`Flex`," & vbCrLf &
 "				CP.`PrimeAnnuel`," & vbCrLf &
 "				P.PrimeAnnuel AS AnnuelPolice," & vbCrLf &
-"				SUM(O.`MontantBrut`) AS MontantBrut," & vbCrLf &
-"				SUM(O.`FDMontant` + O.Honoraire) AS `Frais`," & vbCrLf &
-"				SUM(O.`MontantTaxe`) AS MontantTaxe," & vbCrLf &
-"				SUM(O.`MontantBrut` + O.`MontantTaxe` + O.`Honoraire` + O.`FDMontant`) AS `Total`," & vbCrLf &
-"				SUM(O.`MontantComiComp`) AS MontantComiComp," & vbCrLf &
-"				SUM(O.`MontantBrut` - O.`MontantComiComp`) AS `PrimeNette`," & vbCrLf &
+"				SUM(O.`MontantBrut`) * COUNT(DISTINCT O.`PkOperation`) / COUNT(*) AS MontantBrut," & vbCrLf &
+"				SUM(O.`FDMontant` + O.Honoraire) * COUNT(DISTINCT O.`PkOperation`) / COUNT(*) AS `Frais`," & vbCrLf &
+"				SUM(O.`MontantTaxe`) * COUNT(DISTINCT O.`PkOperation`) / COUNT(*) AS MontantTaxe," & vbCrLf &
+"				SUM(O.`MontantBrut` + O.`MontantTaxe` + O.`Honoraire` + O.`FDMontant`) * COUNT(DISTINCT O.`PkOperation`) / COUNT(*) AS `Total`," & vbCrLf &
+"				SUM(O.`MontantComiComp`) * COUNT(DISTINCT O.`PkOperation`) / COUNT(*) AS MontantComiComp," & vbCrLf &
+"				SUM(O.`MontantBrut` - O.`MontantComiComp`) * COUNT(DISTINCT O.`PkOperation`) / COUNT(*) AS `PrimeNette`," & vbCrLf &
 "				GROUP_CONCAT(DISTINCT IF(HE.NoEmplacement = 1,HE.Rue,NULL)) AS RueEmp1," & vbCrLf &
 "				GROUP_CONCAT(DISTINCT IF(HE.NoEmplacement = 1,HE.Ville,NULL)) AS VilleEmp1," & vbCrLf &
 "				GROUP_CONCAT(DISTINCT IF(HE.NoEmplacement = 1,HE.Province,NULL)) AS ProvEmp1," & vbCrLf &
