@@ -361,6 +361,26 @@ Public Class CardTests
             Click(0)
             Press(Find(Of Control)(Popup, "btnRemove"))
             Assert.Equal("A\\\\\luc.autre@exemple.test|||||M\\\\\luc@exemple.test|||||", List.GetData())
+            ' Read-only, a click on the first address shown opens the mail client on it. Mono's shell runs a
+            ' "mailto:<address>" found on the PATH: a stand-in named for this address marks that it was opened.
+            List.SetRead_Only(True)
+            Dim Bin = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))
+            Dim Opened = Path.Combine(Bin, "opened")
+            Directory.CreateDirectory(Bin)
+            File.WriteAllText(Path.Combine(Bin, "mailto:luc.autre@exemple.test"), "#!/bin/sh" & vbLf & "touch '" & Opened & "'" & vbLf)
+            Process.Start(New ProcessStartInfo("chmod", "+x '" & Path.Combine(Bin, "mailto:luc.autre@exemple.test") & "'") With {.UseShellExecute = False}).WaitForExit()
+            Dim SavedPath = Environment.GetEnvironmentVariable("PATH")
+            Environment.SetEnvironmentVariable("PATH", Bin & ":" & SavedPath)
+            Try
+                Click(0)
+                Dim Waited = Stopwatch.StartNew
+                Do Until File.Exists(Opened) OrElse Waited.ElapsedMilliseconds > 5000
+                    Threading.Thread.Sleep(50)
+                Loop
+            Finally
+                Environment.SetEnvironmentVariable("PATH", SavedPath)
+            End Try
+            Assert.True(File.Exists(Opened))
             Done(frm)
         End Using
     End Sub

@@ -176,7 +176,7 @@ Public Class frmEmails
 
     Private Sub dgvEmails_CellClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvEmails.CellClick
         If dgvEmails.ReadOnly AndAlso dgvEmails.Columns(e.ColumnIndex).Name = "Email" And e.RowIndex > -1 Then
-            Process.Start("mailto:" & m_DT(e.RowIndex)(e.ColumnIndex).ToString())
+            Process.Start("mailto:" & dgvEmails.Rows(e.RowIndex).Cells("Email").Value.ToString())
 
         End If
 
