@@ -78,6 +78,17 @@ Public Class UpgradeTests
     End Sub
 
     <Fact>
+    Public Sub ConvictionsFilledPerDriver()
+        ' Two drivers of one policy, each with his own convictions: each gets only his.
+        Dim cn = mEvroren.G_DBConnection
+        cn.ExecuteNonQueryDistant("INSERT INTO AutoConducteurs (FKFicheClient, NoPolice, DlSequence, NoCond) VALUES (3801, 1, 1, '1'), (3801, 1, 1, '2');" &
+            "INSERT INTO AutoConducteurCondamnation (FKFicheClient, NoPolice, DlSequence, NoCond, `Code`, DateCondam) VALUES (3801, 1, 1, '1', 'A1', '2019-01-01'), (3801, 1, 1, '2', 'B1', '2019-02-02'), (3801, 1, 1, '2', 'B2', '2019-03-03')")
+        GetType(ChangementBD).GetMethod("FillMissingCondemnationInConducteur", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
+        Assert.Equal("A1|", Db.Scalar("SELECT CONCAT_WS('|', CodeCondam1, IFNULL(CodeCondam2, '')) FROM AutoConducteurs WHERE FKFicheClient = 3801 AND NoCond = '1'"))
+        Assert.Equal("B1|B2", Db.Scalar("SELECT CONCAT_WS('|', LEAST(CodeCondam1, CodeCondam2), GREATEST(CodeCondam1, CodeCondam2)) FROM AutoConducteurs WHERE FKFicheClient = 3801 AND NoCond = '2'"))
+    End Sub
+
+    <Fact>
     Public Sub SecondRunLeavesSchemaAsItWas()
         ChangementBD.ChangementBDAll()
         ChangementBD.UpdateSMS()

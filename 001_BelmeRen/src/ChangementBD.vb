@@ -189,7 +189,7 @@ WHERE C.PKClient = {0}) AS C"
     ''' rows in AutoConducteurCondamnation. Drivers without any conviction row are not selected.
     ''' </summary>
     Private Sub FillMissingCondemnationInConducteur()
-        Dim tableConducteur As cEvrorenDataTable = G_DBConnection.GetDataTable("SELECT AC.PKAutoConducteur, AC.FKFicheClient, AC.NoPolice, AC.DateCondam1, AC.CodeCondam1, AC.DlSequence, GROUP_CONCAT(ACC.DateCondam) AS LstDate, GROUP_CONCAT(ACC.`Code`) AS LstCode FROM `AutoConducteurs` AS AC LEFT JOIN `AutoConducteurCondamnation` AS ACC ON AC.NoCond = ACC.NoCond AND AC.FKFicheClient = ACC.FKFicheClient AND AC.NoPolice = ACC.NoPolice AND AC.DlSequence = ACC.DlSequence WHERE AC.CodeCondam1 IS NULL AND ACC.PkAcc IS NOT NULL GROUP BY AC.FKFicheClient, AC.NoPolice, AC.DlSequence;", False)
+        Dim tableConducteur As cEvrorenDataTable = G_DBConnection.GetDataTable("SELECT AC.PKAutoConducteur, AC.FKFicheClient, AC.NoPolice, AC.DateCondam1, AC.CodeCondam1, AC.DlSequence, GROUP_CONCAT(ACC.DateCondam) AS LstDate, GROUP_CONCAT(ACC.`Code`) AS LstCode FROM `AutoConducteurs` AS AC LEFT JOIN `AutoConducteurCondamnation` AS ACC ON AC.NoCond = ACC.NoCond AND AC.FKFicheClient = ACC.FKFicheClient AND AC.NoPolice = ACC.NoPolice AND AC.DlSequence = ACC.DlSequence WHERE AC.CodeCondam1 IS NULL AND ACC.PkAcc IS NOT NULL GROUP BY AC.FKFicheClient, AC.NoPolice, AC.DlSequence, AC.NoCond;", False)
         Dim tempLstCode As String()
         Dim tempLstDate As String()
         Dim CountParam As Int16
