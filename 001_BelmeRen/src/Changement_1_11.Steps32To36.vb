@@ -47,21 +47,21 @@ Partial Public Module Changement_1_11
 						Type"";
   
   SET pRequete = ""FROM (
-    SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, FKCodeSousCode, FKModule, NumOperation, DatePeriode, 
+    SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, Operation.FKCodeSousCode, FKModule, NumOperation, DatePeriode, 
 	DateEff, DateOp, Hon1Montant AS Montant, Hon1Type AS Type, Honoraire, H.DescFR, H.DescEN 
 	FROM Operation 
 	JOIN LstCodeSousCodes ON Operation.FKCodeSousCode = LstCodeSousCodes.PKCodeSousCode 
 	JOIN HonoraireTypes AS H ON H.PkTypeHon = Hon1Type 
 	WHERE LstCodeSousCodes.GroupFacture = 1 AND Hon1Montant <> 0
     UNION
-    SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, FKCodeSousCode, FKModule, NumOperation, DatePeriode, 
+    SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, Operation.FKCodeSousCode, FKModule, NumOperation, DatePeriode, 
 	DateEff, DateOp, Hon2Montant AS Montant, Hon2Type AS Type, Honoraire, H.DescFR, H.DescEN 
 	FROM Operation 
 	JOIN LstCodeSousCodes ON Operation.FKCodeSousCode = LstCodeSousCodes.PKCodeSousCode 
 	JOIN HonoraireTypes AS H ON H.PkTypeHon = Hon2Type 
 	WHERE LstCodeSousCodes.GroupFacture = 1 AND Hon2Montant <> 0
     UNION
-    SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, FKCodeSousCode, FKModule, NumOperation, DatePeriode, 
+    SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, Operation.FKCodeSousCode, FKModule, NumOperation, DatePeriode, 
 	DateEff, DateOp, Hon3Montant AS Montant, Hon3Type AS Type, Honoraire, H.DescFR, H.DescEN 
 	FROM Operation 
 	JOIN LstCodeSousCodes ON Operation.FKCodeSousCode = LstCodeSousCodes.PKCodeSousCode 
@@ -124,19 +124,19 @@ END"
 						Type"";
   
   SET pRequete = ""   FROM (
-    SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, FKCodeSousCode, FKModule, NumOperation, DatePeriode, 
+    SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, Operation.FKCodeSousCode, FKModule, NumOperation, DatePeriode, 
 	DateEff, DateOp, Hon1Montant AS Montant, Hon1Type AS TYPE, Honoraire, H.DescFR, H.DescEN FROM Operation 
 	JOIN LstCodeSousCodes ON Operation.FKCodeSousCode = LstCodeSousCodes.PKCodeSousCode 
 	JOIN HonoraireTypes AS H ON H.PKTypeHon = Hon1Type 
 	WHERE LstCodeSousCodes.GroupEncaisser = 1 AND Hon1Montant <> 0
     UNION
-    SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, FKCodeSousCode, FKModule, NumOperation, DatePeriode, 
+    SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, Operation.FKCodeSousCode, FKModule, NumOperation, DatePeriode, 
 	DateEff, DateOp, Hon2Montant AS Montant, Hon2Type AS TYPE, Honoraire, H.DescFR, H.DescEN FROM Operation 
 	JOIN LstCodeSousCodes ON Operation.FKCodeSousCode = LstCodeSousCodes.PKCodeSousCode 
 	JOIN HonoraireTypes AS H ON H.PKTypeHon = Hon2Type 
 	WHERE LstCodeSousCodes.GroupEncaisser = 1 AND Hon2Montant <> 0
     UNION
-    SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, FKCodeSousCode, FKModule, NumOperation, DatePeriode, 
+    SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, Operation.FKCodeSousCode, FKModule, NumOperation, DatePeriode, 
 	DateEff, DateOp, Hon3Montant AS Montant, Hon3Type AS TYPE, Honoraire, H.DescFR, H.DescEN FROM Operation 
 	JOIN LstCodeSousCodes ON Operation.FKCodeSousCode = LstCodeSousCodes.PKCodeSousCode 
 	JOIN HonoraireTypes AS H ON H.PKTypeHon = Hon3Type 
