@@ -20,10 +20,10 @@ Partial Public Module Changement_1_11
         ' own. A NULL argument makes CONCAT return NULL, because TRIM(NULL) = '' never applies the
         ' default, and PREPARE then fails. Pass empty strings instead.
         Rt.RoutineVariables = "(pWhere TEXT,pOrder TEXT,pChamps TEXT,pGroup TEXT)"
-        ' Each operation has three fee slots (Hon1 to Hon3). The UNION turns every non-zero slot
+        ' Each operation has three fee slots (Hon1 to Hon3). The UNION ALL turns every non-zero slot
         ' of a billed code (GroupFacture = 1) into its own row. For example, Hon1Montant 50,
-        ' Hon2Montant 0 and Hon3Montant 20 give two rows. UNION also drops identical rows, so two
-        ' slots of one operation with the same type and amount give a single row.
+        ' Hon2Montant 0 and Hon3Montant 20 give two rows. UNION ALL keeps identical rows, so two
+        ' slots of one operation with the same type and amount still give two rows.
         Rt.RoutineDefinition =
             "BEGIN 
   DECLARE pRequete TEXT; 
@@ -53,14 +53,14 @@ Partial Public Module Changement_1_11
 	JOIN LstCodeSousCodes ON Operation.FKCodeSousCode = LstCodeSousCodes.PKCodeSousCode 
 	JOIN HonoraireTypes AS H ON H.PkTypeHon = Hon1Type 
 	WHERE LstCodeSousCodes.GroupFacture = 1 AND Hon1Montant <> 0
-    UNION
+    UNION ALL
     SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, Operation.FKCodeSousCode, FKModule, NumOperation, DatePeriode, 
 	DateEff, DateOp, Hon2Montant AS Montant, Hon2Type AS Type, Honoraire, H.DescFR, H.DescEN 
 	FROM Operation 
 	JOIN LstCodeSousCodes ON Operation.FKCodeSousCode = LstCodeSousCodes.PKCodeSousCode 
 	JOIN HonoraireTypes AS H ON H.PkTypeHon = Hon2Type 
 	WHERE LstCodeSousCodes.GroupFacture = 1 AND Hon2Montant <> 0
-    UNION
+    UNION ALL
     SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, Operation.FKCodeSousCode, FKModule, NumOperation, DatePeriode, 
 	DateEff, DateOp, Hon3Montant AS Montant, Hon3Type AS Type, Honoraire, H.DescFR, H.DescEN 
 	FROM Operation 
@@ -129,13 +129,13 @@ END"
 	JOIN LstCodeSousCodes ON Operation.FKCodeSousCode = LstCodeSousCodes.PKCodeSousCode 
 	JOIN HonoraireTypes AS H ON H.PKTypeHon = Hon1Type 
 	WHERE LstCodeSousCodes.GroupEncaisser = 1 AND Hon1Montant <> 0
-    UNION
+    UNION ALL
     SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, Operation.FKCodeSousCode, FKModule, NumOperation, DatePeriode, 
 	DateEff, DateOp, Hon2Montant AS Montant, Hon2Type AS TYPE, Honoraire, H.DescFR, H.DescEN FROM Operation 
 	JOIN LstCodeSousCodes ON Operation.FKCodeSousCode = LstCodeSousCodes.PKCodeSousCode 
 	JOIN HonoraireTypes AS H ON H.PKTypeHon = Hon2Type 
 	WHERE LstCodeSousCodes.GroupEncaisser = 1 AND Hon2Montant <> 0
-    UNION
+    UNION ALL
     SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, Operation.FKCodeSousCode, FKModule, NumOperation, DatePeriode, 
 	DateEff, DateOp, Hon3Montant AS Montant, Hon3Type AS TYPE, Honoraire, H.DescFR, H.DescEN FROM Operation 
 	JOIN LstCodeSousCodes ON Operation.FKCodeSousCode = LstCodeSousCodes.PKCodeSousCode 
