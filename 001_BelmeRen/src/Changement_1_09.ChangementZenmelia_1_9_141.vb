@@ -27,7 +27,7 @@ Partial Public Module Changement_1_09
         ' Fills blank Extra values on active type-6 tasks from an active type-1 task.
         ' TRIM(IFNULL(Extra,'')) treats NULL, '' and whitespace-only values alike, both in the
         ' check and in the UPDATE.
-        If StringExtension.IsNullOrEmpty(G_DBConnection.GetDataScalar("SELECT COUNT(*) FROM TacheAutomatique WHERE FKTacheAutomatiqueType = 6 AND Actif AND TRIM(IFNULL(Extra,'')) = '' LIMIT 1;").ToString) Then
+        If G_DBConnection.GetDataScalar("SELECT COUNT(*) FROM TacheAutomatique WHERE FKTacheAutomatiqueType = 6 AND Actif AND TRIM(IFNULL(Extra,'')) = '' LIMIT 1;") > 0 Then
             ' LIMIT 1 with no ORDER BY: when several active type-1 tasks have a non-blank Extra,
             ' which one is copied is not fixed.
             Dim extra = CStr(G_DBConnection.GetDataScalar("SELECT Extra FROM TacheAutomatique WHERE FKTacheAutomatiqueType = 1 AND Actif AND TRIM(IFNULL(Extra,'')) <> '' LIMIT 1", ""))
