@@ -78,6 +78,30 @@ Public Class UpgradeTests
     End Sub
 
     <Fact>
+    Public Sub ConvictionsFilledPerDriver()
+        ' Two drivers of one policy, each with his own convictions: each gets only his.
+        Dim cn = mEvroren.G_DBConnection
+        cn.ExecuteNonQueryDistant("INSERT INTO AutoConducteurs (FKFicheClient, NoPolice, DlSequence, NoCond) VALUES (3801, 1, 1, '1'), (3801, 1, 1, '2');" &
+            "INSERT INTO AutoConducteurCondamnation (FKFicheClient, NoPolice, DlSequence, NoCond, `Code`, DateCondam) VALUES (3801, 1, 1, '1', 'A1', '2019-01-01'), (3801, 1, 1, '2', 'B1', '2019-02-02'), (3801, 1, 1, '2', 'B2', '2019-03-03')")
+        GetType(ChangementBD).GetMethod("FillMissingCondemnationInConducteur", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
+        Assert.Equal("A1|", Db.Scalar("SELECT CONCAT_WS('|', CodeCondam1, IFNULL(CodeCondam2, '')) FROM AutoConducteurs WHERE FKFicheClient = 3801 AND NoCond = '1'"))
+        Assert.Equal("B1|B2", Db.Scalar("SELECT CONCAT_WS('|', LEAST(CodeCondam1, CodeCondam2), GREATEST(CodeCondam1, CodeCondam2)) FROM AutoConducteurs WHERE FKFicheClient = 3801 AND NoCond = '2'"))
+    End Sub
+
+    <Fact>
+    Public Sub CollectedFeesCountEachSlot()
+        ' One operation whose first two fee slots hold the same type and amount: both are counted.
+        Dim cn = mEvroren.G_DBConnection
+        Dim Code = cn.Insert("LstCodeSousCodes", New Dictionary(Of String, String) From {{"Code", "ZZ"}, {"SousCode", "Z"}, {"GroupEncaisser", "1"}, {"GroupFacture", "0"}})
+        Dim Hon = cn.Insert("HonoraireTypes", New Dictionary(Of String, String) From {{"DescFR", "Essai"}, {"DescEN", "Test"}})
+        cn.ExecuteNonQueryDistant("INSERT INTO FicheClient (PKFicheClient) VALUES (3802);" &
+            "INSERT INTO Polices (FKFicheClient, PoliceNum) VALUES (3802, 1);" &
+            "INSERT INTO Operation (FKClient, FkPolice, FKCodeSousCode, Hon1Montant, Hon1Type, Hon2Montant, Hon2Type) VALUES (3802, 1, " & Code & ", 25, " & Hon & ", 25, " & Hon & ")")
+        Dim Rows = cn.GetDataTable("CALL SP_V_SommaireHonoraireEncaisse('WHERE P.FKFicheClient = 3802', '', 'PoliceNum, SUM(OperationSplited.Montant) AS Montant', 'GROUP BY PoliceNum, `Type`')", False)
+        Assert.Equal(50D, CDec(Rows.Rows(0)("Montant")))
+    End Sub
+
+    <Fact>
     Public Sub SecondRunLeavesSchemaAsItWas()
         ChangementBD.ChangementBDAll()
         ChangementBD.UpdateSMS()
