@@ -75,6 +75,9 @@ Public Class UpgradeTests
         Assert.Equal(100D, CDec(cn.GetDataTable("CALL SP_V_BalanceVerif('2021-01-01', '77', '', '2021-12-31')", False).Select("Code = 3500")(0)("Credit")))
         cn.ExecuteNonQueryDistant("INSERT INTO DroitProducteurs (FKCabinet, FKSuccursale, FKModule, FKEmployer, Nom) VALUES (1, 1, 1, -1, 'Groupe'); CALL SP_NewUserInserted(1, 2, 'Test')")
         Assert.Equal(1L, Db.Scalar("SELECT COUNT(*) FROM DroitProducteursRegroupement WHERE FKParent = -1 AND FkEnfant = 2"))
+        ' A new module gives the employer who creates it every administrator right, the Excel and employer log ones too.
+        cn.ExecuteNonQueryDistant("CALL SP_NewModuleInserted(1, 1, 1, 'NM', '', '')")
+        Assert.Equal("1|1", Db.Scalar("SELECT CONCAT_WS('|', `D_Gestion--AdminExcel`, `D_Gestion--LogEmployer`) FROM DroitAdministrateurs WHERE FKEmployer = 1 AND FKModule = (SELECT MAX(PkModule) FROM Modules)"))
     End Sub
 
     <Fact>

@@ -632,7 +632,9 @@ UPDATE `DroitAdministrateurs` SET
 `D_Gestion--Modifier_Type-De-Lien` = 1,
 `D_Gestion--Fin-de-mois` = 1,
 `D_Gestion--Modifier_Group-Rapport` = 1,
-`D_Gestion--Update-Licence` = 1
+`D_Gestion--Update-Licence` = 1,
+`D_Gestion--AdminExcel` = 1,
+`D_Gestion--LogEmployer` = 1
 WHERE `FKEmployer` = vFKEmployer AND FKModule = @vModule;
 END"
 
