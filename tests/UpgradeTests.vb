@@ -95,13 +95,15 @@ Public Class UpgradeTests
     Public Sub CollectedFeesCountEachSlot()
         ' One operation whose first two fee slots hold the same type and amount: both are counted.
         Dim cn = mEvroren.G_DBConnection
-        Dim Code = cn.Insert("LstCodeSousCodes", New Dictionary(Of String, String) From {{"Code", "ZZ"}, {"SousCode", "Z"}, {"GroupEncaisser", "1"}, {"GroupFacture", "0"}})
+        Dim Code = cn.Insert("LstCodeSousCodes", New Dictionary(Of String, String) From {{"Code", "ZZ"}, {"SousCode", "Z"}, {"GroupEncaisser", "1"}, {"GroupFacture", "1"}})
         Dim Hon = cn.Insert("HonoraireTypes", New Dictionary(Of String, String) From {{"DescFR", "Essai"}, {"DescEN", "Test"}})
         cn.ExecuteNonQueryDistant("INSERT INTO FicheClient (PKFicheClient) VALUES (3802);" &
             "INSERT INTO Polices (FKFicheClient, PoliceNum) VALUES (3802, 1);" &
             "INSERT INTO Operation (FKClient, FkPolice, FKCodeSousCode, Hon1Montant, Hon1Type, Hon2Montant, Hon2Type) VALUES (3802, 1, " & Code & ", 25, " & Hon & ", 25, " & Hon & ")")
-        Dim Rows = cn.GetDataTable("CALL SP_V_SommaireHonoraireEncaisse('WHERE P.FKFicheClient = 3802', '', 'PoliceNum, SUM(OperationSplited.Montant) AS Montant', 'GROUP BY PoliceNum, `Type`')", False)
-        Assert.Equal(50D, CDec(Rows.Rows(0)("Montant")))
+        For Each Procedure In {"SP_V_SommaireHonoraireEncaisse", "SP_V_SommaireHonoraire"}
+            Dim Rows = cn.GetDataTable("CALL " & Procedure & "('WHERE P.FKFicheClient = 3802', '', 'PoliceNum, SUM(OperationSplited.Montant) AS Montant', 'GROUP BY PoliceNum, `Type`')", False)
+            Assert.Equal(50D, CDec(Rows.Rows(0)("Montant")))
+        Next
     End Sub
 
     <Fact>

@@ -313,21 +313,21 @@ Partial Public Module Changement_1_15
                                  vbNewLine & "						Type"";" & _
                                  vbNewLine & "  " & _
                                  vbNewLine & "  SET pRequete = ""FROM (" & _
-                                 vbNewLine & "    SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, FKCodeSousCode, FKModule, NumOperation, DatePeriode, " & _
+                                 vbNewLine & "    SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, Operation.FKCodeSousCode, FKModule, NumOperation, DatePeriode, " & _
                                  vbNewLine & "	DateEff, DateOp, Hon1Montant AS Montant, Hon1Type AS Type, Honoraire, H.DescFR, H.DescEN, HonPayedByCie" & _
                                  vbNewLine & "	FROM Operation " & _
                                  vbNewLine & "	JOIN LstCodeSousCodes ON Operation.FKCodeSousCode = LstCodeSousCodes.PKCodeSousCode " & _
                                  vbNewLine & "	JOIN HonoraireTypes AS H ON H.PkTypeHon = Hon1Type " & _
                                  vbNewLine & "	WHERE LstCodeSousCodes.GroupFacture = 1 AND Hon1Montant <> 0" & _
-                                 vbNewLine & "    UNION" & _
-                                 vbNewLine & "    SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, FKCodeSousCode, FKModule, NumOperation, DatePeriode, " & _
+                                 vbNewLine & "    UNION ALL" & _
+                                 vbNewLine & "    SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, Operation.FKCodeSousCode, FKModule, NumOperation, DatePeriode, " & _
                                  vbNewLine & "	DateEff, DateOp, Hon2Montant AS Montant, Hon2Type AS Type, Honoraire, H.DescFR, H.DescEN, HonPayedByCie" & _
                                  vbNewLine & "	FROM Operation " & _
                                  vbNewLine & "	JOIN LstCodeSousCodes ON Operation.FKCodeSousCode = LstCodeSousCodes.PKCodeSousCode " & _
                                  vbNewLine & "	JOIN HonoraireTypes AS H ON H.PkTypeHon = Hon2Type " & _
                                  vbNewLine & "	WHERE LstCodeSousCodes.GroupFacture = 1 AND Hon2Montant <> 0" & _
-                                 vbNewLine & "    UNION" & _
-                                 vbNewLine & "    SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, FKCodeSousCode, FKModule, NumOperation, DatePeriode, " & _
+                                 vbNewLine & "    UNION ALL" & _
+                                 vbNewLine & "    SELECT PKOperation, TypePol, FKClient, FkPolice, FKClasse, FKGenre, PKUser, Operation.FKCodeSousCode, FKModule, NumOperation, DatePeriode, " & _
                                  vbNewLine & "	DateEff, DateOp, Hon3Montant AS Montant, Hon3Type AS Type, Honoraire, H.DescFR, H.DescEN, HonPayedByCie" & _
                                  vbNewLine & "	FROM Operation " & _
                                  vbNewLine & "	JOIN LstCodeSousCodes ON Operation.FKCodeSousCode = LstCodeSousCodes.PKCodeSousCode " & _
