@@ -85,6 +85,18 @@ Public Class UpgradeTests
     End Sub
 
     <Fact>
+    Public Sub UpgradeOfSeededDatabaseKeepsReportsAndStatuses()
+        ' A 1.09 database that already holds the DepotAutre report twice.
+        Dim cn = SchemaDb.Create109("t_chg_seeded")
+        cn.ExecuteNonQueryDistant("INSERT INTO Rapports (FKCabinet, Ident, DescFR, Actif) VALUES (0, 'DepotAutre', 'Dépôt autre', 1), (0, 'DepotAutre', 'Dépôt autre', 1)")
+        mEvroren.G_DBConnection = cn
+        ChangementBD.ChangementBDAll()
+
+        ' The report is not added a third time.
+        Assert.Equal(2L, cn.GetDataScalar("SELECT COUNT(*) FROM Rapports WHERE Ident = 'DepotAutre'"))
+    End Sub
+
+    <Fact>
     Public Sub DueAddressChangeAppliedToClientAndCoClients()
         Dim cn = mEvroren.G_DBConnection
         Dim Old As New Dictionary(Of String, String) From {{"FKFicheClient", "900"}, {"Rue", "1 rue Ancienne"}, {"App", "3"}, {"Ville", "Québec"}, {"Province", "QC"}, {"CodePostal", "G1A 1A1"}}
