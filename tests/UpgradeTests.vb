@@ -85,6 +85,17 @@ Public Class UpgradeTests
     End Sub
 
     <Fact>
+    Public Sub QuoteReportNamesTheProducerWhoSold()
+        ' A quote made by employer 1 and sold as a new policy by employer 2, on a client file no other test uses.
+        Dim cn = mEvroren.G_DBConnection
+        cn.ExecuteNonQueryDistant("INSERT INTO Polices (FKFicheClient, PoliceNum, PrimeTotal) VALUES (3811, 1, 900);" &
+            "INSERT INTO Operation (FKClient, FkPolice, Code, SousCode, PkProducteur, MontantBrut) VALUES (3811, 1, 'Q', '', 1, 0), (3811, 1, 'N', 'A', 2, 900)")
+        Dim R = cn.GetDataTable("SELECT SelectColumns, Tables, `Where` FROM Rapports WHERE Ident = 'QuoteVenduOuPas'", False).Rows(0)
+        Dim Quote = cn.GetDataTable("SELECT " & R("SelectColumns").ToString & " FROM " & R("Tables").ToString & " WHERE " & R("Where").ToString & " AND O.FKClient = 3811", False).Rows(0)
+        Assert.Equal("Tache Automatique|Test Utilisateur", Quote("NomProdQuote").ToString & "|" & Quote("NomProdVendeur").ToString)
+    End Sub
+
+    <Fact>
     Public Sub UpgradeOfSeededDatabaseKeepsReportsAndStatuses()
         ' A 1.09 database that already holds the DepotAutre report twice.
         Dim cn = SchemaDb.Create109("t_chg_seeded")
