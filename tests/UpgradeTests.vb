@@ -97,14 +97,27 @@ Public Class UpgradeTests
 
     <Fact>
     Public Sub UpgradeOfSeededDatabaseKeepsReportsAndStatuses()
-        ' A 1.09 database that already holds the DepotAutre report twice.
+        ' A 1.09 database that already holds the DepotAutre report twice and the sales journal.
         Dim cn = SchemaDb.Create109("t_chg_seeded")
-        cn.ExecuteNonQueryDistant("INSERT INTO Rapports (FKCabinet, Ident, DescFR, Actif) VALUES (0, 'DepotAutre', 'Dépôt autre', 1), (0, 'DepotAutre', 'Dépôt autre', 1)")
+        cn.ExecuteNonQueryDistant("INSERT INTO Rapports (FKCabinet, Ident, DescFR, Actif) VALUES (0, 'DepotAutre', 'Dépôt autre', 1), (0, 'DepotAutre', 'Dépôt autre', 1), (0, 'JournalVente', 'Journal des ventes', 1)")
         mEvroren.G_DBConnection = cn
         ChangementBD.ChangementBDAll()
 
         ' The report is not added a third time.
         Assert.Equal(2L, cn.GetDataScalar("SELECT COUNT(*) FROM Rapports WHERE Ident = 'DepotAutre'"))
+
+        ' A sales invoice with one operation from one account to another: its header and both account lines
+        ' carry the journal entry under Ref and the transaction under NoTransaction.
+        Dim Invoice = cn.Insert("GLInvoice", New Dictionary(Of String, String) From {{"FKGLGestion", "38"}, {"FKInvoiceType", "1"}, {"Numero", "F1"}, {"InHouse", "0"}})
+        Dim Trans = cn.Insert("GLTransaction", New Dictionary(Of String, String) From {{"FKGLGestion", "38"}, {"FKGLInvoice", Invoice.ToString}, {"FKGLTransactionType", "1"}, {"Source", "Vente"}})
+        cn.ExecuteNonQueryDistant("INSERT INTO GLCode (FKGLGestion, Code, Name, FKTypeCode) VALUES (38, 1100, 'Clients', 1), (38, 4000, 'Ventes', 2);" &
+            "INSERT INTO GLOperation (FKGLTransaction, FKCodeSource, FKCodeDestination, FKEmployerFait, Amount, DateEffective, DatePeriode, EntreeJournal) SELECT " & Trans & ", MIN(PKGLCode), MAX(PKGLCode), 1, 100, '2024-03-05', '2024-03-05', 'J7' FROM GLCode WHERE FKGLGestion = 38")
+        Dim R = cn.GetDataTable("SELECT SelectColumns, Tables FROM Rapports WHERE Ident = 'JournalVente'", False).Rows(0)
+        Dim Lines As New List(Of String)
+        For Each Line As DataRow In cn.GetDataTable("SELECT " & R("SelectColumns").ToString & " FROM " & String.Format(R("Tables").ToString, "DatePeriode BETWEEN '2024-03-01' AND '2024-03-31'", "GI.FKInvoiceType = 1 AND GI.FKGLGestion = 38"), False).Rows
+            Lines.Add(Line("Ref").ToString & "|" & Line("NoTransaction").ToString)
+        Next
+        Assert.Equal("J7|" & Trans & ",J7|" & Trans & ",J7|" & Trans, String.Join(",", Lines))
     End Sub
 
     <Fact>

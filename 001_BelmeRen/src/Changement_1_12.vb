@@ -211,7 +211,7 @@ WHERE GO.FKGLInvoicePay IS NULL AND {1}
 AND {0}
   GROUP BY GI.PKGLInvoice  
 UNION ALL
-SELECT '' AS DatePeriode, '' AS NoReference, GT.PKGLTransaction AS NoTransaction, GO.EntreeJournal AS Ref, GC.`Code`, GC.`Name`, IF(GO.FKCodeSource = 0,GO.Amount,0), IF(GO.FKCodeSource <> 0,GO.Amount,0), GO.FKCodeSource, GO.FKCodeDestination, GI.PKGLInvoice, 0
+SELECT '' AS DatePeriode, '' AS NoReference, GO.EntreeJournal AS Ref, GT.PKGLTransaction AS NoTransaction, GC.`Code`, GC.`Name`, IF(GO.FKCodeSource = 0,GO.Amount,0), IF(GO.FKCodeSource <> 0,GO.Amount,0), GO.FKCodeSource, GO.FKCodeDestination, GI.PKGLInvoice, 0
 FROM GLInvoice AS GI 
 LEFT JOIN GLTransaction AS GT 
   ON GT.`FKGLInvoice` = GI.`PKGLInvoice`  
