@@ -84,12 +84,12 @@ WHERE CommissionPaidDate IS NOT NULL
 UPDATE Operation SET FKLstCommissionPaye = 3 WHERE CommissionPaidDate IS NOT NULL AND FKLstCommissionPaye = 1;")
 
         ' SetText holds the SQL SET fragment for each status. Status 1 clears both flags, status 2
-        ' sets both, and status 3 sets only Concilier.
+        ' sets only ConcilErreur, as the backfill above does, and status 3 sets only Concilier.
         G_DBConnection.AddColumnToTable("LstCommissionPaye", "SetText", "ALTER TABLE `LstCommissionPaye`
   ADD COLUMN `SetText` VARCHAR(40) CHARSET utf8 COLLATE utf8_unicode_ci NULL AFTER `Comptabilite`,
   CHARSET=utf8, COLLATE=utf8_unicode_ci;
 UPDATE LstCommissionPaye SET SetText = 'ConcilErreur = FALSE, Concilier = FALSE' WHERE PKlstCommissionPaye = 1;
-UPDATE LstCommissionPaye SET SetText = 'ConcilErreur = TRUE, Concilier = TRUE' WHERE PKlstCommissionPaye = 2;
+UPDATE LstCommissionPaye SET SetText = 'ConcilErreur = TRUE, Concilier = FALSE' WHERE PKlstCommissionPaye = 2;
 UPDATE LstCommissionPaye SET SetText = 'ConcilErreur = FALSE, Concilier = TRUE' WHERE PKlstCommissionPaye = 3;", True, "DATABASE()")
 
         ' Values pair with the column list by position only. A column added to the list needs its
