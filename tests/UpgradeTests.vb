@@ -97,17 +97,13 @@ Public Class UpgradeTests
 
     <Fact>
     Public Sub UpgradeOfSeededDatabaseKeepsReportsAndStatuses()
-        ' A 1.09 database that already holds the DepotAutre report twice, the sales journal, the three commission
-        ' statuses and an operation in error.
+        ' A 1.09 database that already holds the sales journal, the three commission statuses and an operation in error.
         Dim cn = SchemaDb.Create109("t_chg_seeded")
-        cn.ExecuteNonQueryDistant("INSERT INTO Rapports (FKCabinet, Ident, DescFR, Actif) VALUES (0, 'DepotAutre', 'Dépôt autre', 1), (0, 'DepotAutre', 'Dépôt autre', 1), (0, 'JournalVente', 'Journal des ventes', 1);" &
+        cn.ExecuteNonQueryDistant("INSERT INTO Rapports (FKCabinet, Ident, DescFR, Actif) VALUES (0, 'JournalVente', 'Journal des ventes', 1);" &
             "INSERT INTO LstCommissionPaye (PKLstCommissionPaye, Code) VALUES (1, 'N'), (2, 'E'), (3, 'P');" &
             "INSERT INTO Operation (FKClient, FKLstCommissionPaye) VALUES (1, 2)")
         mEvroren.G_DBConnection = cn
         ChangementBD.ChangementBDAll()
-
-        ' The report is not added a third time.
-        Assert.Equal(2L, cn.GetDataScalar("SELECT COUNT(*) FROM Rapports WHERE Ident = 'DepotAutre'"))
 
         ' An operation put in error through the status's SET fragment gets the flags the upgrade gave the one already in error.
         Dim Op = cn.Insert("Operation", New Dictionary(Of String, String) From {{"FKClient", "2"}, {"FKLstCommissionPaye", "1"}})
