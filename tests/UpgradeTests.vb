@@ -114,6 +114,47 @@ Public Class UpgradeTests
     End Sub
 
     <Fact>
+    Public Sub QuoteReportNamesTheProducerWhoSold()
+        ' A quote made by employer 1 and sold as a new policy by employer 2, on a client file no other test uses.
+        Dim cn = mEvroren.G_DBConnection
+        cn.ExecuteNonQueryDistant("INSERT INTO Polices (FKFicheClient, PoliceNum, PrimeTotal) VALUES (3811, 1, 900);" &
+            "INSERT INTO Operation (FKClient, FkPolice, Code, SousCode, PkProducteur, MontantBrut) VALUES (3811, 1, 'Q', '', 1, 0), (3811, 1, 'N', 'A', 2, 900)")
+        Dim R = cn.GetDataTable("SELECT SelectColumns, Tables, `Where` FROM Rapports WHERE Ident = 'QuoteVenduOuPas'", False).Rows(0)
+        Dim Quote = cn.GetDataTable("SELECT " & R("SelectColumns").ToString & " FROM " & R("Tables").ToString & " WHERE " & R("Where").ToString & " AND O.FKClient = 3811", False).Rows(0)
+        Assert.Equal("Tache Automatique|Test Utilisateur", Quote("NomProdQuote").ToString & "|" & Quote("NomProdVendeur").ToString)
+    End Sub
+
+    <Fact>
+    Public Sub UpgradeOfSeededDatabaseKeepsReportsAndStatuses()
+        ' A 1.09 database that already holds the sales journal, the three commission statuses and an operation in error.
+        Dim cn = SchemaDb.Create109("t_chg_seeded")
+        cn.ExecuteNonQueryDistant("INSERT INTO Rapports (FKCabinet, Ident, DescFR, Actif) VALUES (0, 'JournalVente', 'Journal des ventes', 1);" &
+            "INSERT INTO LstCommissionPaye (PKLstCommissionPaye, Code) VALUES (1, 'N'), (2, 'E'), (3, 'P');" &
+            "INSERT INTO Operation (FKClient, FKLstCommissionPaye) VALUES (1, 2)")
+        mEvroren.G_DBConnection = cn
+        ChangementBD.ChangementBDAll()
+
+        ' An operation put in error through the status's SET fragment gets the flags the upgrade gave the one already in error.
+        Dim Op = cn.Insert("Operation", New Dictionary(Of String, String) From {{"FKClient", "2"}, {"FKLstCommissionPaye", "1"}})
+        cn.ExecuteNonQueryDistant("UPDATE Operation SET FKLstCommissionPaye = 2, " & cn.GetDataScalar("SELECT SetText FROM LstCommissionPaye WHERE PKLstCommissionPaye = 2").ToString & " WHERE PkOperation = " & Op)
+        Assert.Equal("1|0", cn.GetDataScalar("SELECT CONCAT_WS('|', ConcilErreur, Concilier) FROM Operation WHERE FKClient = 1"))
+        Assert.Equal("1|0", cn.GetDataScalar("SELECT CONCAT_WS('|', ConcilErreur, Concilier) FROM Operation WHERE PkOperation = " & Op))
+
+        ' A sales invoice with one operation from one account to another: its header and both account lines
+        ' carry the journal entry under Ref and the transaction under NoTransaction.
+        Dim Invoice = cn.Insert("GLInvoice", New Dictionary(Of String, String) From {{"FKGLGestion", "38"}, {"FKInvoiceType", "1"}, {"Numero", "F1"}, {"InHouse", "0"}})
+        Dim Trans = cn.Insert("GLTransaction", New Dictionary(Of String, String) From {{"FKGLGestion", "38"}, {"FKGLInvoice", Invoice.ToString}, {"FKGLTransactionType", "1"}, {"Source", "Vente"}})
+        cn.ExecuteNonQueryDistant("INSERT INTO GLCode (FKGLGestion, Code, Name, FKTypeCode) VALUES (38, 1100, 'Clients', 1), (38, 4000, 'Ventes', 2);" &
+            "INSERT INTO GLOperation (FKGLTransaction, FKCodeSource, FKCodeDestination, FKEmployerFait, Amount, DateEffective, DatePeriode, EntreeJournal) SELECT " & Trans & ", MIN(PKGLCode), MAX(PKGLCode), 1, 100, '2024-03-05', '2024-03-05', 'J7' FROM GLCode WHERE FKGLGestion = 38")
+        Dim R = cn.GetDataTable("SELECT SelectColumns, Tables FROM Rapports WHERE Ident = 'JournalVente'", False).Rows(0)
+        Dim Lines As New List(Of String)
+        For Each Line As DataRow In cn.GetDataTable("SELECT " & R("SelectColumns").ToString & " FROM " & String.Format(R("Tables").ToString, "DatePeriode BETWEEN '2024-03-01' AND '2024-03-31'", "GI.FKInvoiceType = 1 AND GI.FKGLGestion = 38"), False).Rows
+            Lines.Add(Line("Ref").ToString & "|" & Line("NoTransaction").ToString)
+        Next
+        Assert.Equal("J7|" & Trans & ",J7|" & Trans & ",J7|" & Trans, String.Join(",", Lines))
+    End Sub
+
+    <Fact>
     Public Sub DueAddressChangeAppliedToClientAndCoClients()
         Dim cn = mEvroren.G_DBConnection
         Dim Old As New Dictionary(Of String, String) From {{"FKFicheClient", "900"}, {"Rue", "1 rue Ancienne"}, {"App", "3"}, {"Ville", "Québec"}, {"Province", "QC"}, {"CodePostal", "G1A 1A1"}}
