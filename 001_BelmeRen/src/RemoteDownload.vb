@@ -50,11 +50,12 @@ Public Module RemoteDownload
         AddHandler scp.HostKeyReceived, Sub(sender, e)
                                             Dim l_KnownHosts As String = Path.Combine(Path.GetDirectoryName(g_SettingsFilePath), "known_hosts")
                                             Dim l_Entry As String = "[" & l_Host & "]:3322 " & e.HostKeyName & " "
+                                            Dim l_Line As String = l_Entry & Convert.ToBase64String(e.HostKey)
                                             Dim l_Known As String = If(System.IO.File.Exists(l_KnownHosts), System.IO.File.ReadAllLines(l_KnownHosts).FirstOrDefault(Function(l) l.StartsWith(l_Entry)), Nothing)
                                             If l_Known Is Nothing Then
-                                                System.IO.File.AppendAllText(l_KnownHosts, l_Entry & Convert.ToBase64String(e.HostKey) & vbLf)
+                                                System.IO.File.AppendAllText(l_KnownHosts, l_Line & vbLf)
                                             Else
-                                                e.CanTrust = (l_Known = l_Entry & Convert.ToBase64String(e.HostKey))
+                                                e.CanTrust = (l_Known = l_Line)
                                             End If
                                         End Sub
         scp.Connect()
