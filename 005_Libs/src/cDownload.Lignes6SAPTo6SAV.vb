@@ -19,7 +19,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(2)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(2) = value
             End Set
         End Property
         ''' <summary>
@@ -30,7 +30,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(3)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(3) = value
             End Set
         End Property
         Public Property ZZDEL_3 As Svar
@@ -38,7 +38,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(3)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(3) = value
             End Set
         End Property
         Public Property SAP05 As Svar
@@ -46,7 +46,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(4)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(4) = value
             End Set
         End Property
         Public Property ZZDEL_4 As Svar
@@ -54,7 +54,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(4)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(4) = value
             End Set
         End Property
         Public Property SAP06 As N0
@@ -62,7 +62,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(5)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(5) = value
             End Set
         End Property
         Public Property TNLDR As N0
@@ -70,7 +70,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(5)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(5) = value
             End Set
         End Property
         Public Property SAP07 As N0
@@ -78,7 +78,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(6)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(6) = value
             End Set
         End Property
         Public Property INVHD As N0
@@ -86,7 +86,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(6)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(6) = value
             End Set
         End Property
         Public Property SAP08 As N0
@@ -94,7 +94,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(7)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(7) = value
             End Set
         End Property
         Public Property NRRES As N0
@@ -102,7 +102,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(7)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(7) = value
             End Set
         End Property
         Public Property SAP09 As Svar
@@ -110,7 +110,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(8)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(8) = value
             End Set
         End Property
         Public Property ZZDEL_5 As Svar
@@ -118,7 +118,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(8)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(8) = value
             End Set
         End Property
         Public Property SAP10 As Svar
@@ -126,7 +126,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(9)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(9) = value
             End Set
         End Property
         Public Property ZZDEL_6 As Svar
@@ -134,7 +134,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(9)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(9) = value
             End Set
         End Property
         ''' <summary>
@@ -145,7 +145,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(10)
             End Get
             Set(value As YN)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(10) = value
             End Set
         End Property
         Public Property ROIND As YN
@@ -153,7 +153,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(10)
             End Get
             Set(value As YN)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(10) = value
             End Set
         End Property
         Public Property SAP12 As YN
@@ -161,7 +161,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(11)
             End Get
             Set(value As YN)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(11) = value
             End Set
         End Property
         Public Property ODIND As YN
@@ -169,7 +169,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(11)
             End Get
             Set(value As YN)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(11) = value
             End Set
         End Property
         Public Property SAP13 As YN
@@ -177,7 +177,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(12)
             End Get
             Set(value As YN)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(12) = value
             End Set
         End Property
         Public Property DQIND As YN
@@ -185,7 +185,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(12)
             End Get
             Set(value As YN)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(12) = value
             End Set
         End Property
         Public Property SAP14 As YN
@@ -193,7 +193,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(13)
             End Get
             Set(value As YN)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(13) = value
             End Set
         End Property
         Public Property MMIND As YN
@@ -201,7 +201,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(13)
             End Get
             Set(value As YN)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(13) = value
             End Set
         End Property
         Public Property SAP15 As YN
@@ -209,7 +209,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(14)
             End Get
             Set(value As YN)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(14) = value
             End Set
         End Property
         Public Property FRIND As YN
@@ -217,7 +217,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(14)
             End Get
             Set(value As YN)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(14) = value
             End Set
         End Property
         Public Property SAP16 As N0
@@ -225,7 +225,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(15)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(15) = value
             End Set
         End Property
         Public Property AVGNO As N0
@@ -233,7 +233,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(15)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(15) = value
             End Set
         End Property
         ''' <summary>
@@ -244,7 +244,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(16)
             End Get
             Set(value As S0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(16) = value
             End Set
         End Property
         Public Property AVGVA As S0
@@ -252,7 +252,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(16)
             End Get
             Set(value As S0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(16) = value
             End Set
         End Property
         Public Property SAP18 As N0
@@ -260,7 +260,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(17)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(17) = value
             End Set
         End Property
         Public Property MAXNO As N0
@@ -268,7 +268,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(17)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(17) = value
             End Set
         End Property
         Public Property SAP19 As S0
@@ -276,7 +276,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(18)
             End Get
             Set(value As S0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(18) = value
             End Set
         End Property
         Public Property MAXVA As S0
@@ -284,7 +284,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(18)
             End Get
             Set(value As S0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(18) = value
             End Set
         End Property
         Public Property SAP20 As S0
@@ -292,7 +292,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(19)
             End Get
             Set(value As S0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(19) = value
             End Set
         End Property
         Public Property VAMEX As S0
@@ -300,7 +300,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(19)
             End Get
             Set(value As S0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(19) = value
             End Set
         End Property
         Public Property SAP21 As N0
@@ -308,7 +308,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(20)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(20) = value
             End Set
         End Property
         Public Property MAXCS As N0
@@ -316,7 +316,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(20)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(20) = value
             End Set
         End Property
 
@@ -476,7 +476,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(1)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(1) = value
             End Set
         End Property
         ''' <summary>
@@ -488,7 +488,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(1)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(1) = value
             End Set
         End Property
         Public Property SAV03 As Svar
@@ -496,7 +496,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(2)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(2) = value
             End Set
         End Property
         Public Property VEHCO As Svar
@@ -504,7 +504,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(2)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(2) = value
             End Set
         End Property
         Public Property SAV04 As DTCY
@@ -512,7 +512,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(3)
             End Get
             Set(value As DTCY)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(3) = value
             End Set
         End Property
         Public Property VEHYR As DTCY
@@ -520,7 +520,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(3)
             End Get
             Set(value As DTCY)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(3) = value
             End Set
         End Property
         ''' <summary>
@@ -531,7 +531,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(4)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(4) = value
             End Set
         End Property
         Public Property VEHMK As Svar
@@ -539,7 +539,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(4)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(4) = value
             End Set
         End Property
         Public Property SAV5B As Svar
@@ -547,7 +547,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(5)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(5) = value
             End Set
         End Property
         Public Property VEHMD As Svar
@@ -555,7 +555,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(5)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(5) = value
             End Set
         End Property
         ''' <summary>
@@ -566,7 +566,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(6)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(6) = value
             End Set
         End Property
         Public Property BODCT As Svar
@@ -574,7 +574,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(6)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(6) = value
             End Set
         End Property
         Public Property SAV07 As Svar
@@ -582,7 +582,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(7)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(7) = value
             End Set
         End Property
         Public Property VIN As Svar
@@ -590,7 +590,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(7)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(7) = value
             End Set
         End Property
         Public Property SAV08 As N0
@@ -598,7 +598,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(8)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(8) = value
             End Set
         End Property
         Public Property NOCYL As N0
@@ -606,7 +606,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(8)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(8) = value
             End Set
         End Property
         Public Property SAV09 As N0
@@ -614,7 +614,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(9)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(9) = value
             End Set
         End Property
         Public Property DISPL As N0
@@ -622,7 +622,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(9)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(9) = value
             End Set
         End Property
         Public Property SAV10 As DT4
@@ -630,7 +630,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(10)
             End Get
             Set(value As DT4)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(10) = value
             End Set
         End Property
         Public Property DTPUR As DT4
@@ -638,7 +638,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(10)
             End Get
             Set(value As DT4)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(10) = value
             End Set
         End Property
         Public Property SAV11 As Svar
@@ -646,7 +646,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(11)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(11) = value
             End Set
         End Property
         Public Property NEWUS As Svar
@@ -654,7 +654,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(11)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(11) = value
             End Set
         End Property
         Public Property SAV12 As S0
@@ -662,7 +662,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(12)
             End Get
             Set(value As S0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(12) = value
             End Set
         End Property
         Public Property PURPR As S0
@@ -670,7 +670,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(12)
             End Get
             Set(value As S0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(12) = value
             End Set
         End Property
         Public Property SAV13 As S0
@@ -678,7 +678,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(13)
             End Get
             Set(value As S0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(13) = value
             End Set
         End Property
         Public Property LIST As S0
@@ -686,7 +686,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(13)
             End Get
             Set(value As S0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(13) = value
             End Set
         End Property
         Public Property SAV14 As N0
@@ -694,7 +694,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(14)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(14) = value
             End Set
         End Property
         Public Property TRUCK As N0
@@ -702,7 +702,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(14)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(14) = value
             End Set
         End Property
         Public Property SAV15 As Svar
@@ -710,7 +710,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(15)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(15) = value
             End Set
         End Property
         Public Property PROV As Svar
@@ -718,7 +718,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(15)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(15) = value
             End Set
         End Property
         Public Property SAV16 As Svar
@@ -726,7 +726,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(16)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(16) = value
             End Set
         End Property
         Public Property GARCD As Svar
@@ -734,7 +734,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(16)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(16) = value
             End Set
         End Property
         Public Property SAV17 As Svar
@@ -742,7 +742,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(17)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(17) = value
             End Set
         End Property
         Public Property RATER As Svar
@@ -750,7 +750,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(17)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(17) = value
             End Set
         End Property
         Public Property SAV18 As Svar
@@ -758,7 +758,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(18)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(18) = value
             End Set
         End Property
         Public Property TWNCD As Svar
@@ -766,7 +766,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(18)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(18) = value
             End Set
         End Property
         Public Property SAV19 As Svar
@@ -774,7 +774,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(19)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(19) = value
             End Set
         End Property
         Public Property LOCAT As Svar
@@ -782,7 +782,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(19)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(19) = value
             End Set
         End Property
         Public Property SAV20 As Svar
@@ -790,7 +790,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(20)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(20) = value
             End Set
         End Property
         Public Property DRICL As Svar
@@ -798,7 +798,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(20)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(20) = value
             End Set
         End Property
         Public Property SAV21 As Svar
@@ -806,7 +806,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(21)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(21) = value
             End Set
         End Property
         Public Property SUBCL As Svar
@@ -814,7 +814,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(21)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(21) = value
             End Set
         End Property
         Public Property SAV22 As Svar
@@ -822,7 +822,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(22)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(22) = value
             End Set
         End Property
         Public Property DRTPL As Svar
@@ -830,7 +830,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(22)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(22) = value
             End Set
         End Property
         Public Property SAV23 As Svar
@@ -838,7 +838,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(23)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(23) = value
             End Set
         End Property
         Public Property DRCOL As Svar
@@ -846,7 +846,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(23)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(23) = value
             End Set
         End Property
         Public Property SAV24 As Svar
@@ -854,7 +854,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(24)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(24) = value
             End Set
         End Property
         Public Property VEHRG As Svar
@@ -862,7 +862,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(24)
             End Get
             Set(value As Svar)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(24) = value
             End Set
         End Property
         Public Property SAV25 As N0
@@ -870,7 +870,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(25)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(25) = value
             End Set
         End Property
         Public Property COASV As N0
@@ -878,7 +878,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(25)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(25) = value
             End Set
         End Property
         Public Property SAV26 As YN
@@ -886,7 +886,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(26)
             End Get
             Set(value As YN)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(26) = value
             End Set
         End Property
         Public Property FACIN As YN
@@ -894,7 +894,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(26)
             End Get
             Set(value As YN)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(26) = value
             End Set
         End Property
         Public Property SAV27 As N0
@@ -902,7 +902,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(27)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(27) = value
             End Set
         End Property
         ''' <summary>
@@ -914,7 +914,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(27)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(27) = value
             End Set
         End Property
         Public Property SAV28 As N0
@@ -922,7 +922,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(28)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(28) = value
             End Set
         End Property
         Public Property DRPCT As N0
@@ -930,7 +930,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(28)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(28) = value
             End Set
         End Property
         Public Property SAV29 As N0
@@ -938,7 +938,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(29)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(29) = value
             End Set
         End Property
         ''' <summary>
@@ -949,7 +949,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(29)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(29) = value
             End Set
         End Property
         Public Property SAV30 As N0
@@ -957,7 +957,7 @@ Partial Public Class cDownload
                 Return m_lstChamp.Item(30)
             End Get
             Set(value As N0)
-                m_lstChamp.Item(0) = value
+                m_lstChamp.Item(30) = value
             End Set
         End Property
     End Class
