@@ -308,6 +308,12 @@ Public Class LibsTests
         Dim u As New Libs.cDownload(Record("1MHG161", 11, "IBM905TEST01").Substring(0, 161) & Record("2TRG240", 26, "AUTO") & vbLf & vbLf &
                                     Record("9ZZZ100").Substring(0, 100) & Record("5BPI240", 31, "P-8") & Record("3MTG240"))
         Assert.Equal("P-8", u.Get_5BPI.POLNO.Value.Trim)
+        ' A field set through its property goes to its own slot, not the record's first.
+        Dim Vehicule = New Libs.cDownload(Record("1MHG161", 11, "IBM905TEST01").Substring(0, 161) & Record("2TRG240", 26, "AUTO") &
+                                          Record("6SAV240", 31, "001", 34, "0001", 237, "0042") & Record("3MTG240")).Get_6SAVs(0)
+        Vehicule.SAV02 = Vehicule.SAV58
+        Assert.Equal(1.0, Vehicule.VEHNO.Value)
+        Assert.Equal(42.0, Vehicule.FXID4.Value)
         ' A record length that is not a number stops the parse.
         Assert.ThrowsAny(Of Exception)(Function() New Libs.cDownload(Record("1MHG161").Substring(0, 161) & "2TRGxyz" & New String(" "c, 233)))
     End Sub
