@@ -501,7 +501,7 @@ WHERE C.PKClient = {0}) AS C"
   ADD COLUMN `FKStateAssureExecution` INT (11) DEFAULT 1 NULL,
   ADD COLUMN `FKStateAssureEntretien` INT (11) DEFAULT 1 NULL;", True, "DATABASE()")
 
-        G_DBConnection.AddColumnToTable("Cautionnement.Groupe", "AddAssuChoice", "ALTER TABLE `Cautionnement`.`Cautionnement`.`Groupe` ADD COLUMN `AddAssuChoice` TINYINT (1) DEFAULT 0 NULL, ADD COLUMN `CustomOrder` SMALLINT (3) NULL;", True, "DATABASE()")
+        G_DBConnection.AddColumnToTable("Cautionnement.Groupe", "AddAssuChoice", "ALTER TABLE `Cautionnement`.`Groupe` ADD COLUMN `AddAssuChoice` TINYINT (1) DEFAULT 0 NULL, ADD COLUMN `CustomOrder` SMALLINT (3) NULL;", True, "DATABASE()")
 
         ' The rename is keyed on InsertDate, so it is skipped once the column has been renamed.
         G_DBConnection.AddColumnToTable("Cautionnement.FileEtat", "InsertDate", "ALTER TABLE `Cautionnement`.`FileEtat` CHANGE `UpdateDate` `InsertDate` TIMESTAMP DEFAULT CURRENT_TIMESTAMP NOT NULL;", True, "DATABASE()")
