@@ -78,6 +78,11 @@ Public Class UpgradeTests
         ' A new module gives the employer who creates it every administrator right, the Excel and employer log ones too.
         cn.ExecuteNonQueryDistant("CALL SP_NewModuleInserted(1, 1, 1, 'NM', '', '')")
         Assert.Equal("1|1", Db.Scalar("SELECT CONCAT_WS('|', `D_Gestion--AdminExcel`, `D_Gestion--LogEmployer`) FROM DroitAdministrateurs WHERE FKEmployer = 1 AND FKModule = (SELECT MAX(PkModule) FROM Modules)"))
+        ' A new-business operation on a direct-billed policy, with a fee: its history row shows no debit and no credit.
+        Dim Cie = cn.Insert("CieDetails", New Dictionary(Of String, String) From {{"NomCourtFR", "Cie D"}, {"NomCourtEN", "Cie D"}})
+        cn.Insert("Operation", New Dictionary(Of String, String) From {{"FKClient", "3821"}, {"FkPolice", "1"}, {"FKCie", Cie}, {"TypePol", "D"}, {"Code", "N"}, {"SousCode", "N"}, {"MontantBrut", "500"}, {"Honoraire", "25"}, {"FDMontant", "0"}})
+        Dim History = cn.GetDataTable("CALL SP_V_HistoriqueSomme(3821, '', '', 'GROUP BY O.PkOperation')", False).Rows(0)
+        Assert.Equal("||D", History("Debit").ToString & "|" & History("Credit").ToString & "|" & History("TypePol").ToString)
     End Sub
 
     <Fact>
