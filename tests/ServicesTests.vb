@@ -177,6 +177,11 @@ Public Class ServicesTests
         Book.Save(Source)
         Assert.Throws(Of ExcelIntegrationException)(Sub() ExcelIntegration.Import(db, 1, Source, Nothing, e_LangueCode.FR, ExcelModelAction.NouveauProspectCotation, None, None, None))
         Assert.Equal(1, CInt(db.GetDataScalar("SELECT COUNT(*) FROM Clients")))
+        ' A new client with a proposal: its policy takes the proposal status, the prospect's quote kept the quote status.
+        Sheet.Cells(1, 1) = New ExcelLibrary.SpreadSheet.Cell("Roy")
+        Book.Save(Source)
+        Dim Proposition = ExcelIntegration.Import(db, 1, Source, Nothing, e_LangueCode.FR, ExcelModelAction.NouveauClientProposition, New Dictionary(Of String, String) From {{"PoliceNum", "1"}}, None, New Dictionary(Of String, String) From {{"FKSucc", "1"}})
+        Assert.Equal({"Q", "P"}, {Fiche, Proposition}.Select(Function(f) db.GetDataScalar("SELECT S.Code FROM Polices P JOIN lstStatusPolice S ON S.PKStatusPolice = P.FKStatusPolice WHERE P.FKFicheClient = " & f).ToString))
     End Sub
 
     <Fact>

@@ -416,7 +416,7 @@ Partial Public Class ExcelIntegration
                                             ) As Integer
         Dim FicheClientID As Integer = CreateFicheClientEtClient(connexion, columns.Where(Function(modelColumn) modelColumn.ExcelModelColumnType.TableName = Clients Or modelColumn.ExcelModelColumnType.TableName = FicheClientTable), clientUIData, ficheClientUIData)
 
-        Dim statusPolice = GetStatusPolice(g_Config.PoliceStatus.NewQuote)
+        Dim statusPolice = GetStatusPolice(If(policeAction = ExcelPoliceAction.Cotation, g_Config.PoliceStatus.NewQuote, g_Config.PoliceStatus.NewProp))
 
         CreatePolice(connexion, FicheClientID, statusPolice, columns.Where(Function(modelColumn) modelColumn.ExcelModelColumnType.TableName = Polices), policeAction, policyUIData)
 
