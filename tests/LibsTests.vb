@@ -144,6 +144,12 @@ Public Class LibsTests
         ' A return of 100 out of the supplies, which already have two entries in: each counts once.
         Cn.Save(New Libs.GLOperation(Achat.PKGLTransaction.Value, User.ID) With {.FKCodeSource = 1, .FKCodeDestination = 2, .Amount = 100, .Description = "Retour", .DateEffective = Today})
         Assert.Equal(-100D, CDec(TotalActif()))
+        ' The sales tax summary of a month: October 2013 has 50 of tax charged on its last day, afternoon, less 5 paid; November has 20.
+        Cn.ExecuteNonQueryDistant("INSERT INTO GLCode (PKGLCode, FKGLGestion, Code, Name, FKTypeCode, FKCode) VALUES (56, 1, 2300, 'TPS payée', 4, 56), (57, 1, 2310, 'TPS perçue', 4, 57);" &
+                                  "INSERT INTO GLOperation (FKCodeSource, FKCodeDestination, FKEmployerFait, FKPourEntity, Amount, DateEffective, DatePeriode) VALUES (1, 57, 2, 0, 50, '2013-10-31 14:00', '2013-10-31 14:00'), (56, 1, 2, 0, 5, '2013-10-15', '2013-10-15'), (1, 57, 2, 0, 20, '2013-11-01', '2013-11-01')")
+        Dim TotalTPS = Function(Mois As Date) New Libs.GLDetailsTaxe().Generate(New Libs.GLConfiguration, Mois, Cn).Select("Compte = 'Total TPS'")(0)(1)
+        Assert.Equal(45D, CDec(TotalTPS(#2013-10-15#)))
+        Assert.Equal(20D, CDec(TotalTPS(#2013-11-01#)))
     End Sub
 
     ''' <summary>A home policy H-100 (premium 1200, tax 9 %) of client file 1, applied from a download.</summary>
