@@ -271,6 +271,11 @@ Public Class LibsTests
         Dim Db = mEvroren.G_DBConnection
         Assert.Equal("Cotation", Db.GetDataScalar("SELECT NoPolice FROM Downloads WHERE Statut=6"))
         Assert.Equal(950D, CDec(Db.GetDataScalar("SELECT TotPrm FROM HabiProp WHERE FKFicheClient=1 AND NoPolice=1 AND DlSequence=1")))
+        ' A quote moved to the insurer takes its genre and mode commission; a fixed amount is the commission itself.
+        Db.ExecuteNonQueryDistant("UPDATE Polices SET FKStatusPolice=" & mEvroren.g_Config.PoliceStatus.NewQuote & ", FKCie=0 WHERE FKFicheClient=1 AND PoliceNum=1;" &
+            "INSERT INTO CommissionAssureurGenre (FKAssureur, FKGenre, FKSuccursale, FKMode, Amount, CreateDate) VALUES (1, 1, 1, 1, 75, '2000-01-01')")
+        CompuQuoteAllerRetour("H", Libs.TypePoliceCQ.Habit, User, e_Classes.Habitation)
+        Assert.Equal("1|0.00000|75.00", Db.GetDataScalar("SELECT CONCAT_WS('|', FKCie, CommissionPourcent, CommissionMontant) FROM Polices WHERE FKFicheClient=1 AND PoliceNum=1"))
     End Sub
 
     <Fact>

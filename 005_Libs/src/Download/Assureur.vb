@@ -69,7 +69,7 @@ Public Class Assureur
                 cm.Type = e_TypeCommission.POURCENTAGE_CONVENTIONNEL
             Else
                 cm.Valeur = CDec(dt.Rows(0).Item("Amount"))
-                cm.Type = e_TypeCommission.POURCENTAGE_CONVENTIONNEL
+                cm.Type = e_TypeCommission.Fixe
             End If
             Return cm
         End If
