@@ -91,7 +91,7 @@ Partial Public Class ucPoliceAddEdit
                     NewType = e_TypeCommission.Pourcent
                 Else
                     GetCurrentTaux = CDec(dt.Rows(0)("Amount"))
-                    NewType = e_TypeCommission.Pourcent
+                    NewType = e_TypeCommission.Fixe
                 End If
             Else
                 '2013-09-09,#TVA#,On obtient le % selon la date de début de police au lieu de la date courante
