@@ -302,6 +302,21 @@ LIMIT 1;", -1))
 
             'Mise a jour de l'operation sinon insertion 
             iNewOperationPK = EvrorenCInt(G_DBConnection.Insert("Operation", ValuesInsert), 0)
+            ' Under VELVOVOLite the new row is moved to a negative key one below the current minimum,
+            ' or to -1 if no key is negative yet. Example: minimum -5 gives -6, minimum 12 gives
+            ' -1. This runs before the non-commissionable row, the revenue per day and the
+            ' NumOperation update, so they and AddCommissionNonCollecter all use the new key.
+            If g_Settings.ContainsKey("VELVOVOLite") AndAlso CInt(g_Settings.Item("VELVOVOLite")) <> 0 Then
+                MinPoliceNumpkNegative = CInt(G_DBConnection.GetDataScalar("SELECT MIN(PkOperation) FROM Operation"))
+                If MinPoliceNumpkNegative < 0 Then
+                    MinPoliceNumpkNegative = MinPoliceNumpkNegative - 1
+                Else
+                    MinPoliceNumpkNegative = -1
+                End If
+                G_DBConnection.ExecuteNonQueryDistant("UPDATE Operation SET PkOperation = " & MinPoliceNumpkNegative & " WHERE PkOperation = " & iNewOperationPK)
+                iNewOperationPK = MinPoliceNumpkNegative
+            End If
+
             If ValuesInsertNonCom.Count > 0 Then
                 If NumOperation <> 0 Then
                     ValuesInsertNonCom.Add("NumOperation", NumOperation)
@@ -324,21 +339,6 @@ LIMIT 1;", -1))
                 End If
                 cFunctions.InsertOperFactureMontantParJour(ucddcDateDebut.Value, ucddcDateFin.Value, uneDate, m_Commission, ucHonoraireCharger1.txtHonMontant.Value, UcFraisDiversCharger1.txtHonMontant.Value, iNewOperationPK,
                                                        EvrorenCInt(RowFicheClient("PKFicheClient"), 0), FKPolice, CInt(cbProducteur.SelectedValue))
-            End If
-
-            ' Under VELVOVOLite the new row is moved to a negative key one below the current minimum,
-            ' or to -1 if no key is negative yet. Example: minimum -5 gives -6, minimum 12 gives
-            ' -1. This runs before the NumOperation update, so that update and
-            ' AddCommissionNonCollecter both use the new key.
-            If g_Settings.ContainsKey("VELVOVOLite") AndAlso CInt(g_Settings.Item("VELVOVOLite")) <> 0 Then
-                MinPoliceNumpkNegative = CInt(G_DBConnection.GetDataScalar("SELECT MIN(PkOperation) FROM Operation"))
-                If MinPoliceNumpkNegative < 0 Then
-                    MinPoliceNumpkNegative = MinPoliceNumpkNegative - 1
-                Else
-                    MinPoliceNumpkNegative = -1
-                End If
-                G_DBConnection.ExecuteNonQueryDistant("UPDATE Operation SET PkOperation = " & MinPoliceNumpkNegative & " WHERE PkOperation = " & iNewOperationPK)
-                iNewOperationPK = MinPoliceNumpkNegative
             End If
 
             If NumOperation = 0 Then
