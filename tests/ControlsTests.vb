@@ -133,6 +133,15 @@ Public Class ControlsTests
             mEvroren.g_ShowMessages(frm).Invoke("Enregistré")
             Assert.Equal("Enregistré", frm.tsslMessage.Text)
 
+            ' Leaving a text box, check box or combo box puts back its own colour.
+            For Each Handler In {"ResetForgroundColor", "ResetRadiosForgroundColor"}
+                For Each c As Control In {New EvrorenTextbox With {.MyDefaultColors = Color.Black}, New EvrorenCheckBox With {.MyDefaultColors = Color.Black}, New EvrorenCombobox With {.MyDefaultColors = Color.Black}}
+                    c.ForeColor = Color.Red
+                    GetType(EvrorenForm).GetMethod(Handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frm, {c, EventArgs.Empty})
+                    Assert.Equal(Color.Black, c.ForeColor)
+                Next
+            Next
+
             ' A window whose log parameters were reset (no policy list) still closes its usage-log event.
             Dim Errors As New List(Of Exception)
             Dim OnError As Threading.ThreadExceptionEventHandler = Sub(s, ev) Errors.Add(ev.Exception)

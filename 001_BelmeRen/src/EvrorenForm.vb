@@ -503,7 +503,7 @@ fin:
                     End With
                 End If
             Case "EvrorenCheckBox"
-                Dim mybutton As EvrorenButton = DirectCast(sender, EvrorenButton)
+                Dim mybutton As EvrorenCheckBox = DirectCast(sender, EvrorenCheckBox)
                 If mybutton.MyStatus = e_ControlStatus.Normal Then
                     With mybutton
                         .ForeColor = .MyDefaultColors
@@ -511,15 +511,15 @@ fin:
                     End With
                 End If
             Case "EvrorenCombobox"
-                Dim mybutton As EvrorenButton = DirectCast(sender, EvrorenButton)
-                If mybutton.MyStatus = e_ControlStatus.Normal Then
+                Dim mybutton As EvrorenCombobox = DirectCast(sender, EvrorenCombobox)
+                If Not mybutton.HisInError Then
                     With mybutton
                         .ForeColor = .MyDefaultColors
                         .Font = New Font(.Font.Name, .Font.Size, FontStyle.Regular)
                     End With
                 End If
             Case "EvrorenTextbox"
-                Dim mybutton As EvrorenButton = DirectCast(sender, EvrorenButton)
+                Dim mybutton As EvrorenTextbox = DirectCast(sender, EvrorenTextbox)
                 If mybutton.MyStatus = e_ControlStatus.Normal Then
                     With mybutton
                         .ForeColor = .MyDefaultColors
@@ -543,7 +543,7 @@ fin:
                     End With
                 End If
             Case "EvrorenCheckBox"
-                Dim mybutton As EvrorenButton = DirectCast(sender, EvrorenButton)
+                Dim mybutton As EvrorenCheckBox = DirectCast(sender, EvrorenCheckBox)
                 If mybutton.MyStatus = e_ControlStatus.Normal Then
                     With mybutton
                         .ForeColor = .MyDefaultColors
@@ -551,15 +551,15 @@ fin:
                     End With
                 End If
             Case "EvrorenCombobox"
-                Dim mybutton As EvrorenButton = DirectCast(sender, EvrorenButton)
-                If mybutton.MyStatus = e_ControlStatus.Normal Then
+                Dim mybutton As EvrorenCombobox = DirectCast(sender, EvrorenCombobox)
+                If Not mybutton.HisInError Then
                     With mybutton
                         .ForeColor = .MyDefaultColors
                         .Font = New Font(.Font.Name, .Font.Size, FontStyle.Regular)
                     End With
                 End If
             Case "EvrorenTextbox"
-                Dim mybutton As EvrorenButton = DirectCast(sender, EvrorenButton)
+                Dim mybutton As EvrorenTextbox = DirectCast(sender, EvrorenTextbox)
                 If mybutton.MyStatus = e_ControlStatus.Normal Then
                     With mybutton
                         .ForeColor = .MyDefaultColors
