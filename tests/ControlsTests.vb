@@ -252,6 +252,21 @@ Public Class ControlsTests
             numBox.Text = "1234.5"
             Raise(numBox, "OnLostFocus", EventArgs.Empty)
             Assert.Equal({"1,234.50", "1234.5"}, {numBox.Text, numBox.Value.ToString})
+            ' A backspace with the caret at the start changes no text; a value set afterwards is still shown.
+            numBox.Focus()
+            numBox.Select(0, 0)
+            For Each m In {Message.Create(numBox.Handle, &H100, New IntPtr(8), IntPtr.Zero), Message.Create(numBox.Handle, &H102, New IntPtr(8), IntPtr.Zero), Message.Create(numBox.Handle, &H101, New IntPtr(8), IntPtr.Zero)}
+                If numBox.PreProcessControlMessage(m) <> PreProcessControlState.MessageProcessed Then numBox.WindowTarget.OnMessage(m)
+            Next
+            numBox.Value = 42
+            Assert.Equal("42.00", numBox.Text)
+            ' So does a minus that picks the credit sign.
+            numBox.AfficherSigne = EvrorenNumbox.eAfficherSigne.OuiPlus
+            For Each m In {Message.Create(numBox.Handle, &H100, New IntPtr(&HBD), IntPtr.Zero), Message.Create(numBox.Handle, &H102, New IntPtr(AscW("-"c)), IntPtr.Zero), Message.Create(numBox.Handle, &H101, New IntPtr(&HBD), IntPtr.Zero)}
+                If numBox.PreProcessControlMessage(m) <> PreProcessControlState.MessageProcessed Then numBox.WindowTarget.OnMessage(m)
+            Next
+            numBox.Value = -7
+            Assert.Equal("7.00", numBox.Text)
 
             ' Tree view: opens (its image list read from its resources) and shows its nodes, each drawn with its image.
             Dim tree As New EvrorenTreeview

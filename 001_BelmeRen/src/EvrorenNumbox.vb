@@ -204,15 +204,17 @@ Public Class EvrorenNumbox
     End Sub
     Private Sub InternalOnKeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
         ' Stays True until InternalTextChanged ends, so the Value setter does not rewrite Text and
-        ' move the caret while the user is typing.
+        ' move the caret while the user is typing. A key that leaves Text unchanged clears it here.
         InternalModif = True
         Dim AvailableKey As String = "-0123456789,."
         If m_AfficherSigne <> EvrorenNumbox.eAfficherSigne.Aucun AndAlso e.KeyChar = "-" Then
             lblMoin_Click(Nothing, Nothing)
             e.Handled = True
+            InternalModif = False
         ElseIf m_AfficherSigne <> EvrorenNumbox.eAfficherSigne.Aucun AndAlso e.KeyChar = "+" Then
             lblPlus_Click(Nothing, Nothing)
             e.Handled = True
+            InternalModif = False
         ElseIf AvailableKey.IndexOf(e.KeyChar) > -1 Or e.KeyChar = Chr(8) Then
             If Me.Text.ToString.Trim = String.Empty And e.KeyChar = "." Then
                 Me.Text = "0."
@@ -226,6 +228,10 @@ Public Class EvrorenNumbox
             If (Text.Contains(".") Or Text.Contains(",")) And (e.KeyChar = "." Or e.KeyChar = ",") Or Me.Text.Contains("-") And e.KeyChar = "-" Or e.KeyChar = "-" And Not AllowNegative Then
                 e.Handled = True
                 ' A rejected key never reaches TextChanged, so the flag is cleared here instead.
+                InternalModif = False
+            End If
+            ' A backspace with nothing before the caret changes no text either.
+            If e.KeyChar = Chr(8) And SelectionStart = 0 And SelectionLength = 0 Then
                 InternalModif = False
             End If
             ' Raised before the key enters Text, so listeners receive the value from before this
