@@ -135,6 +135,7 @@ Public Class DocumentsTests
         Dim Db = TestDb.Connect(TestDb.Create("t_date_yammjj"))
         For Each Jour In {New Date(2000, 1, 1), New Date(2024, 3, 5), New Date(2031, 7, 9)}
             Assert.Equal(D.ConvertirDateToString(Jour), Db.GetDataScalar("SELECT " & D.ColMySql2Format("d") & " FROM (SELECT DATE '" & Jour.ToString("yyyy-MM-dd") & "' AS d) t").ToString)
+            Assert.Equal(Jour, D.ConvertirStringToDate(D.ConvertirDateToString(Jour)))
         Next
     End Sub
 

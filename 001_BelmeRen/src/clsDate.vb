@@ -1561,13 +1561,13 @@ Public Class clsDate
 
         End Function
         ''' <summary>
-        ''' A numeric code is read as 19xx. Otherwise the first character gives Asc - 44 + 200 as
+        ''' A two-digit code is read as 19xx. Otherwise the first character gives Asc - 44 + 200 as
         ''' the first three digits. Example: "/1" gives 47 - 44 + 200 = 203, so the year is 2031.
         ''' </summary>
         Private Function ConvertirAnnee(s_Annee As String) As Integer
             Dim i_Annee As Integer
 
-            If IsNumeric(s_Annee) Then
+            If s_Annee Like "##" Then
                 ConvertirAnnee = CInt("19" & s_Annee)
             Else
                 i_Annee = Asc(Left(s_Annee, 1)) - 44 + 200
