@@ -240,5 +240,11 @@ Public Class UpgradeTests
         Dictio("fctEssai") = r
         cn.GenerateRoutineDictio(Dictio)
         Assert.Equal(3L, cn.GetDataScalar("SELECT fctEssai(1)"))
+
+        ' The deposit step's amount: a direct-billed collection counts in full, a direct-billed renewal its fees only.
+        GetType(ChangementBD).GetMethod("ChangementStoredProc_Acompte", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
+        Dim Acompte = CType(GetType(ChangementBD).GetField("dictioRoutine", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), Dictionary(Of String, mEvroren.Routine))
+        cn.GenerateRoutineDictio(Acompte) : Acompte.Clear()
+        Assert.Equal("124.00|15.00", cn.GetDataScalar("SELECT CONCAT_WS('|', CalculateAmount('D', 'E', 100, 9, 10, 5), CalculateAmount('D', 'R', 100, 9, 10, 5))"))
     End Sub
 End Class

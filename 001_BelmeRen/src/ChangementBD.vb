@@ -433,12 +433,13 @@ WHERE C.PKClient = {0}) AS C"
         tempRoutine_Stored = Nothing
         tempRoutine_Stored.RoutineType = e_RoutineType.Fonction
         tempRoutine_Stored.RoutineVariables = "(OperType VARCHAR(2) CHARSET utf8, OperCode VARCHAR(5) CHARSET utf8, MontantPrime DECIMAL(12,2), MontantTax DECIMAL(12,2), MontantHon DECIMAL(12,2), MontantFD DECIMAL(12,2)) RETURNS DECIMAL(12,2)"
-        ' Codes 'ACP' and 'D' count as 0. With OperType 'D', any other code counts only fees.
+        ' Codes 'ACP' and 'D' count as 0. With OperType 'D', any other code except 'E' and 'M'
+        ' counts only fees.
         ' Otherwise the full amount is used. For example, prime 100, tax 9, fee 10 and FD 5 give
         ' 15 for type 'D' and 124 otherwise.
         tempRoutine_Stored.RoutineDefinition = "BEGIN" & vbTab & vbTab & vbTab &
                                 "DECLARE MontantTotal DECIMAL(12,2);" & vbTab & vbTab & "IF OperCode = 'ACP' OR OperCode  = 'D' THEN" & vbTab & vbTab & vbTab & "SET MontantTotal = 0;" & vbTab & vbTab &
-                                "ELSEIF OperType = 'D' AND (OperCode <> 'E' OR OperCode <> 'M') THEN" & vbTab & vbTab & vbTab & "SET MontantTotal = (MontantHon + MontantFD);" & vbTab & vbTab &
+                                "ELSEIF OperType = 'D' AND (OperCode <> 'E' AND OperCode <> 'M') THEN" & vbTab & vbTab & vbTab & "SET MontantTotal = (MontantHon + MontantFD);" & vbTab & vbTab &
                                 "ELSE" & vbTab & vbTab & vbTab & "SET MontantTotal = (MontantPrime + MontantTax + MontantHon + MontantFD);" & vbTab & vbTab & "END IF;" & vbTab & vbTab & "RETURN MontantTotal;" & vbTab _
                                     & "END"
 
