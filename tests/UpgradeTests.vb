@@ -83,6 +83,16 @@ Public Class UpgradeTests
         cn.Insert("Operation", New Dictionary(Of String, String) From {{"FKClient", "3821"}, {"FkPolice", "1"}, {"FKCie", Cie}, {"TypePol", "D"}, {"Code", "N"}, {"SousCode", "N"}, {"MontantBrut", "500"}, {"Honoraire", "25"}, {"FDMontant", "0"}})
         Dim History = cn.GetDataTable("CALL SP_V_HistoriqueSomme(3821, '', '', 'GROUP BY O.PkOperation')", False).Rows(0)
         Assert.Equal("||D", History("Debit").ToString & "|" & History("Credit").ToString & "|" & History("TypePol").ToString)
+        ' Promoter 1 takes 2 % of the premium and 10 % of the commission; its summary counts only the quote of a billed sub-code.
+        Dim Promo = cn.Insert("PromoteurPolice", New Dictionary(Of String, String) From {{"FKType", "1"}, {"PourcentDePrime", "2"}, {"PourcentDeComm", "10"}})
+        Dim Assure = cn.Insert("Clients", New Dictionary(Of String, String) From {{"Nom", "Promo"}})
+        cn.ExecuteNonQueryDistant("INSERT INTO Polices (FKFicheClient, PoliceNum, FKAssure, FKPromoteurPolice1) VALUES (3831, 1, " & Assure & ", " & Promo & ")")
+        For Each Billed In {"1", "0"}
+            Dim Q = cn.Insert("LstCodeSousCodes", New Dictionary(Of String, String) From {{"Code", "Q"}, {"SousCode", "N"}, {"GroupFacture", Billed}})
+            cn.Insert("Operation", New Dictionary(Of String, String) From {{"FKClient", "3831"}, {"FkPolice", "1"}, {"Code", "Q"}, {"SousCode", "N"}, {"FKCodeSousCode", Q}, {"MontantBrut", "1000"}, {"MontantComiComp", "150"}})
+        Next
+        Dim Som = cn.GetDataTable("SELECT " & Db.Scalar("SELECT SelectColumns FROM Rapports WHERE Ident = 'SomPromoCommUn'").ToString & " FROM " & Db.Scalar("SELECT Tables FROM Rapports WHERE Ident = 'SomPromoCommUn'").ToString.Replace("{0}", "O.FKClient = 3831"), False).Rows(0)
+        Assert.Equal("1|35.00", Som("NbOper").ToString & "|" & Som("Total").ToString)
     End Sub
 
     <Fact>
