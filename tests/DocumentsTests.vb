@@ -126,6 +126,13 @@ Public Class DocumentsTests
         Assert.False(D.EstValideDate(1900, 2, 29))
         Assert.False(D.EstValideDate(2024, 13, 1))
         Assert.False(D.EstValideDate(2024, 4, 0))
+        ' An impossible date typed in is cancelled for the caller once its message is closed.
+        Dim Cancel = False
+        Using t As New Windows.Forms.Timer With {.Interval = 200, .Enabled = True}
+            AddHandler t.Tick, Sub() Windows.Forms.Application.OpenForms.OfType(Of Windows.Forms.Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToList.ForEach(Sub(f) f.Close())
+            D.ValidateDate(Cancel, "30-FÉV-2023")
+        End Using
+        Assert.True(Cancel)
     End Sub
 
     ''' <summary>The column expression of the one-character year layout gives in MariaDB the text DateToString gives.</summary>

@@ -2064,7 +2064,7 @@ Public Class clsDate
     ''' Parses with the current layout and shows the message in the current language when the date
     ''' is not valid. Non-numeric parts raise a conversion exception before any message.
     ''' </summary>
-    Public Sub ValidateDate(ByVal Cancel As Boolean, ByVal strDate As String)
+    Public Sub ValidateDate(ByRef Cancel As Boolean, ByVal strDate As String)
 
         Dim ok As Boolean
         Dim Annee As Integer, Mois As Integer, Jour As Integer
