@@ -233,7 +233,7 @@ Public Class ucFraisDiversCharger
     End Property
 
     Public Shadows Sub HideForm()
-        mFrm.Hide()
+        If Not mFrm Is Nothing Then mFrm.Hide()
     End Sub
 
     Private Sub mFrm_NoMoreFocus() Handles mFrm.NoMoreFocus

@@ -375,7 +375,7 @@ Public Class ucHonoraireCharger
     End Property
 
     Public Sub HideForm()
-        mFrm.Hide()
+        If Not mFrm Is Nothing Then mFrm.Hide()
     End Sub
     Public Sub New()
         ' This call is required by the Windows Form Designer.
