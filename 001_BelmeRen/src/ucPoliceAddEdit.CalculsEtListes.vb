@@ -502,11 +502,12 @@ ORDER BY LstFKGenre DESC", PKEmetteur.ToString, cbGEnre.SelectedValue), False)
 
     Private Sub cbRaisonAnnulation_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbRaisonAnnulation.SelectedIndexChanged
         Dim row As DataRowView = CType(cbRaisonAnnulation.SelectedItem, DataRowView)
-        ' An Editable row sets DropDownList, which blocks typed text.
+        ' An Editable row sets DropDown, which lets the user type the reason text; the others
+        ' keep DropDownList, which blocks typed text.
         If CBool(row("Editable")) Then
-            cbRaisonAnnulation.DropDownStyle = ComboBoxStyle.DropDownList
-        Else
             cbRaisonAnnulation.DropDownStyle = ComboBoxStyle.DropDown
+        Else
+            cbRaisonAnnulation.DropDownStyle = ComboBoxStyle.DropDownList
         End If
 
     End Sub
