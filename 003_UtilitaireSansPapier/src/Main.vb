@@ -62,7 +62,7 @@ Module Main
                         Dim processName As String = "UtilitaireSansPapier"
                         Dim fullArgsString As String
 
-                        If Process.GetProcessesByName(processName).Length > 0 Then
+                        If Process.GetProcessesByName(processName).Length > 1 Then
                             fullArgsString = String.Join(" ", args)
 
                             If fullArgsString.Contains("-email:") Then
