@@ -159,6 +159,19 @@ Public Class SansPapierTests
         Assert.Equal(2, CInt(Scalar("SELECT COUNT(*) FROM Taches WHERE FKFicheClient = 10")))
     End Sub
 
+    ''' <summary>The filing dialog given the client listed first, which the binding already selected, loads its policies.</summary>
+    <Fact>
+    Public Sub B2B2CSaveDialogLoadsGivenClientPolicies()
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO Clients (PKClient, FKFicheClient, Prenom, Nom) VALUES (5, 5, 'Eve', 'Premiere'); INSERT INTO FicheClient (PKFicheClient, FKClient, FKCabinet, FKModule, FKSucc) VALUES (5, 5, 1, 1, 1);" &
+            "INSERT INTO Polices (FKFicheClient, FKCabinet, FKModule, FKSuccursales, FKClasse, FKStatusPolice, PoliceNum, NoPolice) VALUES (5, 1, 1, 1, 1, 1, 1, 'HA-1')")
+        Using frm As New Libs.frmB2B2CSaveSansPapier(User, 5, True)
+            frm.Show()
+            Application.DoEvents()
+            Assert.Equal(5, CType(Ctl(Of ComboBox)(frm, "cbFiche").DataSource, DataTable).Rows(0)("PKFicheClient"))
+            Assert.Equal(1, Ctl(Of BoundCheckedListBox)(frm, "bclbPolice").Items.Count)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub StartStopsAtLicenceCheck()
         mEvroren.g_Settings_Save()

@@ -97,10 +97,11 @@ Public Class frmB2B2CSaveSansPapier
         cbFiche.ValueMember = "PKFicheClient"
         cbFiche.DataSource = dtListeClients
         ' Cleared only after binding, so TextChanged raised while the combo fills does not query
-        ' policies; selecting the given file below then fires TextChanged once.
+        ' policies; selecting the given file below then fires TextChanged once. A given file the
+        ' binding already selected raises no TextChanged, so its policies are loaded directly.
         Loading = False
 
-        If m_FKFicheClient <> 0 Then
+        If m_FKFicheClient <> 0 AndAlso m_FKFicheClient <> cbFiche.SelectedValue Then
             cbFiche.SelectedValue = m_FKFicheClient
         Else
             refreshListPolice()
