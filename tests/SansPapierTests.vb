@@ -283,9 +283,16 @@ Public Class SansPapierTests
             Assert.False(Ctl(Of Button)(frm, "btGo").Enabled)
             File.WriteAllText(Path.Combine(Scan, "10_2_scan2.pdf"), "scan 2")
             Ctl(Of Button)(frm, "btFaireMaintenant").PerformClick()
+            ' With the distant database out of reach a scan is not filed: it stays for the next tick.
+            File.WriteAllText(Path.Combine(Scan, "10_2_scan3.pdf"), "scan 3")
+            Dim Cn = mEvroren.g_DistantConnectionString
+            mEvroren.g_DistantConnectionString = "server=127.0.0.1;port=1;user id=x"
+            Ctl(Of Button)(frm, "btFaireMaintenant").PerformClick()
+            mEvroren.g_DistantConnectionString = Cn
         End Using
+        Assert.Equal("Incapable de ce connecter", Seen.Last)
         Assert.Equal(2, CInt(Scalar("SELECT FKPolice FROM FilesSansPapier WHERE FileName = 'scan2.pdf'")))
-        Assert.Equal({"sans-numero.pdf"}, Directory.GetFiles(Scan).Select(Function(x) Path.GetFileName(x)))
+        Assert.Equal({"10_2_scan3.pdf", "sans-numero.pdf"}, Directory.GetFiles(Scan).Select(Function(x) Path.GetFileName(x)).OrderBy(Function(x) x))
     End Sub
 
     ''' <summary>-AutoInsertTache: the start logs in as T4CH3 and hands the file over.</summary>

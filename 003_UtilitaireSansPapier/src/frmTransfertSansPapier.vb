@@ -276,10 +276,10 @@ Public Class frmTransfertSansPapier
                             ' characters and the stored name is "lettre.pdf", extension included.
                             Dim StoredFileName As String = mySfile.Name.Substring((FileParsed(0) & "_" & FileParsed(1) & "_").Length)
                             ' SetClause is passed as InsertFile's ExtraData (the SET fragment),
-                            ' and StoredFileName here is passed as the stored FileName. On -2 the file
-                            ' is left where it is.
+                            ' and StoredFileName here is passed as the stored FileName. On -2, or -3
+                            ' when the distant database is out of reach, the file is left where it is.
                             Select Case InsertFile(SetClause, SuccursaleForClient, FileParsed(0), mySfile.FullName.Replace("\", "\\"), StoredFileName, mySfile.Extension)
-                                Case -2 'Le Fichier est cassé ou décompresion du fichier dans le fichier ne peux se faire
+                                Case -2, -3 'Le Fichier est cassé ou décompresion du fichier dans le fichier ne peux se faire
                                 Case Else 'Tout est beau au monde
                                     ' MovingFile grows DocumentNonBouge only when File.Move fails.
                                     ' The message therefore appears only when the original was moved.
