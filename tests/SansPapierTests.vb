@@ -132,7 +132,8 @@ Public Class SansPapierTests
 
     <Fact>
     Public Sub TwoDroppedFilesFiledToClientAndTwoPoliciesWithTask()
-        Dim Files = {NewFile("lettre.pdf"), NewFile("photo.jpg")}
+        Dim Files = {NewFile("lettre.pdf"), NewFile("photo.jpg"), NewFile("vide.pdf")}
+        File.WriteAllText(Files(2), "")
         Dim Before = CInt(Scalar("SELECT COUNT(*) FROM FilesSansPapier"))
         Using frm As New frmTransfertSansPapier(User, Nothing, False), t = Answer()
             frm.Show()
@@ -140,14 +141,21 @@ Public Class SansPapierTests
             Dim lstFile = Ctl(Of ListBox)(frm, "lstFile")
             GetType(Control).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lstFile,
                 {New DragEventArgs(New DataObject(DataFormats.FileDrop, Files), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)})
-            Assert.Equal(2, lstFile.Items.Count)
+            Assert.Equal(3, lstFile.Items.Count)
             PickClient(frm, 10)
             Ctl(Of BoundCheckedListBox)(frm, "bclbPolice").CheckAll()
             Ctl(Of ComboBox)(frm, "cmbTaches").SelectedValue = 50
             Ctl(Of Button)(frm, "btGo").PerformClick()
+            ' The empty file is not filed: it stays listed and in place, and a second try that files
+            ' nothing says no transfer completed.
+            Assert.Equal("vide", lstFile.Items.Cast(Of DataRowView).Single()("FileName").ToString)
+            Ctl(Of ComboBox)(frm, "cmbTaches").SelectedValue = 0
+            Ctl(Of Button)(frm, "btGo").PerformClick()
+            Assert.Equal(1, lstFile.Items.Count)
         End Using
+        Assert.True(File.Exists(Files(2)))
         ' Each file: its row for policy 1, a copy for policy 2, and its chunk.
-        Assert.Equal({"CustomStringFileTransferCompleted"}, Seen)
+        Assert.Equal({"Document vide.", "CustomStringFileTransferCompleted", "Document vide."}, Seen)
         Assert.Equal(Before + 4, CInt(Scalar("SELECT COUNT(*) FROM FilesSansPapier")))
         Assert.Equal(2, CInt(Scalar("SELECT COUNT(*) FROM FilesSansPapier WHERE FKFicheClient = 10 AND FileName = 'lettre' AND FKPolice IN (1, 2)")))
         ' Each is kept five years from its filing.
@@ -266,6 +274,15 @@ Public Class SansPapierTests
         Assert.Equal({"CustomStringFileTransferCompleted" & vbCrLf & "C10P2"}, Seen)
         Assert.Equal(2, CInt(Scalar("SELECT FKPolice FROM FilesSansPapier WHERE FileName = 'Renouvellement' AND FKFicheClient = 10")))
         Assert.False(File.Exists(Msg))
+        ' An empty message is not filed: the form stays open with it listed.
+        Dim Vide = NewFile("vide.msg")
+        File.WriteAllText(Vide, "")
+        Using t = Answer(), frm As New frmTransfertSansPapier(User, "client@example.invalid", "bureau@example.invalid", "RE: 10-2-Vide", Vide)
+            frm.Show()
+            Application.DoEvents()
+            Assert.True(frm.Visible)
+            Assert.Equal(1, Ctl(Of ListBox)(frm, "lstFile").Items.Count)
+        End Using
     End Sub
 
     <Fact>

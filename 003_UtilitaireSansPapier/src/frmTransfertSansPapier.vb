@@ -614,7 +614,8 @@ Public Class frmTransfertSansPapier
 
     ''' <summary>
     ''' The rows are inserted with only FileName and Uploader set. CopyImageAndPlace then assigns
-    ''' each one. Return values of -2 and -3 are skipped and left out of the returned list.
+    ''' each one. Return values of -2 and -3 are skipped and left out of the returned list, and
+    ''' their rows are marked with the value as RowError so btGo_Click keeps them listed.
     ''' </summary>
     Private Function UploadFiles(ByVal NoFicheClient As Integer) As List(Of Integer)
         Dim SuccursaleForClient As Integer = G_DBConnection.GetDataScalar("SELECT FKSucc FROM FicheClient WHERE PKFicheClient = " & NoFicheClient, 0)
@@ -630,6 +631,8 @@ Public Class frmTransfertSansPapier
                         G_DBConnection.Update("FilesSansPapier", New Dictionary(Of String, String) From {{"Desc", row("DescInfo").ToString}}, "PKFile = " & PkFile, False)
                     End If
                     CopyImageAndPlace(PkFile)
+                Else
+                    row.RowError = PkFile.ToString
                 End If
             Next
         Else
@@ -770,10 +773,15 @@ Public Class frmTransfertSansPapier
             End If
 
             ' UploadFiles must run before Finished, because Finished moves the originals listed in
-            ' PathTable and then empties it.
+            ' PathTable and then empties it. The rows UploadFiles could not file are taken out
+            ' before and put back after, so they stay listed and unmoved for another try; when
+            ' nothing was filed, no transfer is said completed.
             Dim ListOfAllFileID As List(Of Integer) = UploadFiles(ficheClientID)
+            Dim FailedRows As Object()() = PathTable.GetErrors().Select(Function(row) row.ItemArray).ToArray()
+            Array.ForEach(PathTable.GetErrors(), Sub(row) PathTable.Rows.Remove(row))
 
-            Finished(ficheClientID.ToString)
+            If ListOfAllFileID.Count > 0 OrElse FailedRows.Length = 0 Then Finished(ficheClientID.ToString)
+            Array.ForEach(FailedRows, Sub(Values) PathTable.Rows.Add(Values))
             LogInformation.PoliceIDs.Add(Integer.Parse(ficheClientID.ToString))
             LogInformation.FicheClientID = Integer.Parse(ficheClientID)
 
@@ -800,7 +808,8 @@ Public Class frmTransfertSansPapier
         ReloadPoliceValues(Nothing, Nothing)
 
         ''ici Personne a cin(SINISTRE ETC)
-        If m_UnEmail.emailA <> String.Empty Then
+        ' A message that could not be filed stays listed, and the form open, for another try.
+        If m_UnEmail.emailA <> String.Empty AndAlso PathTable.Rows.Count = 0 Then
             ' Clearing the list keeps FormClosing from deleting the temporary copies opened in
             ' this session.
             LoadedFileName.Clear()
