@@ -78,7 +78,7 @@ Public Class LibsTests
         Dim Courtier As New cEmployee With {.ID = 2}
         Using Boite As New CsioMailbox(Url)
             Boite.AddAccount("ce0003b@broker.edi.csio.com", "cie")
-            Boite.AddAccount("BROKER1", "courtier")
+            Boite.AddAccount("BROKER1", "cour&<tier")
             For Each Texte In {Habitation("NBS", "C60101", "00000120000+", "00000120000+"), Habitation("PCH", "C60601", "00000130000+", "00000010000+")}
                 Dim Fichier = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".txt")
                 File.WriteAllText(Fichier, Texte)
@@ -86,7 +86,7 @@ Public Class LibsTests
                     Assert.True(Cie.Connect())
                     Assert.True(Cie.SendTestEmail("BROKER1", New List(Of FileInfo) From {New FileInfo(Fichier)}))
                 End Using
-                Using Broker As New Libs.CSIOConnection("BROKER1", "courtier", Entrepot, Journal, Nothing, Nothing)
+                Using Broker As New Libs.CSIOConnection("BROKER1", "cour&<tier", Entrepot, Journal, Nothing, Nothing)
                     Assert.True(Broker.Connect())
                     Assert.Single(Broker.GetListEmail(True))
                     Assert.Empty(Broker.GetListEmail(True))

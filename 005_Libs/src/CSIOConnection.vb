@@ -60,7 +60,7 @@ Public Class CSIOConnection
 
   Public Function Connect() As Boolean
     Dim bRet As Boolean = False
-    Dim sDemande As String = "<Request> " & vbNewLine & "  <CommandType>SignIn</CommandType> " & vbNewLine & "  <CSIOnetID>" & m_CSIOUser & "</CSIOnetID> " & vbNewLine & "  <CSIOnetPassword>" & m_CSIOPwd & "</CSIOnetPassword> " & vbNewLine & "</Request>"
+    Dim sDemande As String = "<Request> " & vbNewLine & "  <CommandType>SignIn</CommandType> " & vbNewLine & "  <CSIOnetID>" & System.Security.SecurityElement.Escape(m_CSIOUser) & "</CSIOnetID> " & vbNewLine & "  <CSIOnetPassword>" & System.Security.SecurityElement.Escape(m_CSIOPwd) & "</CSIOnetPassword> " & vbNewLine & "</Request>"
     Addlog("Connect : " & m_CSIOUser & " (" & Now.ToString & ")")
 
     Dim doc As XmlDocument = Demande(sDemande)
