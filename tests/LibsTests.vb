@@ -76,6 +76,8 @@ Public Class LibsTests
         Dim Entrepot = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName
         Dim Journal = Path.Combine(Entrepot, "csio.log")
         Dim Courtier As New cEmployee With {.ID = 2}
+        ' Each firm has its own profile C; the applied client file takes its own firm's.
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO Profils (FKCabinet, Code, DescFR) VALUES (2, 'C', 'Actif'), (1, 'C', 'Actif')")
         Using Boite As New CsioMailbox(Url)
             Boite.AddAccount("ce0003b@broker.edi.csio.com", "cie")
             Boite.AddAccount("BROKER1", "cour&<tier")
@@ -99,6 +101,7 @@ Public Class LibsTests
         Dim Db = mEvroren.G_DBConnection
         Assert.Equal(2, CInt(Db.GetDataScalar("SELECT COUNT(*) FROM Downloads WHERE Statut=2")))
         Assert.Equal("Tremblay", Db.GetDataScalar("SELECT C.Nom FROM FicheClient F JOIN Clients C ON C.PKClient = F.FKClient"))
+        Assert.Equal("1 C", Db.GetDataScalar("SELECT CONCAT(P.FKCabinet, ' ', P.Code) FROM FicheClient F JOIN Profils P ON P.PKProfil = F.FKProfil"))
         Dim Pol = Db.GetDataTable("SELECT * FROM Polices")
         Assert.Equal(1, Pol.Rows.Count)
         Assert.Equal("H-100", Pol(0)("NoPolice"))

@@ -122,9 +122,9 @@ Partial Public Module ModuleDownload
     End Function
 
     Private Sub UpdateFicheClient(FKFicheClient As Integer)
-        ' Sets the client file to the profile whose Code is 'C'.
+        ' Sets the client file to its own firm's profile whose Code is 'C'.
         mDeltek.G_DBConnection.ExecuteNonQueryDistant(
-            "UPDATE FicheClient SET FKProfil = (SELECT PKProfil FROM Profils WHERE `Code`='C') WHERE PKFicheClient=" & FKFicheClient & ";")
+            "UPDATE FicheClient SET FKProfil = (SELECT PKProfil FROM Profils WHERE `Code`='C' AND Profils.FKCabinet=FicheClient.FKCabinet) WHERE PKFicheClient=" & FKFicheClient & ";")
     End Sub
 
     ''' <summary>
