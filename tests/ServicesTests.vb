@@ -322,7 +322,7 @@ Public Class ServicesTests
     Public Sub Transfert_DumpRestores()
         Dim db = SchemaDb.Create("t_svc_dump")
         mEvroren.G_DBConnection = db
-        db.ExecuteNonQueryDistant("INSERT INTO Financiers (PKFinancier, NomLongFR, Actif) VALUES (7, 'L''Union', 1)")
+        db.ExecuteNonQueryDistant("INSERT INTO Financiers (PKFinancier, NomLongFR, Actif) VALUES (7, 'L''Union', 1), (8, 'Autre', NULL)")
         Dim Folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName & Path.DirectorySeparatorChar
         Transfert.Download(db, Folder, "t_svc_dump")
         Dim Copy = TestDb.Connect(TestDb.Create("t_svc_dump2"))
@@ -330,5 +330,7 @@ Public Class ServicesTests
             Copy.ExecuteNonQueryDistant(File.ReadAllText(f))
         Next
         Assert.Equal("L'Union", Copy.GetDataScalar("SELECT NomLongFR FROM Financiers WHERE PKFinancier = 7").ToString)
+        ' A NULL comes back as NULL, not as an empty string.
+        Assert.Equal("8", Copy.GetDataScalar("SELECT GROUP_CONCAT(PKFinancier) FROM Financiers WHERE Actif IS NULL AND EMail IS NULL").ToString)
     End Sub
 End Class

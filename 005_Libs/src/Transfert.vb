@@ -56,9 +56,9 @@ Public Class Transfert
                     For Each dataRow As DataRow In datas.Rows
                         bufferCreateTable.Append("INSERT INTO " & tableRow("table_name").ToString & " VALUES (")
                         For i As Integer = 0 To datas.Columns.Count - 1
-                            ' Every value is written as a quoted string, with embedded single
-                            ' quotes doubled.
-                            bufferCreateTable.Append("'" & dataRow(i).ToString.Replace("'", "''") & "'")
+                            ' A NULL is written as NULL; every other value as a quoted string,
+                            ' with embedded single quotes doubled.
+                            bufferCreateTable.Append(If(IsDBNull(dataRow(i)), "NULL", "'" & dataRow(i).ToString.Replace("'", "''") & "'"))
                             bufferCreateTable.Append(",")
                         Next
                         bufferCreateTable.Remove(bufferCreateTable.Length - 1, 1)
