@@ -151,12 +151,14 @@ Public Class ServicesTests
         Dim db = mEvroren.G_DBConnection
         db.ExecuteNonQueryDistant("INSERT INTO ExcelModel VALUES (1);" &
             "INSERT INTO ExcelModelColumnType (TableName, TableColumn, ExcelSheet, ExcelRow, ExcelColumn, Type, Required) VALUES ('Clients', 'Nom', 'Client', 2, 1, 'Texte', 1), ('Clients', 'Ville', 'Client', 3, 1, 'Texte', 0), ('Polices', 'NoPolice', 'Client', 4, 1, 'Texte', 0), ('Polices', 'Montant', 'Client', 5, 1, 'Nombre', 0);" &
-            "INSERT INTO ExcelModelColumn (FKExcelModel, FKExcelModelColumnType) VALUES (1, 1), (1, 2), (1, 3), (1, 4)")
+            "INSERT INTO ExcelModelColumnType (TableName, TableColumn, ExcelSheet, ExcelRow, ExcelColumn, Type, Required, ValidationTable, ValidationColumnFR, ValidationColumnEN, ValidationColumnData) VALUES ('FicheClient', 'FKProfil', 'Client', 6, 1, 'Texte', 0, 'Profils', 'DescFR', 'DescEN', 'PKProfil'), ('Clients', 'Courriel', 'Police', 2, 1, 'Texte', 0, NULL, NULL, NULL, NULL);" &
+            "INSERT INTO Profils (PKProfil, DescFR, DescEN) VALUES (7, 'Client', 'Customer');" &
+            "INSERT INTO ExcelModelColumn (FKExcelModel, FKExcelModelColumnType) VALUES (1, 1), (1, 2), (1, 3), (1, 4), (1, 5), (1, 6)")
         Dim Source = Path.GetTempFileName() & ".xls"
         Dim Book As New ExcelLibrary.SpreadSheet.Workbook
         Dim Sheet As New ExcelLibrary.SpreadSheet.Worksheet("Client")
         Book.Worksheets.Add(Sheet)
-        For Each c In {Tuple.Create(1, "Tremblay"), Tuple.Create(2, "Laval"), Tuple.Create(3, "POL-77"), Tuple.Create(4, "1250.5")}
+        For Each c In {Tuple.Create(1, "Tremblay"), Tuple.Create(2, "Laval"), Tuple.Create(3, "POL-77"), Tuple.Create(4, "1250.5"), Tuple.Create(5, "Client")}
             Sheet.Cells(c.Item1, 1) = New ExcelLibrary.SpreadSheet.Cell(c.Item2)
         Next
         Book.Save(Source)
@@ -164,6 +166,9 @@ Public Class ServicesTests
         Dim Fiche = ExcelIntegration.Import(db, 1, Source, Nothing, e_LangueCode.FR, ExcelModelAction.NouveauProspectCotation, New Dictionary(Of String, String) From {{"PoliceNum", "1"}}, None, New Dictionary(Of String, String) From {{"FKSucc", "1"}})
         Assert.Equal("Laval", db.GetDataScalar("SELECT Ville FROM Clients JOIN FicheClient ON FKClient = PKClient WHERE PKFicheClient = " & Fiche).ToString)
         Assert.Equal(1250.5D, CDec(db.GetDataScalar("SELECT Montant FROM Polices WHERE NoPolice = 'POL-77' AND FKFicheClient = " & Fiche)))
+        ' The label cell stores its profile's key; the cell of a sheet the workbook lacks stays empty.
+        Assert.Equal("7", db.GetDataScalar("SELECT FKProfil FROM FicheClient WHERE PKFicheClient = " & Fiche).ToString)
+        Assert.Equal("", db.GetDataScalar("SELECT Courriel FROM Clients JOIN FicheClient ON FKClient = PKClient WHERE PKFicheClient = " & Fiche).ToString)
 
         Dim Target = Path.GetTempFileName() & ".xls"
         Dim Blank As New ExcelLibrary.SpreadSheet.Workbook

@@ -609,11 +609,12 @@ Partial Public Class ExcelIntegration
                                         )
         If Not modelColumnTypeRow("ValidationTable").ToString.IsNullOrEmpty Then
             ' Works the other way from the export lookup: the cell must hold a label found in the
-            ' current language's column. Only existence is checked; Value keeps the label.
+            ' current language's column, and Value takes that row's data code in its place.
             Dim rows As cEvrorenDataTable = connexion.GetDataTable(String.Format("SELECT {0} FROM {1} WHERE {2} = '{3}'", modelColumnTypeRow("ValidationColumnData").ToString, modelColumnTypeRow("ValidationTable").ToString, modelColumnTypeRow("ValidationColumn" & codeLangue.ToString).ToString(), If(excelModelColumn.Value, String.Empty).Replace("'", "''")), False)
             If rows.Rows.Count = 0 Then
                 Throw New ValidationDataException("Impossible de trouver la valeur dans la base de données", excelModelColumn.ExcelSheet, excelModelColumn.ExcelRow, excelModelColumn.ExcelColumn)
             End If
+            excelModelColumn.Value = rows.Rows(0)(0).ToString
         End If
     End Sub
 
@@ -657,18 +658,18 @@ Partial Public Class ExcelIntegration
     ''' <param name="sheetName">Le nom de la WorkSheet</param>
     ''' <returns>INT: l'index de la WorkSheet dont le nom est passé en paramètres</returns>
     Private Shared Function GetWorkSheetIndex(excelDocument As Workbook, sheetName As String) As Integer
-        ' When no sheet has the name, the loop runs to the end and the index of the last sheet is
-        ' returned. A workbook with no sheets gives -1.
+        ' When no sheet has the name, the sheet count is returned, an index past the last sheet,
+        ' so the caller reads no cell.
         Dim index = -1
 
         For Each worksheet In excelDocument.Worksheets
             index = index + 1
             If worksheet.Name = sheetName Then
-                Exit For
+                Return index
             End If
         Next
 
-        Return index
+        Return excelDocument.Worksheets.Count
     End Function
 
 #End Region
