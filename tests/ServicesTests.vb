@@ -327,15 +327,20 @@ Public Class ServicesTests
     Public Sub Transfert_DumpRestores()
         Dim db = SchemaDb.Create("t_svc_dump")
         mEvroren.G_DBConnection = db
-        db.ExecuteNonQueryDistant("INSERT INTO Financiers (PKFinancier, NomLongFR, Actif) VALUES (7, 'L''Union', 1), (8, 'Autre', NULL)")
+        db.ExecuteNonQueryDistant("INSERT INTO Financiers (PKFinancier, NomLongFR, Actif) VALUES (7, 'L''Union', 1), (8, 'Autre', NULL);" &
+            "INSERT INTO Versements (Actif, DateExpiration, TauxInterest) VALUES (1, '2026-03-31 08:30:00', 12.5); INSERT INTO TachesPriorite (PrioriteImage) VALUES (X'00FF27')")
         Dim Folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName & Path.DirectorySeparatorChar
         Transfert.Download(db, Folder, "t_svc_dump")
         Dim Copy = TestDb.Connect(TestDb.Create("t_svc_dump2"))
-        For Each f In Directory.GetFiles(Folder, "Dump*-Financiers*.sql").OrderBy(Function(n) n)
+        For Each f In {"Financiers", "Versements", "TachesPriorite", "Clients", "DroitAdministrateurs", "GLCodeGroupTotal"}.SelectMany(Function(t) Directory.GetFiles(Folder, "Dump*-" & t & "*.sql").OrderBy(Function(n) n))
             Copy.ExecuteNonQueryDistant(File.ReadAllText(f))
         Next
         Assert.Equal("L'Union", Copy.GetDataScalar("SELECT NomLongFR FROM Financiers WHERE PKFinancier = 7").ToString)
         ' A NULL comes back as NULL, not as an empty string.
         Assert.Equal("8", Copy.GetDataScalar("SELECT GROUP_CONCAT(PKFinancier) FROM Financiers WHERE Actif IS NULL AND EMail IS NULL").ToString)
+        ' Each table is created again, also one with a N/A default, a D_Gestion--X column or a two-column key.
+        Assert.Equal(6, CInt(Copy.GetDataScalar("SELECT COUNT(*) FROM information_schema.tables WHERE table_schema = 't_svc_dump2' AND table_name IN ('Financiers', 'Versements', 'TachesPriorite', 'Clients', 'DroitAdministrateurs', 'GLCodeGroupTotal')")))
+        ' A flag, a date, a decimal and binary data come back as they were.
+        Assert.Equal("1|1|2026-03-31 08:30:00|12.50|00FF27", Copy.GetDataScalar("SELECT CONCAT_WS('|', F.Actif, V.Actif, V.DateExpiration, ROUND(V.TauxInterest, 2), HEX(T.PrioriteImage)) FROM Financiers F, Versements V, TachesPriorite T WHERE F.PKFinancier = 7").ToString)
     End Sub
 End Class

@@ -21,11 +21,17 @@ Public Class Transfert
                 ' Backticks inside the name are doubled so it stays a single quoted identifier.
                 Dim showAttributes As DataTable = connexion.GetDataTable("SHOW COLUMNS FROM `" & tableRow("table_name").ToString.Replace("`", "``") & "`", False)
                 For Each attributeRow As DataRow In showAttributes.Rows
-                    bufferCreateTable.Append(attributeRow("Field").ToString & " " & attributeRow("Type").ToString & " " & attributeRow("Extra").ToString)
+                    ' The column name is quoted, since names such as D_Gestion--AdminExcel are
+                    ' not plain identifiers.
+                    bufferCreateTable.Append("`" & attributeRow("Field").ToString.Replace("`", "``") & "` " & attributeRow("Type").ToString & " " & attributeRow("Extra").ToString)
                     ' An auto_increment column must be the key, or the CREATE is refused on restore.
-                    If attributeRow("Key").ToString = "PRI" Then bufferCreateTable.Append(" PRIMARY KEY")
+                    ' A key of several columns is not written per column (a table has only one
+                    ' PRIMARY KEY), so such a table is restored without its key.
+                    If attributeRow("Key").ToString = "PRI" AndAlso showAttributes.Select("[Key] = 'PRI'").Length = 1 Then bufferCreateTable.Append(" PRIMARY KEY")
+                    ' A literal default such as N/A is quoted; CURRENT_TIMESTAMP and a bit value
+                    ' such as b'0' stay as they are.
                     If Not String.IsNullOrEmpty(attributeRow("Default").ToString) Then
-                        bufferCreateTable.Append(" DEFAULT " & attributeRow("Default").ToString)
+                        bufferCreateTable.Append(" DEFAULT " & If(attributeRow("Default").ToString.ToUpper.StartsWith("CURRENT_TIMESTAMP") OrElse attributeRow("Default").ToString.StartsWith("b'"), attributeRow("Default").ToString, "'" & attributeRow("Default").ToString.Replace("'", "''") & "'"))
                     End If
                     bufferCreateTable.Append(",")
                 Next
@@ -56,9 +62,19 @@ Public Class Transfert
                     For Each dataRow As DataRow In datas.Rows
                         bufferCreateTable.Append("INSERT INTO " & tableRow("table_name").ToString & " VALUES (")
                         For i As Integer = 0 To datas.Columns.Count - 1
-                            ' A NULL is written as NULL; every other value as a quoted string,
-                            ' with embedded single quotes doubled.
-                            bufferCreateTable.Append(If(IsDBNull(dataRow(i)), "NULL", "'" & dataRow(i).ToString.Replace("'", "''") & "'"))
+                            ' A NULL is written as NULL and binary data as a hex literal. Every
+                            ' other value is a quoted string, with embedded single quotes doubled:
+                            ' a flag as 1 or 0, a date in the MySQL form, a number with a point.
+                            Dim value As Object = dataRow(i)
+                            If TypeOf value Is Boolean Then value = Convert.ToInt32(value)
+                            If TypeOf value Is Date Then value = CDate(value).ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
+                            If IsDBNull(value) Then
+                                bufferCreateTable.Append("NULL")
+                            ElseIf TypeOf value Is Byte() Then
+                                bufferCreateTable.Append("X'" & BitConverter.ToString(CType(value, Byte())).Replace("-", "") & "'")
+                            Else
+                                bufferCreateTable.Append("'" & Convert.ToString(value, Globalization.CultureInfo.InvariantCulture).Replace("'", "''") & "'")
+                            End If
                             bufferCreateTable.Append(",")
                         Next
                         bufferCreateTable.Remove(bufferCreateTable.Length - 1, 1)
