@@ -76,9 +76,11 @@ Public Class LibsTests
         Dim Entrepot = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName
         Dim Journal = Path.Combine(Entrepot, "csio.log")
         Dim Courtier As New cEmployee With {.ID = 2}
+        ' Each firm has its own profile C; the applied client file takes its own firm's.
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO Profils (FKCabinet, Code, DescFR) VALUES (2, 'C', 'Actif'), (1, 'C', 'Actif')")
         Using Boite As New CsioMailbox(Url)
             Boite.AddAccount("ce0003b@broker.edi.csio.com", "cie")
-            Boite.AddAccount("BROKER1", "courtier")
+            Boite.AddAccount("BROKER1", "cour&<tier")
             For Each Texte In {Habitation("NBS", "C60101", "00000120000+", "00000120000+"), Habitation("PCH", "C60601", "00000130000+", "00000010000+")}
                 Dim Fichier = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".txt")
                 File.WriteAllText(Fichier, Texte)
@@ -86,7 +88,7 @@ Public Class LibsTests
                     Assert.True(Cie.Connect())
                     Assert.True(Cie.SendTestEmail("BROKER1", New List(Of FileInfo) From {New FileInfo(Fichier)}))
                 End Using
-                Using Broker As New Libs.CSIOConnection("BROKER1", "courtier", Entrepot, Journal, Nothing, Nothing)
+                Using Broker As New Libs.CSIOConnection("BROKER1", "cour&<tier", Entrepot, Journal, Nothing, Nothing)
                     Assert.True(Broker.Connect())
                     Assert.Single(Broker.GetListEmail(True))
                     Assert.Empty(Broker.GetListEmail(True))
@@ -99,6 +101,7 @@ Public Class LibsTests
         Dim Db = mEvroren.G_DBConnection
         Assert.Equal(2, CInt(Db.GetDataScalar("SELECT COUNT(*) FROM Downloads WHERE Statut=2")))
         Assert.Equal("Tremblay", Db.GetDataScalar("SELECT C.Nom FROM FicheClient F JOIN Clients C ON C.PKClient = F.FKClient"))
+        Assert.Equal("1 C", Db.GetDataScalar("SELECT CONCAT(P.FKCabinet, ' ', P.Code) FROM FicheClient F JOIN Profils P ON P.PKProfil = F.FKProfil"))
         Dim Pol = Db.GetDataTable("SELECT * FROM Polices")
         Assert.Equal(1, Pol.Rows.Count)
         Assert.Equal("H-100", Pol(0)("NoPolice"))

@@ -151,12 +151,14 @@ Public Class ServicesTests
         Dim db = mEvroren.G_DBConnection
         db.ExecuteNonQueryDistant("INSERT INTO ExcelModel VALUES (1);" &
             "INSERT INTO ExcelModelColumnType (TableName, TableColumn, ExcelSheet, ExcelRow, ExcelColumn, Type, Required) VALUES ('Clients', 'Nom', 'Client', 2, 1, 'Texte', 1), ('Clients', 'Ville', 'Client', 3, 1, 'Texte', 0), ('Polices', 'NoPolice', 'Client', 4, 1, 'Texte', 0), ('Polices', 'Montant', 'Client', 5, 1, 'Nombre', 0);" &
-            "INSERT INTO ExcelModelColumn (FKExcelModel, FKExcelModelColumnType) VALUES (1, 1), (1, 2), (1, 3), (1, 4)")
+            "INSERT INTO ExcelModelColumnType (TableName, TableColumn, ExcelSheet, ExcelRow, ExcelColumn, Type, Required, ValidationTable, ValidationColumnFR, ValidationColumnEN, ValidationColumnData) VALUES ('FicheClient', 'FKProfil', 'Client', 6, 1, 'Texte', 0, 'Profils', 'DescFR', 'DescEN', 'PKProfil'), ('Clients', 'Courriel', 'Police', 2, 1, 'Texte', 0, NULL, NULL, NULL, NULL);" &
+            "INSERT INTO Profils (PKProfil, DescFR, DescEN) VALUES (7, 'Client', 'Customer');" &
+            "INSERT INTO ExcelModelColumn (FKExcelModel, FKExcelModelColumnType) VALUES (1, 1), (1, 2), (1, 3), (1, 4), (1, 5), (1, 6)")
         Dim Source = Path.GetTempFileName() & ".xls"
         Dim Book As New ExcelLibrary.SpreadSheet.Workbook
         Dim Sheet As New ExcelLibrary.SpreadSheet.Worksheet("Client")
         Book.Worksheets.Add(Sheet)
-        For Each c In {Tuple.Create(1, "Tremblay"), Tuple.Create(2, "Laval"), Tuple.Create(3, "POL-77"), Tuple.Create(4, "1250.5")}
+        For Each c In {Tuple.Create(1, "Tremblay"), Tuple.Create(2, "Laval"), Tuple.Create(3, "POL-77"), Tuple.Create(4, "1250.5"), Tuple.Create(5, "Client")}
             Sheet.Cells(c.Item1, 1) = New ExcelLibrary.SpreadSheet.Cell(c.Item2)
         Next
         Book.Save(Source)
@@ -164,6 +166,9 @@ Public Class ServicesTests
         Dim Fiche = ExcelIntegration.Import(db, 1, Source, Nothing, e_LangueCode.FR, ExcelModelAction.NouveauProspectCotation, New Dictionary(Of String, String) From {{"PoliceNum", "1"}}, None, New Dictionary(Of String, String) From {{"FKSucc", "1"}})
         Assert.Equal("Laval", db.GetDataScalar("SELECT Ville FROM Clients JOIN FicheClient ON FKClient = PKClient WHERE PKFicheClient = " & Fiche).ToString)
         Assert.Equal(1250.5D, CDec(db.GetDataScalar("SELECT Montant FROM Polices WHERE NoPolice = 'POL-77' AND FKFicheClient = " & Fiche)))
+        ' The label cell stores its profile's key; the cell of a sheet the workbook lacks stays empty.
+        Assert.Equal("7", db.GetDataScalar("SELECT FKProfil FROM FicheClient WHERE PKFicheClient = " & Fiche).ToString)
+        Assert.Equal("", db.GetDataScalar("SELECT Courriel FROM Clients JOIN FicheClient ON FKClient = PKClient WHERE PKFicheClient = " & Fiche).ToString)
 
         Dim Target = Path.GetTempFileName() & ".xls"
         Dim Blank As New ExcelLibrary.SpreadSheet.Workbook
@@ -322,13 +327,20 @@ Public Class ServicesTests
     Public Sub Transfert_DumpRestores()
         Dim db = SchemaDb.Create("t_svc_dump")
         mEvroren.G_DBConnection = db
-        db.ExecuteNonQueryDistant("INSERT INTO Financiers (PKFinancier, NomLongFR, Actif) VALUES (7, 'L''Union', 1)")
+        db.ExecuteNonQueryDistant("INSERT INTO Financiers (PKFinancier, NomLongFR, Actif) VALUES (7, 'L''Union', 1), (8, 'Autre', NULL);" &
+            "INSERT INTO Versements (Actif, DateExpiration, TauxInterest) VALUES (1, '2026-03-31 08:30:00', 12.5); INSERT INTO TachesPriorite (PrioriteImage) VALUES (X'00FF27')")
         Dim Folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))).FullName & Path.DirectorySeparatorChar
         Transfert.Download(db, Folder, "t_svc_dump")
         Dim Copy = TestDb.Connect(TestDb.Create("t_svc_dump2"))
-        For Each f In Directory.GetFiles(Folder, "Dump*-Financiers*.sql").OrderBy(Function(n) n)
+        For Each f In {"Financiers", "Versements", "TachesPriorite", "Clients", "DroitAdministrateurs", "GLCodeGroupTotal"}.SelectMany(Function(t) Directory.GetFiles(Folder, "Dump*-" & t & "*.sql").OrderBy(Function(n) n))
             Copy.ExecuteNonQueryDistant(File.ReadAllText(f))
         Next
         Assert.Equal("L'Union", Copy.GetDataScalar("SELECT NomLongFR FROM Financiers WHERE PKFinancier = 7").ToString)
+        ' A NULL comes back as NULL, not as an empty string.
+        Assert.Equal("8", Copy.GetDataScalar("SELECT GROUP_CONCAT(PKFinancier) FROM Financiers WHERE Actif IS NULL AND EMail IS NULL").ToString)
+        ' Each table is created again, also one with a N/A default, a D_Gestion--X column or a two-column key.
+        Assert.Equal(6, CInt(Copy.GetDataScalar("SELECT COUNT(*) FROM information_schema.tables WHERE table_schema = 't_svc_dump2' AND table_name IN ('Financiers', 'Versements', 'TachesPriorite', 'Clients', 'DroitAdministrateurs', 'GLCodeGroupTotal')")))
+        ' A flag, a date, a decimal and binary data come back as they were.
+        Assert.Equal("1|1|2026-03-31 08:30:00|12.50|00FF27", Copy.GetDataScalar("SELECT CONCAT_WS('|', F.Actif, V.Actif, V.DateExpiration, ROUND(V.TauxInterest, 2), HEX(T.PrioriteImage)) FROM Financiers F, Versements V, TachesPriorite T WHERE F.PKFinancier = 7").ToString)
     End Sub
 End Class
