@@ -67,7 +67,7 @@ Public Class Transfert
                             ' a flag as 1 or 0, a date in the MySQL form, a number with a point.
                             Dim value As Object = dataRow(i)
                             If TypeOf value Is Boolean Then value = Convert.ToInt32(value)
-                            If TypeOf value Is Date Then value = CDate(value).ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
+                            If TypeOf value Is Date Then value = mEvroren.SqlDateTime(CDate(value))
                             If IsDBNull(value) Then
                                 bufferCreateTable.Append("NULL")
                             ElseIf TypeOf value Is Byte() Then
