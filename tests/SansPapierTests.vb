@@ -432,9 +432,9 @@ Public Class SansPapierTests
             Ctl(Of TextBox)(frm, "txtNomDocument").Text = "Unique décembre"
             Ctl(Of TextBox)(frm, "txtPath").Text = Xlsx
             Ctl(Of Button)(frm, "btImport").PerformClick()
-            ' The same layout without its fee column.
+            ' The same layout without its fee column, whose header repeats another one.
             Using wb As New NPOI.XSSF.UserModel.XSSFWorkbook(Xlsx)
-                wb.GetSheetAt(0).GetRow(0).GetCell(4).SetCellValue("AUTRE")
+                wb.GetSheetAt(0).GetRow(0).GetCell(4).SetCellValue("NOM ASSURE")
                 Using fs = File.Create(Xlsx & "2.xlsx")
                     wb.Write(fs)
                 End Using

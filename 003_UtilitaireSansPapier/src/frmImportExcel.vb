@@ -120,7 +120,8 @@ WHERE Actif"
                     dr.Item(cl - 1) = myValues(rw, cl)
                 Else
                     If Not IsNothing(myValues(rw, cl)) Then       'add a new datatable column 
-                        myDt.Columns.Add(myValues(rw, cl))
+                        ' A header text already taken gives a column with a default name.
+                        myDt.Columns.Add(If(myDt.Columns.Contains(myValues(rw, cl).ToString), "", myValues(rw, cl)))
                     End If
                 End If
             Next
