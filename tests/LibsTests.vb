@@ -153,6 +153,11 @@ Public Class LibsTests
         Dim TotalTPS = Function(Mois As Date) New Libs.GLDetailsTaxe().Generate(New Libs.GLConfiguration, Mois, Cn).Select("Compte = 'Total TPS'")(0)(1)
         Assert.Equal(45D, CDec(TotalTPS(#2013-10-15#)))
         Assert.Equal(20D, CDec(TotalTPS(#2013-11-01#)))
+        ' A supplier's entry with no account, cheque or invoice paid: its reversal leaves them empty as well.
+        Cn.ExecuteNonQueryDistant("INSERT INTO GLOperation (PKGLOperation, FKGLTransaction, FKCodeSource, FKEmployerFait, FKPourEntity, FKPourEntityType, Amount, Description, DateEffective) VALUES (90, " & Achat.PKGLTransaction.Value & ", NULL, 2, 7, 'Fournisseur', 30, 'Frais', NOW())")
+        Assert.Null(Libs.GLOperation.Load(90, Cn).FKCodeSource)
+        Contre = Libs.GLOperation.Reverse(90, Renv.PKGLTransaction.Value, Cn, User)
+        Assert.Equal(1, CInt(Cn.GetDataScalar("SELECT COUNT(*) FROM GLOperation WHERE NoCheque IS NULL AND FKGLInvoicePay IS NULL AND PKGLOperation=" & Contre)))
     End Sub
 
     ''' <summary>A home policy H-100 (premium 1200, tax 9 %) of client file 1, applied from a download.</summary>
@@ -382,7 +387,7 @@ Public Class LibsTests
                     Record("5BIS240", 31, "I", 40, "Tremblay", 67, "Jean") & Record("9BIS240", 31, "123 rue Principale", 121, "Montreal", 151, "QC") &
                     Record("5BPI240", 31, "A-100", 66, "ECMU", 81, "C60101", 87, "C70101", 112, "00000080000+", 124, "00000080000+", 139, "A", 142, "F") &
                     Record("6SAV240", 31, "001", 34, "0001", 42, "2020", 78, "2HGFC2F59LH000001") &
-                    Record("6SAD240", 31, "0001", 35, "001", 38, "Tremblay, Jean", 98, "T1234-567890-01", 125, "850312") &
+                    Record("6SAD240", 31, "0001", 35, "001", 38, "Tremblay, Jean", 98, "T1234-567890-01", 125, "850312", 187, "05") &
                     Record("3MTG240")
         Dim Dossier = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"), "ECMU")).FullName
         File.WriteAllText(Path.Combine(Dossier, "a.dat"), Texte)
@@ -392,6 +397,8 @@ Public Class LibsTests
         Assert.Equal(1, CInt(Db.GetDataScalar("SELECT COUNT(*) FROM AutoProp WHERE NoPolice=1")))
         Assert.Equal("2HGFC2F59LH000001", Db.GetDataScalar("SELECT Serie FROM AutoVehicules WHERE NoPolice=1"))
         Assert.Equal("T1234-567890-01", Db.GetDataScalar("SELECT Permis FROM AutoConducteurs WHERE NoPolice=1"))
+        ' A driver known for 5 years is with the firm since 5 years ago.
+        Assert.Equal(Today.Year - 5, CDate(Db.GetDataScalar("SELECT CdAvecDepuis FROM AutoConducteurs WHERE NoPolice=1")).Year)
         ' The auto policy sent to Compu-Quote comes back with its driver's birth date.
         CompuQuoteAllerRetour("A", Libs.TypePoliceCQ.Auto, New cEmployee With {.ID = 2}, e_Classes.AUTO)
         Assert.Equal(#1985-03-12#, CDate(Db.GetDataScalar("SELECT CondNaissance FROM AutoConducteurs WHERE NoPolice=1 ORDER BY DlSequence DESC LIMIT 1")))
@@ -414,6 +421,10 @@ Public Class LibsTests
         Assert.Throws(Of InvalidOperationException)(Function() Libs.GLOperation.Reverse(99, 1, Cn, User))
         Assert.Throws(Of InvalidOperationException)(Function() Cn.GetItem("GLOperation", "PKGLOperation", 99))
         Assert.Equal(0, CInt(Cn.GetDataScalar("SELECT COUNT(*) FROM GLOperation")))
+        ' Only the active suppliers of the given company file are listed.
+        Cn.ExecuteNonQueryDistant("INSERT INTO GLFournisseurClient (PKGLFournisseurClient, FKGLGestion, Name, IsClient) VALUES (1, 1, 'Papeterie', 0), (2, 1, 'Ferme', 0), (3, 2, 'Autre', 0)")
+        Libs.GLFournisseurClient.Delete(2, Cn)
+        Assert.Equal({"Papeterie"}, Libs.GLFournisseur.GetFournisseursList(1, Cn).Rows.Cast(Of DataRow).Select(Function(r) r("Name").ToString))
     End Sub
 
     <Fact>

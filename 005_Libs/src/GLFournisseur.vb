@@ -12,7 +12,10 @@ Public Class GLFournisseur
         _isClient = False
     End Sub
 
+    ''' <summary>
+    ''' Lists only active suppliers of the given GLGestion (the table's FKGLGestion).
+    ''' </summary>
     Public Overloads Shared Function GetFournisseursList(ByVal succursaleID As Integer, ByRef connexion As cConnectDatabase) As cEvrorenDataTable
-        Return connexion.GetDataTable("SELECT * FROM GLFournisseurClient WHERE IsClient = 0", False)
+        Return connexion.GetDataTable("SELECT * FROM GLFournisseurClient WHERE IsClient = 0 AND Actif = 1 AND FKGLGestion = " & succursaleID.ToString, False)
     End Function
 End Class

@@ -408,9 +408,9 @@ Public Class GLOperation
 
     ''' <summary>
     ''' Throws InvalidOperationException when no row has this key. Null FKCodeSource,
-    ''' FKCodeDestination, FKGLPaiementMethod, NoCheque and RenverseBy columns load as 0, not
-    ''' Nothing. Only FKGLInvoicePay and FKGLConfigurationPayeTypeCompte keep Nothing for a null
-    ''' column.
+    ''' FKCodeDestination, FKGLPaiementMethod, NoCheque, RenverseBy, FKGLInvoicePay and
+    ''' FKGLConfigurationPayeTypeCompte columns load as Nothing, so a reversal leaves them out of
+    ''' its insert as Save does.
     ''' </summary>
     Public Shared Function Load(ByVal id As Integer, connexion As cConnectDatabaseForComptabilite) As GLOperation
         Dim dt As cEvrorenDataTable = connexion.GetDataTable("SELECT * FROM GLOperation WHERE PKGLOperation = " & id, False)
@@ -418,12 +418,12 @@ Public Class GLOperation
 
             Return New GLOperation(Integer.Parse(dt.Rows(0)("FKGLTransaction").ToString), Integer.Parse(dt.Rows(0)("FKEmployerFait").ToString)) With {
                 ._ID = Integer.Parse(dt.Rows(0)(_PrimaryKey).ToString),
-                .FKCodeSource = If(IsDBNull(dt.Rows(0)("FKCodeSource")), 0, Integer.Parse(dt.Rows(0)("FKCodeSource").ToString)),
-                .FKCodeDestination = If(IsDBNull(dt.Rows(0)("FKCodeDestination")), 0, Integer.Parse(dt.Rows(0)("FKCodeDestination").ToString)),
+                .FKCodeSource = If(IsDBNull(dt.Rows(0)("FKCodeSource")), New Integer?, Integer.Parse(dt.Rows(0)("FKCodeSource").ToString)),
+                .FKCodeDestination = If(IsDBNull(dt.Rows(0)("FKCodeDestination")), New Integer?, Integer.Parse(dt.Rows(0)("FKCodeDestination").ToString)),
                 .FKPourEntity = Integer.Parse(dt.Rows(0)("FKPourEntity").ToString),
                 .FKPourEntityType = dt.Rows(0)("FKPourEntityType").ToString,
                 .PourEntityName = dt.Rows(0)("PourEntityName").ToString,
-                .FKPaiementMethod = If(IsDBNull(dt.Rows(0)("FKGLPaiementMethod")), 0, CInt([Enum].Parse(GetType(PaiementMethodType), dt.Rows(0)("FKGLPaiementMethod").ToString))),
+                .FKPaiementMethod = If(IsDBNull(dt.Rows(0)("FKGLPaiementMethod")), New Integer?, CInt([Enum].Parse(GetType(PaiementMethodType), dt.Rows(0)("FKGLPaiementMethod").ToString))),
                 .Amount = Decimal.Parse(dt.Rows(0)("Amount").ToString),
                 .Tps = dt.Rows(0)("Tps"),
                 .Tvq = dt.Rows(0)("Tvq"),
@@ -433,10 +433,10 @@ Public Class GLOperation
                 .DateOperation = Date.Parse(dt.Rows(0)("DateOperation").ToString),
                 .NoReference = dt.Rows(0)("NoReference").ToString,
                 .EntreeJournal = dt.Rows(0)("EntreeJournal").ToString,
-                .NoCheque = If(IsDBNull(dt.Rows(0)("NoCheque")), 0, Integer.Parse(dt.Rows(0)("NoCheque").ToString)),
-                .RenverseBy = If(IsDBNull(dt.Rows(0)("RenverseBy")), 0, Integer.Parse(dt.Rows(0)("RenverseBy").ToString)),
-                .FKGLInvoicePay = If(IsDBNull(dt.Rows(0)("FKGLInvoicePay")), Nothing, Integer.Parse(dt.Rows(0)("FKGLInvoicePay").ToString)),
-                .FKGLConfigurationPayeTypeCompte = If(IsDBNull(dt.Rows(0)("FKGLConfigurationPayeTypeCompte")), Nothing, Integer.Parse(dt.Rows(0)("FKGLConfigurationPayeTypeCompte").ToString))
+                .NoCheque = If(IsDBNull(dt.Rows(0)("NoCheque")), New Integer?, Integer.Parse(dt.Rows(0)("NoCheque").ToString)),
+                .RenverseBy = If(IsDBNull(dt.Rows(0)("RenverseBy")), New Integer?, Integer.Parse(dt.Rows(0)("RenverseBy").ToString)),
+                .FKGLInvoicePay = If(IsDBNull(dt.Rows(0)("FKGLInvoicePay")), New Integer?, Integer.Parse(dt.Rows(0)("FKGLInvoicePay").ToString)),
+                .FKGLConfigurationPayeTypeCompte = If(IsDBNull(dt.Rows(0)("FKGLConfigurationPayeTypeCompte")), New Integer?, Integer.Parse(dt.Rows(0)("FKGLConfigurationPayeTypeCompte").ToString))
             }
         Else
             Throw New InvalidOperationException("No operation found using this ID")

@@ -254,7 +254,7 @@ Partial Public Module ModuleDownload
             If cConducteur.YRSKN.AvecData Then
                 ' DateAdd counts from the moment the download runs, not from any policy date. The
                 ' same data downloaded on two different days gives two different dates.
-                dr("CdAvecDepuis") = DateAdd(DateInterval.Year, cConducteur.YRSKN.Value, Now)
+                dr("CdAvecDepuis") = DateAdd(DateInterval.Year, -cConducteur.YRSKN.Value, Now)
             End If
 
             ' The continuation record may be absent; in that case driver dates and address keep
