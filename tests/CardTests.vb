@@ -358,6 +358,10 @@ Public Class CardTests
             Press(Find(Of Control)(Popup, "btnDown"))
             Click(1)
             Assert.Equal("M\\\\\luc.travail@exemple.test|||||A\\\\\luc.autre@exemple.test|||||M\\\\\luc@exemple.test|||||", List.GetData())
+            ' An address edited in the first row shown, which is not the table's first, is shown by the list at once.
+            Click(0) : Grid.EditingControl.Text = "luc.t@exemple.test"
+            Click(1)
+            Assert.Equal("luc.t@exemple.test", Find(Of Control)(List, "labelAutoLink1").Text)
             Click(0)
             Press(Find(Of Control)(Popup, "btnRemove"))
             Assert.Equal("A\\\\\luc.autre@exemple.test|||||M\\\\\luc@exemple.test|||||", List.GetData())

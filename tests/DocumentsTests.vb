@@ -182,6 +182,14 @@ Public Class DocumentsTests
             Assert.Equal({"customer/list", "customer/add", "invoice/add"}, Demandes.Rows.Cast(Of DataRow).Select(Function(r) r("UrlToUse").ToString))
             Assert.Contains("<customer_id>C" & Fiche & "-A" & Client & "</customer_id>", Demandes.Rows(2)("Retour").ToString)
             Assert.Contains("<total>1090.00</total>", Demandes.Rows(2)("Retour").ToString)
+            ' An invoice number without an invoice row sends nothing and gives no document.
+            Assert.Null(nsSimplePim.SimplePINv2.addInvoiceToClient(Client, "F-999", Fiche, False, nsSimplePim.SimplePINv2.LoadInfoSimplePIN(1)))
+        End Using
+        ' The service gone (no response): a POST gives a FAIL status, a GET Nothing, their messages closed.
+        Using t As New Windows.Forms.Timer With {.Interval = 200, .Enabled = True}
+            AddHandler t.Tick, Sub() Windows.Forms.Application.OpenForms.OfType(Of Windows.Forms.Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToList.ForEach(Sub(f) f.Close())
+            Assert.StartsWith("FAIL", nsSimplePim.SimplePINv2.DemandeXML("<a/>", "customer/list", nsSimplePim.SimplePINv2.LoadInfoSimplePIN(1)).DocumentElement.InnerText)
+            Assert.Null(nsSimplePim.SimplePINv2.getCountries("FR", nsSimplePim.SimplePINv2.LoadInfoSimplePIN(1)))
         End Using
         ' Instalments of an invoice with cents under a French culture (decimal comma): 1000.50 in four quarters.
         Sql("t_doc_simplepin", "INSERT INTO Versements (PKVersements, HonOnFirst, FraisOnFirst, DescFR, DescEN, TauxInterest, MontantInteret, NbTransaction) VALUES (9, 0, 0, '4 versements', '4 payments', 0, 0, 4);" &

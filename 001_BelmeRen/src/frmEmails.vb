@@ -137,14 +137,16 @@ Public Class frmEmails
     ''' <summary>
     ''' Handles both leave and end-edit. The comparison against the row-aligned copy in m_DTOriginal
     ''' means each value change is pushed to the parent only once. Stripping "cmb" maps cmbType to
-    ''' the Type field.
+    ''' the Type field. The grid shows the sorted view, so its row index is turned into the table's.
     ''' </summary>
     Private Sub dgvEmails_CellLeave(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvEmails.CellLeave, dgvEmails.CellEndEdit
         Dim NameCol As String = dgvEmails.Columns(e.ColumnIndex).Name.Replace("cmb", "")
-        If m_DT.Rows.Count > 0 AndAlso m_DTOriginal.Rows.Count > 0 AndAlso m_DT.Rows(e.RowIndex).RowState <> DataRowState.Deleted AndAlso m_DT.Rows(e.RowIndex).RowState <> DataRowState.Detached _
-            AndAlso m_DT.Rows(e.RowIndex).Item(NameCol).ToString <> m_DTOriginal.Rows(e.RowIndex).Item(NameCol).ToString Then
+        Dim Ligne As Integer = e.RowIndex
+        If Ligne < m_DT.DefaultView.Count Then Ligne = m_DT.Rows.IndexOf(m_DT.DefaultView(Ligne).Row)
+        If m_DT.Rows.Count > 0 AndAlso m_DTOriginal.Rows.Count > 0 AndAlso m_DT.Rows(Ligne).RowState <> DataRowState.Deleted AndAlso m_DT.Rows(Ligne).RowState <> DataRowState.Detached _
+            AndAlso m_DT.Rows(Ligne).Item(NameCol).ToString <> m_DTOriginal.Rows(Ligne).Item(NameCol).ToString Then
 
-            m_DTOriginal.Rows(e.RowIndex).Item(NameCol) = m_DT.Rows(e.RowIndex).Item(NameCol)
+            m_DTOriginal.Rows(Ligne).Item(NameCol) = m_DT.Rows(Ligne).Item(NameCol)
             ' True only while this push is running.
             m_SendedNewData = True
             Me.UpdateParentData()

@@ -480,9 +480,10 @@ LEFT JOIN PhoneNumber AS PN
                                                                               {"pGroup", "GROUP BY `Factures`.`NoFacture`"}
                                                                             })
 
-    Dim Retour As XmlDocument
+    Dim Retour As XmlDocument = Nothing
 
-    ' When either the client or the invoice query returns no rows, no invoice request is sent.
+    ' When either the client or the invoice query returns no rows, no invoice request is sent and
+    ' Nothing is returned.
     If infoClient.Rows.Count > 0 And factureInfo.Rows.Count > 0 Then
 
 
@@ -608,7 +609,7 @@ LEFT JOIN PhoneNumber AS PN
 
     ' Only a response carrying a uuid is treated as a created invoice. When the response has no
     ' url, a payment-form link is built from the uuid.
-    If Retour.GetElementsByTagName("uuid").Count > 0 Then
+    If Retour IsNot Nothing AndAlso Retour.GetElementsByTagName("uuid").Count > 0 Then
       Dim UrlFacture As String = ""
       If Retour.GetElementsByTagName("url").Count > 0 Then
         UrlFacture = Retour.GetElementsByTagName("url").Item(0).InnerText
@@ -725,8 +726,8 @@ LEFT JOIN PhoneNumber AS PN
 
   ''' <summary>
   ''' Adds TLS 1.2 and 1.1 to the protocols already enabled for the process and does not restore
-  ''' them. On an HTTP error, the error body is parsed and returned. On any other failure it returns
-  ''' Nothing.
+  ''' them. On an HTTP error, the error body is parsed and returned. Without a response or with an
+  ''' empty body, and on any other failure, it returns Nothing.
   ''' </summary>
   Private Function getWebRequest(sDemande As String, InfSimplePin As InfoSimplePin) As XmlDocument
     Dim previous As SecurityProtocolType = ServicePointManager.SecurityProtocol
@@ -757,7 +758,8 @@ LEFT JOIN PhoneNumber AS PN
 
       jsonReponse.Add(<Status><%= "FAIL: erreur trouvé: " & ex.ToString %></Status>)
       MsgBox("Error: " & ex.ToString)
-      Dim reponse As String = New StreamReader(ex.Response.GetResponseStream()).ReadToEnd()
+      Dim reponse As String = If(ex.Response Is Nothing, String.Empty, New StreamReader(ex.Response.GetResponseStream()).ReadToEnd())
+      If reponse = String.Empty Then Return Nothing
       jsonReponse = XElement.Parse(reponse)
 
       Dim RetourError = New XmlDocument
@@ -774,8 +776,9 @@ LEFT JOIN PhoneNumber AS PN
 
   ''' <summary>
   ''' Always returns an element. On success it is the parsed response. On an HTTP error it is the
-  ''' parsed error body, or a FAIL Status element when the body is empty. On any other failure it is
-  ''' an ID element, with a Status child only for timeouts.
+  ''' parsed error body, or a FAIL Status element when the body is empty or no response came (refused
+  ''' connection, unknown host, time-out). On any other failure it is an ID element, with a Status child only
+  ''' for timeouts.
   ''' </summary>
   Private Function PostWebRequestXML(sCommand As String, UrlToUse As String, InfSimplePin As InfoSimplePin) As XElement
     Dim previous As SecurityProtocolType = ServicePointManager.SecurityProtocol
@@ -811,7 +814,7 @@ LEFT JOIN PhoneNumber AS PN
 
     Catch ex As WebException
       SaveQuerryError(sCommand, ex.Message.ToString & vbNewLine & ex.Status)
-      Dim reponse As String = New StreamReader(ex.Response.GetResponseStream()).ReadToEnd()
+      Dim reponse As String = If(ex.Response Is Nothing, String.Empty, New StreamReader(ex.Response.GetResponseStream()).ReadToEnd())
       If reponse = String.Empty Then
         reponse = "<Status>FAIL: Inconnu</Status>"
       End If
