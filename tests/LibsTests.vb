@@ -222,6 +222,28 @@ Public Class LibsTests
         Assert.Equal(#2026-01-01#, Relu.Get_2TRG.EFFDT.Value)
         ' The insured's birth date is written in the 5VELVOVO record as yymmdd.
         Assert.Contains("5VELVOVO240   B200015BISB10001    700512", Texte)
+        ' An auto upload of the same policy: driver 12 with a claim and a conviction, his vehicle with a disability and a creditor in "Ham" (no comma).
+        mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO AutoProp (FKFicheClient, NoPolice, DlSequence, DateEff, DateEch, AssNom, FKCieDetail, FA, FD, OldDteEch) VALUES (1, 1, 0, '2026-01-01', '2027-01-01', 'Tremblay', 1, 0, 0, '1900-01-01');" &
+            "INSERT INTO AutoConducteurs (FKFicheClient, NoPolice, DlSequence, NoCond, CondNom, Infirm) VALUES (1, 1, 0, '12', 'Tremblay, Jean', '0');" &
+            "INSERT INTO AutoVehicules (FKFicheClient, NoPolice, DlSequence, VehNo, NoCondPrinc, Infirm) VALUES (1, 1, 0, 1, '12', 'OUI');" &
+            "INSERT INTO Sinistres (FKFicheClient, NoPolice, DlSequence, NoCond, Vh, SDateEff, Ferme) VALUES (1, 1, 0, '12', '1', '2024-05-01', 0);" &
+            "INSERT INTO AutoConducteurCondamnation (FKFicheClient, NoPolice, DlSequence, NoCond, Code, DateCondam) VALUES (1, 1, 0, '12', 'VIT', '2024-06-01');" &
+            "INSERT INTO AutoCreanciers (FKFicheClient, NoPolice, DlSequence, VehNo, CrNom, CrVille, TypeCre) VALUES (1, 1, 0, 1, 'Banque', 'Ham', 'C')")
+        Dim Boites = 0
+        Using Fermer As New Windows.Forms.Timer With {.Interval = 200, .Enabled = True}
+            AddHandler Fermer.Tick, Sub()
+                                        For Each f In Windows.Forms.Application.OpenForms.OfType(Of Windows.Forms.Form).Where(Function(b) b.GetType.Name = "MessageBoxForm").ToList
+                                            f.Close() : Boites += 1
+                                        Next
+                                    End Sub
+            Texte = Libs.ModuleUpload.GenererUploadAuto(1, 1, 0, Libs.TypeTransaction.N, True)
+        End Using
+        Assert.Equal(0, Boites)
+        ' The driver's claim and conviction are sent, his vehicle gives the disability flag (6SAD position 150) and the city is sent as is.
+        Assert.Contains("6ACH240   F200015BPIF10001    0001???0012", Texte)
+        Assert.Contains("6SAH240   F300016SADF20001    C40601VIT", Texte)
+        Assert.Matches("6SAD240.{142}Y", Texte)
+        Assert.Matches("9AOI240.{83}Ham ", Texte)
     End Sub
 
     <Fact>

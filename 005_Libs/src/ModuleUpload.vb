@@ -1469,7 +1469,7 @@ LIMIT 1;", ld_6HRU.HACFC.Value)
             ' The vehicle lookup runs after the driver's own flag and wins whenever it returns a
             ' row: OUI, YES, 1 or -1 give Y, and anything else gives N.
             If TypeTransaction = Libs.TypeTransaction.N Or TypeTransaction = Libs.TypeTransaction.RSA Then
-                Dim dtVH As DataTable = G_DBConnection.GetDataTable("SELECT Infirm FROM AutoVehicules WHERE NoCondPrinc=" & ld_5PPH("noCond").ToString()("000") & " AND (((FKFicheClient)=" & noFicheClient & ") AND ((NoPolice)=" & noPolice & ") AND ((DlSequence)=" & noSeq & ") );", False)
+                Dim dtVH As DataTable = G_DBConnection.GetDataTable("SELECT Infirm FROM AutoVehicules WHERE NoCondPrinc=" & CInt(ld_5PPH("noCond")) & " AND (((FKFicheClient)=" & noFicheClient & ") AND ((NoPolice)=" & noPolice & ") AND ((DlSequence)=" & noSeq & ") );", False)
                 If dtVH.Rows.Count > 0 Then
                     If UCase(dtVH.Rows(0)("Infirm").ToString.Trim) = "OUI" Or UCase(dtVH.Rows(0)("Infirm").ToString.Trim) = "YES" Or UCase(dtVH.Rows(0)("Infirm").ToString.Trim) = "1" Or UCase(dtVH.Rows(0)("Infirm").ToString.Trim) = "-1" Then
                         ld_6SAD.DISIN.CSIOValue = "Y"
@@ -1571,7 +1571,7 @@ LIMIT 1;", ld_6HRU.HACFC.Value)
 
             'Sinistres lorsque le sinsitre est ouvert , afin d'ajuster l'experience du conducteur
 
-            Dim dt9 As DataTable = G_DBConnection.GetDataTable("SELECT * FROM Sinistres WHERE NoCond='" & ld_5PPH("noCond").ToString()("000") & "' AND (((FKFicheClient)=" & noFicheClient & ") AND ((NoPolice)=" & noPolice & ") AND ((DlSequence)=" & noSeq & ") );", False)
+            Dim dt9 As DataTable = G_DBConnection.GetDataTable("SELECT * FROM Sinistres WHERE NoCond=" & CInt(ld_5PPH("noCond")) & " AND (((FKFicheClient)=" & noFicheClient & ") AND ((NoPolice)=" & noPolice & ") AND ((DlSequence)=" & noSeq & ") );", False)
             ' Claims are matched to the driver through NoCond and written as 6ACH records under
             ' the policy.
             For Each ld_6SAH As DataRow In dt9.Rows
@@ -1656,9 +1656,6 @@ LIMIT 1;", ld_6HRU.HACFC.Value)
                 ld_6ACH.FXID4_2.CSIOValue = noSAH.ToString("0000")
                 ld_6ACH.ZZZZZ_2.CSIOValue = ""
                 ld_6ACH.COCD.CSIOValue = ""
-                If TypeTransaction = Libs.TypeTransaction.N Then
-                    MsgBox("Finir BROVADA")
-                End If
                 vCDownload.lstTrans.Add(ld_6ACH)
 
 
@@ -1681,7 +1678,7 @@ LIMIT 1;", ld_6HRU.HACFC.Value)
             Next
 
             noCondam = 0
-            Dim dt10 As DataTable = G_DBConnection.GetDataTable("SELECT * FROM AutoConducteurCondamnation WHERE NoCond='" & ld_5PPH("noCond").ToString()("000") & "' AND (((FKFicheClient)=" & noFicheClient & ") AND ((NoPolice)=" & noPolice & ") AND ((DlSequence)=" & noSeq & ") );", False)
+            Dim dt10 As DataTable = G_DBConnection.GetDataTable("SELECT * FROM AutoConducteurCondamnation WHERE NoCond=" & CInt(ld_5PPH("noCond")) & " AND (((FKFicheClient)=" & noFicheClient & ") AND ((NoPolice)=" & noPolice & ") AND ((DlSequence)=" & noSeq & ") );", False)
 
             For Each ld_6SAH As DataRow In dt10.Rows
                 ' Convictions without a date past the floor are skipped. The others are numbered
@@ -1903,7 +1900,6 @@ LIMIT 1;", ld_6HRU.HACFC.Value)
                 Dim NombreCrancier = 0
                 Dim dtAutoCreanciers As DataTable = G_DBConnection.GetDataTable("SELECT * FROM AutoCreanciers WHERE VehNo=" & ld_7SAV("VEHNO").ToString & " AND FKFicheClient=" & noFicheClient & " AND NoPolice=" & noPolice & " AND DlSequence=" & noSeq & ";", False)
                 For Each drCrancier As DataRow In dtAutoCreanciers.Rows
-                    MsgBox("Premiere fois qu'on a un créancier")
                     NombreCrancier = NombreCrancier + 1
                     Dim ld_5AOI = New cDownload.ld_5AOI(True)
                     Dim ld_9AOI = New cDownload.ld_9AOI(True)
@@ -1940,7 +1936,7 @@ LIMIT 1;", ld_6HRU.HACFC.Value)
                     ' When the last comma sits in the final four characters, the text before it is
                     ' the city and the last two letters, uppercased, are the province. "Laval, QC"
                     ' gives Laval and QC.
-                    If InStrRev(tVille, ",") > Len(tVille) - 4 Then
+                    If InStrRev(tVille, ",") > 0 AndAlso InStrRev(tVille, ",") > Len(tVille) - 4 Then
                         ld_9AOI.CITY.CSIOValue = Left(tVille, InStrRev(tVille, ",") - 1)
                         ld_9AOI.PROV.CSIOValue = Right(tVille, 2).ToUpper
                     Else
