@@ -1656,6 +1656,9 @@ LIMIT 1;", ld_6HRU.HACFC.Value)
                 ld_6ACH.FXID4_2.CSIOValue = noSAH.ToString("0000")
                 ld_6ACH.ZZZZZ_2.CSIOValue = ""
                 ld_6ACH.COCD.CSIOValue = ""
+                If TypeTransaction = Libs.TypeTransaction.N Then
+                    Debug.Print("Finir BROVADA")
+                End If
                 vCDownload.lstTrans.Add(ld_6ACH)
 
 
@@ -1900,6 +1903,7 @@ LIMIT 1;", ld_6HRU.HACFC.Value)
                 Dim NombreCrancier = 0
                 Dim dtAutoCreanciers As DataTable = G_DBConnection.GetDataTable("SELECT * FROM AutoCreanciers WHERE VehNo=" & ld_7SAV("VEHNO").ToString & " AND FKFicheClient=" & noFicheClient & " AND NoPolice=" & noPolice & " AND DlSequence=" & noSeq & ";", False)
                 For Each drCrancier As DataRow In dtAutoCreanciers.Rows
+                    Debug.Print("Premiere fois qu'on a un créancier")
                     NombreCrancier = NombreCrancier + 1
                     Dim ld_5AOI = New cDownload.ld_5AOI(True)
                     Dim ld_9AOI = New cDownload.ld_9AOI(True)
