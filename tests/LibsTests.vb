@@ -229,7 +229,7 @@ Public Class LibsTests
         Assert.Contains("5VELVOVO240   B200015BISB10001    700512", Texte)
         ' An auto upload of the same policy: driver 12 with a claim and a conviction, his vehicle with a disability and a creditor in "Ham" (no comma).
         mEvroren.G_DBConnection.ExecuteNonQueryDistant("INSERT INTO AutoProp (FKFicheClient, NoPolice, DlSequence, DateEff, DateEch, AssNom, FKCieDetail, FA, FD, OldDteEch) VALUES (1, 1, 0, '2026-01-01', '2027-01-01', 'Tremblay', 1, 0, 0, '1900-01-01');" &
-            "INSERT INTO AutoConducteurs (FKFicheClient, NoPolice, DlSequence, NoCond, CondNom, Infirm) VALUES (1, 1, 0, '12', 'Tremblay, Jean', '0');" &
+            "INSERT INTO AutoConducteurs (FKFicheClient, NoPolice, DlSequence, NoCond, CondNom, Infirm, CdAvecDepuis) VALUES (1, 1, 0, '12', 'Tremblay, Jean', '0', '2021-03-01');" &
             "INSERT INTO AutoVehicules (FKFicheClient, NoPolice, DlSequence, VehNo, NoCondPrinc, Infirm) VALUES (1, 1, 0, 1, '12', 'OUI');" &
             "INSERT INTO Sinistres (FKFicheClient, NoPolice, DlSequence, NoCond, Vh, SDateEff, Ferme) VALUES (1, 1, 0, '12', '1', '2024-05-01', 0);" &
             "INSERT INTO AutoConducteurCondamnation (FKFicheClient, NoPolice, DlSequence, NoCond, Code, DateCondam) VALUES (1, 1, 0, '12', 'VIT', '2024-06-01');" &
@@ -248,6 +248,8 @@ Public Class LibsTests
         Assert.Contains("6ACH240   F200015BPIF10001    0001???0012", Texte)
         Assert.Contains("6SAH240   F300016SADF20001    C40601VIT", Texte)
         Assert.Matches("6SAD240.{142}Y", Texte)
+        ' He is known since 2021: the years known (6SAD position 187) are counted to this year.
+        Assert.Matches("6SAD240.{179}" & (Today.Year - 2021).ToString("00"), Texte)
         Assert.Matches("9AOI240.{83}Ham ", Texte)
     End Sub
 

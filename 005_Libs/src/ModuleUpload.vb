@@ -1515,9 +1515,9 @@ LIMIT 1;", ld_6HRU.HACFC.Value)
             ld_6SAD.SAD30C.CSIOValue = ""
             ld_6SAD.SAD30D.CSIOValue = ""
             ld_6SAD.HIRDT.CSIOValue = CSIODate(ld_5PPH("DateEmb"))
-            ' Keeps the first two characters of the AYMMDD date: "98" for 1998 and "C3" for 2023.
-            ' A missing date gives two spaces.
-            ld_6SAD.YRSKN.CSIOValue = (CSIODate(ld_5PPH("CDAvecDepuis"))).Substring(0, 2)
+            ' The years from CDAvecDepuis to now, as the download counts them back. A missing date
+            ' gives two spaces.
+            ld_6SAD.YRSKN.CSIOValue = If(CSIODate(ld_5PPH("CDAvecDepuis")).Trim = "", "  ", DateDiff(DateInterval.Year, CDate(ld_5PPH("CDAvecDepuis")), Now).ToString("00"))
             ld_6SAD.FINRI.CSIOValue = ""
             ld_6SAD.FILPR.CSIOValue = ""
             ld_6SAD.DTLIC.CSIOValue = CSIODate(ld_5PPH("DatePermCan"), "YYYYMMDD")
